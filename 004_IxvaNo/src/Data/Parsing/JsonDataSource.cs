@@ -1,0 +1,53 @@
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+
+using IxvaNo.Data.Model;
+
+namespace IxvaNo.Data.Parsing
+{
+    public class JsonDataSource : AbstractDataSource
+    {
+        /// <summary>
+        /// Read the json data from the filePath
+        /// </summary>
+        /// <param name="filePath">The path of the file to read from</param>
+        /// <returns>A matrix representation of the underlying json file</returns>
+        public override async Task<DataModel> Read(string filePath) => await Task.Run(async () =>
+        {
+            var data = new DataModel {TableName = Path.GetFileNameWithoutExtension(filePath)}; var row = 0;
+            // The root must be a JSON object; JObject.LoadAsync throws on an array root.
+            JToken root = await JObject.LoadAsync(new JsonTextReader(new StreamReader(filePath)));
+            var tokens = root.Children().ToArray();
+            // Goes down one level at a time until more than one token appears at the same depth,
+            // and treats those tokens as the records.
+            while (root.HasValues)
+            {
+                tokens = tokens.Children().ToArray();
+                if (tokens.Length > 1)
+                {
+                    break;
+                }
+            }
+
+            foreach (var child in tokens)
+            {
+                for (var jt = child.First; jt != null; jt = jt.Next)
+                {
+                    // The cast assumes each record is an object whose children are properties.
+                    var property = (JProperty)jt;
+                    data.Elements.Add(new DataElement(
+                        row,
+                        property.Name,
+                        null,
+                        property.Value.ToString()));
+                }
+                row++;
+            }
+            return data;
+        });
+    }
+}

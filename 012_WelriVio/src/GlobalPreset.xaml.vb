@@ -1,0 +1,135 @@
+Option Explicit On
+Imports System.IO
+Imports System.Timers
+Imports System.Xml
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Threading
+Imports LanvoVo
+Imports AlveZa
+Imports AlveZa.FenbeTro
+Imports AlveZa.Extensions
+Imports DorsaTia
+Imports Microsoft.Win32
+
+Public Class GlobalPreset
+
+    Private myRecipeTable As Table
+    Private myLookups As LookupListCollection
+    Private myRecipe As Recipe
+    Private myHost As String
+    Private myPort As String
+    Private sField As String
+    Private bLookup As Boolean = False
+    Private sCurrentUser As String = "default"
+
+    Private colSystems As NotifiableCollection(Of DataservSystem)
+    Private sTheseComments As String = ""
+    Sub SetData(ByVal rcpCurrent As Recipe, ByVal dtRecipe As Table, ByVal idlLookups As LookupListCollection, ByVal sHost As String, ByVal sPort As String, ByVal sUserName As String, ByVal colSisters As NotifiableCollection(Of DataservSystem), ByVal bApplySisters As Boolean)
+        myRecipe = rcpCurrent
+        myRecipeTable = dtRecipe
+        myLookups = idlLookups
+        sCurrentUser = sUserName
+        colSystems = colSisters
+        chkApplySister.IsChecked = bApplySisters
+        If colSisters.Count = 0 Then
+            chkApplySister.Visibility = Visibility.Hidden
+            chkApplySister.IsChecked = False
+        End If
+        myHost = If(sHost = "", "localhost", sHost)
+        myPort = If(sPort = "", "19336", sPort)
+        For Each fld As Field In dtRecipe.Fields
+            If fld.Name <> myRecipe.LookupField AndAlso fld.Name <> "RevDate" AndAlso fld.Name <> "RevNum" AndAlso fld.Name <> "RevUser" AndAlso fld.Name <> dtRecipe.IdentityColumn Then
+                cboField.Items.Add(fld.Display & " - (" & fld.Name & ")")
+            End If
+        Next
+    End Sub
+
+    Private Sub ComboChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs) Handles cboField.SelectionChanged
+        Dim sDisplay As String = cboField.SelectedItem.ToString
+        For Each fld As Field In myRecipeTable.Fields
+            If fld.Name <> myRecipe.LookupField AndAlso (fld.Display & " - (" & fld.Name & ")") = sDisplay Then
+                sField = fld.Name
+                Exit For
+            End If
+        Next
+        If myLookups.LookupListFor("TABLE::" & myRecipe.SourceTable & "::FIELD::" & sField) IsNot Nothing Then
+            bLookup = True
+            txtValue.Visibility = Visibility.Hidden
+            cboValue.Visibility = Visibility.Visible
+            cboValue.Items.Clear()
+            cboValue.DisplayMemberPath = "BaseText"
+            cboValue.SelectedValuePath = "Value"
+            For Each ls As AlveZa.LookupState In myLookups.LookupListFor("TABLE::" & myRecipe.SourceTable & "::FIELD::" & sField).LookupStates
+                cboValue.Items.Add(ls)
+            Next
+        Else
+            bLookup = False
+            txtValue.Visibility = Visibility.Visible
+            cboValue.Visibility = Visibility.Hidden
+        End If
+    End Sub
+
+    Private Sub UpdateClick(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles cmdApply.Click
+        sTheseComments = ""
+        Dim sRevDate As String = Now.ToString
+        If myRecipe.RequiresRevisionLogs Then
+            Dim frm As New RecipeRevisionNotes
+            AddHandler frm.CommentsAccepted, Sub(sender1 As Object, sComments As String)
+                                                 sTheseComments = sComments
+                                                 CType(sender1, RecipeRevisionNotes).Close()
+                                                 sender1 = Nothing
+                                             End Sub
+            frm.ShowWithUser(sCurrentUser)
+            Do While sTheseComments = ""
+                DoEvents()
+            Loop
+        End If
+        If txtValue.Text <> "" OrElse (bLookup And cboValue.SelectedIndex > -1) Then
+
+            Dim myData As New DataSet
+            myData.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
+            Dim sUrl As String = "http://" & myHost & ":" & myPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
+            If myRecipe.RequiresRevisionLogs Then
+                sUrl &= "&RecipeRevisionUser=" & sCurrentUser
+                sUrl &= "&RecipeRevisionDate=" & sRevDate
+                sUrl &= "&RecipeRevisionRecipeName=" & myRecipe.Name
+                sUrl &= "&RecipeRevisionNumber=" & "++"
+                sUrl &= "&RecipeRevisionComment=" & sTheseComments
+            End If
+            myData.ReadDataservEngineXML(sUrl)
+            If myData.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
+                cboValue.Visibility = Visibility.Hidden
+                txtValue.Visibility = Visibility.Hidden
+            Else
+                MsgBox("Failed to update Recipes: '" & myData.Tables(0).Rows(0).Item("ObjectData") & "'")
+            End If
+            If chkApplySister.IsChecked Then
+                Dim myData2 As DataSet
+                For Each sis As DataservSystem In colSystems
+                    Dim sUrl2 As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
+                    myData2 = New DataSet
+                    myData2.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
+                    myData2.ReadDataservEngineXML(sUrl2)
+                    If myData2.Tables(0).Rows(0).Item("ResponseStatus") <> 1 Then
+                        MsgBox("Failed to update Recipes for sister station '" & sis.Display & "' : " & myData2.Tables(0).Rows(0).Item("ObjectData") & "'")
+                    End If
+                Next
+            End If
+        Else
+            MsgBox("Please enter a valid value.", MsgBoxStyle.Information, "Non-Blank Entry Required")
+        End If
+    End Sub
+
+    Private Sub DoEvents()
+        Dim frame As New DispatcherFrame()
+        Dispatcher.CurrentDispatcher.BeginInvoke(DispatcherPriority.Background, New DispatcherOperationCallback(AddressOf ExitFrame), frame)
+        Dispatcher.PushFrame(frame)
+    End Sub
+
+    Private Function ExitFrame(ByVal f As Object) As Object
+        CType(f, DispatcherFrame).Continue = False
+        Return Nothing
+    End Function
+
+End Class

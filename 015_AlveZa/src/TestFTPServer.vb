@@ -1,0 +1,26 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Public Class TestFTPServer
+    ''' <summary>
+    ''' Main returns once the session thread is started. That thread is a foreground thread, so it
+    ''' keeps the process running.
+    ''' </summary>
+    Public Shared Sub Main()
+        Try
+            ' Start up the TCP based works
+            Dim hostAddress As IPAddress = Dns.GetHostEntry(Dns.GetHostName()).AddressList(0)
+            Dim port As String = "21"
+            Dim endPoint As IPEndPoint = New IPEndPoint(hostAddress, Int32.Parse(port))
+            Dim m_listener As TcpListener = New TcpListener(hostAddress, Int32.Parse(port))
+            m_listener.Start()
+            Console.WriteLine("FTP Server started at: " & hostAddress.ToString() & ":" & port)
+            Dim sess As FTPSession = New FTPSession(m_listener)
+            Dim sessionThread As Thread = New Thread(AddressOf sess.ProcessThread)
+            sessionThread.Start()
+        Catch ex As Exception
+            ' Only the stack trace is printed, not the exception message.
+            Console.WriteLine(ex.StackTrace.ToString())
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,128 @@
+Public Class SimpleRuleMorePanel
+
+    Public Sub Fit()
+        If Me.Parent Is Nothing Then Exit Sub
+
+        SuspendLayout()
+
+        Width = Parent.Width - 20
+
+        ' Split 40/20/40 with 7 px trimmed from each. For Width 800: ValueTB 313, OperatorCB 153,
+        ' EvalTB 313.
+        ValueTB.Width = Width * 0.4 - 7
+        OperatorCB.Width = Width * 0.2 - 7
+        EvalTB.Width = Width * 0.4 - 7
+
+        ValueTB.Location = New Point(2, ValueTB.Location.Y)
+        ' Each control starts 4 px right of the previous one.
+        OperatorCB.Location = New Point((ValueTB.Location.X + ValueTB.Width + 4), OperatorCB.Location.Y)
+        EvalTB.Location = New Point((OperatorCB.Location.X + OperatorCB.Width + 4), EvalTB.Location.Y)
+
+        ResumeLayout()
+    End Sub
+
+    Public Function GetConditional() As Tuple(Of String, String)
+        ' Both combo boxes need a selection. The result is e.g. ("AND", "Temp > 5").
+        Dim cb As String = LogicCB.SelectedItem.ToString.Trim
+        Dim tb As String = ValueTB.Text.Trim + " " +
+            OperatorCB.SelectedItem.ToString.Trim + " " +
+            EvalTB.Text.Trim
+
+        Return New Tuple(Of String, String)(cb, tb)
+    End Function
+
+    Public Sub LoadConditionalParts(ByVal logicop As String, ByVal value As String, ByVal op As String, ByVal eval As String)
+
+        ' Re-enabled because the single-expression overload disables these when no operator is
+        ' found.
+        OperatorCB.Enabled = True
+        EvalTB.Enabled = True
+
+        ' Upper-cased to match the AND/OR/XOR items.
+        LogicCB.SelectedItem = logicop.ToUpper()
+        ValueTB.Text = value
+        OperatorCB.SelectedItem = op
+        EvalTB.Text = eval
+        Fit()
+    End Sub
+
+    Public Sub LoadConditionalParts(ByVal logicop As String, ByVal expression As String)
+        Dim i As Integer
+        Dim f As String
+
+        ' Only the first operator found is used. Two-character operators are matched from their
+        ' first character.
+        If expression.Contains("<") Then
+
+            i = expression.IndexOf("<")
+            If expression(i + 1) = "=" Then
+                f = "<="
+            ElseIf expression(i + 1) = ">" Then
+                f = "<>"
+            Else
+                f = "<"
+            End If
+
+        ElseIf expression.Contains(">") Then
+
+            i = expression.IndexOf(">")
+            If expression(i + 1) = "=" Then
+                f = ">="
+            Else
+                f = ">"
+            End If
+
+        ElseIf expression.Contains("=") Then
+
+            i = expression.IndexOf("=")
+            f = "="
+
+        Else
+
+            i = -1
+            f = ""
+
+        End If
+
+        ' With no operator, the whole expression goes into ValueTB, which takes the full width.
+        If i = -1 Then
+
+            SuspendLayout()
+
+            LogicCB.SelectedItem = logicop
+            ValueTB.Text = expression
+            OperatorCB.Enabled = False
+            EvalTB.Enabled = False
+            OperatorCB.Visible = False
+            EvalTB.Visible = False
+            ValueTB.Width = Width - 4
+            ValueTB.Location = New Point(2, ValueTB.Location.Y)
+
+            ResumeLayout()
+        Else
+            ' The character before the operator is dropped, expecting the space GetConditional
+            ' writes. "Temp >= 5" gives "Temp", ">=", " 5".
+            LoadConditionalParts(logicop, expression.Substring(0, i - 1), f, expression.Substring(i + f.Length, expression.Length - (i + f.Length)))
+        End If
+    End Sub
+
+    Public Sub New()
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        LogicCB.Items.Add("AND")
+        LogicCB.Items.Add("OR")
+        LogicCB.Items.Add("XOR")
+
+        OperatorCB.Items.Add("=")
+        OperatorCB.Items.Add("<>")
+        OperatorCB.Items.Add("<=")
+        OperatorCB.Items.Add(">=")
+        OperatorCB.Items.Add("<")
+        OperatorCB.Items.Add(">")
+
+    End Sub
+
+End Class

@@ -1,0 +1,145 @@
+using System;
+using System.Collections.Generic;
+using System.Windows.Forms;
+using BeltadorCommunications;
+
+namespace MeldeNor.Engine.ManualOperation
+{
+    public partial class QuickCreate : Form
+    {
+        public QuickCreate()
+        {
+            InitializeComponent();
+        }
+
+        /// <summary>
+        /// Shows the dialog modally, then builds the sequence from the fields whatever result the
+        /// dialog closed with. The checkbox chooses between a prompt-and-spawn pair and a single
+        /// tag-triggered operation.
+        /// </summary>
+        public UISequence GetSequence()
+        {
+            ShowDialog();
+            // Suffix shared by every name made in this call, so the names within one sequence
+            // match each other. It is the first four characters of the hash text, and a negative
+            // hash keeps its minus sign as one of them.
+            var num = DateTime.Now.GetHashCode().ToString().Substring(0, 4);
+
+            var sequence = new UISequence {
+                Name = "QuickSequence"+num,
+                EntryPoint = "QuickOperation"+num,
+                Operations = new List<UIOperation>()
+            };
+
+            // Write Prompt...
+            if (checkBox1.Checked) {
+                // First we create a prompt:
+                var prompt = new UIOperation {
+                    Name = "QuickPrompt"+num,
+                    Display = "QuickPrompt"+num,
+                    Type = ((int) OperationType.Read).ToString(),
+                    TriggerType = ((int) OperationTriggerType.Time).ToString()
+                };
+
+                // The prompt finds this spawn only by name, through prompt.SpawnOperation below,
+                // so both must carry the same suffix.
+                var spawn = new UIOperation {
+                    Name = "QuickSpawn"+num,
+                    Display = "QuickSpawn"+num,
+                    Type = ((int) OperationType.Spawn).ToString(),
+                    TriggerType = ((int) OperationTriggerType.Spawn).ToString(),
+                    OperationFields = new List<UIOperationField>(), WriteTags = new List<UIWriteTag>()
+                };
+
+                var writeOp = new UIOperationField {
+                    Name = "QuickWriteOperation"+num,
+                    Display = "QuickWriteOperation"+num,
+                    Destination = textBox3.Text,
+                    Parent = prompt,
+                    Direction = ((int) ReadPathDirection.Read).ToString(),
+
+                    Source = textBox4.Text,
+                    DataType = "System.Int32",
+                    Required = "True"
+                };
+
+                // The value box (textBox4) serves both as the field's Source and as the write tag
+                // name.
+                spawn.WriteTags.Add(new UIWriteTag {
+                    Name = textBox4.Text
+                });
+
+                spawn.OperationFields.Add(writeOp);
+                // Add A Spawn To The First Prompt...
+                prompt.SpawnOperation = new UISpawnOperation {
+                    Name = spawn.Name
+                };
+
+                //This is our prompt
+                sequence.Operations.Add(prompt);
+
+                //This is the spawn..
+                sequence.Operations.Add(spawn);
+            }
+            else {
+                // Write Times The Tag Equals The Value
+                var pathOp = new UIOperation {
+                    Name = "QuickOperation"+num,
+                    Display = "QuickOperation"+num,
+                    Type = ((int) OperationType.Spawn).ToString(),
+                    Trigger = textBox1.Text,
+                    TriggerType = ((int) OperationTriggerType.Tag).ToString(), //Tag Event
+                    TriggerValue = textBox2.Text,
+                    OperationFields = new List<UIOperationField>(),
+                    WriteTags = new List<UIWriteTag>()
+                };
+
+                var writeOp = new UIOperationField {
+                    Name = "QuickWriteOperation"+num,
+                    Display = "QuickWriteOperation"+num,
+                    Destination = textBox3.Text,
+                    Parent = pathOp,
+                    Direction = ((int) ReadPathDirection.Write).ToString(),
+                    Source = textBox4.Text,
+                    DataType = "System.Int32",
+                    Required = "True"
+                };
+
+                pathOp.WriteTags.Add(new UIWriteTag {
+                    Name = textBox4.Text
+                });
+
+                pathOp.OperationFields.Add(writeOp);
+
+                sequence.Operations.Add(pathOp);
+            }
+
+            return sequence;
+        }
+
+        /// <summary>
+        /// Closing the modal dialog lets GetSequence carry on with building.
+        /// </summary>
+        private void button1_Click(object sender, EventArgs e)
+        {
+            DialogResult = DialogResult.OK;
+        }
+
+        private void textBox1_Leave(object sender, EventArgs e)
+        {
+        }
+
+        /// <summary>
+        /// Prompt mode hides the read tag and equals inputs, since only the tag-triggered branch
+        /// reads textBox1 and textBox2.
+        /// </summary>
+        private void checkBox1_CheckedChanged(object sender, EventArgs e)
+        {
+            label1.Visible = !checkBox1.Checked;
+            label3.Visible = !checkBox1.Checked;
+            label4.Visible = !checkBox1.Checked;
+            textBox1.Visible = !checkBox1.Checked;
+            textBox2.Visible = !checkBox1.Checked;
+        }
+    }
+}

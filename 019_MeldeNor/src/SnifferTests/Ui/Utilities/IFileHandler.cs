@@ -1,0 +1,14 @@
+using AlveZa;
+
+namespace MeldeNor.SnifferTests.Ui.Utilities
+{
+    /// <summary>
+    /// Writes text or byte content to a named file and reads a file back by name.
+    /// </summary>
+    public interface IFileHandler
+    {
+        void WriteFile(string fileName, string content);
+        void WriteFile(string fileName, byte[] content);
+        BeltaDorFile GetFile(string fileName);
+    }
+} 

@@ -1,0 +1,42 @@
+Imports System.ComponentModel
+Imports AlveZa
+Imports AlveZa.Components
+Imports AlveZa.Components.Tags
+Imports AlveZa.OperationField
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class BeltadorManualOperation
+    Inherits SeldaVex.ReadDisplayObject
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        SuspendLayout()
+        ' 
+        ' BeltadorManualOperation
+        ' 
+        AutoScaleDimensions = New SizeF(6F, 13F)
+        AutoScaleMode = AutoScaleMode.None
+        Name = "BeltadorManualOperation"
+        Controls.SetChildIndex(DisplayPanel, 0)
+        ResumeLayout(False)
+    End Sub
+
+End Class

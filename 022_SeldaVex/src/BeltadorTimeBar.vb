@@ -1,0 +1,135 @@
+Imports System.Windows.Forms
+Imports System.Drawing
+Imports System.ComponentModel
+Imports System.Timers
+
+Public Class BeltadorTimeBar
+    Inherits BeltadorLabel
+
+    ''' <summary>
+    ''' WithEvents is required for the Handles clause on UpdateDisplay.
+    ''' </summary>
+    Protected WithEvents updateTimer As Timers.Timer
+
+    Public Sub New()
+        MyBase.New()
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        bPasteable = False
+
+        ' A 500 ms tick means the shown seconds lag the clock by at most about half a second.
+        updateTimer = New Timers.Timer(500)
+        ' Elapsed is raised on a pool thread unless a synchronizing object is set; with Me, each
+        ' tick is marshalled onto the control's UI thread before changeText runs.
+        updateTimer.SynchronizingObject = Me
+        updateTimer.Enabled = True
+
+        ' Fills the text at once instead of after the first tick.
+        UpdateDisplay()
+    End Sub
+
+    Protected Overloads Overrides Sub UpdateDisplay() Handles updateTimer.Elapsed
+        changeText(System.DateTime.Now.ToString("F"))
+    End Sub
+
+#Region "Control Creation and Deserialization"
+    Public Overrides Function Save() As DataTable
+        Dim tmp As DataTable
+        ' The table comes from BeltadorMessage.CreationFields, so every column set below must
+        ' exist there, or SetField throws.
+        tmp = BeltadorMessage.CreationFields()
+        tmp.Rows(0).SetField("controltype", "BeltadorTimeBar")
+        tmp.Rows(0).SetField("name", Me.Name)
+        tmp.Rows(0).SetField("parent", Me.ParentDisplayObject.Name)
+        tmp.Rows(0).SetField("x", Me.Location.X)
+        tmp.Rows(0).SetField("y", Me.Location.Y)
+        tmp.Rows(0).SetField("zorder", Me.ZOrder)
+        tmp.Rows(0).SetField("width", Me.Width)
+        tmp.Rows(0).SetField("height", Me.Height)
+        tmp.Rows(0).SetField("InFront", Me.InFront)
+        tmp.Rows(0).SetField("backgroundcolor", Me.BackgroundColor.ToArgb())
+        tmp.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb())
+        tmp.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
+        tmp.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
+        tmp.Rows(0).SetField("font_family", Me.TextFont.FontFamily.Name)
+        tmp.Rows(0).SetField("font_style", CInt(Me.TextFont.Style))
+        tmp.Rows(0).SetField("font_size", Me.TextFont.Size)
+        tmp.Rows(0).SetField("Alignment", CInt(Me.Alignment))
+        tmp.Rows(0).SetField("StyleName", StyleName)
+        tmp.Rows(0).SetField("AutoSizeFont", AutoSizeFont)
+        Return tmp
+    End Function
+
+    'Needed for deserializing control
+    Public Shared Shadows Function Create(ByVal values As DataTable) As DisplayObject
+        Dim tmp As New BeltadorTimeBar
+        tmp.StyleName = values.Rows(0).Item("controltype")
+        tmp.Name = values.Rows(0).Item("name")
+        tmp.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CStr(values.Rows(0).Item("parent")))
+        tmp.Location = New Point(values.Rows(0).Item("x"), values.Rows(0).Item("y"))
+        tmp.ZOrder = values.Rows(0).Item("zorder")
+        tmp.Width = values.Rows(0).Item("width")
+        tmp.Height = values.Rows(0).Item("height")
+        tmp.InFront = values.Rows(0).Item("InFront")
+        tmp.BackgroundColor = Color.FromArgb(CType(values.Rows(0).Item("backgroundcolor"), Integer))
+        tmp.ForegroundColor = Color.FromArgb(CType(values.Rows(0).Item("foregroundcolor"), Integer))
+        tmp.TakeParentColors = values.Rows(0).Item("takeparentcolors")
+        tmp.DisplayBorderStyle = values.Rows(0).Item("borderstyle")
+        tmp.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CType(values.Rows(0).Item("font_size"), Single), CType(values.Rows(0).Item("font_style"), FontStyle))
+        If Not IsDBNull(values.Rows(0).Item("StyleName")) Then tmp.StyleName = CStr(values.Rows(0).Item("StyleName"))
+        ' These columns may be absent from older tables, so they are checked; StyleName has no
+        ' check and must exist.
+        If values.Columns.Contains("Alignment") AndAlso Not IsDBNull(values.Rows(0).Item("Alignment")) Then tmp.Alignment = (values.Rows(0).Item("Alignment"))
+        If values.Columns.Contains("AutoSizeFont") AndAlso Not IsDBNull(values.Rows(0).Item("AutoSizeFont")) Then tmp.AutoSizeFont = (values.Rows(0).Item("AutoSizeFont"))
+        Return tmp
+    End Function
+
+    ''' <summary>
+    ''' Columns added by name alone are String, so Rows.Add stores every default as text, e.g. True
+    ''' as "True"; Create converts each value back.
+    ''' </summary>
+    Public Shared Shadows Function CreationFields() As DataTable
+        Dim tmp As New DataTable("DisplayObject")
+        tmp.Columns.Add("controltype")
+        tmp.Columns.Add("name")
+        tmp.Columns.Add("parent")
+        tmp.Columns.Add("x")
+        tmp.Columns.Add("y")
+        tmp.Columns.Add("zorder")
+        tmp.Columns.Add("width")
+        tmp.Columns.Add("height")
+        tmp.Columns.Add("InFront")
+        tmp.Columns.Add("backgroundcolor")
+        tmp.Columns.Add("foregroundcolor")
+        tmp.Columns.Add("takeparentcolors")
+        tmp.Columns.Add("borderstyle")
+        tmp.Columns.Add("font_family")
+        tmp.Columns.Add("font_style")
+        tmp.Columns.Add("font_size")
+        tmp.Columns.Add("Alignment")
+        tmp.Columns.Add("StyleName")
+        tmp.Columns.Add("AutoSizeFont")
+        tmp.Rows.Add(New Object() {"BeltadorTimeBar", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, DefaultBackColor.ToArgb(), DefaultForeColor.ToArgb(), False, 2, "Arial", 1, 12, 32, "BeltadorTimeBar", False})
+        Return tmp
+    End Function
+#End Region
+
+#Region "Additional Context Menu"
+    Public Overrides Sub SetupContextMenu()
+        ' The base menu is built first so the items below exist when removed.
+        MyBase.SetupContextMenu()
+
+        ' Tags not allowed on a time bar
+        mnuContext.Items.Remove(mnuTagPickerToolStripMenuItem)
+
+        ' Actual messages not allowed on a time bar
+        mnuContext.Items.Remove(mnuBaseTextToolStripmenuItem)
+
+        ' Tags not allowed on a time bar
+        mnuContext.Items.Remove(ToolStripSeparator1)
+    End Sub
+#End Region
+
+End Class

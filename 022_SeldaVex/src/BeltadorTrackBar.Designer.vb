@@ -1,0 +1,3 @@
+Partial Class BeltadorTrackBar
+
+End Class

@@ -1,0 +1,293 @@
+Imports System.Threading
+Imports BeltaDor.DSGraphics
+Imports AlveZa.Components.Tags
+Public Class StepPanelDesigner
+    Private WithEvents tagHandlerInstance As TagHandler = TagHandler.GetInstance
+    Private lviMap As New Dictionary(Of String, ListViewItem)
+    Private groupMap As New Dictionary(Of String, Integer)
+    Private lock As New Object
+
+    ' Track which row is selected
+    Private SelectedRow As Integer
+
+    Public Sub DisplayForm(ByVal parentForm As Form)
+        ' Each call adds one more subscription to TagValueUpdatedEvent. Disable_Handler removes
+        ' only one.
+        Enable_Handler()
+        ' One step row exists before the form is shown.
+        CreateRow()
+        Me.Show(parentForm)
+    End Sub
+
+    Private Sub Enable_Handler()
+        AddHandler tagHandlerInstance.TagValueUpdatedEvent, AddressOf TagsUpdated
+    End Sub
+
+    Private Sub Disable_Handler()
+        RemoveHandler tagHandlerInstance.TagValueUpdatedEvent, AddressOf TagsUpdated
+    End Sub
+
+    '----------------------------------------------------------------------------------------------
+    '    Tag UPDATE STUFF
+    '----------------------------------------------------------------------------------------------
+    Private Sub TagsUpdated(ByVal o As Object)
+        ' Serializes update passes so that lviMap and groupMap are never changed by two threads at
+        ' once; updates can come from a thread other than the UI thread.
+        Monitor.Enter(lock)
+        Try
+            If Me.InvokeRequired Then
+                ' Posted with BeginInvoke rather than run directly. The UI thread runs posted
+                ' calls in order, so this runs before the ResumeLayout posted at the end of the
+                ' pass.
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.SuspendLayout()))
+            Else
+                Me.SuspendLayout()
+            End If
+
+            ' Use TagHandler to get a list of all tags.
+            ' The reason TagHandler just can't use the tag passed in
+            ' by TagValueUpdatedEventArgs is that sometimes multiple tags
+            ' get updated sequentially. If we just use the passed in tag
+            ' we'll occasionally miss a tag.
+            Dim tags As List(Of Tag) = tagHandlerInstance.GetAllTags
+            For i As Integer = 0 To tags.Count - 1
+                Dim currentTag As Tag = tags.Item(i)
+
+                ' Check if the tag already exists in the ListView.
+                If lviMap.ContainsKey(currentTag.FullName) Then
+                    ' If the key (tagname) already exists, just update the value.
+                    Dim s As ListViewItem = lviMap.Item(currentTag.FullName)
+                    If s.SubItems(2).Text <> currentTag.Value.ToString Then
+                        ' Do not update the listview if the values are the same.
+                        ' Otherwise the ENTIRE listview gets repainted anytime a tag gets updated.
+                        ' This would cause flickering.
+                        If lvTagList.InvokeRequired Then
+                            lvTagList.BeginInvoke(New MethodInvoker(Sub() s.SubItems(2).Text = currentTag.Value.ToString))
+                        Else
+                            s.SubItems(2).Text = currentTag.Value.ToString
+                        End If
+                    End If
+                Else
+                    ' Otherwise add the tag to the ListView.
+                    ' Only add a group node if it doesn't already exist.
+                    Dim s(-1) As String
+                    ' The group name is shown only on the first item of each group. Later items of
+                    ' the same group get an empty first column.
+                    If groupMap.ContainsKey(currentTag.GroupName) Then
+                        s = New String() {"", currentTag.Name, currentTag.Value.ToString}
+                    Else
+                        s = New String() {currentTag.GroupName, currentTag.Name, currentTag.Value.ToString}
+                        ' Records the list's item count at the moment the group is first seen.
+                        groupMap.Add(currentTag.GroupName, lvTagList.Items.Count)
+                    End If
+                    Dim lvi As New ListViewItem(s)
+                    ' The full tag name kept here is what Copy Tag puts on the clipboard.
+                    lvi.Tag = currentTag.FullName
+                    lviMap.Add(currentTag.FullName, lvi)
+                    AddLVIToListView(lvi)
+                End If
+            Next
+
+            If Me.InvokeRequired Then
+                Me.BeginInvoke(New MethodInvoker(Sub() Me.ResumeLayout()))
+            Else
+                Me.ResumeLayout()
+            End If
+        Catch ex As Exception
+
+        End Try
+        ' Reached even when an update fails, because the Catch above swallows every exception, so
+        ' the lock is always released.
+        Monitor.Pulse(lock)
+        Monitor.Exit(lock)
+    End Sub
+
+    '----------------------------------------------------------------------------------------------
+    '------------------------- INVOKE ADD FUNCTIONS FOR ADDING --------------------------
+    '----------------------------------------------------------------------------------------------
+    Private Sub AddLVIToListView(ByVal lvi As ListViewItem)
+        If Me.lvTagList.InvokeRequired Then
+            Me.lvTagList.BeginInvoke(New MethodInvoker(Sub() Me.lvTagList.Items.Add(lvi)))
+        Else
+            Me.lvTagList.Items.Add(lvi)
+        End If
+    End Sub
+
+
+    ' Sub used to clear table.
+    Private Sub ClearListView()
+        If Me.lvTagList.InvokeRequired Then
+            Me.lvTagList.BeginInvoke(New MethodInvoker(Sub() lvTagList.Clear()))
+        Else
+            Me.lvTagList.Clear()
+        End If
+
+    End Sub
+
+    Private Sub CopyTagToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyTagToolStripMenuItem.Click
+        If Me.lvTagList.SelectedItems.Count > 0 Then
+            Clipboard.SetText(Me.lvTagList.SelectedItems(0).Tag)
+        End If
+    End Sub
+
+    ' Right clicking shows the context menu strip.
+    Private Sub lvTagList_Click(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvTagList.MouseClick
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            ' e.Location is relative to the list, so it is converted to screen coordinates for
+            ' Show.
+            Me.ContextMenuStrip1.Show(Me.lvTagList.PointToScreen(e.Location))
+        End If
+    End Sub
+
+    ' Create a new row in the table
+    Private Sub CreateRow()
+        ' Insert a new row
+        TableLayoutPanel1.SuspendLayout()
+        ' The new controls go into the current last row, and an empty row is appended after it.
+        ' For example, the first call fills row 0 and RowCount becomes 2, so the table always
+        ' keeps one trailing empty row.
+        Dim index As Integer = TableLayoutPanel1.RowCount - 1
+        TableLayoutPanel1.RowCount += 1
+        TableLayoutPanel1.RowStyles.Add(New RowStyle(SizeType.Absolute, 45))
+
+        ' Create the Controls
+        Dim RowIndicator As New Panel                               ' Shows which row is selected
+        RowIndicator.BorderStyle = BorderStyle.FixedSingle
+        RowIndicator.Dock = DockStyle.Fill
+        RowIndicator.AutoSize = True
+        ' Every control in a row carries its row index in Tag. StepElementGainedFocus reads it,
+        ' and RemoveRow rewrites it when rows move up.
+        RowIndicator.Tag = index
+
+        Dim StepNumber As New NumericUpDown             ' The Step number
+        StepNumber.Value = 0
+        StepNumber.Dock = DockStyle.Fill
+        StepNumber.AutoSize = True
+        StepNumber.Minimum = 0
+        StepNumber.Tag = index
+
+        Dim StepName As New TextBox                         ' Name of the Step
+        StepName.Dock = DockStyle.Fill
+        StepName.AutoSize = True
+        StepName.TextAlign = HorizontalAlignment.Center
+        StepName.Tag = index
+
+        Dim PresetTagText As New TextBox
+        PresetTagText.Dock = DockStyle.Fill                 ' The presets
+        PresetTagText.AutoSize = True
+        PresetTagText.TextAlign = HorizontalAlignment.Center
+        PresetTagText.Tag = index
+
+        Dim ActualTagText As New TextBox                    ' The actuals
+        ActualTagText.Dock = DockStyle.Fill
+        ActualTagText.AutoSize = True
+        ActualTagText.TextAlign = HorizontalAlignment.Center
+        ActualTagText.Tag = index
+
+        Dim PresetTimeTagText As New TextBox            ' Stores if step is a timed step
+        PresetTimeTagText.Dock = DockStyle.Fill         ' The presets
+        PresetTimeTagText.AutoSize = True
+        PresetTimeTagText.TextAlign = HorizontalAlignment.Center
+        PresetTimeTagText.Tag = index
+
+        Dim ActualTimeTagText As New TextBox            ' Stores the time for the step
+        ActualTimeTagText.Dock = DockStyle.Fill
+        ActualTimeTagText.AutoSize = True
+        ActualTimeTagText.TextAlign = HorizontalAlignment.Center
+        ActualTimeTagText.Tag = index
+
+        Dim UnitTagText As New TextBox
+        UnitTagText.Dock = DockStyle.Fill
+        UnitTagText.AutoSize = True
+        UnitTagText.TextAlign = HorizontalAlignment.Center
+        UnitTagText.Tag = index
+
+        ' Add the controls to the panel
+        TableLayoutPanel1.Controls.Add(RowIndicator, 0, index)
+        TableLayoutPanel1.Controls.Add(StepNumber, 1, index)
+        TableLayoutPanel1.Controls.Add(StepName, 2, index)
+        TableLayoutPanel1.Controls.Add(PresetTagText, 3, index)
+        TableLayoutPanel1.Controls.Add(ActualTagText, 4, index)
+        TableLayoutPanel1.Controls.Add(PresetTimeTagText, 5, index)
+        TableLayoutPanel1.Controls.Add(ActualTimeTagText, 6, index)
+        TableLayoutPanel1.Controls.Add(UnitTagText, 7, index)
+
+        ' Set Handler for when the step becomes selected
+        AddHandler RowIndicator.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler StepNumber.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler StepName.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler PresetTagText.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler ActualTagText.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler PresetTimeTagText.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler ActualTimeTagText.GotFocus, AddressOf StepElementGainedFocus
+        AddHandler UnitTagText.GotFocus, AddressOf StepElementGainedFocus
+
+        TableLayoutPanel1.ResumeLayout()
+        TableLayoutPanel1.PerformLayout()
+    End Sub
+
+    ' Removes row from the table and shifts things up
+    Private Sub RemoveRow(ByVal row As Integer)
+
+        ' Remove the controls from the row
+        For y As Integer = 0 To TableLayoutPanel1.ColumnCount
+            Dim ctrl As Control = TableLayoutPanel1.GetControlFromPosition(y, row)
+            TableLayoutPanel1.Controls.Remove(ctrl)
+        Next
+
+        ' Remove the row
+        TableLayoutPanel1.RowCount -= 1
+
+        ' Now shift the tags down
+        For i As Integer = row + 1 To TableLayoutPanel1.RowCount - 1
+            For j As Integer = 0 To TableLayoutPanel1.ColumnCount
+                Dim ctrl As Control = TableLayoutPanel1.GetControlFromPosition(j, i)
+                If Not ctrl Is Nothing Then
+                    ' Tag is kept equal to the new row so a later focus event selects the right
+                    ' row.
+                    ctrl.Tag = i - 1
+                    TableLayoutPanel1.SetRow(ctrl, i - 1)
+                End If
+            Next
+        Next
+    End Sub
+
+    ' Track when a new row is selected
+    Private Sub StepElementGainedFocus(ByVal sender As Object, ByVal e As EventArgs)
+        ' Set old row to stop selection
+        SetRowSelection(SelectedRow, False)
+        ' The row comes from the control's Tag, not from its position in the table.
+        SelectedRow = CType(sender, Control).Tag
+
+        ' Select new row
+        SetRowSelection(SelectedRow, True)
+    End Sub
+
+    ' Selects or deselect the row
+    Private Sub SetRowSelection(ByVal row As Integer, Optional ByVal selected As Boolean = True)
+        Dim ctrl As Control = TableLayoutPanel1.GetControlFromPosition(0, row)
+        ' TypeOf is False for Nothing, so an empty cell is left alone.
+        If TypeOf (ctrl) Is Panel Then
+            Dim p As Panel = ctrl
+            If selected Then
+                p.BackColor = Color.Blue
+            Else
+                p.BackColor = DefaultBackColor
+            End If
+        End If
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        CreateRow()
+
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        ' SelectedRow starts at 0, so if no row has taken focus yet, row 0 is the one removed.
+        RemoveRow(SelectedRow)
+    End Sub
+
+    Private Sub CreateStepsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateStepsButton.Click
+
+    End Sub
+End Class

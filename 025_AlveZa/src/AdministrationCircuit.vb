@@ -1,0 +1,162 @@
+Imports BeltadorData.Audit
+Imports BeltadorData.Audit.Circuit
+Imports BeltadorAnalytics
+
+Partial Public Class AdministrationCircuit
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents cmdAddTemplate As System.Windows.Forms.Button
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents lvTemplate As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents cboFileTemplates As System.Windows.Forms.ComboBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents cmdDeleteTemplate As System.Windows.Forms.Button
+    Friend WithEvents mnuTemplates As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuEditTemplate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SeparateToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuDeleteTemplate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectFDT As Controls.AutoFillTextBox
+    Friend WithEvents FDTBTN As System.Windows.Forms.Button
+    Friend WithEvents FDWBTN As System.Windows.Forms.Button
+    Friend WithEvents SelectFDW As Controls.AutoFillTextBox
+    Friend WithEvents SNTBTN As System.Windows.Forms.Button
+    Friend WithEvents SelectSNT As Controls.AutoFillTextBox
+    Friend WithEvents txtSerialScanItem As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents AddMantToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ESNTBTN As System.Windows.Forms.Button
+    Friend WithEvents SelectESNT As Controls.AutoFillTextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents CircuitIDTagButton As Windows.Forms.Button
+    Friend WithEvents CircuitIDTagTextBox As Controls.AutoFillTextBox
+    Friend WithEvents Label20 As Windows.Forms.Label
+    Friend WithEvents Panel1 As Windows.Forms.Panel
+    Friend WithEvents Label24 As Windows.Forms.Label
+    Friend WithEvents CircuitHistoryFailureFunctionTB As Controls.AutoFillTextBox
+    Friend WithEvents CircuitHistoryFailureFunctionBTN As Windows.Forms.Button
+    Friend WithEvents Label23 As Windows.Forms.Label
+    Friend WithEvents CircuitHistoryFailureValueTB As Controls.AutoFillTextBox
+    Friend WithEvents CircuitHistoryFailureValueBTN As Windows.Forms.Button
+    Friend WithEvents Label22 As Windows.Forms.Label
+    Friend WithEvents CircuitHistoryFailureTagTB As Controls.AutoFillTextBox
+    Friend WithEvents CircuitHistoryFailureTagBTN As Windows.Forms.Button
+    Friend WithEvents Label21 As Windows.Forms.Label
+    Friend WithEvents cbAllowCaptureManualMode As Windows.Forms.CheckBox
+
+    Private WithEvents _picker As AdministrationUniversalTagPicker
+    Private _source As Integer = 0
+    Private bChangingForm As Boolean = False
+    Private hCopyList As Hashtable
+    Private sDataPath As String
+    Public Event Circuit_Dataset_Accepted As Circuit_Dataset_AcceptedEventHandler
+    Public tempString As String = ""
+    Public Sub New()
+        InitializeComponent()
+        dsOutputMappings = ReadLocalDataSet(OUTPUTMAPPING)
+        outputData = ReadLocalDataSet(OUTPUTMAPPING)
+        dsPrintLink = ReadLocalDataSet(PRINTLINK)
+
+    End Sub
+
+    ''' <summary>
+    ''' This reads mappings and print links from the given path, where the parameterless constructor
+    ''' reads the local copies.
+    ''' </summary>
+    Sub New(ByVal path As String)
+        ' This call is required by the Windows Form Designer.
+        InitializeComponent()
+        DataPath = path
+        dsOutputMappings = ReadDataSet(OUTPUTMAPPING, GetSchema(OUTPUTMAPPING), path)
+        outputData = ReadDataSet(OUTPUTMAPPING, GetSchema(OUTPUTMAPPING), path)
+        dsPrintLink = ReadDataSet(PRINTLINK, GetSchema(PRINTLINK), path)
+    End Sub
+
+    Public Sub RaiseDatasetEvent(ByVal sender As Object, ByVal dsCircuitDataset As DataSet, ByVal sDataPath As String)
+        RaiseEvent Circuit_Dataset_Accepted(sender, dsCircuitDataset, sDataPath)
+    End Sub
+
+    Private Sub ProcessEvent(ByVal sender As System.Object, ByVal dsCircuitDataset As DataSet, ByVal sDataPath As String)
+        ' Only the live dataset is replaced and the original copy is kept, so accepted data still
+        ' counts as unsaved when the form closes.
+        Me.dsCircuitDataset = dsCircuitDataset
+        Me.sDataPath = sDataPath
+        FillCircuits()
+    End Sub
+
+    Public Property DataPath() As String
+        Get
+            Return sDataPath
+        End Get
+
+        Set(value As String)
+            sDataPath = value
+        End Set
+    End Property
+
+    Public Property CircuitDataset() As DataSet
+        Get
+            Return dsCircuitDataset
+        End Get
+
+        Set(value As DataSet)
+            dsCircuitDataset = value
+            ' FormClosing compares this copy with the live dataset, so assigning CircuitDataset
+            ' resets the baseline and the data counts as unchanged.
+            dsCircuitDataset_Original = dsCircuitDataset.Copy() ' this set both the original and new datasets to the same content.
+        End Set
+    End Property
+
+
+    Private Sub AdministrationCircuit_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' CircuitDataset must be assigned before the form closes. Any difference in the generated
+        ' XML, including row order, counts as a change.
+        If dsCircuitDataset.GetXml <> dsCircuitDataset_Original.GetXml Then
+            ' Yes saves and then closes, No closes without saving, and Cancel keeps the form open.
+            Select Case MsgBox("Circuit information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
+                Case MsgBoxResult.Yes
+                    SaveData()
+                Case MsgBoxResult.Cancel
+                    e.Cancel = True
+            End Select
+        End If
+    End Sub
+
+    Private Sub AdministrationCircuit_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Analytics.Instance.Form(Text)
+
+        FillCircuits()
+
+        ' The handler is attached only on Load, so events raised before the form loads do not
+        ' refresh the list.
+        AddHandler Circuit_Dataset_Accepted, AddressOf ProcessEvent
+
+        For i As Integer = 0 To dsCircuitDataset.Tables("Circuit").Rows.Count - 1
+            Dim row As DataRow = dsCircuitDataset.Tables("Circuit").Rows(i)
+        Next
+    End Sub
+
+    Private Sub FillCircuits()
+
+        Dim sSelected As String = ""
+        ' The selection is read before Clear empties the list, so it can be restored by name
+        ' afterwards.
+        If lvCircuit.SelectedItems.Count > 0 Then sSelected = lvCircuit.SelectedItems(0).SubItems(0).Text
+
+        lvCircuit.Items.Clear()
+        For i As Integer = 0 To dsCircuitDataset.Tables("Circuit").Rows.Count - 1
+            Dim li As New ListViewItem(dsCircuitDataset.Tables("Circuit").Rows(i)("Name").ToString)
+            ' The row itself is kept on the item, so later code can reach the circuit data without
+            ' a lookup.
+            li.Tag = dsCircuitDataset.Tables("Circuit").Rows(i)
+            lvCircuit.Items.Add(li)
+
+            ' The match is by name and ignores case under the current culture. If several circuits
+            ' share that name, each one is marked selected.
+            If li.SubItems(0).Text.Equals(sSelected, StringComparison.CurrentCultureIgnoreCase) Then li.Selected = True
+        Next
+    End Sub
+
+End Class

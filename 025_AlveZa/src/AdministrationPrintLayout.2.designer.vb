@@ -1,0 +1,59 @@
+Partial Class AdministrationPrintLayout
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuVariable As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuAddVariable As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuDeleteVariable As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnlPreview As SeldaVex.BeltadorPanel
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtSampleText As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txtName As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lvVariables As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents pnlBackground As System.Windows.Forms.Panel
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents udWidth As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents udHeight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents lvLayouts As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents cmdSave As System.Windows.Forms.Button
+    Friend WithEvents txtLabelBase As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents pnlLabelBack As System.Windows.Forms.Panel
+    Friend WithEvents pnlLabelFore As System.Windows.Forms.Panel
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents cForecolor As System.Windows.Forms.Label
+    Friend WithEvents cmdLabelFont As System.Windows.Forms.Button
+    Friend WithEvents udLabelY As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents udLabelX As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Labels As System.Windows.Forms.Label
+    Friend WithEvents lvLabels As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents mnuInsertVariable As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents InsertToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents cboLabelPosition As System.Windows.Forms.ComboBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents txtBarcodeBase As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents pnlBarcodeBackcolor As System.Windows.Forms.Panel
+    Friend WithEvents pnlBarcodeForecolor As System.Windows.Forms.Panel
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents cmdBarcodeLabelFont As System.Windows.Forms.Button
+    Friend WithEvents udBarcodeY As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+
+End Class

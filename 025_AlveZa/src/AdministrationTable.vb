@@ -1,0 +1,549 @@
+#Region " Imports "
+
+Imports System.Xml
+Imports AlveZa.BeltadorData
+Imports AlveZa.BeltadorTag
+Imports AlveZa.TorveTro
+Imports AlveZa.MeldeNor
+Imports AlveZa.BeltadorCommunications
+Imports AlveZa.CytaLio
+Imports AlveZa.BeltadorParsing
+Imports AlveZa.BeltadorLookup
+Imports AlveZa.LanvoVo
+Imports AlveZa.CalveVel
+Imports System.Data.SqlClient
+Imports AlveZa.SeldaVex
+Imports AlveZa.MelmeRel
+Imports AlveZa.BeltadorGlobal
+Imports AlveZa.IxvoNix
+Imports AlveZa.ZenvaTix
+
+#End Region
+
+Partial Public Class AdministrationTable
+    Inherits System.Windows.Forms.Form
+
+#Region " TABLE "
+
+    ''' <summary>
+    ''' Fills the detail controls from a table row. _changesFromForm stays True while controls are
+    ''' filled and is reset only at the end. Callers must have exactly one table selected, because
+    ''' SetFields reads lvTable.SelectedItems(0).
+    ''' </summary>
+    Private Sub SetTableDetails(ByVal dr As DataRow)
+        _changesFromForm = True
+        txtConnectionString.Enabled = True
+        txtDatabaseName.Enabled = True
+        txtDisplay.Enabled = True
+        txtName.Enabled = True
+        txtSchema.Enabled = True
+        cboAppendMethod.Enabled = True
+        cboStorageType.Enabled = True
+        cboCommandType.Enabled = True
+        cboSchema.Enabled = True
+        chkShowInOutput.Enabled = True
+        txtCodeField.Enabled = True
+        txtSerialField.Enabled = True
+        txtModelField.Enabled = True
+        txtDateField.Enabled = True
+        txtTemplateFile.Enabled = True
+        cboCacheStyle.Enabled = True
+        cboLocalCache.Enabled = True
+        cboFailoverType.Enabled = True
+
+        _storageChangedShouldPrompt = True
+        txtSchema.Text = dr("SchemaLocation")
+        txtDatabaseName.Text = dr("DatabaseName")
+        txtDisplay.Text = dr("Display")
+        txtName.Text = dr("Name")
+        txtConnectionString.Text = dr("ConnectionString")
+        txtIdentity.Text = dr("IdentityColumn")
+        chkShowInOutput.Checked = dr("ShownInOutputView")
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboAppendMethod, CType(0, Table.AppendMethods), dr("AppendMethod"))
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboStorageType, CType(0, Table.DataStoreType), dr("StorageType"))
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboCommandType, CType(0, CommandType), dr("CommandType"))
+        ' A null SchemaStyle is passed as -1. A null cache style or failover style is passed as
+        ' None.
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboSchema, CType(0, Table.SchemaStyle), IIf(dr("SchemaStyle") Is DBNull.Value, -1, dr("SchemaStyle")))
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboCacheStyle, CType(0, Table.TableCacheType), IIf(dr("LocalCacheStyle") Is DBNull.Value, Table.TableCacheType.None, dr("LocalCacheStyle")))
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboFailoverType, CType(0, Table.TableCacheFailoverType), IIf(dr("LocalCacheFailoverStyle") Is DBNull.Value, Table.TableCacheType.None, dr("LocalCacheFailoverStyle")))
+        ' Offers every row of the table dataset as a local cache target. DataSet table lookup
+        ' ignores case when there is no exact match, so "TABLE" finds "Table".
+        AlveZa.Global.Functions.FillObjectCombo(Me.cboLocalCache, dsTableDataset.Tables("TABLE").Select, IIf(dr("LocalCacheTable") Is DBNull.Value, Nothing, dr("LocalCacheTable")))
+
+        ' These columns may be missing from the dataset. When a column is missing or null, the
+        ' control keeps whatever it showed for the previously selected table.
+        If dr.Table.Columns.Contains("DisableProcessing") Then
+            If Not IsDBNull(dr("DisableProcessing")) Then
+                Me.DisableTableProcessingCheckBox.Checked = dr("DisableProcessing")
+            End If
+        End If
+
+        If dr.Table.Columns.Contains("AutoLoad") Then
+            If Not IsDBNull(dr("AutoLoad")) Then
+                Me.AutoLoadCheck.Checked = dr("AutoLoad")
+            End If
+        End If
+
+        If dr.Table.Columns.Contains("LoadRange") Then
+            If Not IsDBNull(dr("LoadRange")) Then
+                Me.LoadRangeNumeric.Value = dr("LoadRange")
+            End If
+        End If
+
+        ' NONE is inserted after the fill, so it is always the first entry in the list.
+        Dim itm1 As New ObjectComboItem("NONE", "")
+        Me.cboLocalCache.Items.Insert(0, itm1)
+
+        ' Null text fields are shown as empty boxes. SetTableRow then writes them back as empty
+        ' strings, not nulls.
+        If dr("CodeField") IsNot DBNull.Value Then
+            txtCodeField.Text = dr("CodeField")
+        Else
+            txtCodeField.Text = ""
+        End If
+        If dr("SerialField") IsNot DBNull.Value Then
+            txtSerialField.Text = dr("SerialField")
+        Else
+            txtSerialField.Text = ""
+        End If
+        If dr("ModelField") IsNot DBNull.Value Then
+            txtModelField.Text = dr("ModelField")
+        Else
+            txtModelField.Text = ""
+        End If
+        If dr("DateField") IsNot DBNull.Value Then
+            txtDateField.Text = dr("DateField")
+        Else
+            txtDateField.Text = ""
+        End If
+        If dr("TemplateFile") IsNot DBNull.Value Then
+            txtTemplateFile.Text = dr("TemplateFile")
+        Else
+            txtTemplateFile.Text = ""
+        End If
+
+        If dr.Table.Columns.Contains("UseUTC") Then
+            If Not IsDBNull(dr("UseUTC")) Then
+                Me.UseUTCCB.Checked = dr("UseUTC")
+            End If
+        End If
+
+
+        SetFields()
+
+        lvFields.Enabled = True
+        _changesFromForm = False
+    End Sub
+
+    ''' <summary>
+    ''' Copies the form back into the row. The combo casts assume every combo has a selected item;
+    ''' an empty selection throws here.
+    ''' </summary>
+    Private Sub SetTableRow(ByVal dr As DataRow)
+        dr("Name") = txtName.Text
+        dr("Display") = txtDisplay.Text
+        dr("ConnectionString") = txtConnectionString.Text
+        dr("Databasename") = txtDatabaseName.Text
+        dr("AppendMethod") = DirectCast(cboAppendMethod.SelectedItem, ComboItem).Value
+        dr("StorageType") = DirectCast(cboStorageType.SelectedItem, ComboItem).Value
+        dr("CommandType") = DirectCast(cboCommandType.SelectedItem, ComboItem).Value
+        dr("IdentityColumn") = txtIdentity.Text
+        dr("SchemaStyle") = DirectCast(cboSchema.SelectedItem, ComboItem).Value
+        dr("SchemaLocation") = txtSchema.Text
+        dr("ShownInOutputView") = chkShowInOutput.Checked
+        dr("CodeField") = txtCodeField.Text
+        dr("SerialField") = txtSerialField.Text
+        dr("ModelField") = txtModelField.Text
+        dr("DateField") = txtDateField.Text
+        dr("TemplateFile") = txtTemplateFile.Text
+
+        If dr.Table.Columns.Contains("DisableProcessing") Then
+
+            dr("DisableProcessing") = Me.DisableTableProcessingCheckBox.Checked
+
+            ' Checking the box stamps the user as "unknown" and the current local time. Unchecking
+            ' clears the user and writes a fixed placeholder date.
+            If Me.DisableTableProcessingCheckBox.Checked Then
+                dr("DisableProcessing_User") = "unknown"
+                dr("DisableProcessing_Date") = DateTime.Now
+            Else
+                dr("DisableProcessing_User") = ""
+                dr("DisableProcessing_Date") = "1970-01-01T00:00:00"
+            End If
+
+        End If
+
+        If dr.Table.Columns.Contains("UseUTC") Then
+            dr("UseUTC") = Me.UseUTCCB.Checked
+        End If
+
+        If dr.Table.Columns.Contains("AutoLoad") Then
+            dr("AutoLoad") = Me.AutoLoadCheck.Checked
+        End If
+
+        If dr.Table.Columns.Contains("LoadRange") Then
+            dr("LoadRange") = Me.LoadRangeNumeric.Value
+        End If
+
+        ' Errors while storing the cache table are swallowed. With no selection, or on an error,
+        ' the row keeps its previous value.
+        Try
+            If dr.Table.Columns.Contains("LocalCacheTable") Then
+                If Not Me.cboLocalCache.SelectedItem Is Nothing Then
+                    dr("LocalCacheTable") = DirectCast(cboLocalCache.SelectedItem, ObjectComboItem).Value
+                End If
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        dr("LocalCacheStyle") = DirectCast(cboCacheStyle.SelectedItem, ComboItem).Value
+        dr("LocalCacheFailoverStyle") = DirectCast(cboFailoverType.SelectedItem, ComboItem).Value
+
+        ' The list entry is matched by row reference, and its label is refreshed only when Display
+        ' changed.
+        For Each itm As ListViewItem In lvTable.Items
+            If itm.Tag Is dr Then
+                If itm.SubItems(0).Text <> dr("Display") Then
+                    itm.SubItems(0).Text = dr("Display")
+                End If
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Sub DisableTableDetails()
+        txtTemplateFile.Text = ""
+        txtTemplateFile.Enabled = False
+        txtDateField.Text = ""
+        txtDateField.Enabled = False
+        txtCodeField.Text = ""
+        txtCodeField.Enabled = False
+        txtSerialField.Text = ""
+        txtSerialField.Enabled = False
+        txtModelField.Text = ""
+        txtModelField.Enabled = False
+        chkShowInOutput.Checked = False
+        chkShowInOutput.Enabled = False
+        txtConnectionString.Text = ""
+        txtConnectionString.Enabled = False
+        txtSchema.Text = ""
+        txtSchema.Enabled = False
+        txtDatabaseName.Text = ""
+        txtDatabaseName.Enabled = False
+        txtDisplay.Text = ""
+        txtDisplay.Enabled = False
+        txtName.Text = ""
+        txtName.Enabled = False
+        cboAppendMethod.Enabled = False
+        cboStorageType.Enabled = False
+        cboCommandType.Enabled = False
+        cboSchema.Enabled = False
+        cboCacheStyle.Enabled = False
+        cboLocalCache.Enabled = False
+        cboFailoverType.Enabled = False
+        lvFields.Items.Clear()
+        lvFields.Enabled = False
+    End Sub
+
+    Private Sub lvTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        bChangingForm = True
+        ' A selection of two or more items leaves the details as they were.
+        If lvTable.SelectedItems.Count = 1 Then
+            SetTableDetails(lvTable.SelectedItems(0).Tag)
+        ElseIf lvTable.SelectedItems.Count = 0 Then
+            DisableTableDetails()
+        End If
+        bChangingForm = False
+    End Sub
+
+    Private Sub SetFields()
+        lvFields.Items.Clear()
+        ' Table_Id is concatenated without quotes, so the filter expects a numeric id.
+        Dim drFields As DataRow() = dsTableDataset.Tables("Field").Select("Table_Id=" & DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("Table_Id"))
+        For lp As Integer = 0 To drFields.Length - 1
+            SetField(drFields(lp))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Adds a field to lvFields, or refreshes the existing entry, matching on row reference.
+    ''' </summary>
+    Private Sub SetField(ByVal dr As DataRow)
+        bChangingForm = True
+        Dim bExists As Boolean = False
+        Dim itmField As ListViewItem = Nothing
+        For Each item As ListViewItem In lvFields.Items
+            If DirectCast(item.Tag, DataRow) Is dr Then
+                bExists = True
+                itmField = item
+                Exit For
+            End If
+        Next
+        If bExists Then
+            ' The old name is still in column 2 at this point. The KeyField row is renamed before
+            ' that text is overwritten. Doing it later would search for the new name and find
+            ' nothing.
+            Dim drs As DataRow() = dsTableDataset.Tables("KeyField").Select("Table_Id=" & DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("Table_Id") & " AND Name='" & itmField.SubItems(2).Text & "'")
+            If Not drs Is Nothing AndAlso drs.Length = 1 Then
+                UpdatedTables.Add(lvTable.SelectedItems(0).Text)
+                drs(0)("Name") = dr("Name")
+            End If
+        End If
+
+        ' A key field is shown as "Yes" only when exactly one KeyField row matches the table and
+        ' the new name.
+        Dim drFields As DataRow() = dsTableDataset.Tables("KeyField").Select("Table_Id=" & DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("Table_Id") & " AND Name='" & dr("Name") & "'")
+
+        If Not bExists Then
+            itmField = lvFields.Items.Add(dr("Display"))
+            itmField.Tag = dr
+            itmField.SubItems.Add(dr("DataType"))
+            itmField.SubItems.Add(dr("Name"))
+            ' The checkbox marks the identity column.
+            If dr("Name") = DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("IdentityColumn") Then itmField.Checked = True
+            itmField.SubItems.Add(If(drFields.Length = 1, "Yes", ""))
+        Else
+            itmField.SubItems(0).Text = dr("Display")
+            itmField.SubItems(1).Text = dr("DataType")
+            itmField.SubItems(2).Text = dr("Name")
+            itmField.Checked = dr("Name") = DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("IdentityColumn")
+            itmField.SubItems(3).Text = If(drFields.Length = 1, "Yes", "")
+        End If
+
+        bChangingForm = False
+    End Sub
+
+    Private Sub FillTables()
+        Dim SelectedTable As String = ""
+        ' The previous selection is restored by display text. If several tables share that text,
+        ' all of them get selected.
+        If lvTable.SelectedItems.Count > 0 Then SelectedTable = lvTable.SelectedItems(0).SubItems(0).Text
+        lvTable.Items.Clear()
+        For lp As Integer = 0 To dsTableDataset.Tables("Table").Rows.Count - 1
+            Dim item As New ListViewItem(dsTableDataset.Tables("Table").Rows(lp).Item("Display").ToString)
+            item.Tag = dsTableDataset.Tables("Table").Rows(lp)
+            lvTable.Items.Add(item)
+            If item.SubItems(0).Text.Equals(SelectedTable) Then item.Selected = True
+        Next
+        If lvTable.SelectedItems.Count > 0 Then lvTable.EnsureVisible(lvTable.SelectedIndices(0))
+    End Sub
+
+    Private Sub SaveData()
+        Dim bAccepted As Boolean = False
+
+        ' Both calls run before the comparison, so any changes they make count toward the save.
+        ValidateIdentityChange()
+        SetAllIdentiesAsKeyFields()
+
+        ' When the dataset's XML equals the last saved copy, nothing is written and no event is
+        ' raised.
+        If dsTableDataset.GetXml = dsTableDataset_Original.GetXml Then
+            Exit Sub
+        End If
+
+        '		-- Write Data File --
+
+        If Not (txtName.BackColor.ToArgb = Color.White.ToArgb OrElse txtName.BackColor.ToArgb = Color.FromName("Window").ToArgb) Then
+            ' A name box whose background is neither white nor the Window colour blocks the save.
+            Exit Sub
+        Else
+            bAccepted = True
+
+            ' The prefix test ignores case, so HTTPS paths also take the remote branch.
+            If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
+                Dim uri As New Uri(sDataPath)
+                Dim sServerName As String = uri.Host
+                Dim sPort As String = uri.Port
+                ' The dataset goes to a temp file. It is wrapped as "Table.xml", serialized to
+                ' Base64 and sent in the PutFile query.
+                Dim sTempFilename As String = System.IO.Path.GetTempFileName
+                Me.dsTableDataset.WriteXml(sTempFilename)
+                Dim file2 As New BeltaDorFile(sTempFilename)
+                file2.Name = "Table.xml"
+                Dim ds As New DataSet
+                Try
+                    ds.ReadBeltadorEngineXML(sServerName, sPort, "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(file2), 0)
+
+                    ' A ResponseStatus of 1 counts as success. Any other value shows the
+                    ' ObjectData text.
+                    If ds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
+                        RaiseEvent Table_Dataset_Accepted(Me, dsTableDataset, sDataPath)
+                        ' The saved copy is replaced only on success, so a failed write is
+                        ' detected as unsaved next time.
+                        dsTableDataset_Original = dsTableDataset.Copy
+                    Else
+                        MsgBox("Failed to write Table Dataset: " & ds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                    End If
+                Catch ex As Exception
+                    MsgBox("Failed to write Table Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                End Try
+                ' The temp file is removed whatever the outcome, and delete errors are ignored.
+                Try
+                    System.IO.File.Delete(sTempFilename)
+                Catch ex As Exception
+                End Try
+
+            Else
+                Try
+                    AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath, "Table.xml",
+                                                                  dsTableDataset, dsTableDataset_Original)
+                Catch ex As Exception
+                    MsgBox("Operation Aborted, Error saving Table Backup Data: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace)
+                    ' A local write failure returns before bAccepted is checked, so no event is
+                    ' raised.
+                    Exit Sub
+                End Try
+                dsTableDataset_Original = dsTableDataset.Copy
+
+            End If
+
+        End If
+
+        ' This is reached after any remote attempt, successful or not, and after a successful
+        ' local write.
+        If bAccepted Then
+            RaiseEvent Table_Dataset_Accepted(Me, dsTableDataset, sDataPath)
+        End If
+
+    End Sub
+
+    Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        SaveData()
+    End Sub
+
+    Private Sub mnuDeleteTable_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDeleteTable.Click
+        If lvTable.SelectedItems.Count = 1 Then
+            If MsgBox(String.Format("Are you sure you would like to delete `{0}`?", lvTable.SelectedItems(0).Text), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                DeleteTable(lvTable.SelectedItems(0).Tag)
+            End If
+        End If
+    End Sub
+
+    Private Sub lvTable_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+        ' The Delete key skips the name confirmation and goes straight to the data prompt.
+        If e.KeyCode = Keys.Delete AndAlso lvTable.SelectedItems.Count = 1 Then DeleteTable(lvTable.SelectedItems(0).Tag)
+    End Sub
+
+    ''' <summary>
+    ''' Removes the table from the in-memory dataset, optionally dropping its data first. The
+    ''' configuration itself is persisted only by a later save.
+    ''' </summary>
+    Private Sub DeleteTable(ByVal dr As DataRow)
+        Dim sErrMsg As String = ""
+        Dim bDeleteData As Boolean = False
+        bDeleteData = False
+        If MsgBox("Would you like to attempt to remove the data as well?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then bDeleteData = True
+
+        Try
+            If bDeleteData Then
+                Select Case dr("StorageType")
+                    ' Storage type 1 goes through the SQL interface and 2 through an XML file.
+                    ' Other types remove only the configuration row.
+                    Case 1
+                        ' "Remote" means only that the connection string does not contain
+                        ' "localhost". Declining here cancels the whole delete, including the
+                        ' configuration row.
+                        If DirectCast(dr("ConnectionString"), String).ToLower.Contains("localhost") = False Then
+                            If MsgBox("The table to be deleted is located on a remote server.  The table is likely part of a shared network repository.  Deleting remote tables is not recommended unless the exact nature of the resource is well known by the user. Consider renaming the table instead. Would you still like to delete this table?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+                                Exit Sub
+                            End If
+                        End If
+
+                        Dim Db As New BeltadorSQLInterface(dr("ConnectionString"))
+                        ' If the connection fails, the data is left in place without a message,
+                        ' but the configuration row is still removed.
+                        If Db.CanConnect(sErrMsg) Then
+                            'delete table from sql server
+                            Try
+                                Db.QuickNonQuery(String.Format("DROP TABLE {0}", dr("DatabaseName")))
+                            Catch ex As Exception
+                                ' A failed DROP is reported, yet the configuration row is still
+                                ' removed.
+                                MsgBox("Table was Not deleted From SQL: '" & ex.Message & "'")
+                            End Try
+                        End If
+                    Case 2
+                        ' The whole string is upper-cased before the token is replaced, so the
+                        ' resulting path is in upper case.
+                        Dim sFile As String = Replace(dr("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath)
+                        Dim _
+                            sSchemaFile As String = _
+                               Replace(dr("SchemaLocation").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%",
+                                       sDataPath)
+
+                        Dim Db As New BeltadorXMLInterface(sFile, sSchemaFile, dr("SchemaStyle"))
+                        If Db.CanConnect(sErrMsg) Then
+                            Dim ds As New DataSet
+                            If Not sSchemaFile Is Nothing Then ds.ReadXmlSchema(sSchemaFile)
+                            ds.ReadXml(sFile)
+                            'XML delete
+                            ds.Tables(dr("DatabaseName").ToString).Clear()
+                            If dr("SchemaStyle") = Table.SchemaStyle.MasterSchema Then
+                                ds.WriteXml(sFile, XmlWriteMode.WriteSchema)
+                            Else
+                                ds.WriteXml(sFile, XmlWriteMode.IgnoreSchema)
+                            End If
+                            ' The file is deleted only when the cleared table was the only table
+                            ' in it.
+                            If ds.Tables.Count = 1 Then
+                                System.IO.File.Delete(sFile)
+                            End If
+                        End If
+                End Select
+
+            End If
+
+            ' The list item is removed before the row, while the row reference is still valid for
+            ' matching.
+            For Each lvi As ListViewItem In lvTable.Items
+                If DirectCast(lvi.Tag, DataRow) Is dr Then
+                    lvTable.Items.Remove(lvi)
+                    Exit For
+                End If
+            Next
+
+            dsTableDataset.Tables("Table").Rows.Remove(dr)
+        Catch ex As Exception
+            ' Steps that ran before the error, such as a DROP, are not undone.
+            MsgBox(ex.Message + Environment.NewLine + ex.StackTrace)
+        End Try
+    End Sub
+
+#End Region
+
+#Region " FIELD "
+
+
+    ''' <summary>
+    ''' Opens a modal editor on the field row, with updates routed to HandleFieldUpdate.
+    ''' </summary>
+    Private Sub EditField(ByVal dr As DataRow)
+        Dim frmDet As New DetailField
+        frmDet.Field = dr
+        AddHandler frmDet.Field_Updated, AddressOf HandleFieldUpdate
+        frmDet.ShowDialog()
+        Exit Sub
+    End Sub
+
+    Private Sub DeleteField(ByVal dr As DataRow)
+        For Each lvi As ListViewItem In lvFields.Items
+            If DirectCast(lvi.Tag, DataRow) Is dr Then
+                ' A key field for the same name and table is removed only when exactly one
+                ' matches.
+                Dim drs As DataRow() = dsTableDataset.Tables("KeyField").Select("Name='" & dr("Name") & "' AND Table_Id=" & dr("Table_Id"))
+                If Not drs Is Nothing And drs.Length = 1 Then
+                    'table has key field
+                    dsTableDataset.Tables("KeyField").Rows.Remove(drs(0))
+                End If
+                lvFields.Items.Remove(lvi)
+                dsTableDataset.Tables("Field").Rows.Remove(dr)
+                Exit For
+            End If
+        Next
+        Exit Sub
+    End Sub
+#End Region
+
+End Class

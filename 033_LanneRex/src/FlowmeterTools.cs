@@ -1,0 +1,97 @@
+using System;
+using Modbus.Device;
+using System.IO.Ports;
+
+namespace LanneRex {
+	public static class FlowmeterTools {
+		private const byte SlaveId = 111;
+		public const ushort SpecialAddress = 365;
+		public const ushort UnitsAddress = 38;
+		public const ushort PulseAddress = 1107;
+		public const ushort ValueAddress = 1100;
+		public const ushort RtuAddress = 1132;
+		public const ushort ModAddress = 313;
+		public const ushort CalibrationAddress = 005;
+		public const ushort ExpectedSpecial = 100;
+		public const ushort ExpectedUnits = 80;
+		public const ushort ExpectedPulse = 1;
+		public const float ExpectedValue = 1600.0f;
+		public const ushort ExpectedRtu = 2;
+		public const ushort ExpectedMod = 1;
+		public const bool ExpectedCalibration = true;
+
+		public static SerialPort Port;
+		public static ModbusSerialMaster Mod;
+		
+		/// <summary>
+		/// Always uses COM1 at 8N1 and returns false if it cannot open. Port and Mod are shared
+		/// statics used by every other method here.
+		/// </summary>
+		public static bool Open(int baud) {
+			Port = new SerialPort("COM1") {
+				BaudRate = baud,
+				DataBits = 8,
+				Parity = Parity.None,
+				StopBits = StopBits.One,
+				WriteTimeout = 500,
+				ReadTimeout = 500
+			};
+			try {
+				Port.Open();
+			} catch (Exception) { Console.Out.WriteLine("Could not open COM1!"); return false; }
+			Mod = ModbusSerialMaster.CreateRtu(Port);
+			Mod.Transport.ReadTimeout = 500;
+			Mod.Transport.WriteTimeout = 500;
+			return true;
+		}
+
+		/// <summary>
+		/// Requires a prior successful Open, since Port and Mod are used without a check.
+		/// </summary>
+		public static void Close() {
+			Port.Close();
+			Port.Dispose();
+			Mod.Transport.Dispose();
+		}
+
+		/// <summary>
+		/// Reads input registers. With multiple set, it reads two consecutive registers, which
+		/// together hold one float.
+		/// </summary>
+		public static ushort[] ReadElement(ushort register, bool multiple = false) {
+			return Mod.ReadInputRegisters(SlaveId, register, (ushort)(multiple ? 2 : 1));
+		}
+
+		public static void WriteElement(ushort register, object data, bool multiple = false) {
+			// Writes holding registers. A non-float value must be a boxed ushort, because the
+			// unboxing cast throws InvalidCastException for any other boxed type, including int.
+			Mod.WriteMultipleRegisters(SlaveId, register, multiple ? ToArray(Convert.ToSingle(data)) : new[] {(ushort) data});
+		}
+
+		public static bool ReadCoil(ushort register) {
+			return Mod.ReadCoils(SlaveId, register, 1)[0];
+		}
+
+		public static void WriteCoil(ushort register, bool data) {
+			Mod.WriteSingleCoil(SlaveId, register, data);
+		}
+
+		/// <summary>
+		/// Joins two registers with the low word first. For example, 1600.0f is 0x44C80000 and
+		/// arrives as {0x0000, 0x44C8}.
+		/// </summary>
+		public static float ToFloat(ushort[] data) {
+			byte[] b = new byte[4];
+			System.Buffer.BlockCopy(data, 0, b, 0, 4);
+			return BitConverter.ToSingle(b, 0);
+		}
+
+		/// <summary>
+		/// This is the inverse of ToFloat: the first register carries the float's low two bytes.
+		/// </summary>
+		public static ushort[] ToArray(float data) {
+			byte[] b = BitConverter.GetBytes(data);
+			return new ushort[] { (ushort)(b[1] << 8 | b[0]), (ushort)(b[3] << 8 | b[2]) };
+		}
+	}
+}

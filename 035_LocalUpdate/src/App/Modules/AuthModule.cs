@@ -1,0 +1,29 @@
+using LocalUpdate.Web.Services;
+using Nancy;
+
+namespace LocalUpdate.App.Modules
+{
+	public class AuthModule : NancyModule
+	{
+		private readonly AuthService _authService;
+
+		public AuthModule(AuthService authService)
+			: base("/api")
+		{
+			_authService = authService;
+
+			Get["/loginStatus"] = LoginStatus;
+			Post["/login/{username}/{password}"] = Login;
+		}
+
+		public object LoginStatus(dynamic e)
+		{
+			return _authService.IsAuthenticated(Context);
+		}
+
+		public object Login(dynamic parameters)
+		{
+			return _authService.TryAuthenticate(parameters.username, parameters.password, Context);
+		}
+	}
+}

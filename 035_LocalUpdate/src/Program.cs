@@ -1,0 +1,39 @@
+using System;
+using System.Drawing;
+using System.Threading;
+using System.Windows.Forms;
+using LocalUpdate.Properties;
+using LocalUpdate.Web;
+using Microsoft.Owin.Hosting;
+
+namespace LocalUpdate
+{
+	public class Program
+	{
+		[STAThread]
+		private static void Main(string[] arguments)
+		{
+			Application.EnableVisualStyles();
+			Application.SetCompatibleTextRenderingDefault(true);
+
+			var createdNew = false;
+			Mutex instanceMutex = null;
+			var context = new ProgramContext();
+
+			try
+			{
+				instanceMutex = new Mutex(true, @"3F2C689F-B4A0-47A2-A016-59179913587C", out createdNew);
+
+				if (createdNew)
+					Application.Run(context);
+				else
+					context.Icon.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", "Local Update is already running.", ToolTipIcon.Error);
+			}
+			finally
+			{
+				if (createdNew)
+					instanceMutex?.ReleaseMutex();
+			}
+		}
+	}
+}
