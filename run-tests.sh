@@ -1,0 +1,23 @@
+#!/usr/bin/env bash
+# Builds the whole solution and runs every test assembly under tests/ with xunit's console runner
+# on mono, under Xvfb; ends with one line "N passed, N failed".
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build Embedded.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+mkdir -p out
+passed=0; failed=0; status=0
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  name=$(basename "$dll" .dll)
+  xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "out/$name.xml" || status=1
+  if [ -f "out/$name.xml" ]; then
+    p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
+    f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
+    passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
+  else
+    failed=$((failed + 1)); status=1
+  fi
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ] && exit $status || exit 1
