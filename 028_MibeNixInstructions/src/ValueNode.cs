@@ -58,9 +58,8 @@ namespace MibeNix.Instructions
             {
                 try
                 {
-                    // ParseFunction runs on Value, which has already been through ParseFunction
-                    // once, so the function is applied twice.
-                    return decimal.Parse(ParseFunction(Value).ToString());
+                    // Value has already been through ParseFunction.
+                    return decimal.Parse(Value);
                 }
                 catch (Exception)
                 {
@@ -68,11 +67,11 @@ namespace MibeNix.Instructions
                     return -1;
                 }
             }
-            else if (Value.StartsWith("LITERAL::"))
+            else if (Value.StartsWith("LITERAL::", StringComparison.OrdinalIgnoreCase))
             {
-                // Only reached when ParseFunction is null; "LITERAL::12.5" gives 12.5, and
-                // non-numeric text throws here.
-                return decimal.Parse(Value.Replace("LITERAL::", ""));
+                // Only reached when ParseFunction is null; "LITERAL::12.5" (in any case) gives 12.5,
+                // and non-numeric text throws here.
+                return decimal.Parse(Value.Substring("LITERAL::".Length));
             }
             else
             {
@@ -87,7 +86,7 @@ namespace MibeNix.Instructions
             {
                 try
                 {
-                    return bool.Parse(ParseFunction(Value).ToString());
+                    return bool.Parse(Value);
                 }
                 catch (Exception)
                 {
@@ -96,9 +95,9 @@ namespace MibeNix.Instructions
                     return false;
                 }
             }
-            else if (Value.StartsWith("LITERAL::"))
+            else if (Value.StartsWith("LITERAL::", StringComparison.OrdinalIgnoreCase))
             {
-                return bool.Parse(Value.Replace("LITERAL::", ""));
+                return bool.Parse(Value.Substring("LITERAL::".Length));
             }
             else
             {

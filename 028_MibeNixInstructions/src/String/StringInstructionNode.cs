@@ -60,13 +60,11 @@ namespace MibeNix.Instructions.String
 
         private string Concat(List<InstructionNode> nodes)
         {
-            // Only the first operand is stripped; later operands are appended as returned, so an
-            // unparsed "LITERAL::" prefix on them stays in the result.
             string res = nodes[0].GetResult().Value.Replace("LITERAL::", "");
 
             for (int i = 1; i < nodes.Count; i++)
             {
-                res = res + nodes[i].GetResult().Value;
+                res = res + nodes[i].GetResult().Value.Replace("LITERAL::", "");
             }
 
             return $"LITERAL::{res}";
