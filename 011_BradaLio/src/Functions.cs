@@ -90,7 +90,7 @@ namespace BradaLio
 								// Besides double-percent placeholders, a percent sign followed by
 								// one digit or a digit-dot-digit, such as "%1" or "%2.1", is
 								// removed.
-								TranslationDef def = new TranslationDef(Regex.Replace(itemrow["display"].ToString(), @"(%(\d|\d\.\d)|%%.*?%%)", "").Trim()); //double % are wildcards for description replacement
+								TranslationDef def = new TranslationDef(Regex.Replace(itemrow["display"].ToString(), @"(%(\d\.\d|\d)|%%.*?%%)", "").Trim()); //double % are wildcards for description replacement
 								if (!translationtable.Contains(def)) { translationtable.Add(def); }
 							}
 						}
@@ -114,7 +114,7 @@ namespace BradaLio
 						// so the rest of the file is still read.
 						try
 						{
-							TranslationDef def = new TranslationDef(Regex.Replace(labelcontrol.Attribute("Content").Value, @"(%(\d|\d\.\d)|%%.*?%%)", "").Trim());
+							TranslationDef def = new TranslationDef(Regex.Replace(labelcontrol.Attribute("Content").Value, @"(%(\d\.\d|\d)|%%.*?%%)", "").Trim());
 							if (!translationtable.Contains(def)) { translationtable.Add(def); }
 						}
 						catch (Exception)
@@ -140,7 +140,7 @@ namespace BradaLio
 							object tableID = tablerow["Table_Id"];
 							foreach (DataRow fieldrow in Dataset.Tables["Field"].Select(string.Format("Table_Id = {0}", tableID)))
 							{
-								TranslationDef def = new TranslationDef(Regex.Replace(fieldrow["Display"].ToString(), @"(%(\d|\d\.\d)|%%.*?%%)", "").Trim());
+								TranslationDef def = new TranslationDef(Regex.Replace(fieldrow["Display"].ToString(), @"(%(\d\.\d|\d)|%%.*?%%)", "").Trim());
 								if (!translationtable.Contains(def)) { translationtable.Add(def); }
 							}
 						}

@@ -24,7 +24,8 @@ namespace AlveZa.Components.Tags
             BitPos = 9,     // INT bit pos as Bool
             Composite = 10, // for prepping a readback
             SubString = 11,
-            Special = 12
+            Special = 12,
+            INTEGER = DInt, STRING = STR, BOOLEAN = Bool, Variable = Raw // other names for the same types
         }
 
         private string sName;

@@ -37,11 +37,15 @@ namespace AlveZa.Components.Tags
             {
                 lock (ObjSyncLock)
                 {
-                    // Setting by index does not update the name index.
                     base.List[index] = value;
                 }
             }
         }
+
+        // Replacing, removing and clearing through the list keep the name index in step.
+        protected override void OnSetComplete(int index, object oldValue, object newValue) { _groups.Remove(((TagGroup)oldValue).GroupName); _groups[((TagGroup)newValue).GroupName] = (TagGroup)newValue; }
+        protected override void OnRemoveComplete(int index, object value) { _groups.Remove(((TagGroup)value).GroupName); }
+        protected override void OnClearComplete() { _groups.Clear(); }
 
         public virtual TagGroup this[string sGroupName]
         {

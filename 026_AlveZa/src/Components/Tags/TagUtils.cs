@@ -155,10 +155,9 @@ namespace AlveZa.Components.Tags
                                         Tag newtag = new Tag("ForceWord_" + sourceparts[0] + "_" + sourceparts[1], tg, baseAddress, Tag.Tag_Type.Raw, 0, "");
                                         result.TagGroups[tg].Tags.Add(newtag);
                                         forceWordName = "TAGGROUP::" + tg + "::TAG::" + newtag.Name;
-                                        // Throws on a second matching group, since the key is
-                                        // already added; the catch then stops the whole
-                                        // conversion.
-                                        ForceTagMap.Add(baseAddress, forceWordName);
+                                        // With several matching groups the map keeps the last
+                                        // force word, the one this bit tag points at.
+                                        ForceTagMap[baseAddress] = forceWordName;
                                     }
                                 }
                                 if (result.TagGroups["DATASERVFORCETAGS"] == null)
