@@ -82,9 +82,8 @@ Public Class ScanItemValidation
             Exit Function
         End If
 
-        ' Rules have the form KIND:ARG[:ARG...], split on every colon. A REGEX pattern therefore
-        ' ends at its first colon, since only s(1) is used as the pattern. An unknown KIND matches
-        ' no case and the value passes.
+        ' Rules have the form KIND:ARG[:ARG...], split on every colon; a REGEX pattern is the whole
+        ' text after its first colon. An unknown KIND matches no case and the value passes.
         Dim s() As String = Split(sValidationText, ":")
         Select Case s(0).ToUpper
             Case "LENGTH"
@@ -222,7 +221,7 @@ Public Class ScanItemValidation
                 ' IsMatch succeeds if the pattern matches anywhere in the value, so whole-value
                 ' checks need ^ and $ anchors. An invalid pattern throws ArgumentException on
                 ' every call.
-                Validate = New Regex(s(1)).IsMatch(sValue)
+                Validate = New Regex(Split(sValidationText, ":", 2)(1)).IsMatch(sValue)
         End Select
 
         Exit Function
@@ -246,7 +245,7 @@ Public Class ScanItemValidation
                 Select Case s(1).ToUpper
                     Case "="
                         If sValue.Length <> CInt(s(2)) Then
-                            Return String.Format("Length is '{0}'', expected '{1}'", sValue.Length, CInt(s(2)))
+                            Return String.Format("Length is '{0}', expected '{1}'", sValue.Length, CInt(s(2)))
                         End If
                     Case ">"
                         If Not sValue.Length > CInt(s(2)) Then
@@ -358,9 +357,9 @@ Public Class ScanItemValidation
                         End If
                 End Select
             Case "REGEX"
-                Dim p As New Regex(s(1))
+                Dim p As New Regex(Split(sValidationText, ":", 2)(1))
                 If Not p.IsMatch(sValue) Then
-                    Return String.Format("Value: '{0}' has no match in: '{1}'", s(1), sValue)
+                    Return String.Format("Value: '{0}' has no match in: '{1}'", sValue, p)
                 End If
         End Select
 
