@@ -8,9 +8,9 @@ dotnet build Embedded.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 fa
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 mkdir -p out
 passed=0; failed=0; status=0
-for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
-  name=$(basename "$dll" .dll)
-  xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "out/$name.xml" || status=1
+for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 's#.*[\\/]##; s#\.[cv][sb]proj$##'); do
+  dll=tests/$name/bin/Debug/net48/$name.dll
+  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "out/$name.xml" || status=1
   if [ -f "out/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)

@@ -1,4 +1,4 @@
-using AlveZa.Global;
+using AlveZa;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -501,32 +501,29 @@ namespace CytaLio
                 Tg[i] = new Melvirex.DevCom.Data.Tag(tg.Tags[i].Name);
                 switch (tg.Tags[i].Type)
                 {
-                    case Tag.Tag_Type.BOOL:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.BOOLEAN;
+                    case Tag.Tag_Type.Bool:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Bool;
                         break;
-                    case Tag.Tag_Type.DATETIME:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                    case Tag.Tag_Type.DInt:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Int;
                         break;
-                    case Tag.Tag_Type.DINT:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.INTEGER;
+                    case Tag.Tag_Type.Int:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Short;
                         break;
-                    case Tag.Tag_Type.INT:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.SHORT;
+                    case Tag.Tag_Type.Real:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Real;
                         break;
-                    case Tag.Tag_Type.REAL:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.FLOAT;
-                        break;
-                    case Tag.Tag_Type.SINT:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.SBYTE;
+                    case Tag.Tag_Type.SInt:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.SByte;
                         break;
                     case Tag.Tag_Type.STRING:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
                         break;
-                    case Tag.Tag_Type.LINT:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.LONG;
+                    case Tag.Tag_Type.LInt:
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Long;
                         break;
                     default:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
                         break;
                 }
                 Tg[i].Value = tg.Tags[i].Value;
@@ -1018,33 +1015,30 @@ namespace CytaLio
                         Melvirex.DevCom.Data.Tag dc_Tag = new Melvirex.DevCom.Data.Tag(dr.Name);
                         switch (dr.Type)
                         {
-                            case Tag.Tag_Type.BOOL:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.BOOLEAN;
+                            case Tag.Tag_Type.Bool:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Bool;
                                 break;
-                            case Tag.Tag_Type.DATETIME:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                            case Tag.Tag_Type.DInt:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Int;
                                 break;
-                            case Tag.Tag_Type.DINT:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.INTEGER;
+                            case Tag.Tag_Type.Int:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Short;
                                 break;
-                            case Tag.Tag_Type.INT:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.SHORT;
+                            case Tag.Tag_Type.Real:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Real;
                                 break;
-                            case Tag.Tag_Type.REAL:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.FLOAT;
-                                break;
-                            case Tag.Tag_Type.SINT:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.SBYTE;
+                            case Tag.Tag_Type.SInt:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.SByte;
                                 break;
                             case Tag.Tag_Type.STRING:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
                                 break;
-                            case Tag.Tag_Type.LINT:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.LONG;
+                            case Tag.Tag_Type.LInt:
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Long;
                                 break;
-                            case Tag.Tag_Type.UNKNOWN:
+                            case Tag.Tag_Type.Raw:
                             default:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.UNSUPPORTED;
+                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
                                 break;
                         }
                         DevComTags.Add(dc_Tag);
@@ -1058,31 +1052,28 @@ namespace CytaLio
                         Logix.Tag Tmp = new Logix.Tag(dr.Name ?? "");
                         switch (dr.Type)
                         {
-                            case Tag.Tag_Type.BOOL:
+                            case Tag.Tag_Type.Bool:
                                 Tmp.DataType = Logix.Tag.ATOMIC.BIT;
                                 break;
-                            case Tag.Tag_Type.SINT:
+                            case Tag.Tag_Type.SInt:
                                 Tmp.DataType = Logix.Tag.ATOMIC.SINT;
                                 break;
                             case Tag.Tag_Type.STRING:
                                 Tmp.DataType = Logix.Tag.ATOMIC.STRING;
                                 break;
-                            case Tag.Tag_Type.INT:
+                            case Tag.Tag_Type.Int:
                                 Tmp.DataType = Logix.Tag.ATOMIC.INT;
                                 break;
-                            case Tag.Tag_Type.DINT:
+                            case Tag.Tag_Type.DInt:
                                 Tmp.DataType = Logix.Tag.ATOMIC.DINT;
                                 break;
-                            case Tag.Tag_Type.REAL:
+                            case Tag.Tag_Type.Real:
                                 Tmp.DataType = Logix.Tag.ATOMIC.REAL;
                                 break;
-                            case Tag.Tag_Type.DATETIME:
-                                Tmp.DataType = Logix.Tag.ATOMIC.DATETIME;
-                                break;
-                            case Tag.Tag_Type.LINT:
+                            case Tag.Tag_Type.LInt:
                                 Tmp.DataType = Logix.Tag.ATOMIC.LINT;
                                 break;
-                            case Tag.Tag_Type.UNKNOWN:
+                            case Tag.Tag_Type.Raw:
                             default:
                                 // UNKNOWN and unmapped types are read as STRING.
                                 Tmp.DataType = Logix.Tag.ATOMIC.STRING;
@@ -1104,10 +1095,10 @@ namespace CytaLio
                                 // and REAL keep the driver's default DataType.
                                 Tmp.DataType = S7Link.Tag.ATOMIC.S5STRING; Tmp.Length = 64;
                                 break;
-                            case Tag.Tag_Type.DINT:
+                            case Tag.Tag_Type.DInt:
                                 Tmp.DataType = S7Link.Tag.ATOMIC.INTEGER;
                                 break;
-                            case Tag.Tag_Type.REAL:
+                            case Tag.Tag_Type.Real:
                                 Tmp.DataType = S7Link.Tag.ATOMIC.REAL;
                                 break;
                         }

@@ -1,4 +1,5 @@
 using System;
+using System.Configuration;
 using System.Diagnostics;
 using System.Threading.Tasks;
 using Melvirex.DevCom.Data;
@@ -40,7 +41,7 @@ namespace Melvirex.DevCom
             Task dm = new Task(async () =>
             {
                 TagController controller;
-                DeviceConnection conn = new DeviceConnection() { Address = "10.1.18.51" };
+                DeviceConnection conn = new DeviceConnection() { Address = ConfigurationManager.AppSettings["ControllerAddress"] };
                 // Only on a successful connect does the loop run; a failed connect falls through
                 // to the message below.
                 if (conn.Connect(50))

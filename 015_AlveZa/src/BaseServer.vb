@@ -34,11 +34,11 @@ Public Class BaseServer
         If listener IsNot Nothing Then
             listener.Stop()
 
-            For Each sockish As UserConnection In clients
+            ' A copy of the connections, as CloseClient removes each one from the table.
+            For Each sockish As UserConnection In New ArrayList(clients.Values)
                 CloseClient(sockish)
                 sockish.client.Close()
                 clients.Remove(sockish)
-                OnClientConnect(sockish)
             Next
 
             RaiseEvent StatusUpdate("Server stopped")
@@ -51,7 +51,7 @@ Public Class BaseServer
         s.Close()
         cUserConnection.client.Close()
         clients.Remove(cUserConnection)
-        OnClientConnect(cUserConnection)
+        OnClientDisconnect(cUserConnection)
     End Sub
 
     ''' <summary>

@@ -26,7 +26,7 @@ Imports System.IO
         End Set
     End Property
 
-    Public Overridable Sub Remove(ByVal value As BeltaDorFile)
+    Public Overridable Sub Remove(ByVal value As BeltadorDirectoryInfo)
         SyncLock objSyncLock
             List.Remove(value)
         End SyncLock
@@ -147,7 +147,7 @@ End Class
         End Set
     End Property
 
-    Public Overridable Sub Remove(ByVal value As BeltaDorFile)
+    Public Overridable Sub Remove(ByVal value As BeltadorDrive)
         SyncLock objSyncLock
             List.Remove(value)
         End SyncLock
@@ -431,7 +431,7 @@ End Class
         End Set
     End Property
 
-    Public Overridable Sub Remove(ByVal value As BeltaDorFile)
+    Public Overridable Sub Remove(ByVal value As BeltadorFileInfo)
         SyncLock objSyncLock
             List.Remove(value)
         End SyncLock

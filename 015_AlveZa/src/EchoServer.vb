@@ -22,7 +22,7 @@ Public Class EchoServer
         cServer = New BaseServer
         ' Port 7 is only a default; cServer is public, so a host can set cServer.Port before
         ' calling StartServer.
-        cServer.Port = 7
+        cServer.Port = My.Settings.EchoPort
 
     End Sub
 

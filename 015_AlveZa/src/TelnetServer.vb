@@ -22,7 +22,7 @@ Public Class TelnetServer
         MyBase.New()
 
         cServer = New BaseServer
-        cServer.Port = 23
+        cServer.Port = My.Settings.TelnetPort
         WelcomeMessage = "Welcome to my Telnet Server" & vbCrLf & vbCrLf
     End Sub 'New
 

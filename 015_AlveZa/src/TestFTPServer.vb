@@ -9,8 +9,9 @@ Public Class TestFTPServer
     Public Shared Sub Main()
         Try
             ' Start up the TCP based works
-            Dim hostAddress As IPAddress = Dns.GetHostEntry(Dns.GetHostName()).AddressList(0)
-            Dim port As String = "21"
+            ' An FTPAddress setting (such as 127.0.0.1) takes the place of the host's first address.
+            Dim hostAddress As IPAddress = If(My.Settings.FTPAddress = "", Dns.GetHostEntry(Dns.GetHostName()).AddressList(0), IPAddress.Parse(My.Settings.FTPAddress))
+            Dim port As String = My.Settings.FTPPort
             Dim endPoint As IPEndPoint = New IPEndPoint(hostAddress, Int32.Parse(port))
             Dim m_listener As TcpListener = New TcpListener(hostAddress, Int32.Parse(port))
             m_listener.Start()

@@ -48,7 +48,7 @@ Public Class TimeServer
         cServer = New BaseServer
         ' Port 13 is the standard Daytime port. It must be set before StartServer, because
         ' DoListen reads Port when it binds.
-        cServer.Port = 13
+        cServer.Port = My.Settings.DaytimePort
     End Sub
 
 End Class

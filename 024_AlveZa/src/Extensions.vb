@@ -98,7 +98,7 @@ Public Module Extensions
 					Throw New ArgumentException(String.Format("Response from DSE Malformed. {0}", sError))
 				End Try
 				If dset IsNot Nothing Then
-					ds = dset
+					ds.Merge(dset)
 				End If
 			Else
 				ds.ReadXml(New MemoryStream(lBufferData.ToArray()))

@@ -13,6 +13,7 @@ Imports ClosedXML.Excel
 Imports DataservGlobal
 Imports DataservSerialization
 Imports LZ4
+Imports DataType = AlveZa.Components.Tags.Tag.Tag_Type
 
 Namespace [Global]
 Public Class Functions
@@ -276,7 +277,7 @@ Public Class Functions
             Dim port As String = uri.Port
             Try
                 Dim ds As New DataSet
-                ds.ReadDataservEngineXML(host, port, "Status?", 0)
+                ds.ReadBeltadorEngineXML(host, port, "Status?", 0)
                 If ds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
                     Dim sData As String = ds.Tables(0).Rows(0)("ObjectData").ToString
                     sData = sData.Replace("StatusMessageResponse?", "")
@@ -1370,7 +1371,7 @@ Public Class Functions
                  "    </xs:complexType>" &
                  "  </xs:element>" &
                  "</xs:schema>"))
-            tagds.ReadDataservEngineXML(String.Format("http://{0}:{1}/Read?TagScope=TAG&VALUEONLY=True&TagName={2}", host, port, fulltagname))
+            tagds.ReadBeltadorEngineXML(String.Format("http://{0}:{1}/Read?TagScope=TAG&VALUEONLY=True&TagName={2}", host, port, fulltagname))
 
             If tagds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
                 Return tagds.Tables(0).Rows(0)("ObjectData")
@@ -1784,7 +1785,7 @@ Public Class Functions
                 Continue For
             End If
 
-            If dictionary.ContainsKey(keyValueArray(0)) Then
+            If dictionary.ContainsKey(keyValueArray(0).ToUpper()) Then
                 'we do no overwrite the first value of a key. 
                 Continue For
             End If

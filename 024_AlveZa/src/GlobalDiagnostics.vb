@@ -148,9 +148,9 @@ Public Class GlobalDiagnostics
 
     Private Sub OpenCommandLine()
         '1
-        pProcess = New Process
+        Dim pNew As New Process
         '2
-        With pProcess
+        With pNew
             '3
             .StartInfo.Arguments = ""
             '4
@@ -170,6 +170,8 @@ Public Class GlobalDiagnostics
             '11
             .Start()
         End With
+        ' Kept only once started, so FormClosing has no unstarted process to kill where cmd.exe is missing.
+        pProcess = pNew
 
         ' Read blocks, so it runs on its own thread. IsBackground keeps that thread from holding
         ' the process open after exit.

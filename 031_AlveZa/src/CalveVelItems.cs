@@ -152,9 +152,8 @@ namespace AlveZa
             else
                 sLocation = (string)dr["Location"];
 
-            // Type.GetType returns null for a name it cannot resolve. For example "System.Integer"
-            // in the dashboard defaults gives a null DataType, which later makes the Value setter
-            // throw.
+            // Type.GetType returns null for a name it cannot resolve, which later makes the Value
+            // setter throw.
             dtDataType = Type.GetType((string)dr["DataType"]);
         }
 
@@ -327,9 +326,7 @@ namespace AlveZa
             dr = ds.Tables["ENVIRONMENTITEM"].NewRow();
             dr["Name"] = "UnitSkipTime";
             dr["Display"] = "Unit Skip Time (seconds)";
-            // "System.Integer" is not a .NET type name, so Type.GetType returns null for this
-            // item.
-            dr["DataType"] = "System.Integer";
+            dr["DataType"] = "System.Int32";
             dr["Value"] = "300";
             dr["Location"] = "Generic";
             ds.Tables["ENVIRONMENTITEM"].Rows.Add(dr);

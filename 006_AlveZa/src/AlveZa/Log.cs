@@ -112,7 +112,7 @@ namespace AlveZa
                     if (!files[i].Name.Contains("Segment_0001")) continue;
                     squashCandidates.Add(files[i]);
 
-                    var j = i;
+                    var j = i + 1;
                     while (!files[j].Name.Contains("Segment_0001")) j++;
 
                     //We don't wanna squash the current segment just OS Startup Segments...
@@ -128,15 +128,16 @@ namespace AlveZa
         {
             var max = false;
 
-            var text = File.ReadAllText(files[start].FullName);
+            var log = new DataSet();
+            log.ReadXml(files[start].FullName, XmlReadMode.ReadSchema);
             for (var i = start + 1; i <= end; i++)
             {
-                if(!max) text += File.ReadAllText(files[i].FullName);
+                if(!max) log.ReadXml(files[i].FullName, XmlReadMode.ReadSchema);
                 files[i].Delete();
-                if (text.Length*2 > MaxItemCount) max = true;
+                if (log.Tables["LOGITEM"].Rows.Count > MaxItemCount) max = true;
             }
 
-            if (!max) File.WriteAllText(files[start].FullName, text);
+            if (!max) log.WriteXml(files[start].FullName, XmlWriteMode.WriteSchema);
             else files[start].Delete();
         }
 
@@ -292,7 +293,7 @@ namespace AlveZa
                 {
                     lock (WriteLock)
                     {
-                        xmlLog.WriteXml(LogFilePath + BaseFileName() + "_Segment_" + SegmentIndex.MakeLength(4) + ".xml", XmlWriteMode.WriteSchema);
+                        xmlLog.WriteXml(LogFilePath + BaseFileName() + "_Segment_" + Functions.MakeLength(SegmentIndex, 4) + ".xml", XmlWriteMode.WriteSchema);
                     }
                 }
             }
@@ -314,12 +315,12 @@ namespace AlveZa
             (
                 "Log_{0}_{1}_{2}_{3}_{4}_{5}_{6}_{7}",
                 component.Replace("BeltadorDashboard", "AlveZa"), dateTime.Year,
-                dateTime.Month.MakeLength(2),
-                dateTime.Day.MakeLength(2),
-                dateTime.Hour.MakeLength(2),
-                dateTime.Minute.MakeLength(2),
-                dateTime.Second.MakeLength(2),
-                dateTime.Millisecond.MakeLength(3)
+                Functions.MakeLength(dateTime.Month, 2),
+                Functions.MakeLength(dateTime.Day, 2),
+                Functions.MakeLength(dateTime.Hour, 2),
+                Functions.MakeLength(dateTime.Minute, 2),
+                Functions.MakeLength(dateTime.Second, 2),
+                Functions.MakeLength(dateTime.Millisecond, 3)
             );
         }
 
@@ -330,12 +331,12 @@ namespace AlveZa
             (
                 "{0}_{1}_{2}_{3}_{4}_{5}_{6}",
                 dateTime.Year,
-                dateTime.Month.MakeLength(2),
-                dateTime.Day.MakeLength(2),
-                dateTime.Hour.MakeLength(2),
-                dateTime.Minute.MakeLength(2),
-                dateTime.Second.MakeLength(2),
-                dateTime.Millisecond.MakeLength(3)
+                Functions.MakeLength(dateTime.Month, 2),
+                Functions.MakeLength(dateTime.Day, 2),
+                Functions.MakeLength(dateTime.Hour, 2),
+                Functions.MakeLength(dateTime.Minute, 2),
+                Functions.MakeLength(dateTime.Second, 2),
+                Functions.MakeLength(dateTime.Millisecond, 3)
             );
         }
 
@@ -711,7 +712,46 @@ namespace AlveZa
             DSUpdateRemoteConnectionError = 142,
             DSUpdateDownloadUpdatedBinaresError = 143,
             DSUpdateInfoMessage = 144,
-            DSUpdateCulled = 145
+            DSUpdateCulled = 145,
+            // Events the other parts log under.
+            OptionCodeEffect = 146,
+            OptionCodeEffectFailed = 147,
+            OptionCodeImportFailed = 148,
+            OptionCodeImportTypeCAT = 149,
+            OptionCodeImportTypeGeneric = 150,
+            GbipCommunicationEvent = 151,
+            GbipDeviceEvent = 152,
+            HIPOT = 153,
+            PLC_Client = 154,
+            PORTS_NOT_ENUMERATED = 155,
+            SYS_DEVICE_SERIAL_READ_ERROR = 156,
+            CYCL = 157,
+            PLUG = 158,
+            SECU = 159,
+            TAGS = 160,
+            PLUGINMASK = 161,
+            critical_error = 162,
+            db_initialization = 163,
+            Security = 164,
+            HTTPRequest = 165,
+            InternalError = 166,
+            DGSNotConnected = 167,
+            LOG_APP_ERROR = 168,
+            LOG_APP_INFO = 169,
+            ModuleMessagesInfo = 170,
+            XXX_UNSPECIFIED_XXX = 171,
+            Circuit = 172,
+            BeltadorError = 173,
+            XMLSaveFailure = 174,
+            Caching = 175,
+            DataAccess = 176,
+            Database_Error = 177,
+            Database_Validate = 178,
+            DataservEngine = 179,
+            OutputWriteFailed = 180,
+            TableCreated = 181,
+            TableCreation = 182,
+            TableCreationFailed = 183
         }
 
         public LogItem(int EventSequence, BeltadorEvents EventID, string EventMessage, string EventErrorMessage, string EventStackTrace, object[] EventArgs, LogLevel _severity = LogLevel.Info)

@@ -425,6 +425,7 @@ namespace AlveZa
             mnuClearSpecificItems.Name = "mnuClearSpecificItems";
             mnuClearSpecificItems.Size = new System.Drawing.Size(180, 22);
             mnuClearSpecificItems.Text = "Clear Specific Items";
+            mnuClearSpecificItems.Click += mnuClearSpecificItems_Click;
             // 
             // mnuHighlightedTypes
             // 

@@ -1,6 +1,5 @@
-using BeltadorGlobal.Utility;
 using BeltadorMessaging;
-using BeltadorMessaging.Theme;
+using static BeltadorMessaging.Theme;
 using Microsoft.VisualBasic;
 using System;
 using System.Collections.Generic;
@@ -15,7 +14,6 @@ using System.Runtime.InteropServices;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using System.Xml;
-using AlveZa.Logger;
 
 namespace AlveZa
 {
@@ -50,6 +48,7 @@ namespace AlveZa
         private string address;
         private string sLogPath;
         private bool filesLoaded;
+        private string[] loadedFiles;
         public string SerialNumber { get; set; } = "S1111111";
 
         private readonly LogLevel[] _severities = new LogLevel[] { LogLevel.None, LogLevel.Trace, LogLevel.Debug, LogLevel.Info, LogLevel.Error, LogLevel.Fatal };
@@ -507,6 +506,7 @@ namespace AlveZa
                         if (!fileName.StartsWith(logFolder, StringComparison.OrdinalIgnoreCase) || fileName.Length == logFolder.Length)
                             return;
                         toUse.Add(fileName);
+                        Directory.CreateDirectory(logFolder);
                         File.WriteAllBytes(fileName, dataBytes);
                     });
                     LoadLogFiles(null, toUse.ToArray());
@@ -547,16 +547,18 @@ namespace AlveZa
             for (int i = 0, loopTo = rows.Length - 1; i <= loopTo; i++)
             {
                 localLog.LogItems.Add(new LogItem(
-                    Sequence: (int)rows[i]["Sequence"],
-                    BeltadorEvent: (LogItem.BeltadorEvents)rows[i]["BeltadorEvent"],
-                    Message: (string)rows[i]["Message"],
-                    ErrorMessage: (string)rows[i]["ErrorMessage"],
-                    StackTrace: (string)rows[i]["StackTrace"]
+                    EventSequence: (int)rows[i]["Sequence"],
+                    EventID: (LogItem.BeltadorEvents)rows[i]["BeltadorEvent"],
+                    EventMessage: (string)rows[i]["Message"],
+                    EventErrorMessage: (string)rows[i]["ErrorMessage"],
+                    EventStackTrace: (string)rows[i]["StackTrace"],
+                    EventArgs: null
                     ));
                 localLog.LogItems[localLog.LogItems.Count - 1].LogDate = (DateTime)rows[i]["LogDate"];
             }
 
             filesLoaded = true;
+            loadedFiles = sFiles;
             ShowLog(localLog.LogItems);
         }
 
@@ -631,13 +633,15 @@ namespace AlveZa
                 {
                     var selectedItem = (LogItem)lvLog.SelectedItems[0].Tag;
                     string EmailBody = "Auto-Generated Message, SIQ Serial Number: " + SerialNumber + "\r\nMessage: " + ((LogItem)lvLog.SelectedItems[0].Tag).Message + "\r\nError Message: " + ((LogItem)lvLog.SelectedItems[0].Tag).ErrorMessage + "\r\nStack Trace: " + ((LogItem)lvLog.SelectedItems[0].Tag).StackTrace;
-                    Type outlookAppType = Type.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046"));
+                    // No COM: the class whose ProgId fits (Outlook.Application) is created by name.
+                    Type outlookAppType = Type.GetType("Outlook.Application, Outlook");
                     Microsoft.Office.Interop.Outlook.Application oApp = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(outlookAppType);
                     Microsoft.Office.Interop.Outlook._MailItem oMsg = (Microsoft.Office.Interop.Outlook._MailItem)oApp.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem);
                     oMsg.Subject = "BrideVia - " + SerialNumber;
                     oMsg.BodyFormat = Microsoft.Office.Interop.Outlook.OlBodyFormat.olFormatHTML;
                     oMsg.Body = EmailBody;
-                    oMsg.Attachments.Add(Tag, Microsoft.Office.Interop.Outlook.OlAttachmentType.olByValue);
+                    foreach (string logFile in filesLoaded ? loadedFiles : Directory.GetFiles(sLogPath, localLog.BaseFileName() + "*.xml"))
+                        oMsg.Attachments.Add(logFile, Microsoft.Office.Interop.Outlook.OlAttachmentType.olByValue);
                     oMsg.Display(false);
                 }
             }

@@ -557,7 +557,7 @@ namespace CytaLio.Device
                         {
                             int currentMessageNumber = Int32.Parse(field.ReadCommand.Replace("*MEAS:POINT ", "").Replace("?", ""));
 
-                            GbipDeviceField currentPointField = Fields["InficonIGuideCurrentPoint_Progress"];
+                            GbipDeviceField currentPointField = Fields["InficonIGuideCurrentPoint"];
                             if (currentPointField != null)
                             {
                                 int currentPoint = Int32.Parse(currentPointField.Value) + 1;

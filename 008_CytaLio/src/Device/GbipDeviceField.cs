@@ -15,7 +15,7 @@ namespace CytaLio.Device
         /// </summary>
         public DateTime LastRead { get; set; } = DateTime.MinValue;
 
-        public GbipDeviceField(string sTagName, string sReadCommand, string sWriteCommand, int iReadInterval, DeviceReadConditions iReadCondition)
+        public GbipDeviceField(string sTagName, string sReadCommand, string sWriteCommand, int iReadInterval, DeviceReadConditions iReadCondition = DeviceReadConditions.Always)
         {
             TagName = sTagName;
             ReadCommand = sReadCommand;

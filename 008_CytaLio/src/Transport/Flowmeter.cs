@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.IO.Ports;
 using System.Windows.Forms;
 using CytaLio.Transport;
-using BeltadorTag;
 using Modbus.Device;
 
 namespace CytaLio.Transport

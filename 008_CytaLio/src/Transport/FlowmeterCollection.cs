@@ -177,8 +177,8 @@ namespace CytaLio.Transport
         private bool PortsMatch(Flowmeter f, SerialPort port)
         {
             return (f.PortName == port.PortName &&
-                    f.StopBits == port.StopBits &&
-                    f.Parity == port.Parity &&
+                    (StopBits)f.StopBits == port.StopBits &&
+                    (Parity)f.Parity == port.Parity &&
                     (int)f.BaudRate == port.BaudRate &&
                     f.DataBits == port.DataBits)
                                     ? true
@@ -189,10 +189,10 @@ namespace CytaLio.Transport
         {
             SerialPort p = new SerialPort();
             p.DataBits = f.DataBits;
-            p.StopBits = f.StopBits;
+            p.StopBits = (StopBits)f.StopBits;
             p.PortName = f.PortName;
             p.BaudRate = (int)f.BaudRate;
-            p.Parity = f.Parity;
+            p.Parity = (Parity)f.Parity;
 
             comSerialPorts.Add(p);
         }

@@ -47,6 +47,7 @@ namespace Melvirex.DevCom.Data
 
     public StatusCode ReadArrayTags(IList<Tag> tags)
     {
+      StatusCode result = StatusCode.Success;
       try
       {
         foreach (IGrouping<string, Tag> source in tags.GroupBy<Tag, string>((Func<Tag, string>) (tag => tag.TagPath.ArrayPrefix)))
@@ -76,7 +77,8 @@ namespace Melvirex.DevCom.Data
               service = fromResponse.Status;
             }
             this.ReadTagsFromData(new Queue<Tag>((IEnumerable<Tag>) list), byteList.ToArray());
-            return service;
+            if (service != StatusCode.Success)
+              result = service;
           }
         }
       }
@@ -84,7 +86,7 @@ namespace Melvirex.DevCom.Data
       {
         return StatusCode.IncorrectData;
       }
-      return StatusCode.IncorrectData;
+      return result;
     }
 
     public StatusCode WriteTags(IList<Tag> tags)

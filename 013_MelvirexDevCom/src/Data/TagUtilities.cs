@@ -14,7 +14,7 @@ namespace Melvirex.DevCom.Data
       },
       {
         DataType.SByte,
-        (Func<byte[], object>) (bytes => (object) bytes[0])
+        (Func<byte[], object>) (bytes => (object) (sbyte) bytes[0])
       },
       {
         DataType.UShort,
@@ -58,7 +58,7 @@ namespace Melvirex.DevCom.Data
         DataType.SByte,
         (Func<object, byte[]>) (val => new byte[1]
         {
-          (byte) val
+          (byte) System.Convert.ToSByte(val)
         })
       },
       {

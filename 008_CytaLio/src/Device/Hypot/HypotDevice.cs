@@ -32,7 +32,7 @@ namespace CytaLio.Device.Hypot
             Fields.Add(new GbipDeviceField("HypotRunTest", "", "TEST", 1000, GbipDeviceField.DeviceReadConditions.Never));
             Fields.Add(new GbipDeviceField("HypotReset", "", "RESET", 1000, GbipDeviceField.DeviceReadConditions.Never));
             Fields.Add(new GbipDeviceField("HypotReboot", "", "*RST", 1000, GbipDeviceField.DeviceReadConditions.Never));
-            Fields.Add(new GbipDeviceField("HypotReboot", "", "*CLS", 1000, GbipDeviceField.DeviceReadConditions.Never));
+            Fields.Add(new GbipDeviceField("HypotClear", "", "*CLS", 1000, GbipDeviceField.DeviceReadConditions.Never));
             Fields.Add(new GbipDeviceField("HypotFileLoad", "FL?", "FL %%", 1000));
             Fields.Add(new GbipDeviceField("HypotFileSave", "FS?", "FS %%", 1000, GbipDeviceField.DeviceReadConditions.Never));
             Fields.Add(new GbipDeviceField("HypotFileDelete", "FD?", "FD %%", 1000, GbipDeviceField.DeviceReadConditions.Never));

@@ -6,13 +6,12 @@ using System.Runtime.InteropServices;
 namespace Microsoft.Office.Interop.Outlook
 {
     /// <summary>
-    /// Embedded COM type matched to Outlook's Attachments by Guid. DefaultMember names Item as the
+    /// Outlook's Attachments interface (Guid as Outlook's). DefaultMember names Item as the
     /// default member.
     /// </summary>
     [ComImport()]
     [Guid("0006303C-0000-0000-C000-000000000046")]
     [DefaultMember("Item")]
-    [TypeIdentifier()]
     public interface Attachments : IEnumerable
     {
         /// <summary>

@@ -4,12 +4,10 @@ using System.Runtime.InteropServices;
 namespace Microsoft.Office.Interop.Outlook
 {
     /// <summary>
-    /// Embedded COM type. The Guid and TypeIdentifier let the runtime match it to Outlook's own
-    /// _MailItem interface.
+    /// Outlook's _MailItem interface (Guid as Outlook's), implemented by the Outlook stand-in.
     /// </summary>
     [ComImport()]
     [Guid("00063034-0000-0000-C000-000000000046")]
-    [TypeIdentifier()]
     public interface _MailItem
     {
         /// <summary>

@@ -1,0 +1,561 @@
+// A plain stand-in for the engine (the DSE/Beltador/Dataserv engine): the real one is a server that commands PLCs and
+// is not rebuilt here. This one serves, on 127.0.0.1, the requests the project's clients send, in the forms they read,
+// from a data folder: files in it, tags held in memory from its Tag.xml/TagGroup.xml, tables as XML files named by
+// its Table.xml. Every command is logged to the console.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data;
+using System.Globalization;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Runtime.Serialization;
+using System.Runtime.Serialization.Formatters.Binary;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Threading;
+using System.Web.Script.Serialization;
+using System.Xml;
+using System.Xml.Linq;
+using AlveZa;
+using AlveZa.Components.Tags;
+
+[assembly: System.Reflection.AssemblyVersion("3.0.0.0")]
+
+namespace EngineStandIn
+{
+    public static class Program
+    {
+        public static void Main(string[] args)
+        {
+            int port = 19336;
+            string data = "SampleData";
+            for (int i = 0; i < args.Length - 1; i++)
+            {
+                if (args[i] == "--port") port = int.Parse(args[i + 1]);
+                if (args[i] == "--data") data = args[i + 1];
+            }
+            var engine = new Engine(data);
+            engine.Listen(port);
+            Console.WriteLine($"Engine stand-in on 127.0.0.1:{port}, data folder {engine.DataPath}");
+            Thread.Sleep(Timeout.Infinite);
+        }
+    }
+
+    /// <summary>One Response row of the DataServ_Response the clients read.</summary>
+    public class Answer
+    {
+        public int Status = 1;
+        public string Class = "System.String";
+        public string Data = "";
+        public bool Compressed;
+        public Answer(string data, string cls = "System.String", int status = 1) { Data = data; Class = cls; Status = status; }
+        public static Answer Fail(string message) => new Answer(message, "System.String", 0);
+    }
+
+    public class Engine
+    {
+        public string DataPath { get; }
+        private readonly object sync = new object();
+        private TagList tags = new TagList();
+        private bool capturing, recording;
+        private static readonly HashSet<string> Acknowledged = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
+        { "RunThisModel", "StartCycle", "ResetAllCycles", "Restart", "TOGGLEVISIBILITY", "IgnoreDSVersionUpdate",
+          "CancelDSUpdateTimer", "RequestTableAnnotationRun", "UpdatePendingScanItem" };
+
+        public Engine(string dataPath)
+        {
+            DataPath = Path.GetFullPath(dataPath).TrimEnd('/') + "/";
+            LoadTags();
+        }
+
+        /// <summary>Accepts connections on the loopback port (0 picks a free one) and returns the port.</summary>
+        public int Listen(int port)
+        {
+            var listener = new TcpListener(IPAddress.Loopback, port);
+            listener.Start();
+            new Thread(() => { while (true) { var c = listener.AcceptTcpClient(); ThreadPool.QueueUserWorkItem(_ => Serve(c)); } }) { IsBackground = true }.Start();
+            return ((IPEndPoint)listener.LocalEndpoint).Port;
+        }
+
+        // One request a connection: "GET /cmd\r\n\r\n" (the raw form, answered with the XML and CRLFCRLF) or an HTTP
+        // request (a version on the request line or header lines, answered with a status line and Content-Length).
+        private void Serve(TcpClient client)
+        {
+            using (client)
+            {
+                try
+                {
+                    var stream = client.GetStream();
+                    stream.ReadTimeout = 30000;
+                    var request = new MemoryStream();
+                    var buffer = new byte[8192];
+                    int end;
+                    while ((end = IndexOfBlankLine(request)) < 0)
+                    {
+                        int n = stream.Read(buffer, 0, buffer.Length);
+                        if (n <= 0) break;
+                        request.Write(buffer, 0, n);
+                    }
+                    string head = Encoding.UTF8.GetString(request.ToArray(), 0, end < 0 ? (int)request.Length : end);
+                    string[] lines = head.Split(new[] { "\r\n" }, StringSplitOptions.None);
+                    string target = lines[0].Substring(lines[0].IndexOf(' ') + 1);
+                    bool http = Regex.IsMatch(target, @"\sHTTP/\d\.\d$") || lines.Length > 1;
+                    target = Regex.Replace(target, @"\sHTTP/\d\.\d$", "").Trim();
+
+                    string contentType = "text/xml; charset=utf-8";
+                    int code = 200;
+                    byte[] body = Handle(target, http, ref contentType, ref code);
+                    if (http)
+                    {
+                        string status = $"HTTP/1.1 {code} {(code == 200 ? "OK" : "Not Found")}\r\nContent-Type: {contentType}\r\nContent-Length: {body.Length}\r\nConnection: close\r\n\r\n";
+                        body = Encoding.ASCII.GetBytes(status).Concat(body).ToArray();
+                    }
+                    else
+                    {
+                        body = body.Concat(new byte[] { 13, 10, 13, 10 }).ToArray();
+                    }
+                    stream.Write(body, 0, body.Length);
+                    client.Client.Shutdown(SocketShutdown.Send);
+                    stream.ReadTimeout = 2000;
+                    try { while (stream.Read(buffer, 0, buffer.Length) > 0) { } } catch (IOException) { }
+                }
+                catch (Exception ex)
+                {
+                    Console.WriteLine($"  connection failed: {ex.Message}");
+                }
+            }
+        }
+
+        private static int IndexOfBlankLine(MemoryStream ms)
+        {
+            byte[] b = ms.GetBuffer();
+            for (int i = 0; i + 3 < ms.Length; i++)
+                if (b[i] == 13 && b[i + 1] == 10 && b[i + 2] == 13 && b[i + 3] == 10) return i;
+            return -1;
+        }
+
+        private byte[] Handle(string target, bool http, ref string contentType, ref int code)
+        {
+            if (target.StartsWith("/")) target = target.Substring(1);
+            // Several clients hand "GET /cmd" to ReadBeltadorEngineXML, which puts "GET /" before it once more.
+            if (target.StartsWith("GET /", StringComparison.OrdinalIgnoreCase)) target = target.Substring(5);
+            // The security client escapes the whole command, '?' and '&' included.
+            if (!target.Contains("?") && target.IndexOf("%3F", StringComparison.OrdinalIgnoreCase) >= 0) target = Uri.UnescapeDataString(target);
+            int q = target.IndexOf('?');
+            string cmd = Uri.UnescapeDataString(q < 0 ? target : target.Substring(0, q));
+            var args = new List<KeyValuePair<string, string>>();
+            foreach (string part in (q < 0 ? "" : target.Substring(q + 1)).Split('&'))
+            {
+                if (part.Length == 0) continue;
+                int e = part.IndexOf('=');
+                args.Add(new KeyValuePair<string, string>(Uri.UnescapeDataString(e < 0 ? part : part.Substring(0, e)), e < 0 ? "" : Uri.UnescapeDataString(part.Substring(e + 1))));
+            }
+            string Arg(string name) => args.FirstOrDefault(a => a.Key.Equals(name, StringComparison.OrdinalIgnoreCase)).Value;
+
+            List<Answer> answers;
+            try
+            {
+                if (cmd.StartsWith("%%SPECIAL::", StringComparison.OrdinalIgnoreCase))
+                {
+                    // A plain GET of a file in the data folder returns the file itself.
+                    string file = Resolve(cmd);
+                    Console.WriteLine($"{DateTime.Now:HH:mm:ss} {cmd} -> {(File.Exists(file) ? "file" : "not found")}");
+                    if (File.Exists(file)) return File.ReadAllBytes(file);
+                    if (http) { code = 404; return new byte[0]; }
+                    answers = new List<Answer> { Answer.Fail($"File '{cmd}' not found.") };
+                }
+                else if (cmd.Equals("WorkOrder", StringComparison.OrdinalIgnoreCase) && (Arg("WorkOrder") != null || "PAGE".Equals(Arg("ACTION"), StringComparison.OrdinalIgnoreCase)))
+                {
+                    // A work order's definition is read as JSON and its page as HTML, not in a DataServ_Response.
+                    string text = WorkOrder(Arg("ACTION"), Arg("WorkOrder"), Arg("Page"), ref contentType);
+                    Console.WriteLine($"{DateTime.Now:HH:mm:ss} {Short(target)} -> {contentType}");
+                    return Encoding.UTF8.GetBytes(text);
+                }
+                else
+                {
+                    lock (sync) answers = Run(cmd, args, Arg);
+                }
+            }
+            catch (Exception ex)
+            {
+                answers = new List<Answer> { Answer.Fail(ex.Message) };
+            }
+            Console.WriteLine($"{DateTime.Now:HH:mm:ss} {Short(target)} -> {answers[0].Status} {Short(answers[0].Data.Length <= 120 ? answers[0].Data : answers[0].Class)}");
+            return Response("/" + Short(target, 256), answers);
+        }
+
+        private List<Answer> Run(string cmd, List<KeyValuePair<string, string>> args, Func<string, string> Arg)
+        {
+            switch (cmd.ToUpperInvariant())
+            {
+                case "STATUS":
+                    return One($"StatusMessageResponse?Type:{Arg("Type") ?? "ENGINE"}&AssemblyVersion:{typeof(Engine).Assembly.GetName().Version}");
+                case "LOG":
+                    Console.WriteLine($"  LOG [{Arg("EVENT")}] {Arg("MESSAGE")}");
+                    return One($"Logged: {Arg("MESSAGE")}");
+                case "GETSPECIALTAG":
+                    if (!"CONFIGURATIONDATAPATH".Equals(Arg("SPECIALTAG"), StringComparison.OrdinalIgnoreCase)) return Fail($"Special tag '{Arg("SPECIALTAG")}' is not served.");
+                    return One(DataPath);
+                case "GETFILE":
+                    {
+                        string file = Resolve(Arg("PATH") ?? "");
+                        if (!File.Exists(file)) return Fail($"File '{Arg("PATH")}' not found.");
+                        if ("byte".Equals(Arg("TYPE"), StringComparison.OrdinalIgnoreCase)) return One(ToBase64(File.ReadAllBytes(file)), "System.Byte[]");
+                        return One(ToBase64(new BeltaDorFile(file)), typeof(BeltaDorFile).FullName);
+                    }
+                case "PUTFILE":
+                case "UPDATEMAILCONFIGURATION":
+                    {
+                        var file = (BeltaDorFile)FromBase64(Arg("FILE"));
+                        string name = cmd.Equals("PutFile", StringComparison.OrdinalIgnoreCase) ? file.Name : "MailConfiguration.encrypted";
+                        string dir = Arg("PATH");
+                        string path = Resolve(string.IsNullOrEmpty(dir) ? name : dir.TrimEnd('\\', '/') + "/" + name);
+                        Directory.CreateDirectory(Path.GetDirectoryName(path));
+                        if (File.Exists(path)) File.SetAttributes(path, FileAttributes.Normal);
+                        file.Save(path);
+                        if (name.Equals("Tag.xml", StringComparison.OrdinalIgnoreCase) || name.Equals("TagGroup.xml", StringComparison.OrdinalIgnoreCase)) LoadTags();
+                        return One($"File '{name}' Saved.");
+                    }
+                case "REMOVEFILE":
+                    {
+                        string file = Resolve(Arg("PATH") ?? "");
+                        if (!File.Exists(file)) return Fail($"File '{Arg("PATH")}' not found.");
+                        File.Delete(file);
+                        return One($"File '{Arg("PATH")}' Removed.");
+                    }
+                case "RENAMEFILE":
+                    {
+                        string file = Resolve(Arg("PATH") ?? "");
+                        if (!File.Exists(file)) return Fail($"File '{Arg("PATH")}' not found.");
+                        File.Move(file, Path.Combine(Path.GetDirectoryName(file), Arg("RENAME")));
+                        return One($"File '{Arg("PATH")}' Renamed.");
+                    }
+                case "GETDIRECTORY":
+                    {
+                        string dir = Resolve(Arg("PATH") ?? "");
+                        if (!Directory.Exists(dir)) return Fail($"Directory '{Arg("PATH")}' not found.");
+                        var files = new BeltadorFileCollection();
+                        foreach (string f in Directory.GetFiles(dir)) files.Add(new BeltaDorFile(f));
+                        return One(ToBase64(files), typeof(BeltadorFileCollection).FullName);
+                    }
+                case "GETDIRECTORYINFO":
+                    {
+                        string dir = Resolve(Arg("PATH") ?? "");
+                        if (!Directory.Exists(dir)) return Fail($"Directory '{Arg("PATH")}' not found.");
+                        if ("System".Equals(Arg("TYPE"), StringComparison.OrdinalIgnoreCase)) return One(ToBase64(new DirectoryInfo(dir).GetFiles().ToList()), typeof(List<FileInfo>).FullName);
+                        return One(ToBase64(new BeltadorDirectoryInfo(dir)), typeof(BeltadorDirectoryInfo).FullName);
+                    }
+                case "READ":
+                    switch ((Arg("TAGSCOPE") ?? "").ToUpperInvariant())
+                    {
+                        case "TAG":
+                            Tag tag = tags.Tag(Arg("TAGNAME") ?? "");
+                            if (tag == null) return Fail($"Tag '{Arg("TAGNAME")}' not found.");
+                            if ("True".Equals(Arg("VALUEONLY"), StringComparison.OrdinalIgnoreCase)) return One(Convert.ToString(tag.Value, CultureInfo.InvariantCulture));
+                            return One(ToBase64(tag), typeof(Tag).FullName);
+                        case "TAGGROUP":
+                            TagGroup group = tags.TagGroups[Arg("GROUPNAME") ?? ""];
+                            if (group == null) return Fail($"Tag group '{Arg("GROUPNAME")}' not found.");
+                            return One(ToBase64(group), typeof(TagGroup).FullName);
+                        case "TAGLIST":
+                            return One(ToBase64(tags), typeof(TagList).FullName);
+                    }
+                    return Fail($"Tag scope '{Arg("TAGSCOPE")}' is not served.");
+                case "WRITE":
+                    {
+                        if (!"KEYPAIR".Equals(Arg("WRITESTYLE"), StringComparison.OrdinalIgnoreCase)) return Fail($"Write style '{Arg("WRITESTYLE")}' is not served.");
+                        var pairs = args.Where(a => !a.Key.Equals("WRITESTYLE", StringComparison.OrdinalIgnoreCase)).ToList();
+                        foreach (var pair in pairs)
+                        {
+                            Tag tag = tags.Tag(pair.Key);
+                            if (tag == null) return Fail($"Tag '{pair.Key}' not found.");
+                            tag.Value = pair.Value;
+                        }
+                        return One($"Wrote {pairs.Count} Tag(s).");
+                    }
+                case "GETDATA":
+                    {
+                        DataTable table = LoadTable(Arg("TABLE"), out _);
+                        var rows = Select(table, Arg("CRITERIA"), Arg("SORTFIELD"), Arg("SORTDIRECTION"));
+                        int perPage = int.TryParse(Arg("ROWSPERPAGE"), out int p) ? p : -1;
+                        int page = Math.Max(1, int.TryParse(Arg("PAGENUMBER"), out int n) ? n : 1);
+                        if (perPage > 0) rows = rows.Skip((page - 1) * perPage).Take(perPage).ToArray();
+                        var result = new DataSet();
+                        result.Tables.Add(table.Clone());
+                        foreach (DataRow r in rows) result.Tables[0].ImportRow(r);
+                        return new List<Answer> { new Answer(ToBase64(result, true), "System.DataSet") { Compressed = true } };
+                    }
+                case "GETROWCOUNT":
+                    return One(Select(LoadTable(Arg("TABLE"), out _), Arg("CRITERIA"), null, null).Length.ToString(), "System.Int32");
+                case "SETDATA":
+                case "DELETEDATA":
+                    {
+                        DataTable table = LoadTable(Arg("TABLE"), out DataRow definition);
+                        DataRow row;
+                        bool insert = "True".Equals(Arg("INSERT"), StringComparison.OrdinalIgnoreCase);
+                        if (insert)
+                        {
+                            row = table.NewRow();
+                            string identity = definition["IdentityColumn"].ToString();
+                            if (table.Columns.Contains(identity) && !args.Any(a => a.Key.Equals(identity + "_NEW", StringComparison.OrdinalIgnoreCase)))
+                                row[identity] = Convert.ChangeType(table.AsEnumerable().Select(r => Convert.ToInt64(r[identity] is DBNull ? 0 : r[identity])).DefaultIfEmpty(0).Max() + 1, table.Columns[identity].DataType);
+                            table.Rows.Add(row);
+                        }
+                        else
+                        {
+                            var olds = args.Where(a => a.Key.EndsWith("_OLD", StringComparison.OrdinalIgnoreCase)).ToList();
+                            row = table.AsEnumerable().FirstOrDefault(r => olds.All(o => Cell(r, o.Key) == o.Value));
+                            if (row == null) return Fail($"No row of '{Arg("TABLE")}' matches the old values.");
+                        }
+                        if (cmd.Equals("DeleteData", StringComparison.OrdinalIgnoreCase)) row.Delete();
+                        else
+                            foreach (var a in args.Where(a => a.Key.EndsWith("_NEW", StringComparison.OrdinalIgnoreCase)))
+                                row[a.Key.Substring(0, a.Key.Length - 4)] = a.Value == "[NULL]" ? (object)DBNull.Value : a.Value;
+                        SaveTable(table, definition);
+                        return One(cmd.Equals("DeleteData", StringComparison.OrdinalIgnoreCase) ? "Data Deleted." : "Data Saved.");
+                    }
+                case "SETGLOBALPRESET":
+                    {
+                        var recipes = ReadDataSet("Recipe.xml");
+                        DataRow recipe = recipes.Tables["RECIPE"].AsEnumerable().FirstOrDefault(r => r["Name"].ToString() == Arg("RECIPENAME"));
+                        if (recipe == null) return Fail($"Recipe '{Arg("RECIPENAME")}' not found.");
+                        DataTable table = LoadTable(recipe["SourceTable"].ToString(), out DataRow definition);
+                        if (!table.Columns.Contains(Arg("RECIPEFIELD") ?? "")) return Fail($"Field '{Arg("RECIPEFIELD")}' not found in '{recipe["SourceTable"]}'.");
+                        foreach (DataRow r in table.Rows) r[Arg("RECIPEFIELD")] = Arg("NEWVALUE");
+                        SaveTable(table, definition);
+                        return One($"Global Preset Applied to {table.Rows.Count} Row(s).");
+                    }
+                case "GETALLENVIRONMENTITEMS":
+                    {
+                        var environment = ReadDataSet("Environment.xml");
+                        var lookups = AlveZa.Global.Functions.CompileLookupListCollectionFromDataset(ReadDataSet("IDLookups.xml"), "ENV::");
+                        return new List<Answer> { new Answer(ToBase64(environment.Tables["ENVIRONMENTITEM"]), "System.Data.DataTable"),
+                                                  new Answer(ToBase64(lookups), typeof(LookupListCollection).FullName) };
+                    }
+                case "UPDATEENVIRONMENTITEM":
+                    {
+                        var environment = ReadDataSet("Environment.xml");
+                        DataRow item = environment.Tables["ENVIRONMENTITEM"].AsEnumerable().FirstOrDefault(r => r["Name"].ToString() == Arg("ITEMNAME"));
+                        if (item == null) return Fail($"Environment item '{Arg("ITEMNAME")}' not found.");
+                        item["Value"] = Arg("ITEMVALUE");
+                        environment.WriteXml(Resolve("Environment.xml"));
+                        return One("Environment Updated Successfully");
+                    }
+                case "TOGGLEDATACAPTURE":
+                    capturing = !capturing;
+                    return One("Data Capture " + (capturing ? "Started" : "Stopped"));
+                case "STARTRECORDING":
+                case "STOPRECORDING":
+                    recording = cmd.Equals("STARTRECORDING", StringComparison.OrdinalIgnoreCase);
+                    return One("Recording " + (recording ? "Started" : "Stopped"));
+                case "WORKORDER":
+                    {
+                        string dir = Resolve("WorkOrders");
+                        var ids = Directory.Exists(dir) ? Directory.GetFiles(dir, "*.xml").Select(Path.GetFileNameWithoutExtension).OrderBy(s => s).ToList() : new List<string>();
+                        return One(new JavaScriptSerializer().Serialize(ids));
+                    }
+            }
+            if (Acknowledged.Contains(cmd)) return One($"{cmd} Received.");
+            return Fail($"Command '{cmd}' is not served by the engine stand-in.");
+        }
+
+        private static List<Answer> One(string data, string cls = "System.String") => new List<Answer> { new Answer(data, cls) };
+        private static List<Answer> Fail(string message) => new List<Answer> { Answer.Fail(message) };
+
+        private static byte[] Response(string originalRequest, List<Answer> answers)
+        {
+            var ms = new MemoryStream();
+            using (var w = XmlWriter.Create(ms, new XmlWriterSettings { Encoding = new UTF8Encoding(false), NewLineHandling = NewLineHandling.Entitize }))
+            {
+                w.WriteStartElement("DataServ_Response");
+                foreach (Answer a in answers)
+                {
+                    w.WriteStartElement("Response");
+                    w.WriteElementString("OriginalRequest", originalRequest);
+                    w.WriteElementString("RequestGUID", Guid.NewGuid().ToString());
+                    w.WriteElementString("ResponseStatus", a.Status.ToString());
+                    w.WriteElementString("ObjectClass", a.Class);
+                    w.WriteElementString("ObjectVersion", "1");
+                    w.WriteElementString("ObjectData", a.Data);
+                    w.WriteElementString("ObjectCompressed", a.Compressed ? "true" : "false");
+                    w.WriteEndElement();
+                }
+                w.WriteEndElement();
+            }
+            return ms.ToArray();
+        }
+
+        private static string Short(string s, int max = 120) => s == null ? "" : s.Length <= max ? s : s.Substring(0, max) + "...";
+
+        // Paths name the data folder through %%SPECIAL::CONFIGURATIONDATAPATH%% and use '\'; like the engine's file
+        // system, names match without regard to case.
+        private string Resolve(string path)
+        {
+            path = Regex.Replace(path, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath.Replace("$", "$$"), RegexOptions.IgnoreCase).Replace('\\', '/');
+            if (!Path.IsPathRooted(path)) path = DataPath + path;
+            string current = "/";
+            foreach (string part in path.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                string next = Path.Combine(current, part);
+                if (!File.Exists(next) && !Directory.Exists(next) && Directory.Exists(current))
+                    next = Directory.GetFileSystemEntries(current).FirstOrDefault(e => Path.GetFileName(e).Equals(part, StringComparison.OrdinalIgnoreCase)) ?? next;
+                current = next;
+            }
+            return current;
+        }
+
+        private DataSet ReadDataSet(string name)
+        {
+            var ds = new DataSet();
+            ds.ReadXml(Resolve(name));
+            return ds;
+        }
+
+        private void LoadTags()
+        {
+            var groups = Typed("TAGGROUPS", "TAGGROUP", "GroupName", "GroupSource", "PollFrequency:long", "Designator");
+            var rows = Typed("TAGS", "TAG", "Name", "GroupName", "Source", "TagType:int", "BitPos:int", "Alias", "InitialValue");
+            if (File.Exists(Resolve("TagGroup.xml"))) groups.ReadXml(Resolve("TagGroup.xml"), XmlReadMode.IgnoreSchema);
+            if (File.Exists(Resolve("Tag.xml"))) rows.ReadXml(Resolve("Tag.xml"), XmlReadMode.IgnoreSchema);
+            var list = new TagList();
+            foreach (DataRow g in groups.Tables[0].Rows)
+                list.TagGroups.Add(new TagGroup(g, rows.Tables[0].AsEnumerable().Where(t => t["GroupName"].Equals(g["GroupName"])).ToArray()));
+            tags = list;
+            Console.WriteLine($"Tags: {list.TagGroups.Count} group(s) from {DataPath}");
+        }
+
+        private static DataSet Typed(string dataSetName, string tableName, params string[] columns)
+        {
+            var ds = new DataSet(dataSetName);
+            var table = ds.Tables.Add(tableName);
+            foreach (string c in columns)
+                table.Columns.Add(c.Split(':')[0], c.EndsWith(":long") ? typeof(long) : c.EndsWith(":int") ? typeof(int) : typeof(string));
+            return ds;
+        }
+
+        // A table is named in Table.xml: an XML table keeps its rows in the file its ConnectionString names, any
+        // other in <DatabaseName>.xml in the data folder; the columns come from its Field rows.
+        private DataTable LoadTable(string name, out DataRow definition)
+        {
+            var ds = ReadDataSet("Table.xml");
+            definition = ds.Tables["Table"].AsEnumerable().FirstOrDefault(r => r["Name"].ToString().Equals(name, StringComparison.OrdinalIgnoreCase));
+            if (definition == null) throw new InvalidOperationException($"Table '{name}' is not defined in Table.xml.");
+            string dbName = ds.Tables["Table"].Columns.Contains("DatabaseName") && definition["DatabaseName"] is string s && s != "" ? s : definition["Name"].ToString();
+            var table = new DataSet().Tables.Add(dbName);
+            foreach (DataRow f in ds.Relations.Contains("Table_Field") ? definition.GetChildRows("Table_Field") : new DataRow[0])
+                table.Columns.Add(f["Name"].ToString(), Type.GetType(f["DataType"].ToString()) ?? typeof(string));
+            string file = TableFile(definition, dbName);
+            if (File.Exists(file)) table.DataSet.ReadXml(file, XmlReadMode.IgnoreSchema);
+            return table;
+        }
+
+        private string TableFile(DataRow definition, string dbName) =>
+            Resolve(definition["StorageType"].ToString() == "2" ? definition["ConnectionString"].ToString() : dbName + ".xml");
+
+        private void SaveTable(DataTable table, DataRow definition)
+        {
+            table.AcceptChanges();
+            table.DataSet.WriteXml(TableFile(definition, table.TableName));
+        }
+
+        private static string Cell(DataRow row, string key)
+        {
+            object v = row[key.Substring(0, key.Length - 4)];
+            return v is DBNull ? "[NULL]" : Convert.ToString(v);
+        }
+
+        private static DataRow[] Select(DataTable table, string criteria, string sortField, string sortDirection)
+        {
+            string sort = string.IsNullOrEmpty(sortField) ? "" : $"[{sortField}] {("DESC".Equals(sortDirection, StringComparison.OrdinalIgnoreCase) ? "DESC" : "ASC")}";
+            var rows = table.Select("", sort);
+            if (string.IsNullOrEmpty(criteria)) return rows;
+            var list = (Bag)FromBase64(criteria);
+            var items = list.M.Values.OfType<ArrayList>().First().Cast<Bag>().ToList();
+            return rows.Where(r => items.All(c => Matches(r, c))).ToArray();
+        }
+
+        // One criterion of the clients' CriterionCollection: its field's name, its compare type (Equal, NotEqual,
+        // Contains, Between, GreaterThan, LessThan, StartsWith, EndsWith, In) and its operands.
+        private static bool Matches(DataRow row, Bag criterion)
+        {
+            string field = (string)((Bag)criterion.M["fField"]).M["sName"];
+            int compare = (int)((Bag)criterion.M["ctRelation"]).M["value__"];
+            object a = criterion.M["oOperand"], b = criterion.M["oOperand2"], value = row[field];
+            string text = Convert.ToString(value), operand = Convert.ToString(a);
+            int Compare(object x) => Comparer.Default.Compare(value, Convert.ChangeType(x, row.Table.Columns[field].DataType, CultureInfo.InvariantCulture));
+            bool equal = a is DBNull ? value is DBNull : !(value is DBNull) && (value is string ? text.Equals(operand, StringComparison.OrdinalIgnoreCase) : Compare(a) == 0);
+            switch (compare)
+            {
+                case 0: return equal;
+                case 1: return !equal;
+                case 2: return text.IndexOf(operand, StringComparison.OrdinalIgnoreCase) >= 0;
+                case 3: return a is DBNull ? !(value is DBNull) : !(value is DBNull) && Compare(a) >= 0 && Compare(b) <= 0;
+                case 4: return !(value is DBNull) && Compare(a) > 0;
+                case 5: return !(value is DBNull) && Compare(a) < 0;
+                case 6: return text.StartsWith(operand, StringComparison.OrdinalIgnoreCase);
+                case 7: return text.EndsWith(operand, StringComparison.OrdinalIgnoreCase);
+                case 8: return operand.Split(',').Any(o => o.Trim().Trim('\'').Equals(text, StringComparison.OrdinalIgnoreCase));
+            }
+            throw new NotSupportedException($"Compare type {compare} is not served.");
+        }
+
+        private string WorkOrder(string action, string id, string page, ref string contentType)
+        {
+            var definition = XDocument.Load(Resolve($"WorkOrders/{id}.xml")).Root;
+            var pages = definition.Elements("Page").Select(p => new Dictionary<string, object> {
+                { "Number", int.Parse((string)p.Attribute("number")) }, { "Title", (string)p.Attribute("title") },
+                { "Elements", p.Elements().Select(e => e.Attributes().ToDictionary(x => x.Name.LocalName, x => (object)x.Value)).ToList() } }).ToList();
+            if (!"PAGE".Equals(action, StringComparison.OrdinalIgnoreCase))
+            {
+                contentType = "application/json";
+                return new JavaScriptSerializer().Serialize(new Dictionary<string, object> {
+                    { "Id", (string)definition.Attribute("id") }, { "Title", (string)definition.Attribute("title") }, { "Pages", pages } });
+            }
+            contentType = "text/html; charset=utf-8";
+            var shown = definition.Elements("Page").FirstOrDefault(p => page == null || (string)p.Attribute("number") == page);
+            var html = new StringBuilder($"<html><body><h1>{WebUtility.HtmlEncode((string)definition.Attribute("title"))}</h1>");
+            foreach (var e in shown?.Elements() ?? Enumerable.Empty<XElement>())
+                html.Append($"<p>{WebUtility.HtmlEncode(e.Name.LocalName)}: {WebUtility.HtmlEncode((string)e.Attribute("label") ?? e.Value)}</p>");
+            return html.Append("</body></html>").ToString();
+        }
+
+        private static string ToBase64(object obj, bool compress = false)
+        {
+            var ms = new MemoryStream();
+            new BinaryFormatter().Serialize(ms, obj);
+            if (!compress) return Convert.ToBase64String(ms.ToArray());
+            var zipped = new MemoryStream();
+            using (var gz = new GZipStream(zipped, CompressionMode.Compress)) gz.Write(ms.ToArray(), 0, (int)ms.Length);
+            return Convert.ToBase64String(zipped.ToArray());
+        }
+
+        private static object FromBase64(string text) =>
+            new BinaryFormatter { Binder = new AnyBinder() }.Deserialize(new MemoryStream(Convert.FromBase64String(text.Replace(' ', '+'))));
+    }
+
+    /// <summary>Binds the clients' types that are loaded here, and reads any other (the data layer's criteria) into a Bag.</summary>
+    internal sealed class AnyBinder : SerializationBinder
+    {
+        public override Type BindToType(string assemblyName, string typeName)
+        {
+            try { return Type.GetType(typeName + ", " + assemblyName) ?? typeof(Bag); }
+            catch (Exception) { return typeof(Bag); }
+        }
+    }
+
+    /// <summary>The serialized members of an object whose class is not loaded here, by field name.</summary>
+    [Serializable]
+    internal sealed class Bag : ISerializable
+    {
+        public readonly Dictionary<string, object> M = new Dictionary<string, object>();
+        private Bag(SerializationInfo info, StreamingContext context)
+        {
+            foreach (SerializationEntry e in info) M[e.Name.Substring(e.Name.LastIndexOf('+') + 1)] = e.Value;
+        }
+        public void GetObjectData(SerializationInfo info, StreamingContext context) { }
+    }
+}
