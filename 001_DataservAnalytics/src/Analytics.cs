@@ -41,9 +41,9 @@ namespace DataservAnalytics {
                             return;
                     }
                     var prompt = new AnalyticsPrompt();
-                    // The dialog is expected to write CollectAnalytics, but the key was opened
-                    // before it ran; if the key did not exist then, the read below is still null.
+                    // The dialog writes CollectAnalytics; the key is opened again to read it.
                     prompt.ShowDialog();
+                    key = Registry.CurrentUser.OpenSubKey(@"Software\Dataserv3", false);
                 }
                 var value = key?.GetValue("CollectAnalytics")!.ToString();
                 if (value == null) {

@@ -19,18 +19,16 @@ namespace IxvaNo.Data.Parsing
         public override async Task<DataModel> Read(string filePath) => await Task.Run(async () =>
         {
             var data = new DataModel {TableName = Path.GetFileNameWithoutExtension(filePath)}; var row = 0;
-            // The root must be a JSON object; JObject.LoadAsync throws on an array root.
-            JToken root = await JObject.LoadAsync(new JsonTextReader(new StreamReader(filePath)));
+            // The root is an object, or an array of records as JsonDataWriter writes.
+            JToken root;
+            using (var file = new StreamReader(filePath))
+                root = await JToken.LoadAsync(new JsonTextReader(file));
             var tokens = root.Children().ToArray();
-            // Goes down one level at a time until more than one token appears at the same depth,
+            // Goes down one level at a time while a single token stands at a depth (none ends it),
             // and treats those tokens as the records.
-            while (root.HasValues)
+            while (tokens.Length == 1)
             {
                 tokens = tokens.Children().ToArray();
-                if (tokens.Length > 1)
-                {
-                    break;
-                }
             }
 
             foreach (var child in tokens)
