@@ -1,9 +1,12 @@
 using System;
+using System.Configuration;
+using System.IO;
 using System.IO.Ports;
 using System.Linq;
 using System.Text;
 using System.Threading;
 using CanOpen;
+using Melvirex.DevCom.Network;
 using TelraNix.BrineNex.Madison;
 using AlveZa;
 
@@ -53,9 +56,10 @@ namespace TelraNix.BrineNex
                     Log.GetInstance().AddLogItem("Stepper", LogItem.BeltadorEvents.DGSNotConnected, $"Buffer: \r\n {result}", $"Buffer: \r\n {result}", LogLevel.Screen);
                 }
                 var bytesToSend = packet.GetBytes();
-                // The port name is built from the number: 2 gives "COM2". The line runs at 38400
+                // The port name is built from the number: 2 gives "COM2", or the setting
+                // StepperPortName ("/dev/ttyUSB{0}" ...) names it. The line runs at 38400
                 // baud, 8 data bits, no parity, one stop bit, no handshake.
-                port = new SerialPort("COM"+portNumber) {
+                port = new SerialPort(string.Format(ConfigurationManager.AppSettings["StepperPortName"] ?? "COM{0}", portNumber)) {
                         BaudRate = 38400,
                         DataBits = 8,
                         StopBits = StopBits.One,
@@ -68,17 +72,7 @@ namespace TelraNix.BrineNex
                 // Stale bytes are dropped first, so the reply read next belongs to this request.
                 port.DiscardInBuffer();
                 port.DiscardOutBuffer();
-                BinaryStream stream = new BinaryStream(port.BaseStream);
-                //In our case, requesting is enough, since we shouldn't receive new buffers when we don't request.
-                stream.Bytes(bytesToSend);
-                // The reply is read as 5 header bytes (preamble, destination, source, length,
-                // flags), then as many bytes as the length byte says, then one trailing checksum
-                // byte. The checksum byte is consumed but not passed to the parsed packet.
-                var data = stream.Bytes(5).ToList();
-                var dataLen = data[3];
-                var data2 = stream.Bytes(dataLen);
-                var data3 = stream.Byte();
-                var packet2 = new StepperPacket(data.Concat(data2).ToArray());
+                var packet2 = Exchange(port.BaseStream, bytesToSend);
                 port.Close();
                 Log.GetInstance().AddLogItem("Stepper packer read", LogItem.BeltadorEvents.DGSNotConnected, $"Buffer: \r\n {packet2}", $"Buffer: \r\n {packet2}", LogLevel.Screen);
                 receivedPacket = packet2;
@@ -94,7 +88,24 @@ namespace TelraNix.BrineNex
             }
         }
 
-        
+        /// <summary>
+        /// Writes the request on the port's stream and reads the reply packet from it.
+        /// </summary>
+        public static StepperPacket Exchange(Stream portStream, byte[] bytesToSend)
+        {
+            BinaryStream stream = new BinaryStream(portStream);
+            //In our case, requesting is enough, since we shouldn't receive new buffers when we don't request.
+            stream.Bytes(bytesToSend);
+            // The reply is read as 5 header bytes (preamble, destination, source, length,
+            // flags), then as many bytes as the length byte says, then one trailing checksum
+            // byte. The checksum byte is consumed but not passed to the parsed packet.
+            var data = stream.Bytes(5).ToList();
+            var dataLen = data[3];
+            var data2 = stream.Bytes(dataLen);
+            var data3 = stream.Byte();
+            return new StepperPacket(data.Concat(data2).ToArray());
+        }
+
         /// <summary>
         /// Layout: destination, source, payload length, flags 0x40 (acknowledge request), object,
         /// command, data. The length counts object, command and data: CheckBoot has 2 + 2 = 0x04,

@@ -66,7 +66,7 @@ namespace TelraNix.BrineNex
             Command = data[6];
             Data = new byte[PayloadLength - 2];
             int counter = 0;
-            for (int i = 7; i < data.Length -2; i++)
+            for (int i = 7; i < data.Length; i++)
             {
                 Data[counter] = data[i];
                 counter++;

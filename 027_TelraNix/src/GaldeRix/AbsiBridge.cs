@@ -1,7 +1,6 @@
 using AlveZa;
 using AlveZa.Components.Communications;
 using AlveZa.Components.Tags;
-using AlveZa.Components.Variables;
 using BeltadorMessaging;
 using System;
 using System.Linq;

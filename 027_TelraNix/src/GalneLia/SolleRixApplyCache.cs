@@ -201,7 +201,7 @@ namespace TelraNix.GalneLia
 
             getRequest = $"http://{uri.Host}:{uri.Port}/READ?TAGSCOPE=TAGLIST";
 			dsTag.ReadBeltadorEngineXML(getRequest);
-			if ((int)dsTag.Tables["Response"].Rows[0]["ResponseStatus"] == 1 && dsTag.Tables["Response"].Rows[0]["ObjectClass"].Equals("AlveZa.Components.Tags.TagList"))
+			if (Convert.ToInt32(dsTag.Tables["Response"].Rows[0]["ResponseStatus"]) == 1 && dsTag.Tables["Response"].Rows[0]["ObjectClass"].Equals("AlveZa.Components.Tags.TagList"))
 			{
 			}
 			else

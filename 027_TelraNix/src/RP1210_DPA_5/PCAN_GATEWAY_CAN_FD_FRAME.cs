@@ -45,13 +45,13 @@ namespace TelraNix.RP1210_DPA_5
         {
             if (packet.Count() > 28)
             {
-                // Length, flags and CAN ID arrive most significant byte first, so they are
-                // reversed before BitConverter reads them on a little-endian host.
+                // Length, message type, flags and CAN ID arrive most significant byte first, so
+                // they are reversed before BitConverter reads them on a little-endian host.
                 byte[] _Length = new byte[2];
                 Array.Copy(packet, 0, _Length, 0, 2);
                 Array.Reverse(_Length);
                 Length = BitConverter.ToUInt16(_Length, 0);
-                MessageType = BitConverter.ToUInt16(packet, 2);
+                MessageType = (ushort)((packet[2] << 8) | packet[3]);
                 Tag = BitConverter.ToUInt64(packet, 4);
                 TimeStampLow = BitConverter.ToUInt32(packet, 12);
                 TimeStampHigh = BitConverter.ToUInt32(packet, 16);

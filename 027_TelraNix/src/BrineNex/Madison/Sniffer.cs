@@ -4,7 +4,6 @@ using System.Data;
 using System.IO;
 using System.Linq;
 using AlveZa;
-using CalveVel;
 
 namespace TelraNix.BrineNex.Madison
 {
