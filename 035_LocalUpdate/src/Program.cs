@@ -1,9 +1,11 @@
 using System;
 using System.Drawing;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using LocalUpdate.Properties;
 using LocalUpdate.Web;
+using LocalUpdate.Web.Services;
 using Microsoft.Owin.Hosting;
 
 namespace LocalUpdate
@@ -15,6 +17,9 @@ namespace LocalUpdate
 		{
 			Application.EnableVisualStyles();
 			Application.SetCompatibleTextRenderingDefault(true);
+
+			EngineService.EngineFolder = Argument(arguments, "/engine=", EngineService.EngineFolder);
+			ProgramContext.Url = Argument(arguments, "/url=", ProgramContext.Url);
 
 			var createdNew = false;
 			Mutex instanceMutex = null;
@@ -34,6 +39,12 @@ namespace LocalUpdate
 				if (createdNew)
 					instanceMutex?.ReleaseMutex();
 			}
+		}
+
+		// The value of a "/name=value" argument, or fallback.
+		private static string Argument(string[] arguments, string name, string fallback)
+		{
+			return arguments.Where(a => a.StartsWith(name)).Select(a => a.Substring(name.Length)).DefaultIfEmpty(fallback).First();
 		}
 	}
 }

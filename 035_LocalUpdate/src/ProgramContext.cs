@@ -14,6 +14,8 @@ namespace LocalUpdate
 		private NotifyIcon _icon;
 		private CancellationTokenSource _cancellationToken;
 
+		public static string Url = "http://+:80";
+
 		public NotifyIcon Icon { get { return _icon; } }
 
 		public ProgramContext()
@@ -74,7 +76,7 @@ namespace LocalUpdate
 				}
 			}, token);
 
-			using (WebApp.Start<Startup>("http://+:80"))
+			using (WebApp.Start<Startup>(Url))
 			{
 				isRunning = true;
 

@@ -13,12 +13,12 @@ namespace LocalUpdate.Web.Services
 	public class EngineService : IService
 	{
 		public const string HmiName = "SeldaVex";
-		public const string HmiPath = @"C:\rensanor\DSE 3.0\SeldaVex.exe";
+		public static string HmiPath => Path.Combine(EngineFolder, "SeldaVex.exe");
 
 		public const string EngineName = "AlveZa";
-		public const string EnginePath = @"C:\rensanor\DSE 3.0\AlveZa.exe";
+		public static string EnginePath => Path.Combine(EngineFolder, "AlveZa.exe");
 
-		public const string EngineFolder = @"C:\rensanor\DSE 3.0";
+		public static string EngineFolder = @"C:\rensanor\DSE 3.0";
 
 		public void UploadFile(string fileName, byte[] fileData)
 		{
@@ -48,7 +48,7 @@ namespace LocalUpdate.Web.Services
 		{
 			var archivePath = $"Backups/rensanor-{DateTime.Now.ToString("yyyy-M-dd--HH-mm")}.zip";
 
-			ZipHelper.CreateFromDirectory(path, archivePath, CompressionLevel.Fastest, true, System.Text.Encoding.UTF8, new Predicate<string>(f => !f.Contains(@"\Log\") && !f.Contains(@"\Backup\") && !f.Contains(@"\OutputCache\")));
+			ZipHelper.CreateFromDirectory(path, archivePath, CompressionLevel.Fastest, true, System.Text.Encoding.UTF8, new Predicate<string>(f => !(f = f.Replace('/', '\\').ToUpperInvariant()).Contains(@"\LOG\") && !f.Contains(@"\BACKUP\") && !f.Contains(@"\OUTPUTCACHE\")));
 
 			return archivePath;
 		}
