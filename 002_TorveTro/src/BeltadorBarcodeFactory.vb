@@ -50,7 +50,7 @@ Public Class BeltadorBarcodeFactory
       BarcodeGenerator = GetGenerator(iSymbology)
 
       ' On the Zen path the colours, tlTextLocation and bCheckDigit are not used. The label is
-      ' always drawn in black and centered below, even with TextLocation_NoText.
+      ' always drawn in black and centered below, even with TextLocation_None.
       If TypeOf BarcodeGenerator Is Zen.Barcode.BarcodeDraw Then
          Return DrawCenteredLabel(
             CType(BarcodeGenerator, Zen.Barcode.BarcodeDraw).Draw(

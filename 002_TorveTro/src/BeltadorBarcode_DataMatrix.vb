@@ -22,14 +22,14 @@ Public Class BeltadorBarcode_DataMatrix
       oImgOptions.Scheme = CType(iSymbology, DmtxConstants.DmtxScheme)
       ' No margin is added, so the modules run right to the edge of the image.
       oImgOptions.MarginSize = 0
-      oImgOptions.ModuleSize = iBarHeight
+      oImgOptions.ModuleSize = iUnitPixelSize
       oImgOptions.ForeColor = clrFore
       oImgOptions.BackColor = clrBack
 
       Dim bmpDataMatrix As Bitmap = myDataMatrixGenerator.EncodeImage(sBarcodeText, oImgOptions)
-      ' With TextLocation_NoText, sLabelText is ignored and the encoder's bitmap is returned as
+      ' With TextLocation_None, sLabelText is ignored and the encoder's bitmap is returned as
       ' is. Otherwise the bitmap returned is the one from AddLabelToImage.
-      If Not (tlTextLocation = GraphicsGlobal.TextLocations.TextLocation_NoText) Then
+      If Not (tlTextLocation = GraphicsGlobal.TextLocations.TextLocation_None) Then
          bmpDataMatrix = GraphicsGlobal.AddLabelToImage(bmpDataMatrix, sLabelText, tlTextLocation, fntText, clrTextFore, clrTextBack)
       End If
       Return bmpDataMatrix

@@ -631,7 +631,7 @@ Public Class FlexGraph
 
         ' Linear: one line per step, e.g. 0 to 100 with step 20 gives 6 lines. A single line (min
         ' equal to max) becomes 5, so the step height below never divides by zero.
-        If ser.YAxisType = YAxisType.Linear Then
+        If ser.YAxisType = YAxisType.Arithmatic Then
             iNoOfLabels = Convert.ToInt32(((iMaximumValue - iMinimumValue) / ser.YLabelStep) + 1)
             'Store this value in GraphInfo
             If iNoOfLabels = 1 Then
@@ -652,7 +652,7 @@ Public Class FlexGraph
         Dim bmp As New Bitmap(rectGraphArea.Width, rectGraphArea.Height)
         Dim gr As Graphics = Graphics.FromImage(bmp)
         Dim y As Integer
-        If ser.YAxisType = YAxisType.Linear Then
+        If ser.YAxisType = YAxisType.Arithmatic Then
             For i As Integer = 0 To iNoOfLabels - 1
                 y = iHeight - (sngStepSize * i)
                 gr.DrawLine(penGrid, 0, y, rectGraphArea.Width, y)
@@ -690,7 +690,7 @@ Public Class FlexGraph
         grLegend.Clear(Color.White)
         grLegend.DrawString(ser.YAxisLegend, ser.YAxisLegendFont, New SolidBrush(ser.YAxisLegendColor), (iHeight + iLegendHeight - szLegend.Width) / 2, 0)
 
-        If ser.YAxisType = YAxisType.Linear Then
+        If ser.YAxisType = YAxisType.Arithmatic Then
             Try
                 ' A YLabelStep of zero makes the quotient infinite or NaN. CInt then throws, and
                 ' the catch falls back to 5 ticks.
@@ -723,7 +723,7 @@ Public Class FlexGraph
         bmpLabel = New Bitmap(iTicks - 1) {}
         For y As Integer = 0 To bmpLabel.Length - 1
             Dim sLabel As String
-            If ser.YAxisType = YAxisType.Linear Then
+            If ser.YAxisType = YAxisType.Arithmatic Then
                 sLabel = sngMinValue + (y * ser.YLabelStep)
             Else
                 ' Log labels are powers of the base starting from base^0 = 1, e.g. 1, 10, 100,
@@ -808,12 +808,12 @@ Public Class FlexGraph
         Dim Count As Integer = ser.DataSource.Tables(0).Rows.Count
     End Sub
     ''' <summary>
-    ''' Any XAxisType other than the four handled returns Nothing.
+    ''' Any XAxisType other than the five handled returns Nothing.
     ''' </summary>
     Public Function Plot() As Bitmap
         If xaXAxisType = XAxisType.Arithmatic Or xaXAxisType = XAxisType.Logarithmic Then
             Return PlotNumericValues()
-        ElseIf xaXAxisType = XAxisType.Text Or xaXAxisType = XAxisType.Ordinal Then
+        ElseIf xaXAxisType = XAxisType.Text Or xaXAxisType = XAxisType.Ordinal Or xaXAxisType = XAxisType.Pareto Then
             Return PlotOrdinalValues()
         End If
     End Function
@@ -1167,7 +1167,7 @@ Public Class FlexGraph
     ''' <param name="dValue">THe value to be plotted</param>
     Private Function GetYPos(ByVal CurrentSeries As GraphSeries, ByVal dValue As Decimal) As Integer
         Dim iYPos As Integer = 0
-        If CurrentSeries.YAxisType = YAxisType.Linear Then
+        If CurrentSeries.YAxisType = YAxisType.Arithmatic Then
             ' Linear scale: pixels per unit times the distance from YMinValue. With a 300 px area,
             ' min 0 and max 100, the value 25 gives 75 px. Values outside the range are not
             ' clamped and land outside the graph area.

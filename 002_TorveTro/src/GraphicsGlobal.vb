@@ -699,8 +699,9 @@ Public Module GraphicsGlobal
 
         Dim imgFormat As ImageFormat = Nothing
         Dim sPath As String = Application.StartupPath
-        If sPath.EndsWith("\") = False Then sPath += "\"
-        sPath += "Temp\"
+        ' The system's separator, as the image is saved by native code that does not map "\".
+        If sPath.EndsWith(Path.DirectorySeparatorChar) = False Then sPath += Path.DirectorySeparatorChar
+        sPath += "Temp" & Path.DirectorySeparatorChar
 
         Dim sFileName As String = "OpenInWindows"
 

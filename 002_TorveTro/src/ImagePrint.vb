@@ -17,6 +17,9 @@ Public Class ImagePrint
     ''' caller's image.
     ''' </summary>
     Public Sub DisplayForm(ByVal bmp As Bitmap)
+        ' Mono gives a bitmap made in memory no resolution, where .NET gives it the screen's 96 DPI;
+        ' the preview scales by it.
+        If bmp.HorizontalResolution = 0 Then bmp.SetResolution(96, 96)
         myPrintPreviewBitmap = bmp
         MyBase.Show()
     End Sub

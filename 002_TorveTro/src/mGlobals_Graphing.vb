@@ -3,11 +3,13 @@ Public Module mGlobals_Graphing
         Arithmatic = 0
         Logarithmic = 1
         ''' <summary>
-        ''' These continue from 1, so Date = 2, Text = 3 and Ordinal = 4.
+        ''' These continue from 1, so Date = 2, Text = 3, Ordinal = 4 and Pareto = 5.
         ''' </summary>
         [Date]
         Text
         Ordinal
+        ''' <summary>Categories in row order (sorted by count), plotted as Ordinal.</summary>
+        Pareto
     End Enum
 
     Public Enum YAxisType As Integer
