@@ -577,7 +577,7 @@ End Class
 End Class
 
 <Serializable()> Public Class PromptField
-    Inherits AlveZa.BeltadorData.Field
+    Inherits AlveZa.FenbeTro.Field
     Private oValue As Object
     Private bRequired As Boolean
 

@@ -100,7 +100,7 @@ public class Circuit
         {
             // A null array is only logged. The circuit is still built, with no output mappings.
             Log.GetInstance().AddLogItem("Outputmapping for circuit " + sName + " is invalid.",
-                LogItem.DataservEvents.Circuit,
+                LogItem.BeltadorEvents.Circuit,
                 LogLevel.Error);
         }
 

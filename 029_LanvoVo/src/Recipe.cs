@@ -1,4 +1,4 @@
-using BeltadorGlobal;
+using AlveZa.Global;
 using System;
 using System.Collections.Generic;
 using System.Data;

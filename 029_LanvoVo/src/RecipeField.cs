@@ -1,7 +1,7 @@
 using System;
 using System.Linq;
 using System.Runtime.Serialization;
-using BeltadorGlobal;
+using AlveZa.Global;
 using System.Data;
 
 namespace LanvoVo

@@ -1,6 +1,6 @@
 using System;
 using LanvoVo;
-using BeltadorGlobal;
+using AlveZa.Global;
 using System.Data;
 
 namespace LanvoVo

@@ -625,6 +625,8 @@ Public Class BeltadorSQLInterface
                             cmd.CommandText += colCriteria(sd).Field.Name & " < @" & colCriteria(sd).Field.Name
                         Case Criterion.CompareType.GreaterThan
                             cmd.CommandText += colCriteria(sd).Field.Name & " > @" & colCriteria(sd).Field.Name
+                        Case Criterion.CompareType.GreaterThanOrEqual
+                            cmd.CommandText += colCriteria(sd).Field.Name & " >= @" & colCriteria(sd).Field.Name
                         Case Criterion.CompareType.NotEqual
                             cmd.CommandText += colCriteria(sd).Field.Name & " <> @" & colCriteria(sd).Field.Name
                         Case Criterion.CompareType.StartsWith

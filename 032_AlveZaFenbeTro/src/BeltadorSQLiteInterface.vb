@@ -529,7 +529,7 @@ Public Class BeltadorSQLiteInterface
 			End If
 		Next
 
-		cmd.CommandText = "UPDATE " & dtTable.DatabaseName & " SET " & sUpdateFields & " WHERE " & sUpdateWHERE & vbCrLf & "SELECT @@ROWCOUNT"
+		cmd.CommandText = "UPDATE " & dtTable.DatabaseName & " SET " & sUpdateFields & " WHERE " & sUpdateWHERE & ";" & vbCrLf & "SELECT changes()"
 		Dim dtResult As New System.Data.DataTable
 		dtResult.Load(cmd.ExecuteReader)
 		If dtResult.Rows(0)(0) = 0 Then
@@ -566,7 +566,7 @@ Public Class BeltadorSQLiteInterface
 			End If
 		Next
 
-		cmd.CommandText = "UPDATE " & dtTable.DatabaseName & " SET " & sUpdateFields & " WHERE " & dtTable.IdentityColumn & "=@" & dtTable.IdentityColumn & "OLD" & vbCrLf & "SELECT @@ROWCOUNT"
+		cmd.CommandText = "UPDATE " & dtTable.DatabaseName & " SET " & sUpdateFields & " WHERE " & dtTable.IdentityColumn & "=@" & dtTable.IdentityColumn & "OLD" & ";" & vbCrLf & "SELECT changes()"
 		' Added separately because the NEW parameters above exclude the identity.
 		cmd.Parameters.AddWithValue("@" & dtTable.IdentityColumn & "OLD", drOld(dtTable.IdentityColumn))
 		Dim dtResult As New System.Data.DataTable

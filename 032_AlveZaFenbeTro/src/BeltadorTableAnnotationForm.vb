@@ -3,7 +3,7 @@ Imports System.Globalization
 Imports System.Runtime
 Imports AlveZa.Global.Functions
 Imports AlveZa.BeltadorLookup
-Imports AlveZa.BeltadorMessaging
+Imports BeltadorMessaging
 Imports AlveZa.TorveTro
 Imports AlveZa.BeltadorGlobal
 Imports System.IO
@@ -79,7 +79,7 @@ Public Class BeltadorTableAnnotationForm
         UpdateNoticeText("")
 
         If bParameterError Then
-            Call New MessageDisplay("Could not start annotation form. Beltador Annotation is miss configured.", Theme.Themes.Error)
+            Dim md As New MessageDisplay("Could not start annotation form. Beltador Annotation is miss configured.", Theme.Themes.Error)
             Return
         End If
 
@@ -167,10 +167,10 @@ Public Class BeltadorTableAnnotationForm
 
                     Dim dtData As DataTable = Nothing
                     If String.IsNullOrEmpty(sCriteria) Then
-                        dtData = GetTableDataFromBeltadorEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC",
+                        dtData = GetTableDataFromDataservEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC",
                                                                 sFailureMessage).Tables(0)
                     Else
-                        dtData = GetTableDataFromBeltadorEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage - 1}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC&Criteria={sCriteria}",
+                        dtData = GetTableDataFromDataservEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage - 1}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC&Criteria={sCriteria}",
                                                                 sFailureMessage).Tables(0)
                     End If
 
@@ -212,7 +212,7 @@ Public Class BeltadorTableAnnotationForm
                 Catch ex As Exception
                     ' Any failure here, including a request that returns no table, ends with this
                     ' message. The list may already have been cleared.
-                    Call New MessageDisplay($"Error retrieving data from configured table '{oDataParameter.SourceTable}'.", BeltadorMessaging.Theme.Themes.Error)
+                    Dim md As New MessageDisplay($"Error retrieving data from configured table '{oDataParameter.SourceTable}'.", BeltadorMessaging.Theme.Themes.Error)
                 End Try
 
             End Sub)
@@ -393,7 +393,7 @@ Public Class BeltadorTableAnnotationForm
                 ' A status of 1 means the write succeeded. Any other status shows ObjectData as
                 ' the failure detail and skips the refresh.
                 If Not ds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
-                    Call New MessageDisplay("Failed to Write Data", ds.Tables(0).Rows(0)("ObjectData"), BeltadorMessaging.Theme.Themes.Error)
+                    Dim md As New MessageDisplay("Failed to Write Data", ds.Tables(0).Rows(0)("ObjectData"), BeltadorMessaging.Theme.Themes.Error)
                     Return
                 End If
 

@@ -382,8 +382,8 @@ Public Class BeltadorXMLInterface
         Dim bReturn As Boolean = False
 
         ' The comparison is case-insensitive against the full path of each reserved file.
-        For iReserved As Integer = 0 To RESERVED_FILES.Length - 1
-            If sConnectionString.ToUpper = Configuration.ConfigurationDataPath.ToUpper & RESERVED_FILES(iReserved) Then Throw New InvalidOperationException("Tables cannot be created within BeltaDor default files.")
+        For iReserved As Integer = 0 To Constants.RESERVED_FILES.Length - 1
+            If sConnectionString.ToUpper = Configuration.ConfigurationDataPath.ToUpper & Constants.RESERVED_FILES(iReserved) Then Throw New InvalidOperationException("Tables cannot be created within BeltaDor default files.")
         Next
 
 
@@ -417,7 +417,7 @@ Public Class BeltadorXMLInterface
 
 
             SaveToConnectionString(dtTable, dsLocal)
-
+            bReturn = True
 
         End SyncLock
 

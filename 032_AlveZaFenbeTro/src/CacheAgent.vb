@@ -14,7 +14,7 @@ Public Class CacheAgent
     Private Shared myInstance As CacheAgent
     'maintain an static object to be used to syncronize when a new instance is requested
     Private Shared objSyncLock As New Object
-    Private Shared AllDataservDatabases As New DataservDatabaseCollection
+    Private Shared AllDataservDatabases As New FenbeTrobaseCollection
     Private DataservEngineParse As Func(Of String, Object)
 
     Protected Sub New()
@@ -94,7 +94,7 @@ Public Class CacheAgent
                 ' Find the Failure Directory.
                 Dim failureDir = New DirectoryInfo($"{dir.FullName}\Failures\")
                 If failureDir.Exists Then
-                    myLog.AddLogItem($"Attempting to retry write failure {failureDir.FullName}", LogItem.DataservEvents.DataservEngine, LogLevel.Critical)
+                    myLog.AddLogItem($"Attempting to retry write failure {failureDir.FullName}", LogItem.BeltadorEvents.DataservEngine, LogLevel.Critical)
                     Dim files = failureDir.GetFiles()
                     ' Unlike the main pass, this retry does not count failures, convert to UTC or
                     ' add error reports. A file is deleted only after a successful insert and
@@ -115,12 +115,12 @@ Public Class CacheAgent
 
                             If bTableExists = False AndAlso myOutputTable.AppendMethod = Table.AppendMethods.InsertCreateNew Then
                                 'create the table
-                                myLog.AddLogItem("Attempting to create table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.DataservEvents.TableCreation, LogLevel.Critical)
+                                myLog.AddLogItem("Attempting to create table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.BeltadorEvents.TableCreation, LogLevel.Critical)
                                 bTableExists = myOutputTable.Database.CreateTable(myOutputTable)
                                 If bTableExists Then
-                                    myLog.AddLogItem("Table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' created successfully.", LogItem.DataservEvents.TableCreated, LogLevel.Critical)
+                                    myLog.AddLogItem("Table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' created successfully.", LogItem.BeltadorEvents.TableCreated, LogLevel.Critical)
                                 Else
-                                    myLog.AddLogItem("Failed to create '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.DataservEvents.TableCreationFailed, LogLevel.Critical)
+                                    myLog.AddLogItem("Failed to create '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.BeltadorEvents.TableCreationFailed, LogLevel.Critical)
                                 End If
                             End If
 
@@ -128,7 +128,7 @@ Public Class CacheAgent
                                 'add the values to the table
                                 If myOutputTable.Database.InsertOutputRow(dsOutput, myOutputTable, "") Then
                                     'log that the insert was successful
-                                    myLog.AddLogItem($"{file.Name} success!", LogItem.DataservEvents.TableCreation, LogLevel.Critical)
+                                    myLog.AddLogItem($"{file.Name} success!", LogItem.BeltadorEvents.TableCreation, LogLevel.Critical)
                                     file.Delete()
                                 End If
                             End If
@@ -147,7 +147,7 @@ Public Class CacheAgent
     '/// </summary>
     '/// <param name="myLog"></param>
     '/// <param name="tables"></param>
-    Public Sub ProcessOutputCache(ByVal myLog As LogEngine.Log, ByVal myTables As DataservData.TableCollection, Parse As Func(Of String, Object), ByRef bStopOnFileError As Boolean, Notify As Func(Of String, String))
+    Public Sub ProcessOutputCache(ByVal myLog As Log, ByVal myTables As TableCollection, Parse As Func(Of String, Object), ByRef bStopOnFileError As Boolean, Notify As Func(Of String, String))
         ' This is the same lock GetInstance takes, so GetInstance waits while a cache pass runs
         ' and two passes never overlap.
         SyncLock objSyncLock
@@ -194,11 +194,11 @@ Public Class CacheAgent
                 Dim iCountDisabledTables As Integer = aDisabledProcessedTables.Count
 
             Catch ex As System.Exception
-                myLog.AddLogItem("Issue Processing Cache.", LogItem.DataservEvents.Caching, ex.Message, ex.StackTrace, LogLevel.Critical)
+                myLog.AddLogItem("Issue Processing Cache.", LogItem.BeltadorEvents.Caching, ex.Message, ex.StackTrace, LogLevel.Critical)
             End Try
         End SyncLock
     End Sub
-    Private Function ProcessOutputCacheFile(cacheFile As String, myLog As LogEngine.Log, myTables As DataservData.TableCollection, ByRef bStopOnFileError As Boolean, Notify As Func(Of String, String), ByRef disabledProcessedTable As List(Of String)) As String
+    Private Function ProcessOutputCacheFile(cacheFile As String, myLog As Log, myTables As TableCollection, ByRef bStopOnFileError As Boolean, Notify As Func(Of String, String), ByRef disabledProcessedTable As List(Of String)) As String
         Dim sReturnString As String = String.Empty
         Dim dsOutput As New DataSet()
         Try
@@ -246,16 +246,16 @@ Public Class CacheAgent
                         ' methods it counts as a failed write below.
                         If bTableExists = False AndAlso myOutputTable.AppendMethod = Table.AppendMethods.InsertCreateNew Then
                             'create the table
-                            myLog.AddLogItem("Attempting to create table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.DataservEvents.TableCreation, LogLevel.Critical)
+                            myLog.AddLogItem("Attempting to create table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.BeltadorEvents.TableCreation, LogLevel.Critical)
                             bTableExists = myOutputTable.Database.CreateTable(myOutputTable)
                             If bTableExists Then
-                                myLog.AddLogItem("Table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' created successfully.", LogItem.DataservEvents.TableCreated, LogLevel.Critical)
+                                myLog.AddLogItem("Table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' created successfully.", LogItem.BeltadorEvents.TableCreated, LogLevel.Critical)
                             Else
                                 ' This line and the one for a missing table both write the
                                 ' snapshot plus one. A failed create therefore raises the count by
                                 ' only one, so 1 becomes 2, not 3.
                                 FailedAttempts(checkKey) = dbFailedAttempts + 1
-                                myLog.AddLogItem("Failed to create '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.DataservEvents.TableCreationFailed, LogLevel.Critical)
+                                myLog.AddLogItem("Failed to create '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.", LogItem.BeltadorEvents.TableCreationFailed, LogLevel.Critical)
                             End If
                         End If
 
@@ -266,7 +266,7 @@ Public Class CacheAgent
                                 ' with the values as they stand.
                                 If myOutputTable.UseUTC Then ConvertOutputRecordToUTC(dsOutput)
                             Catch utcEx As Exception
-                                myLog.AddLogItem("Failed to convert to UTC '" & cacheFile & "'", LogItem.DataservEvents.Caching, LogLevel.Critical)
+                                myLog.AddLogItem("Failed to convert to UTC '" & cacheFile & "'", LogItem.BeltadorEvents.Caching, LogLevel.Critical)
                             End Try
 
                             'insert the row
@@ -279,7 +279,7 @@ Public Class CacheAgent
                                     File.Delete(cacheFile)
                                 Catch ex As Exception
                                     FailedAttempts(checkKey) = dbFailedAttempts + 1
-                                    myLog.AddLogItem("Failed to delete file '" & cacheFile & "'", LogItem.DataservEvents.DataAccess, ex.Message, ex.StackTrace, LogLevel.Critical)
+                                    myLog.AddLogItem("Failed to delete file '" & cacheFile & "'", LogItem.BeltadorEvents.DataAccess, ex.Message, ex.StackTrace, LogLevel.Critical)
                                     ' The file stays in the cache although its row went in, so a
                                     ' later pass would send it again. The flag goes back to the
                                     ' caller by reference.
@@ -287,16 +287,16 @@ Public Class CacheAgent
                                 End Try
                             Else
                                 FailedAttempts(checkKey) = dbFailedAttempts + 1
-                                myLog.AddLogItem("Failed to insert row into table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.  Message was: '" & message & "'", LogItem.DataservEvents.OutputWriteFailed, LogLevel.Critical)
+                                myLog.AddLogItem("Failed to insert row into table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "'.  Message was: '" & message & "'", LogItem.BeltadorEvents.OutputWriteFailed, LogLevel.Critical)
                                 AddErrorReport(dsOutput, cacheFile, message)
                             End If
                         Else
                             FailedAttempts(checkKey) = dbFailedAttempts + 1
-                            myLog.AddLogItem("Failed to insert row into table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' because the table does not exist.", LogItem.DataservEvents.OutputWriteFailed, LogLevel.Critical)
+                            myLog.AddLogItem("Failed to insert row into table '" & myOutputTable.DatabaseName & "' related to DataServ Table '" & myOutputTable.Name & "' because the table does not exist.", LogItem.BeltadorEvents.OutputWriteFailed, LogLevel.Critical)
                         End If
                     Else
                         FailedAttempts(checkKey) = dbFailedAttempts + 1
-                        myLog.AddLogItem("Output processing being skipped for table '" & myOutputTable.Name & "' Cannot connect to database at " & myOutputTable.Database.ConnectionString, LogItem.DataservEvents.DatabaseConnectionFailed, LogLevel.Critical)
+                        myLog.AddLogItem("Output processing being skipped for table '" & myOutputTable.Name & "' Cannot connect to database at " & myOutputTable.Database.ConnectionString, LogItem.BeltadorEvents.DatabaseConnectionFailed, LogLevel.Critical)
                         ' On this value the caller leaves this directory's file loop. An
                         ' unreachable database then costs one attempt per directory per pass
                         ' instead of one per file.
@@ -307,7 +307,7 @@ Public Class CacheAgent
                     FailedAttempts(checkKey) = FailedAttempts(checkKey) + 1
                 ElseIf FailedAttempts(checkKey) >= 500 Then
                     Notify("Critical Error! Failed to write output data over five hundred times! DB: " & checkKey)
-                    myLog.AddLogItem("Failed 5 times or more AND passed timeout, resetting write timeout for " & myOutputTable.Name, LogItem.DataservEvents.OutputWriteFailed, LogLevel.Critical)
+                    myLog.AddLogItem("Failed 5 times or more AND passed timeout, resetting write timeout for " & myOutputTable.Name, LogItem.BeltadorEvents.OutputWriteFailed, LogLevel.Critical)
                     FailedAttempts(checkKey) = 0
                 End If
             Catch ex As Exception
@@ -319,17 +319,17 @@ Public Class CacheAgent
                 ' Passing False keeps the file in the cache however many reports it has, and caps
                 ' its report list at 25.
                 AddErrorReport(dsOutput, cacheFile, sErrorMessage, False)
-                myLog.AddLogItem("Failed to connect to SQL Database at '" & dsOutput.Tables("DESTINATION").Rows(0).Item("ConnectionString") & "'", LogItem.DataservEvents.DatabaseConnectionFailed, ex.Message, ex.StackTrace, LogLevel.Critical)
+                myLog.AddLogItem("Failed to connect to SQL Database at '" & dsOutput.Tables("DESTINATION").Rows(0).Item("ConnectionString") & "'", LogItem.BeltadorEvents.DatabaseConnectionFailed, ex.Message, ex.StackTrace, LogLevel.Critical)
             End Try
         Catch ioEx As IO.IOException
-            myLog.AddLogItem($"IOException on '{cacheFile}'.", LogItem.DataservEvents.DataAccess, ioEx.Message, ioEx.StackTrace, LogLevel.Critical)
+            myLog.AddLogItem($"IOException on '{cacheFile}'.", LogItem.BeltadorEvents.DataAccess, ioEx.Message, ioEx.StackTrace, LogLevel.Critical)
         Catch ex As Exception
-            myLog.AddLogItem("Could not open file '" & cacheFile & "'", LogItem.DataservEvents.DataAccess, ex.Message, ex.StackTrace, LogLevel.Critical)
+            myLog.AddLogItem("Could not open file '" & cacheFile & "'", LogItem.BeltadorEvents.DataAccess, ex.Message, ex.StackTrace, LogLevel.Critical)
             Try
                 MoveFileToFailures(cacheFile)
-                myLog.AddLogItem("Failed file moved to Failures.", LogItem.DataservEvents.DataservEngine, LogLevel.Critical)
+                myLog.AddLogItem("Failed file moved to Failures.", LogItem.BeltadorEvents.DataservEngine, LogLevel.Critical)
             Catch exFile As Exception
-                myLog.AddLogItem("Could not move file.", LogItem.DataservEvents.DataAccess, exFile.Message, exFile.StackTrace, LogLevel.Critical)
+                myLog.AddLogItem("Could not move file.", LogItem.BeltadorEvents.DataAccess, exFile.Message, exFile.StackTrace, LogLevel.Critical)
             End Try
         End Try
 

@@ -53,6 +53,7 @@ End Class
         [StartsWith]
         [EndsWith]
         [In]
+        [GreaterThanOrEqual]
     End Enum
 
 
@@ -137,7 +138,7 @@ End Class
         End Set
     End Property
 
-    Public Sub New(newField As Field, newOperator As Criterion.CompareType, newOperand As Object, newOperand2 As Object)
+    Public Sub New(newField As Field, newOperator As Criterion.CompareType, newOperand As Object, Optional newOperand2 As Object = Nothing)
         ctRelation = newOperator
         fField = newField
 

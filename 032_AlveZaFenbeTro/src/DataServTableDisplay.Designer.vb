@@ -51,7 +51,7 @@ Partial Class DataServTableDisplay
         Me.mnuShowParameters = New System.Windows.Forms.ToolStripMenuItem()
         Me.cmdSaveChanges = New System.Windows.Forms.Button()
         Me.cmdBackToEdit = New System.Windows.Forms.Button()
-        Me.sivData = New AlveZa.FenbeTro.DataServDataControls.Serv_I_View()
+        Me.sivData = New AlveZa.FenbeTro.FenbeTroControls.Serv_I_View()
         Me.mnuListPopup.SuspendLayout()
         Me.mnuMain.SuspendLayout()
         Me.SuspendLayout()
@@ -328,7 +328,7 @@ Partial Class DataServTableDisplay
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents sivData As DataServDataControls.Serv_I_View
+    Friend WithEvents sivData As FenbeTroControls.Serv_I_View
     Friend WithEvents lvData As System.Windows.Forms.ListView
     Friend WithEvents cmdNext As System.Windows.Forms.Button
     Friend WithEvents cmdPrevious As System.Windows.Forms.Button

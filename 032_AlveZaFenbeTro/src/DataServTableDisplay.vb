@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml
-Imports AlveZa.FenbeTro.DataServDataControls
+Imports AlveZa.FenbeTro.FenbeTroControls
 Imports AlveZa.Global
 
 
@@ -104,22 +104,22 @@ Public Class DataServTableDisplay
         Select Case myTable.StorageType
 
             Case Table.DataStoreType.SQL
-                myTable.Database = New DataservSQLInterface(drTable("ConnectionString"))
+                myTable.Database = New BeltadorSQLInterface(drTable("ConnectionString"))
                 myTable.StorageType = Table.DataStoreType.SQL
 
             Case Table.DataStoreType.Oracle
-                myTable.Database = New DataservOracleInterface(drTable("ConnectionString"))
+                myTable.Database = New BeltadorOracleInterface(drTable("ConnectionString"))
                 myTable.StorageType = Table.DataStoreType.Oracle
 
             Case Table.DataStoreType.XML
-                myTable.Database = New DataservXMLInterface(drTable("ConnectionString"), drTable("SchemaLocation"), drTable("SchemaStyle"))
+                myTable.Database = New BeltadorXMLInterface(drTable("ConnectionString"), drTable("SchemaLocation"), drTable("SchemaStyle"))
                 myTable.StorageType = Table.DataStoreType.XML
 
             Case Table.DataStoreType.OracleManaged
-                myTable.Database = New DataservDatabase_OracleManaged(drTable("ConnectionString"))
+                myTable.Database = New FenbeTrobase_OracleManaged(drTable("ConnectionString"))
 
             Case Table.DataStoreType.MySQL
-                myTable.Database = New DataservDatabase_MySQL(drTable("ConnectionString"))
+                myTable.Database = New FenbeTrobase_MySQL(drTable("ConnectionString"))
                 myTable.StorageType = Table.DataStoreType.MySQL
 
         End Select
@@ -146,7 +146,7 @@ Public Class DataServTableDisplay
             Dim dsCount As New DataSet
             iPerPage = Integer.Parse(udResultsPerPage.Value.ToString)
             Dim totalPath As String = "http://" & sHost & ":19336/GetRowCount?Table=" & myTable.Name & "&Criteria=" & Uri.EscapeDataString(Functions.SerializeToBase64(myCriteria)) & vbCrLf & vbCrLf
-            dsCount.ReadDataservEngineXML(totalPath)
+            dsCount.ReadBeltadorEngineXML(totalPath)
             Dim iTotalRows As Integer = Integer.Parse(dsCount.Tables(0).Rows(0).Item("ObjectData"))
 
             iPages = Math.Ceiling(iTotalRows / iPerPage)
@@ -162,7 +162,7 @@ Public Class DataServTableDisplay
                       "&Criteria=" & Uri.EscapeDataString(Functions.SerializeToBase64(myCriteria)) & _
                       "&RowsPerPage=" & CStr(If(bPagingNow, udResultsPerPage.Value.ToString, "-1")) & "&PageNumber=" & iPage.ToString & vbCrLf & vbCrLf
 
-        dsResponse.ReadDataservEngineXML(sPath)
+        dsResponse.ReadBeltadorEngineXML(sPath)
 
         If dsResponse.Tables("Response").Rows(0).Item("ResponseStatus") = "1" And dsResponse.Tables("Response").Rows(0).Item("ObjectClass") = "System.DataTable" Then
 
@@ -257,7 +257,7 @@ Public Class DataServTableDisplay
         End If
     End Sub
 
-    Private Sub radDirect_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub radDirect_CheckedChanged(sender As Object, e As EventArgs) Handles mnuDirectSQL.CheckedChanged
         If mnuDirectSQL.Checked Then iAccessMethod = AccessMethods.ViaDirectConection Else iAccessMethod = AccessMethods.ViaDSE
     End Sub
 
@@ -476,7 +476,7 @@ Public Class DataServTableDisplay
 
         Dim dsRowCount As New DataSet
 
-        dsRowCount.ReadDataservEngineXML(sPath)
+        dsRowCount.ReadBeltadorEngineXML(sPath)
 
 
         Dim iRowCount As Integer = Integer.Parse(DirectCast(Functions.DeserializeCompressedObjectFromBase64(dsRowCount.Tables("Response").Rows(0).Item("ObjectData")), DataSet).Tables(0).Rows.Count)
@@ -877,7 +877,7 @@ Public Class DataServTableDisplay
 
                         'do string replacement of lookups if necessary
 
-                        Dim lii As LookupItem = Nothing
+                        Dim lii As LookupState = Nothing
                         Dim sControlKey As String = "TABLE::" & myTable.Name & "::FIELD::" & lvData.Columns(intFieldLoop).Name
 
                         Dim liWorking As LookupList = colLookups.LookupListFor(sControlKey)
@@ -1157,7 +1157,7 @@ Public Class DataServTableDisplay
                                                       "    </xs:complexType>" & _
                                                       "  </xs:element>" & _
                                                       "</xs:schema>"))
-            dsResponse.ReadDataservEngineXML(sWritePath)
+            dsResponse.ReadBeltadorEngineXML(sWritePath)
 
             If Not dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
 
@@ -1443,7 +1443,7 @@ Public Class DataServTableDisplay
                                                       "    </xs:complexType>" & _
                                                       "  </xs:element>" & _
                                                       "</xs:schema>"))
-            dsResponse.ReadDataservEngineXML(sWritePath)
+            dsResponse.ReadBeltadorEngineXML(sWritePath)
 
             If Not dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
 

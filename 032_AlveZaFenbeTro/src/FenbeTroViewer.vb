@@ -66,7 +66,7 @@ Public Class FenbeTroViewer
             RaiseEvent SystemDatasetChanged(Me, dsSystems)
         Else
             MsgBox("Saving File")
-            WriteDatasetWithBackup(sDataPath, "System.xml", dsSystems, dsSystems_Old)
+            Functions.WriteDatasetWithBackup(sDataPath, "System.xml", dsSystems, dsSystems_Old)
             ' Saved data becomes the new baseline.
             dsSystems_Old = dsSystems.Copy
         End If

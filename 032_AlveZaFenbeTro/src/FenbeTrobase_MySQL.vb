@@ -1143,8 +1143,8 @@ Public Class FenbeTrobase_MySQL
                 If IsDBNull(drDelete(f.Name)) Then
                     sSQL &= String.Format("{0} is null AND ", f.Name)
                 Else
-                    ' column values are case-insensitive in MySQL
-                    sSQL &= String.Format("{0} = '{1}' AND ", f.Name, MySqlHelper.EscapeString(drDelete(f.Name).ToString))
+                    ' column values are case-insensitive in MySQL; dates go in MySQL's own literal form
+                    sSQL &= String.Format("{0} = '{1}' AND ", f.Name, MySqlHelper.EscapeString(If(TypeOf drDelete(f.Name) Is DateTime, CDate(drDelete(f.Name)).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture), drDelete(f.Name).ToString)))
                 End If
             End If
         Next

@@ -32,7 +32,7 @@ Public Class ListSystemTables
             ' because the method returns before Me.Show.
             dsTable.ReadXml(path)
         Catch ex As Exception
-            Dim MsgD As New MessageDisplay("Could not read", "Error reading '" & path & "': " & ex.Message, Theme.Themes.Caution, ButtonType.OK, Nothing)
+            Dim MsgD As New MessageDisplay("Could not read", "Error reading '" & path & "': " & ex.Message, Theme.Themes.Caution, ButtonType.Okay, Nothing)
             Return
         End Try
 
@@ -44,7 +44,7 @@ Public Class ListSystemTables
             ' list is never shown, even though dsTable loaded.
             dsIDLookups.ReadXml(path)
         Catch ex As Exception
-            Dim MsgD As New MessageDisplay("Could not read", "Error reading '" & path & "': " & ex.Message, Theme.Themes.Caution, ButtonType.OK, Nothing)
+            Dim MsgD As New MessageDisplay("Could not read", "Error reading '" & path & "': " & ex.Message, Theme.Themes.Caution, ButtonType.Okay, Nothing)
             Return
         End Try
 
@@ -73,7 +73,7 @@ Public Class ListSystemTables
         ' schema defines them, even when the file has no such elements.
         Dim drFields As DataRow() = dsTable.Tables("Field").Select("Table_Id=" & dr("Table_Id"))
         Dim drKeyFields As DataRow() = dsTable.Tables("KeyField").Select("Table_Id=" & dr("Table_Id"))
-        Dim ADT As New BeltaDorTableDisplay
+        Dim ADT As New DataServTableDisplay
         ' The viewer joins the same MDI container as this form, or has none if this form has none.
         ADT.MdiParent = Me.MdiParent
         ADT.Show(drSystem, dr, drFields, drKeyFields, dsIDLookups)

@@ -1,4 +1,4 @@
-Imports AlveZa.BeltadorMessaging
+Imports BeltadorMessaging
 
 Public Class OracleDiscovery
 
@@ -65,7 +65,7 @@ Public Class OracleDiscovery
             Next
         Catch ex As Exception
             Dim dMsg As New MessageDisplay("Could not read", "Error reading: " & ex.Message,
-                                           Theme.Themes.Caution, ButtonType.OK, Nothing)
+                                           Theme.Themes.Caution, ButtonType.Okay, Nothing)
         End Try
     End Sub
 

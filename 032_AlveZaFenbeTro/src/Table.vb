@@ -1,5 +1,5 @@
 Imports AlveZa.Global
-Imports DataservMessaging
+Imports BeltadorMessaging
 Imports System.Xml.Serialization
 Imports System.ComponentModel
 <Serializable()> Public Class Table
@@ -173,11 +173,11 @@ Imports System.ComponentModel
             eSchemaStyle = Value
         End Set
     End Property
-    Public Property Database() As DataservDatabase
+    Public Property Database() As FenbeTrobase
         Get
             Return ddiDatabase
         End Get
-        Set(ByVal value As DataservDatabase)
+        Set(ByVal value As FenbeTrobase)
             ddiDatabase = value
         End Set
     End Property
@@ -285,7 +285,7 @@ Imports System.ComponentModel
     Private colFields As New FieldCollection ' Must have statement here or the collection will not be initialized here.
     Private colPrimaryKeyFields As New FieldCollection
     Private iCommandType As System.Data.CommandType = System.Data.CommandType.Text
-    Dim ddiDatabase As DataservDatabase = Nothing
+    Dim ddiDatabase As FenbeTrobase = Nothing
     Dim bShownInOutputView As Boolean = False
     Dim sCodeField As String = ""
     Dim sSerialField As String = ""
@@ -1708,10 +1708,10 @@ Imports System.ComponentModel
         Try
             '############################################################
             'Create the database table from this table object.
-            Dim ddi As DataservDatabase = Nothing
+            Dim ddi As FenbeTrobase = Nothing
             Select Case drThisTable("StorageType")
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.SQL
-                    ddi = New DataservSQLInterface(drThisTable("ConnectionString"))
+                    ddi = New BeltadorSQLInterface(drThisTable("ConnectionString"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.SQL
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.XML
                     ' Replace is case-sensitive here, so the connection string and schema location
@@ -1720,53 +1720,53 @@ Imports System.ComponentModel
                     ' "%%special::configurationdatapath%%\t.xml" becomes DataPath & "\T.XML".
                     Dim sRealConnectionString As String = Replace(drThisTable("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath)
                     Dim sRealSchemaLocation As String = Replace(drThisTable("SchemaLocation").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath)
-                    ddi = New DataservXMLInterface(sRealConnectionString, sRealSchemaLocation, drThisTable("SchemaStyle"))
+                    ddi = New BeltadorXMLInterface(sRealConnectionString, sRealSchemaLocation, drThisTable("SchemaStyle"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.XML
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.SQLite
                     ' The SQLite connection string gets the same upper-casing and placeholder
                     ' substitution as the XML paths above.
-                    ddi = New DataservSQLiteInterface(Replace(drThisTable("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath))
+                    ddi = New BeltadorSQLiteInterface(Replace(drThisTable("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.SQLite
 
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.OracleManaged
                     ' OracleManaged shows an error and returns False before any store is opened.
-                    Dim yikes As MessageDisplay = New MessageDisplay("Oracle Validation Has Not Been Implemented.", DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                    Dim yikes As MessageDisplay = New MessageDisplay("Oracle Validation Has Not Been Implemented.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                     Return False
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.ODBC
-                    ddi = New DataservODBCInterface(drThisTable("ConnectionString"))
+                    ddi = New BeltadorODBCInterface(drThisTable("ConnectionString"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.ODBC
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.MySQL
-                    ddi = New DataservDatabase_MySQL(drThisTable("ConnectionString"))
+                    ddi = New FenbeTrobase_MySQL(drThisTable("ConnectionString"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.MySQL
                 ' Oracle, Access and CSV land here and return False without touching a store.
                 Case Else
-                    Dim yikes As MessageDisplay = New MessageDisplay("Unsupported Storage Type", DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                    Dim yikes As MessageDisplay = New MessageDisplay("Unsupported Storage Type", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                     Return False
             End Select
             If ddi IsNot Nothing Then
                 ' The handler is attached before any store call, so errors raised by CanConnect,
                 ' CreateTable and the column changes are always logged. showMessages only decides
                 ' whether a dialog also appears.
-                AddHandler ddi.DataservDatabaseError,
+                AddHandler ddi.FenbeTrobaseError,
                     Sub(sender As Object, subMessage As String, sStackTrace As String)
                         Try
-                            If TypeOf sender Is DataservDatabase Then
-                                Log.GetInstance.AddLogItem(String.Format("Database Error on '{0}'", CType(sender, DataservDatabase).ConnectionString), Global.AlveZa.LogItem.DataservEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
+                            If TypeOf sender Is FenbeTrobase Then
+                                Log.GetInstance.AddLogItem(String.Format("Database Error on '{0}'", CType(sender, FenbeTrobase).ConnectionString), Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                                 If showMessages Then
-                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error on '{0}' - {1}", CType(sender, DataservDatabase).ConnectionString, subMessage), DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error on '{0}' - {1}", CType(sender, FenbeTrobase).ConnectionString, subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                             Else
-                                Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.DataservEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
+                                Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                                 If showMessages Then
-                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                             End If
                         Catch ex As Exception
                             ' If building the detailed message fails, the error is still logged,
                             ' but without the connection string.
-                            Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.DataservEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
+                            Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                             If showMessages Then
-                                Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                             End If
                         End Try
                     End Sub
@@ -1789,7 +1789,7 @@ Imports System.ComponentModel
                             ' connection. The other stores ask ddi.TableExists.
                             If SQLUtilities.SqlTableExists(SQLUtilities.GetConnection(ddi.ConnectionString), thisTable.DatabaseName) = False Then
                                 If showMessages Then
-                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                                 Try
                                     ' Only the SQL branch checks CreateTable's result and stops on
@@ -1800,7 +1800,7 @@ Imports System.ComponentModel
                                     End If
                                 Catch ex As Exception
                                     If showMessages Then
-                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
 
                                     End If
                                     Return False
@@ -1814,13 +1814,13 @@ Imports System.ComponentModel
                         Case Global.AlveZa.FenbeTro.Table.DataStoreType.XML
                             If ddi.TableExists(thisTable.DatabaseName) = False Then
                                 If showMessages Then
-                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                                 Try
                                     ddi.CreateTable(thisTable)
                                 Catch ex As Exception
                                     If showMessages Then
-                                        Dim er As New MessageDisplay("Could Not Create Table'" & drThisTable("Display") & "'Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                        Dim er As New MessageDisplay("Could Not Create Table'" & drThisTable("Display") & "'Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                     End If
                                     Return False
                                 End Try
@@ -1833,13 +1833,13 @@ Imports System.ComponentModel
                         Case Global.AlveZa.FenbeTro.Table.DataStoreType.SQLite
                             If ddi.TableExists(thisTable.DatabaseName) = False Then
                                 If showMessages Then
-                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                                 Try
                                     ddi.CreateTable(thisTable)
                                 Catch ex As Exception
                                     If showMessages Then
-                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                     End If
                                     Return False
                                 End Try
@@ -1849,13 +1849,13 @@ Imports System.ComponentModel
                         Case Global.AlveZa.FenbeTro.Table.DataStoreType.ODBC
                             If ddi.TableExists(thisTable.DatabaseName) = False Then
                                 If showMessages Then
-                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                                 Try
                                     ddi.CreateTable(thisTable)
                                 Catch ex As Exception
                                     If showMessages Then
-                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                     End If
                                     Return False
                                 End Try
@@ -1865,13 +1865,13 @@ Imports System.ComponentModel
                         Case Global.AlveZa.FenbeTro.Table.DataStoreType.MySQL
                             If ddi.TableExists(thisTable.DatabaseName) = False Then
                                 If showMessages Then
-                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                                    Dim sm As New MessageDisplay("The table '" & drThisTable("Display") & "' Does not exist, it will be created with the current schema.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                                 Try
                                     ddi.CreateTable(thisTable)
                                 Catch ex As Exception
                                     If showMessages Then
-                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                        Dim er As New MessageDisplay("Could Not Create Table '" & thisTable.Name & "' Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                     End If
                                     Return False
                                 End Try
@@ -1953,11 +1953,11 @@ Imports System.ComponentModel
                                             ' SQL and MySQL map both sides to database types
                                             ' before comparing. Two .NET types that map to the
                                             ' same database type do not trigger a change.
-                                            If Not DataservSQLInterface.GetDBType(fThisLocalField.DataType) = DataservSQLInterface.GetDBType(dcItem.DataType) Then
+                                            If Not BeltadorSQLInterface.GetDBType(fThisLocalField.DataType) = BeltadorSQLInterface.GetDBType(dcItem.DataType) Then
                                                 UpdateIt = True
                                             End If
                                         Case Global.AlveZa.FenbeTro.Table.DataStoreType.MySQL
-                                            If Not DataservDatabase_MySQL.GetDBType(fThisLocalField.DataType) = DataservDatabase_MySQL.GetDBType(dcItem.DataType) Then
+                                            If Not FenbeTrobase_MySQL.GetDBType(fThisLocalField.DataType) = FenbeTrobase_MySQL.GetDBType(dcItem.DataType) Then
                                                 UpdateIt = True
                                             End If
                                         Case Else
@@ -1987,7 +1987,7 @@ Imports System.ComponentModel
                                             ' MySQL receive the .NET type.
                                             ddi.ChangeRowTypes(thisTable, strThisLocalFieldName, fThisLocalField.DataType)
                                         Case Table.DataStoreType.SQL
-                                            ddi.ChangeRowTypes(thisTable, strThisLocalFieldName, DataservSQLInterface.GetDBType(fThisLocalField.DataType))
+                                            ddi.ChangeRowTypes(thisTable, strThisLocalFieldName, BeltadorSQLInterface.GetDBType(fThisLocalField.DataType))
                                         Case Table.DataStoreType.MySQL
                                             ddi.ChangeRowTypes(thisTable, strThisLocalFieldName, fThisLocalField.DataType)
                                         Case Else
@@ -2025,11 +2025,11 @@ Imports System.ComponentModel
                         If ddi.TableExists(thisTable) = False Then
                             ddi.CreateTable(thisTable)
                         Else
-                            Dim sm As New MessageDisplay($"Table '{thisTable.Name}' has no fields defined, but database table exists, import fields required.", DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.OK, Nothing)
+                            Dim sm As New MessageDisplay($"Table '{thisTable.Name}' has no fields defined, but database table exists, import fields required.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
                         End If
                     Catch ex As Exception
                         If showMessages Then
-                            Dim er As New MessageDisplay("Could Not Create Table Because: " & ex.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                            Dim er As New MessageDisplay("Could Not Create Table Because: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                         End If
                     End Try
                 End If
@@ -2045,7 +2045,7 @@ Imports System.ComponentModel
         Catch ex As Exception
             ' Any exception not handled above, including one from an unwrapped store call, is
             ' logged here and gives False.
-            Log.GetInstance().AddLogItem("Failed to validate table.", Global.AlveZa.LogItem.DataservEvents.Database_Validate, ex.Message, ex.StackTrace, LogLevel.Error)
+            Log.GetInstance().AddLogItem("Failed to validate table.", Global.AlveZa.LogItem.BeltadorEvents.Database_Validate, ex.Message, ex.StackTrace, LogLevel.Error)
             Return False
         End Try
         Return True
@@ -2078,7 +2078,7 @@ Imports System.ComponentModel
             Case GetType(Boolean)
                 Return SqlDbType.Bit
             Case Else
-                Dim yikes As MessageDisplay = New MessageDisplay("invalid type, '" & theType.ToString & "'", DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                Dim yikes As MessageDisplay = New MessageDisplay("invalid type, '" & theType.ToString & "'", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                 Return SqlDbType.BigInt
         End Select
     End Function

@@ -1,4 +1,4 @@
-using AlveZa.BeltadorData;
+using AlveZa.FenbeTro;
 using System;
 using System.Collections.Generic;
 using System.Collections;

@@ -38,7 +38,7 @@ Public Module Normalization
             Next drRawData
             Return dtCopy
         Catch ex As Exception
-            Dim md As New BeltadorMessaging.MessageDisplay("Error in Table!", $"Table: {Table.Name} is not correctly configured for one or more of: SerialNumber, ModelNumber, RunDate, CompletionCode, CompletionString", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.OK, Nothing)
+            Dim md As New BeltadorMessaging.MessageDisplay("Error in Table!", $"Table: {Table.Name} is not correctly configured for one or more of: SerialNumber, ModelNumber, RunDate, CompletionCode, CompletionString", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             Return Nothing
         End Try
 

@@ -34,8 +34,7 @@ Public Class Serv_I_View_ComboBox
             SyncLock objSyncLock
                 bSelected = value
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 'Paint the border
                 If bSelected = True Then
@@ -53,7 +52,7 @@ Public Class Serv_I_View_ComboBox
                 ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
 
 
-                ReleaseDC(Me.Handle, hWnd)
+                g.Dispose()
             End SyncLock
         End Set
 
@@ -67,8 +66,7 @@ Public Class Serv_I_View_ComboBox
             Case 7, 8, &HF
                 'Get device context
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 Dim iTextTop As Integer = 0
                 Dim iTextLeft As Integer = 0
@@ -101,14 +99,12 @@ Public Class Serv_I_View_ComboBox
                 ArrowRectangle = New Rectangle(SBPoint.X, SBPoint.Y, SBSize.Width, SBSize.Height)
                 ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
 
-                ReleaseDC(Me.Handle, hWnd)
                 g.Dispose()
 
             Case 512
                 'Get device context
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 'Is the mouse over the button?
                 If CurrentState <> ComboBoxState.Pressed Then
@@ -122,14 +118,12 @@ Public Class Serv_I_View_ComboBox
                 End If
 
                 'Release device context
-                ReleaseDC(Me.Handle, hWnd)
                 g.Dispose()
 
             Case 513
                 'Get device context
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 'Is the mouse over the button?
                 If ArrowRectangle.Contains(Me.PointToClient(Control.MousePosition)) Then
@@ -138,14 +132,12 @@ Public Class Serv_I_View_ComboBox
                 End If
 
                 'Release device context
-                ReleaseDC(Me.Handle, hWnd)
                 g.Dispose()
 
             Case 514
                 'Get device context
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 'Is the mouse over the button?
                 If ArrowRectangle.Contains(Me.PointToClient(Control.MousePosition)) Then
@@ -156,7 +148,6 @@ Public Class Serv_I_View_ComboBox
                 ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
 
                 'Release device context
-                ReleaseDC(Me.Handle, hWnd)
                 g.Dispose()
 
         End Select

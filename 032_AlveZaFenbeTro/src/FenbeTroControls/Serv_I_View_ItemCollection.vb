@@ -62,7 +62,7 @@ Public Class Serv_I_View_ItemCollection
                     Case GetType(DataRow)  'try this for a type item
                         If itm.Tag Is Tag Then bFound = True
                     Case Else
-                        Dim dm As New BeltadorMessaging.MessageDisplay("Object Type Warning", "Must deal with type " & itm.Tag.GetType.ToString, BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.OK, Nothing)
+                        Dim dm As New BeltadorMessaging.MessageDisplay("Object Type Warning", "Must deal with type " & itm.Tag.GetType.ToString, BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.Okay, Nothing)
                 End Select
                 If bFound Then
                     Return itm

@@ -183,7 +183,7 @@ Public Class Serv_I_View_Subitem
 	''' Builds one entry per lookup state and raises ComboItemsChanged. The display text goes
 	''' through ReplacePercent with Parm1, then Parm2.
 	''' </summary>
-	Public Sub RefreshComboItems(ByVal liLookup As BeltadorLookup.LookupList, ByVal Parm1 As String, ByVal Parm2 As String, ByVal currentValue As Integer)
+	Public Sub RefreshComboItems(ByVal liLookup As LookupList, ByVal Parm1 As String, ByVal Parm2 As String, ByVal currentValue As Integer)
 		ReDim aComboItems(liLookup.LookupStates.Count - 1)
 		Dim bExists As Boolean
         Dim I As Integer

@@ -30,8 +30,7 @@ Public Class Serv_I_View_TextBox
             SyncLock objSyncLock
                 bSelected = value
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 If bSelected = True Then
                     g.DrawRectangle(New Pen(clrSelectedColor, 2), New Rectangle(New Point(0, 0), Me.Size))
@@ -39,7 +38,7 @@ Public Class Serv_I_View_TextBox
                     g.DrawRectangle(New Pen(clrBorderColor, 2), New Rectangle(New Point(0, 0), Me.Size))
                 End If
 
-                ReleaseDC(Me.Handle, hWnd)
+                g.Dispose()
             End SyncLock
         End Set
     End Property
@@ -51,8 +50,7 @@ Public Class Serv_I_View_TextBox
         Select Case m.Msg
             Case 7, 8, 15
                 Dim aRect As Rectangle = New Rectangle(0, 0, Me.Width, Me.Height)
-                Dim hWnd As IntPtr = GetWindowDC(Me.Handle)
-                Dim g As Graphics = Graphics.FromHdc(hWnd)
+                Dim g As Graphics = Graphics.FromHwnd(Me.Handle)
 
                 Dim iTextTop As Integer = 0
                 Dim iTextLeft As Integer = 0
@@ -84,7 +82,6 @@ Public Class Serv_I_View_TextBox
                     g.DrawRectangle(New Pen(clrBorderColor, 2), New Rectangle(New Point(0, 0), Me.Size))
                 End If
 
-                ReleaseDC(Me.Handle, hWnd)
                 g.Dispose()
         End Select
     End Sub
