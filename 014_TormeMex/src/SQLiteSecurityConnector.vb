@@ -43,7 +43,7 @@ Public Class SQLiteSecurityConnector
     ''' </summary>
     Public ReadOnly Property BlankUser
         Get
-            Return New DataservUser("NotAUser", "", "", False, masterpermissions)
+            Return New BeltadorUser("NotAUser", "", "", False, masterpermissions)
         End Get
     End Property
 
@@ -186,7 +186,7 @@ Public Class SQLiteSecurityConnector
     ''' Builds the effective permissions by combining the user's permissions, each group's
     ''' permissions and then the fixed permissions.
     ''' </summary>
-    Public Function CreateLoginObject(ByVal user As String) As DataservUser
+    Public Function CreateLoginObject(ByVal user As String) As BeltadorUser
         'First, get the user's permissions.
         Dim ur = GetUserRow(user)
         Dim perms = GetUserPermissions(user)
@@ -202,16 +202,16 @@ Public Class SQLiteSecurityConnector
             Return BlankUser
         End If
         perms += alwaysPermissions
-        Dim attymptuser = New DataservUser(ur, perms)
+        Dim attymptuser = New BeltadorUser(ur, perms)
         Return attymptuser
 
     End Function
 
-    Public Function GetUserList() As List(Of DataservUser)
+    Public Function GetUserList() As List(Of BeltadorUser)
         Dim conn As SQLiteConnection
         conn = TryConnection()
 
-        Dim rVal As New List(Of DataservUser)
+        Dim rVal As New List(Of BeltadorUser)
 
         Dim cmd As New SQLiteCommand(conn)
 
@@ -223,7 +223,7 @@ Public Class SQLiteSecurityConnector
         CloseConnection(conn)
 
         For Each row As DataRow In qTable.Rows
-            rVal.Add(New DataservUser(row, GetUserPermissions(row.Item("username"))))
+            rVal.Add(New BeltadorUser(row, GetUserPermissions(row.Item("username"))))
         Next
 
         Return rVal
@@ -990,7 +990,7 @@ Public Class SQLiteSecurityConnector
                     DB_File_Name = tmpSQLitePath
                 Else
                     'Directory doesn't exist! This is Bad!
-                    AlveZa.Log.GetInstance().AddLogItem("The Supplied UNC Path's Directory Does Not Exist 'Dataserv_SecurityPath'. Using Default SQLite Path.", AlveZa.LogItem.DataservEvents.Security, AlveZa.LogLevel.NORMAL)
+                    AlveZa.Log.GetInstance().AddLogItem("The Supplied UNC Path's Directory Does Not Exist 'Dataserv_SecurityPath'. Using Default SQLite Path.", AlveZa.LogItem.BeltadorEvents.Security, AlveZa.LogLevel.NORMAL)
                     ' Falling back here leaves bUsingNonDefault True, so UsingCachedVersion
                     ' reports that the local copy is in use.
                     DB_File_Name = DEFAULT_DB_File_Name
@@ -1014,7 +1014,7 @@ Public Class SQLiteSecurityConnector
         Catch ex As Exception
             ' Any failure while resolving the path, such as an access error on a share, ends here.
             ' bUsingNonDefault may be True or False depending on how far resolution got.
-            AlveZa.Log.GetInstance().AddLogItem("Failed to use Machine Variable 'Dataserv_SecurityPath'. Using Default SQLite Path.", AlveZa.LogItem.DataservEvents.Security, ex.Message, ex.StackTrace, AlveZa.LogLevel.NORMAL)
+            AlveZa.Log.GetInstance().AddLogItem("Failed to use Machine Variable 'Dataserv_SecurityPath'. Using Default SQLite Path.", AlveZa.LogItem.BeltadorEvents.Security, ex.Message, ex.StackTrace, AlveZa.LogLevel.NORMAL)
             DB_File_Name = DEFAULT_DB_File_Name
         End Try
     End Sub

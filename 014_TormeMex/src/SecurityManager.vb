@@ -139,7 +139,7 @@ Public Class SecurityManager
 
             Me.timeout_period_ms = value
 
-            If Me.bypass_timeout = False Then
+            If Me.bypass_timeout = True Then
                 Me.bypass_timeout = False
             End If
         End Set
@@ -469,7 +469,7 @@ Public Class SecurityManager
             End If
 
             Dim splitStart As String() = wCommand.Split({" "c}, 2)
-            wCommand = splitStart(0) & " " & AlveZa.[Global].Functions.BeltadorEscapeUriString(splitStart(1)) & COMMAND_TERMINATOR
+            wCommand = splitStart(0) & " " & AlveZa.[Global].Functions.DataservEscapeUriString(splitStart(1)) & COMMAND_TERMINATOR
 
             Dim wArray As Byte() = System.Text.Encoding.UTF8.GetBytes(wCommand)
             Try
@@ -1265,6 +1265,7 @@ Public Class SecurityManager
                     Using decrypted As MemoryStream = Decrypt(inputStream, True)
                         decrypted.Position = 0
                         ds.ReadXml(decrypted)
+                        bRead = True
                     End Using
                 End Using
             End If

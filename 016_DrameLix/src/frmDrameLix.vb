@@ -28,7 +28,7 @@ Public Class frmDrameLix
     Const CONFIG_DIRECTORY As String = "CONFIG\" 'Path for the configuration files.
     Private WithEvents DisplayUpdateTimer As Timers.Timer 'This timer ticks every 500 MS and properly update the List View on this form with the correct connection and active State On the data sources
     Friend WithEvents myDataSourceManager As DataSourceManager 'Instance of the Singelton Data Source Manager.
-    Public WithEvents LoggedInUser As TormeMex.DataservUser
+    Public WithEvents LoggedInUser As TormeMex.BeltadorUser
     Private WithEvents mySecurityManager As SecurityManager
     Private eLicenseType As LicenseTypes 'Has if the license is a super license or engine / notification
     Private eLicenseLevel As NotificationLicenseLevels 'Level of the license. only going to run iwth just local sources. multiple sources Remote or Local. Or a limited version of a DSE 3. 

@@ -1,4 +1,4 @@
-Partial Class AdvancedListView
+Public Partial Class AdvancedListView
 
     'From https://www.codeproject.com/tips/501080/winforms-adding-event-handlers-for-vertical-scroll
 
