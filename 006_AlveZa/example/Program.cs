@@ -24,15 +24,10 @@ namespace AlveZa.Example
             log.ForceWriteLogFile();
 
             var form = new LogForm();
-            EngineStandIn engine = null;
             if (Args.Mappings.ContainsKey("ENGINE"))
-            {
-                engine = new EngineStandIn(Args.Mappings["ENGINE"]);
-                form.SetAddress(engine.Address);
-            }
+                form.SetAddress("http://127.0.0.1:" + new EngineStandIn.Engine(Args.Mappings["ENGINE"]).Listen(0));
             form.DisplayForm(log);
             Application.Run(form);
-            engine?.Dispose();
         }
     }
 }

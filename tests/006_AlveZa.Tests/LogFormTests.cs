@@ -3,7 +3,6 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using AlveZa;
-using AlveZa.Example;
 using BeltadorMessaging;
 using Xunit;
 using static AlveZa.LogItem;
@@ -205,12 +204,9 @@ public class LogFormTests
         remote.AddLogItem("Remote entry", BeltadorEvents.CycleStartCompleted);
         remote.ForceWriteLogFile();
 
-        using (var engine = new EngineStandIn(station))
-        {
-            var form = Open(Ui.NewLog(), engine.Address);
-            Ui.Get<ToolStripMenuItem>(form, "mnuThisWeek").DropDownItems[0].PerformClick();
-            Assert.Equal(new[] { "Remote entry" }, Ui.Rows(form));
-        }
+        var form = Open(Ui.NewLog(), "http://127.0.0.1:" + new EngineStandIn.Engine(station).Listen(0));
+        Ui.Get<ToolStripMenuItem>(form, "mnuThisWeek").DropDownItems[0].PerformClick();
+        Assert.Equal(new[] { "Remote entry" }, Ui.Rows(form));
     }
 
     [Fact]

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Reflection;
 using System.Threading;
 using AlveZa;
-using AlveZa.Example;
 using AlveZa.Global;
 using AlveZa.Redirect;
 using Xunit;
@@ -117,11 +116,9 @@ public class LogTests
         log.AddLogItem("Remote run", BeltadorEvents.Startup);
         log.ForceWriteLogFile();
 
-        using (var engine = new EngineStandIn(station))
-        {
-            Assert.Equal(Path.GetFullPath(station), LoggingUtility.GetConfigurationDataPath(engine.Address));
-            Assert.Equal(new[] { LoggingUtility.GetOriginDateFromLogFileName(log.BaseFileName()) }, LoggingUtility.GetUniqueDates(engine.Address));
-        }
+        var address = "http://127.0.0.1:" + new EngineStandIn.Engine(station).Listen(0);
+        Assert.Equal(Path.GetFullPath(station), LoggingUtility.GetConfigurationDataPath(address));
+        Assert.Equal(new[] { LoggingUtility.GetOriginDateFromLogFileName(log.BaseFileName()) }, LoggingUtility.GetUniqueDates(address));
     }
 
     class Listener : IRedirectListener
