@@ -12,8 +12,9 @@ namespace LanneRex {
 
 		public FTDisplay() {
 			// The probe read yields "" only when the link fails.
+			FlowmeterTools.Open(9600);
 			if (new FlowDataItem("Read_Test", FlowmeterTools.ValueAddress, FlowmeterTools.ExpectedValue).Read().Equals("")) {
-				MessageBox.Show("No COM1 Detected!");
+				MessageBox.Show("No " + FlowmeterTools.PortName + " Detected!");
 				// Returning here skips InitializeComponent, so the form has no controls and
 				// _flowItems stays null.
 				Visible = false;
@@ -59,15 +60,15 @@ namespace LanneRex {
 					}
 				}).Start();
 			} else {
-				MessageBox.Show("Not Able to Connect to COM1");
+				MessageBox.Show("Not Able to Connect to " + FlowmeterTools.PortName);
 				// BeginInvoke defers Close until Load has returned.
 				BeginInvoke((MethodInvoker)Close);
 			}
 		}
 
 		/// <summary>
-		/// Parses every row's text back into a value: "true" or "false" becomes bool, anything else
-		/// ushort. Every row is rewritten, not only the edited one.
+		/// Parses every row's text back into a value: "true" or "false" becomes bool, a float row's
+		/// text float, anything else ushort. Every row is rewritten, not only the edited one.
 		/// </summary>
 		private void WriteAll() {
 			foreach(ListViewItem lvi in DataView.Items) {
@@ -77,7 +78,7 @@ namespace LanneRex {
 					if (s.Equals("true") || s.Equals("false")) {
 						value = bool.Parse(s);
 					} else {
-						value = Convert.ToUInt16(s);
+						value = fdi.DefaultValue is float ? (object) Convert.ToSingle(s) : Convert.ToUInt16(s);
 					}
 					fdi.Write(value);
 				}
@@ -100,7 +101,7 @@ namespace LanneRex {
 
 		/// <summary>
 		/// A bool row turns green when it matches its default and white is used for a matching
-		/// number. Any mismatch turns the row tomato.
+		/// number. Any mismatch, or a cell left empty by a failed read, turns the row tomato.
 		/// </summary>
 		private void SetColors() {
 			foreach(ListViewItem lvi in DataView.Items) {
@@ -111,8 +112,7 @@ namespace LanneRex {
 						value = bool.Parse(s);
 						lvi.BackColor = Convert.ToBoolean(fdi.DefaultValue).Equals(value) ? System.Drawing.Color.SeaGreen : System.Drawing.Color.Tomato;
 					} else {
-						value = Convert.ToUInt16(s);
-						lvi.BackColor = Convert.ToUInt16(fdi.DefaultValue).Equals(value) ? System.Drawing.Color.White : System.Drawing.Color.Tomato;
+						lvi.BackColor = double.TryParse(s, out double number) && Convert.ToDouble(fdi.DefaultValue).Equals(number) ? System.Drawing.Color.White : System.Drawing.Color.Tomato;
 					}
 
 				}

@@ -1,6 +1,7 @@
 using System;
 using Modbus.Device;
 using System.IO.Ports;
+using System.Net.Sockets;
 
 namespace LanneRex {
 	public static class FlowmeterTools {
@@ -20,15 +21,20 @@ namespace LanneRex {
 		public const ushort ExpectedMod = 1;
 		public const bool ExpectedCalibration = true;
 
+		/// <summary>
+		/// The port from the host's setting: a serial port name, or host:port of an RTU link over TCP.
+		/// </summary>
+		public static string PortName = "COM1";
 		public static SerialPort Port;
 		public static ModbusSerialMaster Mod;
 		
 		/// <summary>
-		/// Always uses COM1 at 8N1 and returns false if it cannot open. Port and Mod are shared
+		/// Uses PortName at 8N1 and returns false if it cannot open. Port and Mod are shared
 		/// statics used by every other method here.
 		/// </summary>
 		public static bool Open(int baud) {
-			Port = new SerialPort("COM1") {
+			string[] link = PortName.Split(':');
+			Port = new SerialPort(PortName) {
 				BaudRate = baud,
 				DataBits = 8,
 				Parity = Parity.None,
@@ -37,9 +43,13 @@ namespace LanneRex {
 				ReadTimeout = 500
 			};
 			try {
-				Port.Open();
-			} catch (Exception) { Console.Out.WriteLine("Could not open COM1!"); return false; }
-			Mod = ModbusSerialMaster.CreateRtu(Port);
+				if (link.Length == 2) {
+					Mod = ModbusSerialMaster.CreateRtu(new TcpClient(link[0], int.Parse(link[1])));
+				} else {
+					Port.Open();
+					Mod = ModbusSerialMaster.CreateRtu(Port);
+				}
+			} catch (Exception) { Console.Out.WriteLine("Could not open " + PortName + "!"); return false; }
 			Mod.Transport.ReadTimeout = 500;
 			Mod.Transport.WriteTimeout = 500;
 			return true;
@@ -55,11 +65,11 @@ namespace LanneRex {
 		}
 
 		/// <summary>
-		/// Reads input registers. With multiple set, it reads two consecutive registers, which
+		/// Reads holding registers, the ones WriteElement writes. With multiple set, it reads two consecutive registers, which
 		/// together hold one float.
 		/// </summary>
 		public static ushort[] ReadElement(ushort register, bool multiple = false) {
-			return Mod.ReadInputRegisters(SlaveId, register, (ushort)(multiple ? 2 : 1));
+			return Mod.ReadHoldingRegisters(SlaveId, register, (ushort)(multiple ? 2 : 1));
 		}
 
 		public static void WriteElement(ushort register, object data, bool multiple = false) {

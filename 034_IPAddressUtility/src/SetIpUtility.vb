@@ -56,6 +56,7 @@ Public Class SetIpUtility
         If ArgFail Then
             Me.Visible = False
             Me.Close()
+            Return
         End If
 
         ' In silent mode the form stays hidden and closes after applying the arguments.
@@ -63,6 +64,7 @@ Public Class SetIpUtility
             Me.Visible = False
             ChangeIPv4(IPV4_IP, IPV4_SUBNET, IPV4_GATEWAY, IPV4_CURRENTIPTOCHANGE)
             Me.Close()
+            Return
         End If
 
         LoadInfo()
@@ -73,7 +75,7 @@ Public Class SetIpUtility
     ''' </summary>
     ''' <param name="iptochange">If multiple adapters are present, this is the current adapter with ip address to change</param>
     Public Shared Function ChangeIPv4(ip As String, snet As String, gate As String, Optional iptochange As String = "") As Integer
-        ' Stops at the first invalid value, so an empty gateway also blocks the address change.
+        ' Stops at the first invalid value. An empty gateway is allowed and leaves the gateways unset.
         If Not ValidateAsIP(ip) Then
             Dim pM As New MessageDisplay("Update IP is not a valid IP address.", Theme.Themes.Error, ButtonType.Okay)
             Return 0
@@ -84,7 +86,7 @@ Public Class SetIpUtility
             Return 0
         End If
 
-        If Not ValidateAsIP(gate) Then
+        If gate <> "" AndAlso Not ValidateAsIP(gate) Then
             Dim pM As New MessageDisplay("Gateway IP is not a valid IP address.", Theme.Themes.Error, ButtonType.Okay)
             Return 0
         End If
@@ -137,7 +139,7 @@ Public Class SetIpUtility
                     newIP("IPAddress") = New String() {ip}
                     newIP("SubnetMask") = New String() {snet}
                     Mobject.InvokeMethod("EnableStatic", newIP, Nothing)
-                    Mobject.InvokeMethod("SetGateways", newGateway, Nothing)
+                    If gate <> "" Then Mobject.InvokeMethod("SetGateways", newGateway, Nothing)
 
                     Dim p As New MessageDisplay("Updated IPAddress", "Updated IPAddress, SubnetMask and Default Gateway!", Theme.Themes.Success, ButtonType.Okay)
                 Catch ex As Exception
@@ -173,7 +175,8 @@ Public Class SetIpUtility
                     Return False
                 End If
             Next
-            If asMask AndAlso Regex.IsMatch(bin, "^1+0+1+") Then Return False
+            ' A mask is a run of 1 bits followed only by 0 bits.
+            If asMask AndAlso Not Regex.IsMatch(bin, "^1*0*$") Then Return False
         Else
             Return False
         End If
