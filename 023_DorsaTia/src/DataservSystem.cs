@@ -574,6 +574,7 @@ namespace DorsaTia {
             // dtcTables is replaced before the read succeeds. Readers on other threads can see a
             // partly filled collection while the loop below runs.
             dtcTables = new AlveZa.FenbeTro.TableCollection();
+            CacheTables.Clear();
             DataSet dsTables = new DataSet();
             // The fixed schema is loaded before ReadXml so the column types (int, boolean,
             // dateTime and the defaults) come from it and are not inferred from the data.
@@ -600,7 +601,7 @@ namespace DorsaTia {
                     DataRow drCacheTable = dsTables.Tables["Table"].NewRow();
                     drCacheTable.ItemArray = (drTable.ItemArray.Clone()) as object[];
 
-                    drCacheTable.SetField("StorageType", AlveZa.FenbeTro.Table.DataStoreType.LocalSQLite);
+                    drCacheTable.SetField("StorageType", AlveZa.FenbeTro.Table.DataStoreType.SQLite);
                     // PathInFolder throws ArgumentException when the table name would resolve
                     // outside DataCache, for example "..\\x". That exception ends up in the catch
                     // below and drops the whole table list.
@@ -608,26 +609,24 @@ namespace DorsaTia {
                     if (!Directory.Exists(Path.Combine(CachePath, "DataCache"))) {
                         Directory.CreateDirectory(Path.Combine(CachePath, "DataCache"));
                     }
-                    drCacheTable.SetField("AppendMethod", AlveZa.FenbeTro.Table.AppendMethods.ReplaceIfChanged);
-                    drCacheTable.SetField("SchemaStyle", AlveZa.FenbeTro.Table.SchemaStyle.Undefined);
+                    drCacheTable.SetField("AppendMethod", AlveZa.FenbeTro.Table.AppendMethods.InsertCreateNew);
+                    drCacheTable.SetField("SchemaStyle", AlveZa.FenbeTro.Table.SchemaStyle.NotApplicable);
                     drCacheTable.SetField("CommandType", CommandType.Text);
                     AlveZa.FenbeTro.Table CacheTableDefs = new AlveZa.FenbeTro.Table(drCacheTable, drFields, drKeyFields);
-                    // Dictionary.Add throws on a duplicate name. A second call to
-                    // FetchTableDefinitions on the same instance fails here, because CacheTables
-                    // is never cleared, and that sets dtcTables to null. The schema's unique
-                    // constraint only prevents duplicates within a single file.
+                    // Dictionary.Add throws on a duplicate name within one read; the schema's
+                    // unique constraint already prevents duplicates within a single file.
                     CacheTables.Add(t.Name, CacheTableDefs);
-                    // StorageType was just set to LocalSQLite, so only that branch is reached from
+                    // StorageType was just set to SQLite, so only that branch is reached from
                     // here. The switch attaches the matching database interface to the cache
                     // definition.
                     switch (CacheTableDefs.StorageType) {
-                        case AlveZa.FenbeTro.Table.DataStoreType.LocalMSSQL:
-                            CacheTableDefs.Database = new AlveZa.FenbeTro.DataservSQLInterface(CacheTableDefs.ConnectionString);
-                            CacheTableDefs.StorageType = AlveZa.FenbeTro.Table.DataStoreType.LocalMSSQL;
+                        case AlveZa.FenbeTro.Table.DataStoreType.SQL:
+                            CacheTableDefs.Database = new AlveZa.FenbeTro.BeltadorSQLInterface(CacheTableDefs.ConnectionString);
+                            CacheTableDefs.StorageType = AlveZa.FenbeTro.Table.DataStoreType.SQL;
                             break;
-                        case AlveZa.FenbeTro.Table.DataStoreType.LocalSQLite:
-                            CacheTableDefs.Database = new AlveZa.FenbeTro.DataservSQLiteInterface(CacheTableDefs.ConnectionString);
-                            CacheTableDefs.StorageType = AlveZa.FenbeTro.Table.DataStoreType.LocalSQLite;
+                        case AlveZa.FenbeTro.Table.DataStoreType.SQLite:
+                            CacheTableDefs.Database = new AlveZa.FenbeTro.BeltadorSQLiteInterface(CacheTableDefs.ConnectionString);
+                            CacheTableDefs.StorageType = AlveZa.FenbeTro.Table.DataStoreType.SQLite;
                             break;
                         default:
                             throw new NotImplementedException("That storage type has not been implemented as a cachedatabase yet.");
@@ -748,7 +747,7 @@ namespace DorsaTia {
                     WebResponse wr = req.GetResponse();
 
                     DataSet dsData = new DataSet();
-                    using (XmlReader xmlreader = XmlReader.Create(wr.GetResponseStream()))
+                    using (XmlReader xmlreader = XmlReader.Create(wr.GetResponseStream(), new XmlReaderSettings { CloseInput = true }))
                     {
                         dsData.ReadXmlSchema(new StringReader(
                             S_DATASERV_RESPONSE));
@@ -777,9 +776,8 @@ namespace DorsaTia {
                         }
                     }
                     // Customizations are reloaded only on an offline-to-online edge, and before
-                    // SetField updates bOnline. LoadCustomizations adds into the existing
-                    // dictionary, so a name already present throws on Add. That exception reaches
-                    // the catch below and marks the system offline.
+                    // SetField updates bOnline. A failed load reaches the catch below and marks
+                    // the system offline.
                     if (!bOnline && bIsOnline) {
                         this.LoadCustomizations();
                     }
@@ -971,13 +969,13 @@ namespace DorsaTia {
                 DataSet cachedDS = null;
                 DataTable ExtractedData = null;
                 DataSet DSResult = null;
-                AlveZa.FenbeTro.DataservDatabase dsDB = null;
+                AlveZa.FenbeTro.FenbeTrobase dsDB = null;
 
-                //first, check the storage type, if LocalCache, just
+                //first, check the storage type, if XML (kept by the station), just
                 //aquire it in dataset form
-                if (T.StorageType == AlveZa.FenbeTro.Table.DataStoreType.LocalCache) {
+                if (T.StorageType == AlveZa.FenbeTro.Table.DataStoreType.XML) {
                     if (workingOffline) {
-                        // Offline, a LocalCache table is only re-read from its own .dat file. A
+                        // Offline, an XML table is only re-read from its own .dat file. A
                         // missing or corrupt file makes GetCachedData return null, and the
                         // dereference throws into the outer catch.
                         ExtractedData = GetCachedData(cacheLocation).Tables[0];
@@ -989,10 +987,10 @@ namespace DorsaTia {
                     }
                     this.PercentCached += fraction / 5;
                 }
-                //if (LocalMSSQL or LocalMYSQL), check to see if it matches with the
+                //if SQL, check to see if it matches with the
                 //existing collection of cached data, if not, pull the existing xml
                 //and see if theres an end date and isn't bad - then use it to populate the query
-                else if (T.StorageType == AlveZa.FenbeTro.Table.DataStoreType.LocalMSSQL) {
+                else if (T.StorageType == AlveZa.FenbeTro.Table.DataStoreType.SQL) {
                     debugMsg += "Checking Table " + T.Name + "\r\n";
                     // The cache file is read only the first time a table is seen. After that,
                     // LastCacheObject holds the incremental criteria, and cachedDS stays null.
@@ -1022,7 +1020,7 @@ namespace DorsaTia {
                             {
                                 sConnection = AlveZa.Global.Functions.CaseInsensitiveReplace(sConnection, "localhost", HostToRead);
                             }
-                            dsDB = new AlveZa.FenbeTro.DataservSQLInterface(sConnection);
+                            dsDB = new AlveZa.FenbeTro.BeltadorSQLInterface(sConnection);
                             if (dsDB.CanConnect(ref sError)) {
                                 dsSuccess = true;
                             }
@@ -1128,11 +1126,11 @@ namespace DorsaTia {
                     DSResult = cachedDS;
                     //big inefficiency here - need to think about this differently when transitioning to SQLite
                     if (DSResult != null && ExtractedData != null) {
-                        // ImportRow copies row by row, without key-based merging, so rows matched
-                        // again by the >= criteria are added twice.
-                        foreach (DataRow dr in ExtractedData.Rows)
-                            // This is the core of the inefficiency
-                            DSResult.Tables[0].ImportRow(dr);
+                        // Rows are merged on the table's key fields, so rows matched again by the
+                        // >= criteria replace their cached copies.
+                        DataTable cachedTable = DSResult.Tables[0];
+                        cachedTable.PrimaryKey = T.PrimaryKeyFields.Cast<AlveZa.FenbeTro.Field>().Select(f => cachedTable.Columns[f.Name]).ToArray();
+                        cachedTable.Merge(ExtractedData);
                     }
                 }
                 this.PercentCached += fraction / 5;
@@ -1179,7 +1177,7 @@ namespace DorsaTia {
                         AlveZa.FenbeTro.Table CacheTableDefs = CacheTables[T.Name];
 
                         // Check the local Table to see if it exists in the SQLite, and if not, create it.
-                        if (!(CacheTableDefs.Database.TableExists(CacheTableDefs)) && CacheTableDefs.AppendMethod == AlveZa.FenbeTro.Table.AppendMethods.ReplaceIfChanged) {
+                        if (!(CacheTableDefs.Database.TableExists(CacheTableDefs)) && CacheTableDefs.AppendMethod == AlveZa.FenbeTro.Table.AppendMethods.InsertCreateNew) {
                             CacheTableDefs.Database.CreateTable(CacheTableDefs);
                         }
                         this.PercentCached += (fraction / 5);
@@ -1208,7 +1206,7 @@ namespace DorsaTia {
                             int nRows = 1000;
                             string debugMsg = "";
                             AlveZa.FenbeTro.CriterionCollection cc = new AlveZa.FenbeTro.CriterionCollection();
-                            // Using >= includes the newest local row again. The ReplaceIfChanged
+                            // Using >= includes the newest local row again. The InsertCreateNew
                             // append method on the cache table is relied on to absorb that
                             // overlap.
                             cc.Add(new AlveZa.FenbeTro.Criterion(T.Fields[fieldName], AlveZa.FenbeTro.Criterion.CompareType.GreaterThanOrEqual, lastRow[fieldName]));
@@ -1441,20 +1439,21 @@ namespace DorsaTia {
         }
 
         /// <summary>
-        /// Adds every enabled customization by name. Nothing is cleared first, so calling it again
-        /// with overlapping names throws on Add. Reads always go to the server, never to the
-        /// offline cache.
+        /// Replaces the dictionary's contents with every enabled customization by name. Reads
+        /// always go to the server, never to the offline cache.
         /// </summary>
         private void LoadCustomizations() {
             if (_SystemCustomizations == null) {
                 _SystemCustomizations = new Dictionary<string, TelraNix.CustomizationItem>();
+            } else {
+                _SystemCustomizations.Clear();
             }
 
             DataSet CustomizationDS = AlveZa.Files.ReadDataSet(AlveZa.Files.CUSTOMIZATIONS, AlveZa.Files.GetSchema(AlveZa.Files.CUSTOMIZATIONS), "http://" + this.HostToRead + ":" + this.sListenPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%");
 
-            // Only a DataSet named Dataserv_Customization is accepted. Anything else leaves the
+            // Only a DataSet named Beltador_Customization is accepted. Anything else leaves the
             // dictionary empty, so every customization reports disabled.
-            if (CustomizationDS.DataSetName.Equals("Dataserv_Customization")) {
+            if (CustomizationDS.DataSetName.Equals("Beltador_Customization")) {
                 foreach (DataRow customDR in CustomizationDS.Tables["Customization"].Rows) {
                     if (Convert.ToBoolean(customDR["Enabled"]))//if true..
                     {

@@ -44,8 +44,8 @@ namespace DorsaTia
         /// Anything holding an earlier collection keeps the old instance.
         /// </summary>
         public NotifiableCollection<CalveVelSetting> EnvironmentItems { get; set; }
-        public NotifiableCollection<BeltadorSystem> Systems { get; set; }
-        public NotifiableCollection<BeltadorSystemGroup> SystemGroups { get; set; }
+        public NotifiableCollection<DataservSystem> Systems { get; set; }
+        public NotifiableCollection<DataservSystemGroup> SystemGroups { get; set; }
         public NotifiableCollection<Process> Processes { get; set; }
         public NotifiableCollection<RecipeToOutputMappingSystem> RecipeToOutputSystems { get; set; }
         public NotifiableCollection<RecipeGroup> RecipeGroups { get; set; }
@@ -165,14 +165,14 @@ namespace DorsaTia
 
         private void AddChangeEventHandlers()
         {
-            // Stations need no action because BeltadorSystem items here have no child collection
+            // Stations need no action because DataservSystem items here have no child collection
             // that is tracked.
             RegisterEvents(Systems, null);
 
-            RegisterEvents(SystemGroups, (BeltadorSystemGroup sysGroup) =>
+            RegisterEvents(SystemGroups, (DataservSystemGroup sysGroup) =>
             {
                 // Group member lists are only watched for add and remove. The members themselves
-                // are the same BeltadorSystem objects held in Systems and are already subscribed
+                // are the same DataservSystem objects held in Systems and are already subscribed
                 // there.
                 sysGroup.Systems.CollectionChanged += new CollectionChangedEventHandler(CollectionChanged);
             });
@@ -221,13 +221,13 @@ namespace DorsaTia
 
         /// <summary>
         /// Each check is a separate if, not else-if, so a sender that is an instance of more than
-        /// one listed type runs every matching handler. BeltadorSystem_Legacy_2_5 items reach
-        /// PropertyChanged_System through the BeltadorSystem check.
+        /// one listed type runs every matching handler. DataservSystem_Legacy_2_5 items reach
+        /// PropertyChanged_System through the DataservSystem check.
         /// </summary>
         private void PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            if (sender is BeltadorSystem) { PropertyChanged_System((BeltadorSystem)sender, e.PropertyName); }
-            if (sender is BeltadorSystemGroup) { PropertyChanged_SystemGroup((BeltadorSystemGroup)sender, e.PropertyName); }
+            if (sender is DataservSystem) { PropertyChanged_System((DataservSystem)sender, e.PropertyName); }
+            if (sender is DataservSystemGroup) { PropertyChanged_SystemGroup((DataservSystemGroup)sender, e.PropertyName); }
             if (sender is Process) { PropertyChanged_Process((Process)sender, e.PropertyName); }
             if (sender is ProcessSystem) { PropertyChanged_ProcessSystem((ProcessSystem)sender, e.PropertyName); }
             if (sender is RecipeGroup) { PropertyChanged_RecipeGroup((RecipeGroup)sender, e.PropertyName); }
@@ -282,7 +282,7 @@ namespace DorsaTia
         /// </summary>
         /// <param name="sys"></param>
         /// <param name="propname"></param>
-        private void PropertyChanged_System(BeltadorSystem sys, string propname)
+        private void PropertyChanged_System(DataservSystem sys, string propname)
         {
             // Online changes are never copied into the row and never cause a file write.
             if (propname == "Online")
@@ -323,7 +323,7 @@ namespace DorsaTia
         /// </summary>
         /// <param name="grp"></param>
         /// <param name="propname"></param>
-        private void PropertyChanged_SystemGroup(BeltadorSystemGroup grp, string propname)
+        private void PropertyChanged_SystemGroup(DataservSystemGroup grp, string propname)
         {
             DataSet previous = dsSystemGroups.Copy();
             // Only GroupName is mapped, and any other property change rewrites the file unchanged.
@@ -496,14 +496,14 @@ namespace DorsaTia
 
         /// <summary>
         /// Stations and group member lists share the type
-        /// NotifiableCollection&lt;BeltadorSystem&gt;, so both go to CollectionChanged_System,
+        /// NotifiableCollection&lt;DataservSystem&gt;, so both go to CollectionChanged_System,
         /// which tells them apart by reference against Systems. The other handlers receive either
         /// the changed item and event, or the sender when they need to find the owning parent.
         /// </summary>
         private void CollectionChanged(object sender, CollectionChangedEventArgs e)
         {
-            if (sender is NotifiableCollection<BeltadorSystem>) { CollectionChanged_System((NotifiableCollection<BeltadorSystem>)sender, e); }
-            if (sender is NotifiableCollection<BeltadorSystemGroup>) { CollectionChanged_SystemGroup((BeltadorSystemGroup)e.Data, e.Event); }
+            if (sender is NotifiableCollection<DataservSystem>) { CollectionChanged_System((NotifiableCollection<DataservSystem>)sender, e); }
+            if (sender is NotifiableCollection<DataservSystemGroup>) { CollectionChanged_SystemGroup((DataservSystemGroup)e.Data, e.Event); }
             if (sender is NotifiableCollection<RecipeGroup>) { CollectionChanged_RecipeGroup((RecipeGroup)e.Data, e.Event); }
             if (sender is NotifiableCollection<RecipeToOutputMappingSystem>) { CollectionChanged_RecipeToOutputMappingSystem((RecipeToOutputMappingSystem)e.Data, e.Event); }
 
@@ -572,11 +572,11 @@ namespace DorsaTia
         /// </summary>
         /// <param name="cSys"></param>
         /// <param name="e"></param>
-        private void CollectionChanged_System(NotifiableCollection<BeltadorSystem> cSys, CollectionChangedEventArgs e)
+        private void CollectionChanged_System(NotifiableCollection<DataservSystem> cSys, CollectionChangedEventArgs e)
         {
             // Handles both the master station list and every group's member list, which have the
             // same collection type.
-            BeltadorSystem sys = (BeltadorSystem)e.Data;
+            DataservSystem sys = (DataservSystem)e.Data;
 
             // systems collection
             if (cSys == Systems)
@@ -586,19 +586,19 @@ namespace DorsaTia
                 {
                     case CollectionChangedEventArgs.ChangeEvent.Add:
                         DataRow newRow = dsSystems.Tables["SYSTEM"].NewRow();
-                        newRow["Display"] = ((BeltadorSystem)e.Data).Display;
-                        newRow["HostName"] = ((BeltadorSystem)e.Data).HostName;
-                        newRow["SIQSerial"] = ((BeltadorSystem)e.Data).SerialNumber;
-                        newRow["IP"] = ((BeltadorSystem)e.Data).IP;
-                        newRow["ListenPort"] = ((BeltadorSystem)e.Data).ListenPort;
-                        newRow["SystemType"] = ((BeltadorSystem)e.Data).SystemType;
-                        newRow["Line"] = ((BeltadorSystem)e.Data).Line;
-                        newRow["GUID"] = ((BeltadorSystem)e.Data).GUID;
-                        newRow["Generation"] = ((BeltadorSystem)e.Data).Generation;
+                        newRow["Display"] = ((DataservSystem)e.Data).Display;
+                        newRow["HostName"] = ((DataservSystem)e.Data).HostName;
+                        newRow["SIQSerial"] = ((DataservSystem)e.Data).SerialNumber;
+                        newRow["IP"] = ((DataservSystem)e.Data).IP;
+                        newRow["ListenPort"] = ((DataservSystem)e.Data).ListenPort;
+                        newRow["SystemType"] = ((DataservSystem)e.Data).SystemType;
+                        newRow["Line"] = ((DataservSystem)e.Data).Line;
+                        newRow["GUID"] = ((DataservSystem)e.Data).GUID;
+                        newRow["Generation"] = ((DataservSystem)e.Data).Generation;
 
-                        ((BeltadorSystem)e.Data).DataRow = newRow;
+                        ((DataservSystem)e.Data).DataRow = newRow;
                         dsSystems.Tables["SYSTEM"].Rows.Add(newRow);
-                        ((BeltadorSystem)e.Data).PropertyChanged += new PropertyChangedEventHandler(PropertyChanged);
+                        ((DataservSystem)e.Data).PropertyChanged += new PropertyChangedEventHandler(PropertyChanged);
                         break;
                     // Removing a station also removes every reference to its GUID from groups,
                     // processes, recipe groups and recipe-to-output mappings.
@@ -608,7 +608,7 @@ namespace DorsaTia
                         var previousPS = dsProcesses.Copy();
                         var previousROMS = dsRecipeToOutputMappings.Copy();
                         var previousRG = dsRecipeGroups.Copy();
-                        foreach (BeltadorSystemGroup g in this.SystemGroups)
+                        foreach (DataservSystemGroup g in this.SystemGroups)
                         {
                             // Iterates backwards so that RemoveAt does not shift the items still
                             // to be visited. Every entry with the station's GUID is removed,
@@ -695,7 +695,7 @@ namespace DorsaTia
                 // Only the first group whose member list is the sender, found by reference, is
                 // updated.
                 var previousSystemGroup = dsSystemGroups.Copy();
-                foreach (BeltadorSystemGroup g in this.SystemGroups)
+                foreach (DataservSystemGroup g in this.SystemGroups)
                 {
                     if (g.Systems == cSys)
                     {
@@ -736,7 +736,7 @@ namespace DorsaTia
         /// </summary>
         /// <param name="sysG"></param>
         /// <param name="change"></param>
-        private void CollectionChanged_SystemGroup(BeltadorSystemGroup sysG, CollectionChangedEventArgs.ChangeEvent change)
+        private void CollectionChanged_SystemGroup(DataservSystemGroup sysG, CollectionChangedEventArgs.ChangeEvent change)
         {
             DataSet previous = dsSystemGroups.Copy();
             switch (change)
@@ -1154,18 +1154,18 @@ namespace DorsaTia
         /// Gets collection of systems
         /// </summary>
         /// <returns></returns>
-        private NotifiableCollection<BeltadorSystem> GetStationCollection()
+        private NotifiableCollection<DataservSystem> GetStationCollection()
         {
             LoadStations();
             Console.WriteLine(dsSystems.Tables[0].TableName);
-            NotifiableCollection<BeltadorSystem> sysList = new NotifiableCollection<BeltadorSystem>();
+            NotifiableCollection<DataservSystem> sysList = new NotifiableCollection<DataservSystem>();
             foreach (DataRow sysRow in dsSystems.Tables["SYSTEM"].Rows)
             {
-                BeltadorSystem sys = null;
+                DataservSystem sys = null;
 
-                // Generation 2 rows become BeltadorSystem_Legacy_2_5. A missing column, a null
+                // Generation 2 rows become DataservSystem_Legacy_2_5. A missing column, a null
                 // value, a non-integer value, 1 or any other number all give a plain
-                // BeltadorSystem.
+                // DataservSystem.
                 if (sysRow.Table.Columns.Contains("Generation") && sysRow["Generation"] != DBNull.Value)
                 {
                     object genObj = sysRow["Generation"];
@@ -1174,24 +1174,24 @@ namespace DorsaTia
                         switch ((Int32)genObj)
                         {
                             case 1:
-                                sys = new BeltadorSystem(sysRow, true);
+                                sys = new DataservSystem(sysRow, true);
                                 break;
                             case 2:
-                                sys = new BeltadorSystem_Legacy_2_5(sysRow);
+                                sys = new DataservSystem_Legacy_2_5(sysRow);
                                 break;
                             default:
-                                sys = new BeltadorSystem(sysRow, true);
+                                sys = new DataservSystem(sysRow, true);
                                 break;
                         }
                     }
                     else
                     {
-                        sys = new BeltadorSystem(sysRow, true);
+                        sys = new DataservSystem(sysRow, true);
                     }
                 }
                 else
                 {
-                    sys = new BeltadorSystem(sysRow, true);
+                    sys = new DataservSystem(sysRow, true);
                 }
 
                 sysList.Add(sys);
@@ -1228,7 +1228,7 @@ namespace DorsaTia
         /// </summary>
         private void VerifyStationFolders()
         {
-            foreach (BeltadorSystem sys in Systems)
+            foreach (DataservSystem sys in Systems)
             {
                 // One folder per station, named HostName_ListenPort, for example "press01_5000\".
                 // Existing folders are left as they are.
@@ -1245,13 +1245,13 @@ namespace DorsaTia
         /// Gets collection of groups and their members
         /// </summary>
         /// <returns></returns>
-        private NotifiableCollection<BeltadorSystemGroup> GetStationGroupCollection()
+        private NotifiableCollection<DataservSystemGroup> GetStationGroupCollection()
         {
             LoadStationGroups();
-            NotifiableCollection<BeltadorSystemGroup> groupList = new NotifiableCollection<BeltadorSystemGroup>();
+            NotifiableCollection<DataservSystemGroup> groupList = new NotifiableCollection<DataservSystemGroup>();
             foreach (DataRow groupRow in dsSystemGroups.Tables["GROUP"].Rows)
             {
-                NotifiableCollection<BeltadorSystem> systemList = new NotifiableCollection<BeltadorSystem>();
+                NotifiableCollection<DataservSystem> systemList = new NotifiableCollection<DataservSystem>();
                 // Member rows are joined to their group through the generated GROUP_Id. Each
                 // member GUID is looked up in Systems, so stations must be loaded first.
                 foreach (DataRow sysRow in dsSystemGroups.Tables["SYSTEM"].Select("GROUP_Id=" + groupRow["GROUP_Id"].ToString()))
@@ -1259,7 +1259,7 @@ namespace DorsaTia
                     systemList.Add(Systems[(string)sysRow["GUID"]]);
                 }
                 // A group's members are the same objects that are held in Systems, not copies.
-                groupList.Add(new BeltadorSystemGroup(groupRow, systemList));
+                groupList.Add(new DataservSystemGroup(groupRow, systemList));
             }
             return groupList;
         }

@@ -69,7 +69,7 @@ namespace DorsaTia
         /// These are public fields, not properties, so setting them raises no change notification.
         /// </summary>
         public DataCachingOperations CacheEvent;
-        public AlveZa.BeltadorData.Table BeltadorTable;
+        public AlveZa.FenbeTro.Table BeltadorTable;
     }
     /// <summary>
     /// CalveVelSetting 

@@ -499,6 +499,7 @@ namespace EngineStandIn
                 case 6: return text.StartsWith(operand, StringComparison.OrdinalIgnoreCase);
                 case 7: return text.EndsWith(operand, StringComparison.OrdinalIgnoreCase);
                 case 8: return operand.Split(',').Any(o => o.Trim().Trim('\'').Equals(text, StringComparison.OrdinalIgnoreCase));
+                case 9: return !(value is DBNull) && Compare(a) >= 0;
             }
             throw new NotSupportedException($"Compare type {compare} is not served.");
         }

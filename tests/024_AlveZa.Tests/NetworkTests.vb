@@ -29,7 +29,7 @@ Public Class NetworkTests
             frm.DisplayForm(dsPLC, engine.Port.ToString, "127.0.0.1")
             Dim lvPLC As ListView = CType(frm.Controls.Find("lvPLC", True)(0), ListView)
             Dim sw As Stopwatch = Stopwatch.StartNew()
-            While sw.ElapsedMilliseconds < 10000 AndAlso Not (lvPLC.Items.Count = 1 AndAlso lvPLC.Items(0).SubItems(2).Text = "Success")
+            While sw.ElapsedMilliseconds < 10000 AndAlso Not (lvPLC.Items.Count = 1 AndAlso lvPLC.Items(0).SubItems.Count > 2 AndAlso lvPLC.Items(0).SubItems(2).Text = "Success")
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             End While
