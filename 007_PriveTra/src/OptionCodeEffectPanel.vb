@@ -184,7 +184,7 @@ Public Class OptionCodeEffectPanel
 
     Private Sub LoadType()
         Dim dummytype As Global.PriveTra.PriveTra.modOptionCodes.EffectType
-        FillEnumCombo(TypeComboBox, dummytype, 1)
+        Functions.FillEnumCombo(TypeComboBox, dummytype, 1)
         'Add a type tooltip
         If (TypeToolTip IsNot Nothing) Then TypeToolTip.Dispose() : TypeToolTip = Nothing
         TypeToolTip = New ToolTip()

@@ -224,7 +224,7 @@ Public Class AdminFileUploadViewModel
                                    End SyncLock
                                Next
                            Catch ex As Exception
-                               Dim mdTemp As New BeltadorMessaging.MessageDisplay(String.Format("Error Loading Data. Message: {0}", ex.Message), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.OK, Nothing)
+                               Dim mdTemp As New BeltadorMessaging.MessageDisplay(String.Format("Error Loading Data. Message: {0}", ex.Message), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                            End Try
                        End Sub)
     End Sub

@@ -192,7 +192,7 @@ Partial Public Class WPF_BeltadorRecipeControl
         End If
     End Sub
 
-    Private Function ShowMessageBox(sMessage As String, sType As String, sTitle As String, iTextInputHeight As Integer, iTextInputWidth As Integer, iTextMaxLength As Integer) As System.Threading.Tasks.Task(Of MessageBoxResult)
+    Private Function ShowMessageBox(sMessage As String, sType As String, sTitle As String, Optional iTextInputHeight As Integer = 0, Optional iTextInputWidth As Integer = 0, Optional iTextMaxLength As Integer = 0) As System.Threading.Tasks.Task(Of MessageBoxResult)
         Dim txtMessage As TextBlock = LogicalTreeHelper.FindLogicalNode(Me.MessageBoxPane.AdornerContent, "AlertMessage")
 
         If TextEntryArea Is Nothing = False Then
@@ -464,7 +464,7 @@ Partial Public Class WPF_BeltadorRecipeControl
     Private Sub SaveKeyComponents()
         If Me.cKeyComponents Is Nothing = False Then
             If Me.cKeyComponents.Dirty Then
-                System.Threading.ThreadPool.QueueUserWorkItem(AddressOf gr)
+                System.Threading.ThreadPool.QueueUserWorkItem(Sub(o) Me.cKeyComponents.SaveKeyComponents(False))
             End If
         End If
     End Sub

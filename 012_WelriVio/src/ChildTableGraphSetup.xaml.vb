@@ -16,7 +16,7 @@ Public Class ChildTableGraphSetup
     ''' </summary>
     ''' <param name="dsOptions">This should be the dataset containg the GraphOptions and Series tables for the Graph Setup
     ''' </param>
-    Public Sub DisplayDialog(dsOptions As DataSet, tbl As AlveZa.BeltadorData.Table)
+    Public Sub DisplayDialog(dsOptions As DataSet, tbl As AlveZa.FenbeTro.Table)
         cboXColumn.ItemsSource = tbl.Fields
         cboYColumn.ItemsSource = tbl.Fields
         cboSortColumn.ItemsSource = tbl.Fields
@@ -73,7 +73,7 @@ Public Class ChildTableGraphSetup
 
             ' If no field name matches, the combo keeps whatever it had selected before.
             For i = 0 To cboXColumn.Items.Count - 1
-                If CType(cboXColumn.Items(i), AlveZa.BeltadorData.Field).Name = .Item("XCol") Then
+                If CType(cboXColumn.Items(i), AlveZa.FenbeTro.Field).Name = .Item("XCol") Then
                     cboXColumn.SelectedIndex = i
                     Exit For
                 End If
@@ -84,7 +84,7 @@ Public Class ChildTableGraphSetup
             chkPlotYAxis.IsChecked = .Item("PlotYAxis")
 
             For i = 0 To cboYColumn.Items.Count - 1
-                If CType(cboYColumn.Items(i), AlveZa.BeltadorData.Field).Name = .Item("yCol") Then
+                If CType(cboYColumn.Items(i), AlveZa.FenbeTro.Field).Name = .Item("yCol") Then
                     cboYColumn.SelectedIndex = i
                     Exit For
                 End If
@@ -92,7 +92,7 @@ Public Class ChildTableGraphSetup
 
 
             For i = 0 To cboSortColumn.Items.Count - 1
-                If CType(cboSortColumn.Items(i), AlveZa.BeltadorData.Field).Name = .Item("SortCol") Then
+                If CType(cboSortColumn.Items(i), AlveZa.FenbeTro.Field).Name = .Item("SortCol") Then
                     cboSortColumn.SelectedIndex = i
                     Exit For
                 End If
@@ -251,9 +251,9 @@ Public Class ChildTableGraphSetup
 
         ' Only the first series row is written, whichever series is selected.
         With dsGraphSetup.Tables("Series").Rows(0)
-            .Item("XCol") = CType(cboXColumn.SelectedItem, AlveZa.BeltadorData.Field).Name
-            .Item("YCol") = CType(cboYColumn.SelectedItem, AlveZa.BeltadorData.Field).Name
-            .Item("SortCol") = CType(cboSortColumn.SelectedItem, AlveZa.BeltadorData.Field).Name
+            .Item("XCol") = CType(cboXColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
+            .Item("YCol") = CType(cboYColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
+            .Item("SortCol") = CType(cboSortColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
             ' The item's Tag is "ASC" or "DESC", which matches the check in SetSeriesOptions.
             .Item("SortDir") = CType(cboSortDirection.SelectedItem, Controls.ComboBoxItem).Tag
             .Item("YScaleLogarithmic") = cboYAxisScaleType.SelectedIndex = 1

@@ -1,6 +1,6 @@
 Imports AlveZa.BeltadorLookup.Lookup
 Imports AlveZa.LanvoVo.Cycle
-Imports AlveZa.BeltadorData.Data
+Imports AlveZa.FenbeTro.Data
 Imports AlveZa.Global.Global
 Imports System.Data
 Imports System.Collections.ObjectModel

@@ -2,14 +2,14 @@ Imports System.Data
 
 Public Class DisplayTable
 	Public DataSet As DataSet
-	Public Table As AlveZa.BeltadorData.Table
+	Public Table As AlveZa.FenbeTro.Table
 
-	Public Sub New(ds As DataSet, tbl As AlveZa.BeltadorData.Table)
+	Public Sub New(ds As DataSet, tbl As AlveZa.FenbeTro.Table)
 		Me.DataSet = ds
 		Me.Table = tbl
 	End Sub
 
-	Public ReadOnly Property Columns As AlveZa.BeltadorData.FieldCollection
+	Public ReadOnly Property Columns As AlveZa.FenbeTro.FieldCollection
 		Get
 			Return Table.Fields
 		End Get

@@ -135,7 +135,7 @@ Public Class FileUploadModel
                                End SyncLock
                                Dim ResultData As New DataSet
                                ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, $"GET /GetDirectory?PATH={Me.OriginalRequest.RootPath}\{Me.OriginalRequest.StorageKey}", StringComparison.CurrentCulture)
-                               If ResultData.Tables.Contains("Response") AndAlso ResultData.Tables("Response").Rows.Count > 0 AndAlso ResultData.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+                               If ResultData.Tables.Contains("Response") AndAlso ResultData.Tables("Response").Rows.Count > 0 AndAlso ResultData.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                                    Dim Files As AlveZa.BeltadorFileCollection = AlveZa.Global.Functions.DeserializeFromBase64(ResultData.Tables("Response").Rows(0).Item("ObjectData"))
                                    For Each FFile As AlveZa.BeltaDorFile In Files
                                        SyncLock Me.ExistingFilesLock

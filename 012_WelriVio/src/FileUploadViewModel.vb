@@ -178,7 +178,7 @@ Public Class FileUploadViewModel
             End If
         End SyncLock
         If HasFiles Then
-            Dim md As New BeltadorMessaging.MessageDisplay("There are pending uploads, would you like to upload before exiting?", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Yes_No, Nothing)
+            Dim md As New BeltadorMessaging.MessageDisplay("There are pending uploads, would you like to upload before exiting?", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.YesNo, Nothing)
             If md.DialogResult = Forms.DialogResult.Yes Then
                 _fum.UploadAllStagedFiles()
             End If

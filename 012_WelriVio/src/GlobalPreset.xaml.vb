@@ -97,7 +97,7 @@ Public Class GlobalPreset
                 sUrl &= "&RecipeRevisionNumber=" & "++"
                 sUrl &= "&RecipeRevisionComment=" & sTheseComments
             End If
-            myData.ReadDataservEngineXML(sUrl)
+            myData.ReadBeltadorEngineXML(sUrl)
             If myData.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                 cboValue.Visibility = Visibility.Hidden
                 txtValue.Visibility = Visibility.Hidden
@@ -110,7 +110,7 @@ Public Class GlobalPreset
                     Dim sUrl2 As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
                     myData2 = New DataSet
                     myData2.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-                    myData2.ReadDataservEngineXML(sUrl2)
+                    myData2.ReadBeltadorEngineXML(sUrl2)
                     If myData2.Tables(0).Rows(0).Item("ResponseStatus") <> 1 Then
                         MsgBox("Failed to update Recipes for sister station '" & sis.Display & "' : " & myData2.Tables(0).Rows(0).Item("ObjectData") & "'")
                     End If

@@ -1,9 +1,9 @@
 Imports System.ComponentModel
 Imports System.Collections.ObjectModel
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports AlveZa.Global
 Imports WelriVio.BeltadorSPC
-Imports AlveZa.BeltadorData.BeltadorSPC
+Imports AlveZa.FenbeTro.BeltadorSPC
 Imports AlveZa.BeltadorSPC
 Imports System.Windows
 Imports DorsaTia
@@ -122,7 +122,7 @@ Public Class MonitorDisplayObject
                 Return sDesc
             End If
             sDesc = "Process: " & sProcessName & ", Stations: "
-            For Each sing As BeltadorSystem In myStations.Values
+            For Each sing As DataservSystem In myStations.Values
                 sDesc = sDesc & sing.Display + ", "
             Next
             ' This drops the trailing ", ". For example, "Process: P, Stations: A, B, " becomes
@@ -187,7 +187,7 @@ Public Class MonitorDisplayObject
 #Region "Private properties"
     Dim sProcessName As String
     Dim pProcess As DorsaTia.Process
-    Private myStations As Dictionary(Of String, BeltadorSystem)
+    Private myStations As Dictionary(Of String, DataservSystem)
     Private myMemberStations As New ObservableCollection(Of MonitorDisplayObject)
     ''' <summary>
     ''' The default range runs from one year before construction to one hour after it. It is fixed
@@ -214,7 +214,7 @@ Public Class MonitorDisplayObject
     ''' <summary>
     ''' theStations must not be Nothing. Its Count is read before anything else.
     ''' </summary>
-    Public Sub New(theStations As Dictionary(Of String, BeltadorSystem), pProcess As DorsaTia.Process, tfTimeFrame As SPCTimeFrame.SPCTimeFrameTypes, iUnitSkipTime As Integer, iDisplayType As MonitorDisplayTypes, Optional sProcessName As String = "")
+    Public Sub New(theStations As Dictionary(Of String, DataservSystem), pProcess As DorsaTia.Process, tfTimeFrame As SPCTimeFrame.SPCTimeFrameTypes, iUnitSkipTime As Integer, iDisplayType As MonitorDisplayTypes, Optional sProcessName As String = "")
         Me.sProcessName = sProcessName
         Me.pProcess = pProcess
         Me.TimeFrame = tfTimeFrame
@@ -228,8 +228,8 @@ Public Class MonitorDisplayObject
         Me.iUnitSkipTime = iUnitSkipTime
         ' If process display type, add member stations
         If iDisplayType = MonitorDisplayTypes.Process Then
-            For Each sing As BeltadorSystem In theStations.Values
-                Dim singStationCollction As New Dictionary(Of String, BeltadorSystem)
+            For Each sing As DataservSystem In theStations.Values
+                Dim singStationCollction As New Dictionary(Of String, DataservSystem)
                 singStationCollction.Add(sing.GUID, sing)
                 ' Each member is built as a Station display with a single station, so it adds no
                 ' members of its own. It also prompts for and loads its own station's files.
@@ -262,7 +262,7 @@ Public Class MonitorDisplayObject
     ''' Returns True only if all four configuration files were read and stored for this station. A
     ''' station that fails is still counted, and InitializeClass reports partial data.
     ''' </summary>
-    Private Function GetStationInfo(myStation As BeltadorSystem) As Task(Of Boolean)
+    Private Function GetStationInfo(myStation As DataservSystem) As Task(Of Boolean)
         ' The position of each file name must match the Case index below. That index picks both
         ' the schema to preload and the dictionary the result goes into.
         Dim sFiles = New String() {"OUTPUTMAPPING.XML", "CIRCUIT.XML", "TABLE.XML", "IDLOOKUPS.XML"}
@@ -340,7 +340,7 @@ Public Class MonitorDisplayObject
     ''' </summary>
     Private Async Sub InitializeClass()
         Dim bHasOfflineStations As Boolean = False
-        For Each station As BeltadorSystem In myStations.Values
+        For Each station As DataservSystem In myStations.Values
             If Not Await GetStationInfo(station) Then
                 bHasOfflineStations = True
             End If
@@ -371,7 +371,7 @@ Public Class MonitorDisplayObject
             Dim myTables As New Dictionary(Of String, DataTable)
             Dim fld1 As String = ""
             Dim PrimKey As String = ""
-            For Each sing As BeltadorSystem In myStations.Values
+            For Each sing As DataservSystem In myStations.Values
                 ' Processing stops at the first station without tables. No data from any station
                 ' is shown in that case.
                 If sing.Tables Is Nothing Then
@@ -387,7 +387,7 @@ Public Class MonitorDisplayObject
                     Exit Sub
                 End If
                 Dim myFld As Field = myTable.Fields(myTable.DateField)
-                Dim oCachedSystemTable As BeltadorSystem.CachedSystemDataTable = sing.SystemData(oMapping.OutputTable)
+                Dim oCachedSystemTable As DataservSystem.CachedSystemDataTable = sing.SystemData(oMapping.OutputTable)
                 ' Stations without valid cached data add no rows. PrimKey and fld1 end up taken
                 ' from the last station that had valid data.
                 If oCachedSystemTable.HasValidData Then
@@ -401,7 +401,7 @@ Public Class MonitorDisplayObject
                         newDT.Tables(sing.Tables(oMapping.OutputTable).DatabaseName).ImportRow(Row)
                     Next
                     'prepare the normalized result datatable for this table
-                    Dim normalizedTable As DataTable = AlveZa.BeltadorData.BeltadorSPC.Normalization.GetNormalizedDataTable(sing.Tables(oMapping.OutputTable), newDT.Tables(0))
+                    Dim normalizedTable As DataTable = AlveZa.FenbeTro.BeltadorSPC.Normalization.GetNormalizedDataTable(sing.Tables(oMapping.OutputTable), newDT.Tables(0))
                     myTables.Add(sing.GUID, normalizedTable)
                     PrimKey = oMapping.OutputTable
                     fld1 = sing.Tables(sing.Tables(oMapping.OutputTable).Name).CodeField

@@ -1,5 +1,5 @@
 Imports System.Data
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 
 ''' <summary>
 ''' Loads, once at construction, the recipe and output DataSets for every process that has an entry
@@ -7,7 +7,7 @@ Imports AlveZa.BeltadorData
 ''' </summary>
 Public Class SPCProcessEvaluationData
 
-    Private mySystem As DorsaTia.BeltadorSystem
+    Private mySystem As DorsaTia.DataservSystem
     Private allProcesses As DorsaTia.NotifiableCollection(Of DorsaTia.Process)
     Private sCurrentDirectory As String = ""
 
@@ -22,7 +22,7 @@ Public Class SPCProcessEvaluationData
 
 #End Region
 
-    Public Sub New(ByVal sys As DorsaTia.BeltadorSystem, ByVal PC As DorsaTia.NotifiableCollection(Of DorsaTia.Process))
+    Public Sub New(ByVal sys As DorsaTia.DataservSystem, ByVal PC As DorsaTia.NotifiableCollection(Of DorsaTia.Process))
         mySystem = sys
         allProcesses = DorsaTia.DorsaTia.GetInstance.Processes
         GetData()

@@ -415,7 +415,7 @@ Public Class WPF_BeltadorDocumentationControl
             UpdateProgressBar("Connection Opened Successfully...", 10)
             Dim ns As NetworkStream = TC.GetStream
             UpdateProgressBar("Building Command to Upload File...", 10)
-            Dim CommandString As String = "GET " & [Global].Functions.BeltadorEscapeUriString("/PutFile?File=" & DocStr & "&Path=" & RemoteDocumentDirectory) & " " & vbCrLf & vbCrLf
+            Dim CommandString As String = "GET " & [Global].Functions.DataservEscapeUriString("/PutFile?File=" & DocStr & "&Path=" & RemoteDocumentDirectory) & " " & vbCrLf & vbCrLf
             UpdateProgressBar("Converting to Byte Array...", 10)
             Dim WriteBytes() As Byte = System.Text.Encoding.UTF8.GetBytes(CommandString)
             UpdateProgressBar("Writing File to Remote...", 10)

@@ -10,7 +10,7 @@ Imports System.Windows.Media.Imaging
 Imports System.Xml
 Imports AlveZa.Global.Functions
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports System.Threading
 Imports System.Windows.Threading
 
@@ -38,13 +38,13 @@ Public Class WPF_BeltadorOutputControl
 
     Private sLayoutFilePath As String = ""
 
-    Private sysOfflineSystem As DorsaTia.BeltadorSystem
+    Private sysOfflineSystem As DorsaTia.DataservSystem
 
-    Public Property OfflineSystem As DorsaTia.BeltadorSystem
+    Public Property OfflineSystem As DorsaTia.DataservSystem
         Get
             Return sysOfflineSystem
         End Get
-        Set(value As DorsaTia.BeltadorSystem)
+        Set(value As DorsaTia.DataservSystem)
             sysOfflineSystem = value
         End Set
     End Property
@@ -1057,7 +1057,7 @@ Public Class WPF_BeltadorOutputControl
                 Dim urOpener As New Action(Of Object)(AddressOf ViewUnitReport)
                 Dim dsDirectory As New DataSet
                 ReadBeltadorEngineXML(dsDirectory, sDSEHost, CInt(sDSEPort), String.Format("GET /GetDirectory?PATH=%%SPECIAL::CONFIGURATIONDATAPATH%%AllFileTemplates\{0}", drParent(CurrentTable.SerialField)), 0)
-                If dsDirectory.Tables.Contains("Response") AndAlso dsDirectory.Tables("Response").Rows.Count > 0 AndAlso dsDirectory.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+                If dsDirectory.Tables.Contains("Response") AndAlso dsDirectory.Tables("Response").Rows.Count > 0 AndAlso dsDirectory.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                     Dim dsf As BeltadorFileCollection = DeserializeFromBase64(dsDirectory.Tables("Response").Rows(0).Item("ObjectData"))
                     For Each f As BeltaDorFile In dsf
                         Dim urmd As New AlveZa.Global.Models.UnitReportMetaData
@@ -1105,24 +1105,24 @@ Public Class WPF_BeltadorOutputControl
 
     Private Sub GetSystemStuff(drCircuit As DataRow, ByRef diDisplayItem As DetailDisplayItem)
         Dim critCycle As New CriterionCollection
-        critCycle.Add(New Criterion(myTables("Cycle").Fields("Cycle_ID"), Criterion.CompareType.EqualTo, drCircuit("Cycle_ID"), Nothing))
+        critCycle.Add(New Criterion(myTables("Cycle").Fields("Cycle_ID"), Criterion.CompareType.Equal, drCircuit("Cycle_ID"), Nothing))
         Dim sCycleCommand As String = "http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=Cycle&SortField=&SortDirection=ASC&RowsPerPage=-1&PageNumber=0&Criteria=" & Uri.EscapeDataString(SerializeToBase64(critCycle))
 
         Dim critCircuitPrinted As New CriterionCollection
-        critCircuitPrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source"), Criterion.CompareType.EqualTo, "Circuit", Nothing))
-        critCircuitPrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source_ID"), Criterion.CompareType.EqualTo, drCircuit("Circuit_ID"), Nothing))
+        critCircuitPrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source"), Criterion.CompareType.Equal, "Circuit", Nothing))
+        critCircuitPrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source_ID"), Criterion.CompareType.Equal, drCircuit("Circuit_ID"), Nothing))
         Dim sCircuitPrintedCommand As String = "http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=PrintedItem&SortField=&SortDirection=ASC&RowsPerPage=-1&PageNumber=0&Criteria=" & Uri.EscapeDataString(SerializeToBase64(critCircuitPrinted))
 
         Dim critCyclePrinted As New CriterionCollection
-        critCyclePrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source"), Criterion.CompareType.EqualTo, "Cycle", Nothing))
-        critCyclePrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source_ID"), Criterion.CompareType.EqualTo, drCircuit("Cycle_ID"), Nothing))
+        critCyclePrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source"), Criterion.CompareType.Equal, "Cycle", Nothing))
+        critCyclePrinted.Add(New Criterion(myTables("PrintedItem").Fields("Source_ID"), Criterion.CompareType.Equal, drCircuit("Cycle_ID"), Nothing))
         Dim sCyclePrintedCommand As String = "http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=PrintedItem&SortField=&SortDirection=ASC&RowsPerPage=-1&PageNumber=0&Criteria=" & Uri.EscapeDataString(SerializeToBase64(critCyclePrinted))
 
-        Dim dsCycle As DataSet = GetTableDataFromBeltadorEngine(sCycleCommand)
+        Dim dsCycle As DataSet = GetTableDataFromDataservEngine(sCycleCommand)
         MyProgressBar.Dispatcher.Invoke(New Action(AddressOf IncrementProgressBar))
-        Dim dsCircuitPrinted As DataSet = GetTableDataFromBeltadorEngine(sCircuitPrintedCommand)
+        Dim dsCircuitPrinted As DataSet = GetTableDataFromDataservEngine(sCircuitPrintedCommand)
         MyProgressBar.Dispatcher.Invoke(New Action(AddressOf IncrementProgressBar))
-        Dim dsCyclePrinted As DataSet = GetTableDataFromBeltadorEngine(sCyclePrintedCommand)
+        Dim dsCyclePrinted As DataSet = GetTableDataFromDataservEngine(sCyclePrintedCommand)
         MyProgressBar.Dispatcher.Invoke(New Action(AddressOf IncrementProgressBar))
 
         If Not dsCycle.Tables(0).Rows(0).Item("CloseDate") Is DBNull.Value Then diDisplayItem.CycleCloseDate = dsCycle.Tables(0).Rows(0).Item("CloseDate")
@@ -1141,7 +1141,7 @@ Public Class WPF_BeltadorOutputControl
         Try
             Dim dsScreens As New DataSet
             ReadBeltadorEngineXML(dsScreens, String.Format("http://{0}:{1}/GetDirectory?PATH=%%SPECIAL::CONFIGURATIONDATAPATH%%ScreenRequests\{2}", sDSEHost, sDSEPort, drCircuit("Circuit_ID")))
-            If dsScreens.Tables.Contains("Response") AndAlso dsScreens.Tables("Response").Rows.Count > 0 AndAlso dsScreens.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+            If dsScreens.Tables.Contains("Response") AndAlso dsScreens.Tables("Response").Rows.Count > 0 AndAlso dsScreens.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                 Dim dsf As BeltadorFileCollection = DeserializeFromBase64(CStr(dsScreens.Tables("Response").Rows(0).Item("ObjectData")))
                 For Each f As BeltaDorFile In dsf
                     If f.Name.EndsWith("png") Then diDisplayItem.EndofCycleScreenBytes.Add(f.FileBytes)
@@ -1156,9 +1156,9 @@ Public Class WPF_BeltadorOutputControl
         For i As Integer = 0 To myRelation.RelationFields.Count - 1
             Dim crField As Field = myTables(myRelation.ChildTable).Fields(myRelation.RelationFields(i).ChildField)
             Dim oValue As Object = drParent(myRelation.RelationFields(i).ParentField)
-            crit.Add(New Criterion(crField, Criterion.CompareType.EqualTo, oValue, Nothing))
+            crit.Add(New Criterion(crField, Criterion.CompareType.Equal, oValue, Nothing))
         Next
-        Return GetTableDataFromBeltadorEngine("http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=" & myRelation.ChildTable & "&SortField=&SortDirection=ASC&RowsPerPage=-1&PageNumber=0&Criteria=" & Uri.EscapeDataString(SerializeToBase64(crit)))
+        Return GetTableDataFromDataservEngine("http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=" & myRelation.ChildTable & "&SortField=&SortDirection=ASC&RowsPerPage=-1&PageNumber=0&Criteria=" & Uri.EscapeDataString(SerializeToBase64(crit)))
     End Function
 
     Private Function CreateGraph(dsGraphRows() As DataRow, dsGraphOptions As DataSet, parentRow As DataRow) As BitmapSource
@@ -1295,7 +1295,7 @@ Public Class WPF_BeltadorOutputControl
         Catch ex As Exception
         End Try
 
-        Dim dsData As DataSet = GetTableDataFromBeltadorEngine(sCommand)
+        Dim dsData As DataSet = GetTableDataFromDataservEngine(sCommand)
         If dsData IsNot Nothing Then SetGridData(dsData)
     End Sub
 
@@ -1496,7 +1496,7 @@ Public Class WPF_BeltadorOutputControl
             Dim imgSender As Image = DirectCast(DirectCast(DirectCast(sender, MenuItem).Parent, ContextMenu).PlacementTarget, Image)
             Dim bm As BitmapSource = DirectCast(imgSender.DataContext, BitmapSource)
             Dim tempPath = Path.Combine(Path.GetTempPath(), $"{Guid.NewGuid().ToString()}.png")
-            Using img = New Drawing.Bitmap(ConvertBitmapSourceToBitmap(bm))
+            Using img = New System.Drawing.Bitmap(ConvertBitmapSourceToBitmap(bm))
                 img.Save(tempPath)
             End Using
 
@@ -1548,7 +1548,7 @@ Public Class WPF_BeltadorOutputControl
             '  them in the active cell as Excel, Google Sheets, et. al. do.
             Clipboard.SetText(sb.ToString)
         Catch ex As Exception
-            Dim w As New BeltadorMessaging.MessageDisplay("Could not copy cells to clipboard.", ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.OK, Nothing)
+            Dim w As New BeltadorMessaging.MessageDisplay("Could not copy cells to clipboard.", ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
         End Try
     End Sub
 
@@ -1618,7 +1618,7 @@ Public Class WPF_BeltadorOutputControl
             Dim dsDSResponse = New DataSet()
             ReadBeltadorEngineXML(dsDSResponse, sDSEHost, CInt(sDSEPort), $"GET /GetFile?PATH={md.EnginePath}", 0)
 
-            If dsDSResponse.Tables.Contains("Response") AndAlso dsDSResponse.Tables("Response").Rows.Count > 0 AndAlso dsDSResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+            If dsDSResponse.Tables.Contains("Response") AndAlso dsDSResponse.Tables("Response").Rows.Count > 0 AndAlso dsDSResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                 Dim f As BeltaDorFile = DeserializeFromBase64(dsDSResponse.Tables("Response").Rows(0).Item("ObjectData"))
 
                 Dim sPreviewPath As String = System.AppDomain.CurrentDomain.BaseDirectory
@@ -1732,9 +1732,9 @@ Public Class WPF_BeltadorOutputControl
                 Dim sfOpener As New Action(Of Object)(AddressOf ViewFileUploadFile)
                 bAnyShow = True
 
-                Dim dsResponse As New Data.DataSet()
+                Dim dsResponse As New DataSet()
                 ReadBeltadorEngineXML(dsResponse, sDSEHost, CInt(sDSEPort), $"GET /GetDirectory?PATH={fuc.RootPath}\{dr.Item(fuc.HistoryKeyStatement)}", 0)
-                If dsResponse.Tables.Contains("Response") AndAlso dsResponse.Tables("Response").Rows.Count > 0 AndAlso dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+                If dsResponse.Tables.Contains("Response") AndAlso dsResponse.Tables("Response").Rows.Count > 0 AndAlso dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
 
                     Dim dsf As BeltadorFileCollection = DeserializeFromBase64(dsResponse.Tables("Response").Rows(0).Item("ObjectData"))
                     For Each f As BeltaDorFile In dsf
@@ -1773,12 +1773,12 @@ Public Class WPF_BeltadorOutputControl
         Dim fim As AlveZa.Global.Models.FileUploadFileMetaData = obj
 
 
-        Dim dsResponse As New Data.DataSet()
+        Dim dsResponse As New DataSet()
         Dim f As String = System.IO.Path.Combine(fim.EnginePath, fim.FileName)
         ReadBeltadorEngineXML(dsResponse, sDSEHost, CInt(sDSEPort), $"GET /GetFile?PATH={f}", 0)
 
         If dsResponse.Tables.Contains("Response") AndAlso dsResponse.Tables("Response").Rows.Count > 0 Then
-            If dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals(1) Then
+            If dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
 
                 Dim df As BeltaDorFile = DeserializeFromBase64(dsResponse.Tables("Response").Rows(0).Item("ObjectData"))
                 Dim sPreviewPath As String = sLayoutFilePath

@@ -6,7 +6,7 @@ Imports System.Windows.Threading
 Imports System.Xaml
 Imports LanvoVo
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports AlveZa.Extensions
 Imports AlveZa.Global
 Imports DorsaTia
@@ -14,7 +14,6 @@ Imports MelmeRel
 Partial Public Class WPF_BeltadorRecipeControl
     Inherits System.Windows.Controls.UserControl
 
-    Private Property cKeyComponents As WPF_KeyComponent_ByRecipe
     Public Sub SetData(ByVal sRecipeName As String, ByVal sUserName As String, Optional ByVal sHost As String = "", Optional ByVal sPort As String = "", Optional ByVal fParentForm As System.Windows.Forms.Form = Nothing)
         'Update the host and port if needed
         If sHost <> "" Then sDSEHost = sHost
@@ -69,7 +68,7 @@ Partial Public Class WPF_BeltadorRecipeControl
         Try
             dsSisterSchema.ReadXml(sSisterUrl)
             For Each drSister As DataRow In dsSisterSchema.Tables("SYSTEM").Rows
-                colSystems.Add(New BeltadorSystem(drSister, False))
+                colSystems.Add(New DataservSystem(drSister, False))
             Next
         Catch ex As Exception
 
@@ -102,7 +101,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                     '
                     Try
                         dsLayout.ReadXml(sLayoutUrl)
-                        If dsLayout.Tables(0).Rows(0).Item("ResponseStatus") = enumResponseType.Success Then
+                        If dsLayout.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success Then
                             Dim fXamlFile As BeltaDorFile = DeserializeFromBase64(dsLayout.Tables(0).Rows(0).Item("ObjectData"))
                             Dim oEncoding As New System.Text.UTF8Encoding
                             sGridXAML = oEncoding.GetString(fXamlFile.FileBytes)
@@ -113,7 +112,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                             Dim sSchemaXML As String = "<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"
                             dsRecipeData.ReadXmlSchema(New System.IO.StringReader(sSchemaXML))
                             dsRecipeData.ReadXml("http://" & sDSEHost & ":" & sDSEPort & "/GetData?Table=" & sRecipeTableName)
-                            If dsRecipeData.Tables(0).Rows(0).Item("ResponseStatus") = enumResponseType.Success Then
+                            If dsRecipeData.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success Then
                                 Try
                                     Dim dsData As DataSet = DeserializeCompressedObjectFromBase64(dsRecipeData.Tables(0).Rows(0).Item("ObjectData"))
                                     dtRecipe = dsData.Tables(0)
@@ -176,7 +175,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             Try
                 Dim dsWorkOrders = New DataSet
                 dsWorkOrders.ReadBeltadorEngineXML(sDSEHost, Convert.ToInt32(sDSEPort), "GET /WorkOrder?ACTION=LIST", 0)
-                If dsWorkOrders.Tables(0).Rows(0).Item("ResponseStatus") = enumResponseType.Success Then
+                If dsWorkOrders.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success Then
                     lWorkOrderIds = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of String))(dsWorkOrders.Tables(0).Rows(0).Item("ObjectData"))
                     lWorkOrderIds.Insert(0, "N/A")
                 End If

@@ -23,7 +23,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                     ''present a dialog to fill out comments for this item
                     If TextEntryArea Is Nothing Then
                         Dim rdgComments As RecipeRevisionNotes = New RecipeRevisionNotes() 'a custom window for capturing comments with the change
-                        AddHandler rdgComments.CommentsAccepted, AddressOf CommentsAccepted
+                        AddHandler rdgComments.CommentsAccepted, AddressOf CommentsFromPrompt
                         rdgComments.ShowWithUser(sCurrentUser)
                         ' DoEvents keeps messages flowing so the comments window stays usable
                         ' while this handler waits.

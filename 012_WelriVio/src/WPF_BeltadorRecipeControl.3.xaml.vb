@@ -8,7 +8,7 @@ Imports System.Windows.Threading
 Imports System.Xml
 Imports LanvoVo
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports Microsoft.Xaml.Behaviors
 Imports Newtonsoft.Json
 

@@ -10,7 +10,7 @@ Imports MeldeNor.SnifferTests.Recipe
 Imports LanvoVo
 Imports BeltadorData
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports CalveVel
 Imports BeltadorGlobal
 Imports TorveTro
@@ -381,7 +381,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                 dtRecipe.AcceptChanges()
                 Dispatcher.Invoke(Sub()
 
-                                      recipeList_SelectionChanged(Me, New SelectionChangedEventArgs(Selector.SelectionChangedEvent, New List(Of Object), New List(Of Object) From {drUpdateStub.Item(rcpRecipe.LookupField)}))
+                                      RecipeSelectionChanged(Me, New SelectionChangedEventArgs(Selector.SelectionChangedEvent, New List(Of Object), New List(Of Object) From {drUpdateStub.Item(rcpRecipe.LookupField)}))
 
                                   End Sub)
             Else 'Not a new record, however form still has tha table copy data so update it 
@@ -409,7 +409,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             Dim bSISOK As Boolean = False
             Dispatcher.Invoke(Sub()
 
-                                  bSISOK = Functions.GetReadOnlyMode
+                                  bSISOK = chkApplySister IsNot Nothing AndAlso chkApplySister.IsChecked = True
                               End Sub)
 
             If bSISOK Then
@@ -456,14 +456,14 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         Dim sCriteria As String = AlveZa.[Global].Functions.SerializeToBase64(New CriterionCollection From {
                                                                      New Criterion(dsTable.Fields(rcpRecipe.LookupField),
-                                                                                    Criterion.CompareType.Equals,
+                                                                                    Criterion.CompareType.Equal,
                                                                                     drSource.Item(rcpRecipe.LookupField),
                                                                                     Nothing)
                                                                     })
 
         Dim dt As DataTable = Nothing
 
-        For Each ds As BeltadorSystem In colSystems
+        For Each ds As DataservSystem In colSystems
             If ds.WorkingOffline Then Continue For
 
             'first read the current sister recipe
@@ -484,7 +484,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                 If CBool(ds2.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success) Then    '0=Fail, 1=Success
 
                     Try
-                        dt = CType(AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(ds2.Tables(0).Rows(0).Item("ObjectData")), Data.DataSet).Tables(0)
+                        dt = CType(AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(ds2.Tables(0).Rows(0).Item("ObjectData")), DataSet).Tables(0)
 
                     Catch ex As Exception
                         bSuccess = False
@@ -592,5 +592,32 @@ Partial Public Class WPF_BeltadorRecipeControl
 
     End Sub
 
+
+    ''' <summary>
+    ''' Set True on a lookup combo of the layout to leave its field out of a multi-model update.
+    ''' </summary>
+    Public Shared ReadOnly DescriptionProperty As DependencyProperty = DependencyProperty.RegisterAttached("Description", GetType(Boolean), GetType(WPF_BeltadorRecipeControl), New PropertyMetadata(False))
+    Public Shared Function GetDescription(ByVal element As DependencyObject) As Boolean
+        Return CBool(element.GetValue(DescriptionProperty))
+    End Function
+    Public Shared Sub SetDescription(ByVal element As DependencyObject, ByVal value As Boolean)
+        element.SetValue(DescriptionProperty, value)
+    End Sub
+
+    ''' <summary>
+    ''' Marks each sister system that does not answer a Status request as working offline, so
+    ''' UpdateSingleSisterRow skips it, and one that answers as online again.
+    ''' </summary>
+    Private Sub CheckSisterSystemStatus()
+        For Each ds As DataservSystem In colSystems
+            Dim dsStatus As New DataSet
+            Try
+                dsStatus.ReadBeltadorEngineXML(ds.HostToRead, CInt(ds.ListenPort), "GET /Status?Type=RECIPE", 5000)
+                ds.WorkingOffline = CInt(dsStatus.Tables(0).Rows(0).Item("ResponseStatus")) <> ResponseStatus.Success
+            Catch ex As Exception
+                ds.WorkingOffline = True
+            End Try
+        Next
+    End Sub
 
 End Class

@@ -1,6 +1,6 @@
 Imports MeldeNor
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports AlveZa.MeldeNor
 Imports LanvoVo
 Imports System.Windows
@@ -22,10 +22,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
 #Region "Private Fields"
 
-    Private Property snifferTestSelector As SnifferTestSelector
-    Private Property cKeyComponents As WPF_KeyComponent_ByRecipe
 
-    Private Property recipeList As ListBox
 
 #End Region
 
@@ -268,6 +265,14 @@ Partial Public Class WPF_BeltadorRecipeControl
             End Set
         End Property
         Private m_Element As Control
+
+        ''' <summary>
+        ''' True when the field's control is shown and enabled on the layout, so an empty value in it is
+        ''' an error; a hidden or disabled control needs no data.
+        ''' </summary>
+        Public Function CheckDataRequirement() As Boolean
+            Return Element.IsEnabled AndAlso Element.Visibility = Visibility.Visible
+        End Function
 
     End Class
 
@@ -610,7 +615,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                         ' so empty or non-numeric text raises an exception inside
                                         ' the Invoke. Limits are rounded to 6 decimals, e.g.
                                         ' "0.1234567" becomes 0.123457.
-                                        If c.Text < Math.Round(field.MinimumValue, 6) Then
+                                        If c.Text < Math.Round(CDbl(field.MinimumValue), 6) Then
                                             sTooltip = "Value less than lower limit"
                                             bReturn = False
                                         End If
@@ -618,7 +623,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                     If Not String.IsNullOrEmpty(field.MaximumValue) Then
                                         ' When the minimum is above the maximum, both checks can
                                         ' fail and the upper-limit message is the one kept.
-                                        If c.Text > Math.Round(field.MaximumValue, 6) Then
+                                        If c.Text > Math.Round(CDbl(field.MaximumValue), 6) Then
                                             sTooltip = "Value exceed upper limit"
                                             bReturn = False
                                         End If

@@ -1,4 +1,4 @@
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports System.Data.SqlClient
 Imports System.Xml
 Imports System.IO
@@ -16,7 +16,7 @@ Imports AlveZa.DorsaTia
 Imports WelriVio.CompareUtils
 Imports AlveZa.BeltadorLookup
 Imports AlveZa.BeltadorScanning
-Imports AlveZa.TelraNix
+Imports TelraNix
 Imports AlveZa.MeldeNor.SnifferTests.Recipe
 Imports AlveZa.PriveTra
 Imports System.Net
@@ -301,12 +301,12 @@ Partial Public Class WPF_BeltadorRecipeControl
         'A control is basically a cell in the display
         ''''''''''''''''''''''''''''''''''''''''''''
 
-        For Each tableCol As Data.DataColumn In dtRecipe.Columns
+        For Each tableCol As DataColumn In dtRecipe.Columns
             Try
                 ' Columns are matched to template elements by name. Each column has its own Try,
                 ' so one bad column does not stop the others.
                 Dim dfCtrl As Media.Visual = LogicalTreeHelper.FindLogicalNode(grdLoaded, tableCol.ColumnName)
-                Dim field As AlveZa.BeltadorData.Field = dsTable.Fields(tableCol.ColumnName)
+                Dim field As AlveZa.FenbeTro.Field = dsTable.Fields(tableCol.ColumnName)
                 ' A column with no control is skipped without warning when its field has a
                 ' non-empty default value.
                 If (dfCtrl Is Nothing AndAlso (Not field Is Nothing AndAlso Not String.IsNullOrEmpty(field.DefaultValue))) Then
@@ -337,4 +337,13 @@ Partial Public Class WPF_BeltadorRecipeControl
         Me.UpdateLayout()
 
     End Sub
+    ''' <summary>
+    ''' Opens the option code designer for the current model of this recipe's table.
+    ''' </summary>
+    Private Sub OptionCodeMenuItem_Click(sender As Object, e As RoutedEventArgs)
+        If drCurrent Is Nothing Then Exit Sub
+        Dim frmOptionCodes As New PriveTra.OptionCodeDesignerForm(drCurrent(rcpRecipe.LookupField).ToString, rcpRecipe.SourceTable, sDSEHost, CInt(sDSEPort))
+        frmOptionCodes.ShowDialog()
+    End Sub
+
 End Class

@@ -359,4 +359,20 @@ Partial Public Class WPF_BeltadorRecipeControl
 
 #End Region
 
+    ''' <summary>
+    ''' The revision notes window's accepted text becomes this change's comments (ending the save or
+    ''' delete wait on sTheseComments), and the window closes.
+    ''' </summary>
+    Private Sub CommentsFromPrompt(sender As Object, sComments As String)
+        sTheseComments = sComments
+        DirectCast(sender, Window).Close()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the current recipe's SnifferTest in the selector; an empty value selects no test (-1).
+    ''' </summary>
+    Private Sub SetSensorTestComboToLastTest()
+        snifferTestSelector.SelectedTestId = If(IsDBNull(drCurrent("SnifferTest")), -1, CLng(drCurrent("SnifferTest")))
+    End Sub
+
 End Class

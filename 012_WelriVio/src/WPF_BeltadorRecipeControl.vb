@@ -12,7 +12,6 @@ Partial Public Class WPF_BeltadorRecipeControl
     Inherits System.Windows.Controls.UserControl
 
     Private rcpRecipe As LanvoVo.Recipe
-    Private Property recipeList As System.Windows.Controls.ListBox
 
 #Region "recipe"
     ''' <summary>

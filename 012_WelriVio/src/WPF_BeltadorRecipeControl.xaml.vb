@@ -20,7 +20,7 @@ Partial Public Class WPF_BeltadorRecipeControl
     ''' </summary>
     Dim cblist As New ObservableCollection(Of String)
     Private dtRecipe As DataTable
-    Private dsTable As AlveZa.BeltadorData.Table
+    Private dsTable As AlveZa.FenbeTro.Table
     Private sGridXAML As String
     Private dlLookups As AlveZa.LookupListCollection
     ''' <summary>
@@ -101,6 +101,7 @@ Partial Public Class WPF_BeltadorRecipeControl
     Private dgLabel As System.Windows.Controls.Label
     Private WithEvents dgCombo As System.Windows.Controls.ComboBox
     Private bFormUpdating As Boolean = False
+    Private bBypassValidationInBuildX As Boolean = False
 
     Public Event InvisibilityDesired As InvisibilityDesiredEventHandler
 
@@ -111,7 +112,7 @@ Partial Public Class WPF_BeltadorRecipeControl
     Private sRecipeCopiedFrom As String = ""
     Private sTheseComments As String = ""
     Private chkApplySister As CheckBox
-    Private colSystems As New DorsaTia.NotifiableCollection(Of DorsaTia.BeltadorSystem)
+    Private colSystems As New DorsaTia.NotifiableCollection(Of DorsaTia.DataservSystem)
 
     Private WithEvents mnuPropagateToSisterSystems As MenuItem
 

@@ -2,8 +2,8 @@ Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Threading
-Imports AlveZa.BeltadorData
-Imports AlveZa.BeltadorData.BeltadorDataExtensions
+Imports AlveZa.FenbeTro
+Imports AlveZa.FenbeTro.BeltadorDataExtensions
 Imports LanvoVo
 Imports AlveZa.ValleTro
 Imports AlveZa.Global
@@ -24,7 +24,7 @@ Public Class WPF_KeyComponent_ByRecipe
     Private myDisplayRecipes As New Dictionary(Of String, DisplayRecipeCollection)
 
     Dim myRecipes As RecipeCollection
-    Dim myTables As AlveZa.BeltadorData.TableCollection
+    Dim myTables As AlveZa.FenbeTro.TableCollection
 
     Private dsKeyComponents As DataSet
     Private dsKeyComponents_Original As DataSet
@@ -808,7 +808,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
     End Sub
 
-    Private Async Function GetRecipeDataset(myTable As Table, myRecipe As Recipe) As Threading.Tasks.Task(Of DataSet)
+    Private Async Function GetRecipeDataset(myTable As Table, myRecipe As Recipe) As System.Threading.Tasks.Task(Of DataSet)
 
         Dim myDataSet = Await System.Threading.Tasks.Task(Of DataSet).Run(Function()
 
@@ -819,7 +819,7 @@ Public Class WPF_KeyComponent_ByRecipe
                                                                               ' The server is asked to sort rows ascending by the
                                                                               ' recipe's LookupField, which also supplies each
                                                                               ' entry's shown value.
-                                                                              Return modWPFGlobals.GetTableDataFromBeltadorEngine("http://" & Me.sHost & ":" & Me.sPort & "/GETDATA?Table=" & myTable.Name & "&SortField=" & myRecipe.LookupField & "&SortDirection=ASC")
+                                                                              Return modWPFGlobals.GetTableDataFromDataservEngine("http://" & Me.sHost & ":" & Me.sPort & "/GETDATA?Table=" & myTable.Name & "&SortField=" & myRecipe.LookupField & "&SortDirection=ASC")
 
                                                                           End Function)
 

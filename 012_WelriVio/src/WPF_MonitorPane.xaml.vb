@@ -41,11 +41,11 @@ Public Class WPF_MonitorPane
         If bManualDateChangeInProgress = False Then
             Dim cbo As TimeFrameDropdown = sender
             Dim monDisplayObject As MonitorDisplayObject = DataContext
-            ' TimeFrame is stored before the picker opens. It stays CustomRange even if no dates
+            ' TimeFrame is stored before the picker opens. It stays Custom even if no dates
             ' are chosen.
             monDisplayObject.TimeFrame = CType(cbo.SelectedValue, SPCTimeFrame).TimeFrameType
             Select Case CType(cbo.SelectedItem, SPCTimeFrame).TimeFrameType
-                Case Global.WelriVio.SPCTimeFrame.SPCTimeFrameTypes.CustomRange
+                Case Global.WelriVio.SPCTimeFrame.SPCTimeFrameTypes.Custom
                     Dim dlgPick As New AlveZa.DatePicker
                     AddHandler dlgPick.DatesChosen, Sub(senderL As Object, dtStartL As Date, dtStopL As Date)
                                                         UpdateDateRange(dtStartL, dtStopL)
@@ -69,7 +69,7 @@ Public Class WPF_MonitorPane
         myControl.StartDate = dtStart
         myControl.StopDate = dtStop
         If myControl.LoadingData = False Then
-            Threading.ThreadPool.QueueUserWorkItem(Sub() myControl.GetDataByRange())
+            System.Threading.ThreadPool.QueueUserWorkItem(Sub() myControl.GetDataByRange())
         End If
 
 
@@ -90,7 +90,7 @@ Public Class WPF_MonitorPane
         Dim displayObject As MonitorDisplayObject = DataContext
         ' Only non-SPC displays collapse the Pareto column, and this handler never widens it
         ' again.
-        If displayObject.DisplayType <> MonitorDisplayObject.DisplayTypes.SPC Then ParetoColumn.Width = New GridLength(0)
+        If displayObject.DisplayType <> MonitorDisplayObject.MonitorDisplayTypes.Process Then ParetoColumn.Width = New GridLength(0)
 
         Dim tfMonitor As SPCTimeFrame.SPCTimeFrameTypes = displayObject.TimeFrame
         For Each tf As SPCTimeFrame In SPCTimeFrame.Items
@@ -115,7 +115,7 @@ Public Class WPF_MonitorPane
         Dim sItem As New Size(gridItem.ActualWidth, gridItem.ActualHeight)
         ' Waits one second on a pool thread without blocking the UI. The code after the Await runs
         ' on the UI thread again, so the grid can be rendered there.
-        Await Task.Run(Sub() Threading.Thread.Sleep(1000))
+        Await Task.Run(Sub() System.Threading.Thread.Sleep(1000))
         ' At 96 DPI the bitmap's pixel size equals the grid's device-independent size.
         Dim bmp As New RenderTargetBitmap(CInt(gridItem.ActualWidth), CInt(gridItem.ActualHeight), 96, 96, PixelFormats.Default)
         bmp.Render(gridItem)

@@ -14,7 +14,7 @@ Module modWPFGlobals
         retVal = Nothing
         myData.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
         Try
-            myData.ReadDataservEngineXML(myGetDataCommand)
+            myData.ReadBeltadorEngineXML(myGetDataCommand)
             If myData.Tables("Response").Rows(0).Item("ResponseStatus") = 1 Then
                 If CBool(myData.Tables("Response").Rows(0).Item("ObjectCompressed")) Then
                     retVal = CType(Global.AlveZa.Global.Functions.DeserializeCompressedObjectFromBase64(CStr(myData.Tables("Response").Rows(0).Item("ObjectData"))), DataSet)

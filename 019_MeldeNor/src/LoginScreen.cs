@@ -12,7 +12,7 @@ using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
 using System.Threading.Tasks;
 using System.Windows.Forms;
-using BeltadorAnalytics;
+using DataservAnalytics;
 using MeldeNor.Utilities.Extensions;
 using TormeMex;
 using Math = System.Math;
@@ -426,9 +426,9 @@ namespace MeldeNor
             SecurityManager.SessionTypes responseCode = response.ResponseCode;
             string responseMessage = response.ResponseMessage;
             Console.Out.WriteLine(@"Security Session message: " + responseMessage);
-            // Both CONNECTED and NOT_CONNECTED go on to look the user up by name. All other codes
+            // Both Remote_Successful and Local go on to look the user up by name. All other codes
             // end in a warning.
-            if (responseCode == SecurityManager.SessionTypes.CONNECTED || responseCode == SecurityManager.SessionTypes.NOT_CONNECTED)
+            if (responseCode == SecurityManager.SessionTypes.Remote_Successful || responseCode == SecurityManager.SessionTypes.Local)
             {
                BeltadorUser user = SecurityManager.getInstance().GetUser(username, "");
                if (user == null)
@@ -470,7 +470,7 @@ namespace MeldeNor
                   Waiting = false;
                }
             }
-            else if (responseCode == SecurityManager.SessionTypes.AUTHENTICATION_FAILED && Regex.IsMatch(responseMessage, "username or password are incorrect.", RegexOptions.Compiled))
+            else if (responseCode == SecurityManager.SessionTypes.Remote_Failure && Regex.IsMatch(responseMessage, "username or password are incorrect.", RegexOptions.Compiled))
             {
                ShowWarning("Incorrect Username or Password.");
                Waiting = false;

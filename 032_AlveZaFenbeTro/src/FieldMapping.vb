@@ -154,6 +154,10 @@ End Class
         End Set
     End Property
 
+    ''' <summary>Optional limits of a numeric field (its MinimumValue/MaximumValue columns); Nothing when not set.</summary>
+    Public Property MinimumValue() As String
+    Public Property MaximumValue() As String
+
     Public Sub New(ByVal dr As DataRow)
         Me.sDisplay = dr("Display")
         Me.sName = dr("Name")
@@ -165,6 +169,8 @@ End Class
                 Me.sDefaultValue = dr("DefaultValue")
             End If
         End If
+        If dr.Table.Columns.Contains("MinimumValue") AndAlso Not IsDBNull(dr("MinimumValue")) Then MinimumValue = dr("MinimumValue")
+        If dr.Table.Columns.Contains("MaximumValue") AndAlso Not IsDBNull(dr("MaximumValue")) Then MaximumValue = dr("MaximumValue")
     End Sub
     Public Sub New()
         'Default Constructor

@@ -5,7 +5,7 @@ Imports System.Runtime.CompilerServices
 Imports System.Threading
 
 Imports TelraNix
-Imports BeltadorCommunications
+Imports AlveZa.Components.Communications
 Imports LanvoVo
 Imports AlveZa
 
@@ -58,8 +58,9 @@ Public Module modOptionCodes
                 Return retValImport
             End If
 
-            If UpdateRecipeWithOptionCodeEffects(ActiveOptionCodes, Model, incRecipe, Response) <> 1 Then
-                Return retValImport
+            retVal = UpdateRecipeWithOptionCodeEffects(ActiveOptionCodes, Model, incRecipe, Response)
+            If retVal <> 1 Then
+                Return retVal
             End If
 
         End If

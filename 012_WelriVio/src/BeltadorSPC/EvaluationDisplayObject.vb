@@ -22,7 +22,7 @@ Public Class EvaluationDisplayObject
     ''' <summary>
     ''' Supplies the host and port used to build the configuration URL.
     ''' </summary>
-    Private dsStation As DorsaTia.BeltadorSystem
+    Private dsStation As DorsaTia.DataservSystem
 
     Public Event PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
     Protected Overridable Sub OnPropertyChanged(propertyName As String)
@@ -43,7 +43,7 @@ Public Class EvaluationDisplayObject
     ''' Loading starts here but is not awaited, so the constructor returns before the DataSets are
     ''' filled.
     ''' </summary>
-    Public Sub New(st As DorsaTia.BeltadorSystem, dt As DataTable)
+    Public Sub New(st As DorsaTia.DataservSystem, dt As DataTable)
         dtOutput = dt
         dsStation = st
         Me.GetAllData()

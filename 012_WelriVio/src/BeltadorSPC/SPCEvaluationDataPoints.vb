@@ -33,7 +33,7 @@ Public Class SPCEvaluationDataPoints
     Private sMinRecipeField_Display As String
     Private sngUSL, sngLSL, sngUCL, sngLCL, sngAverage, sngVariance, sngStandardDeviation, sngCp, sngCpk As Single
     Private drRecipe As DataRow
-    Private thisStation As BeltadorSystem
+    Private thisStation As DataservSystem
     Private rofRelation As RecipeToOutputField = Nothing
     Private dtLastOutputData
 
@@ -163,7 +163,7 @@ Public Class SPCEvaluationDataPoints
     End Class
 
 
-    Public Sub New(stStation As BeltadorSystem, P As DorsaTia.Process, ROF As RecipeToOutputField, drRecipe As DataRow, processData As SPCProcessEvaluation_StationProcess)
+    Public Sub New(stStation As DataservSystem, P As DorsaTia.Process, ROF As RecipeToOutputField, drRecipe As DataRow, processData As SPCProcessEvaluation_StationProcess)
         ' thisProcessData must be set first. Both SetRecipeOutputRowInformation and the model
         ' lookup below read from it.
         thisProcessData = processData
@@ -527,10 +527,10 @@ Public Class SPCEvaluationDataPoints
         SetField(iRecords, 0, "Records")
 
     End Sub
-    Private Function GetRelevantResults(station As BeltadorSystem) As DataTable
+    Private Function GetRelevantResults(station As DataservSystem) As DataTable
         Dim dtReturn As DataTable = Nothing
 #Region "Get Overall Data Statistics"
-        Dim table As AlveZa.BeltadorData.Table = station.Tables(rofRelation.OutputTable)
+        Dim table As AlveZa.FenbeTro.Table = station.Tables(rofRelation.OutputTable)
         Dim sModelField As String = table.ModelField
         Dim sCodeField As String = table.CodeField
         ' The model number has its single quotes doubled so it stays one literal in the Select

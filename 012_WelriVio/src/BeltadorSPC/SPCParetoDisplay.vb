@@ -252,7 +252,7 @@ Public Class SPCParetoDisplay
         ' The bar series must stay first, because UpdateGraph reads Series(0) for the key.
         fgFlexGraph.Series.Add(gs)
         fgFlexGraph.Series.Add(gs2)
-        fgFlexGraph.XAxisType = XAxisType.Column
+        fgFlexGraph.XAxisType = XAxisType.Pareto
         fgFlexGraph.Size = szSize
         CompileParetoKey(dsPlot)
 

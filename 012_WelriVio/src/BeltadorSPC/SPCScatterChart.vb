@@ -16,9 +16,9 @@ Public Class SPCScatterChart
     Private szSize As Size = New Size(400, 200)
     Private sRelationDescription As String
 
-    Private dsStation As BeltadorSystem
+    Private dsStation As DataservSystem
 
-    Public ReadOnly Property Station() As BeltadorSystem
+    Public ReadOnly Property Station() As DataservSystem
         Get
             Return dsStation
         End Get
@@ -63,7 +63,7 @@ Public Class SPCScatterChart
         End Get
     End Property
 
-    Public Sub New(ByVal theStation As BeltadorSystem)
+    Public Sub New(ByVal theStation As DataservSystem)
         dsStation = theStation
     End Sub
 
@@ -102,7 +102,7 @@ Public Class SPCScatterChart
     Public Sub InitGraph()
         fgScatterPlot = New FlexGraph
         fgScatterPlot.XAxisLegend = "Units"
-        fgScatterPlot.XAxisType = XAxisType.Column
+        fgScatterPlot.XAxisType = XAxisType.Ordinal
         fgScatterPlot.Size = New Size(500, 200)
         Dim gsSeries As New GraphSeries()
         With gsSeries

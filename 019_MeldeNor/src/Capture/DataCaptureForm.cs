@@ -69,7 +69,7 @@ namespace MeldeNor.Capture
 
             foreach (FileInfo file in this.FileList)
             {
-                CaptureHeader.HeaderData header;
+                HeaderData header;
                 using (BinaryReader br = new BinaryReader(new FileStream(GetLocalHmiFilePath(file), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)))
                 {
                     header = CaptureHeader.ReadHeader(br);

@@ -4,7 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.IO;
 using System.Linq;
-using AlveZa.BeltadorData;
+using AlveZa.FenbeTro;
 using AlveZa.Components.Tags;
 using AlveZa.Redirect;
 

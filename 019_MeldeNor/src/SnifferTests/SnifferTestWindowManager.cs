@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows;
-using BeltadorAnalytics;
+using DataservAnalytics;
 using MeldeNor.SnifferTests.Ui;
 using AlveZa;
 using AlveZa.Components.Tags;

@@ -123,7 +123,7 @@ namespace MeldeNor.Video
                             new MessageDisplay("Could not start Recording.", 
                                 (string)dsGetStarted.Tables["Response"].Rows[0]["ObjectData"],
                                 Theme.Themes.Error,
-                                ButtonType.OK);
+                                ButtonType.Okay);
 
                             return;
                         }

@@ -1,4 +1,3 @@
-using MeldeNor.Design;
 
 namespace MeldeNor.Engine.ManualOperation
 {

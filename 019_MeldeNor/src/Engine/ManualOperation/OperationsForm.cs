@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using System.Xml.Serialization;
-using MeldeNor.Design;
 using MeldeNor.Properties;
 using AlveZa.Components.Tags;
 using File = System.IO.File;
@@ -368,7 +367,7 @@ namespace MeldeNor.Engine.ManualOperation
                     op.SpawnOperation = null;
                     var node = operationTree.Nodes.Find(operationName, true);
                     foreach(var n in node)
-                        operationTree.Nodes.Remove(n);
+                        n.Remove();
                 }
             }
         }

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using BeltadorCommunications;
+using AlveZa;
 
 namespace MeldeNor.Engine.ManualOperation
 {
@@ -37,8 +37,8 @@ namespace MeldeNor.Engine.ManualOperation
                 var prompt = new UIOperation {
                     Name = "QuickPrompt"+num,
                     Display = "QuickPrompt"+num,
-                    Type = ((int) OperationType.Read).ToString(),
-                    TriggerType = ((int) OperationTriggerType.Time).ToString()
+                    Type = ((int) OperationType.Prompt).ToString(),
+                    TriggerType = ((int) TriggerTypes.UserInitiated).ToString()
                 };
 
                 // The prompt finds this spawn only by name, through prompt.SpawnOperation below,
@@ -46,8 +46,8 @@ namespace MeldeNor.Engine.ManualOperation
                 var spawn = new UIOperation {
                     Name = "QuickSpawn"+num,
                     Display = "QuickSpawn"+num,
-                    Type = ((int) OperationType.Spawn).ToString(),
-                    TriggerType = ((int) OperationTriggerType.Spawn).ToString(),
+                    Type = ((int) OperationType.PLCWrite).ToString(),
+                    TriggerType = ((int) TriggerTypes.ParentOperation).ToString(),
                     OperationFields = new List<UIOperationField>(), WriteTags = new List<UIWriteTag>()
                 };
 
@@ -56,7 +56,7 @@ namespace MeldeNor.Engine.ManualOperation
                     Display = "QuickWriteOperation"+num,
                     Destination = textBox3.Text,
                     Parent = prompt,
-                    Direction = ((int) ReadPathDirection.Read).ToString(),
+                    Direction = ((int) OperationFieldDirection.Input).ToString(),
 
                     Source = textBox4.Text,
                     DataType = "System.Int32",
@@ -86,9 +86,9 @@ namespace MeldeNor.Engine.ManualOperation
                 var pathOp = new UIOperation {
                     Name = "QuickOperation"+num,
                     Display = "QuickOperation"+num,
-                    Type = ((int) OperationType.Spawn).ToString(),
+                    Type = ((int) OperationType.PLCWrite).ToString(),
                     Trigger = textBox1.Text,
-                    TriggerType = ((int) OperationTriggerType.Tag).ToString(), //Tag Event
+                    TriggerType = ((int) TriggerTypes.PLCValue).ToString(), //Tag Event
                     TriggerValue = textBox2.Text,
                     OperationFields = new List<UIOperationField>(),
                     WriteTags = new List<UIWriteTag>()
@@ -99,7 +99,7 @@ namespace MeldeNor.Engine.ManualOperation
                     Display = "QuickWriteOperation"+num,
                     Destination = textBox3.Text,
                     Parent = pathOp,
-                    Direction = ((int) ReadPathDirection.Write).ToString(),
+                    Direction = ((int) OperationFieldDirection.Output).ToString(),
                     Source = textBox4.Text,
                     DataType = "System.Int32",
                     Required = "True"

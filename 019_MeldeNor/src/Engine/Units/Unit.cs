@@ -60,8 +60,12 @@ namespace MeldeNor.Engine.Units
             List<Unit> units = new List<Unit>();
 
             //Get every class in this namespace
-            System.Reflection.Assembly.GetExecutingAssembly()
-              .GetTypes()
+            Type[] types;
+            try { types = System.Reflection.Assembly.GetExecutingAssembly().GetTypes(); }
+            // Where the WPF assemblies are missing (as under Mono) the classes built on them do not load;
+            // the unit classes still do.
+            catch (ReflectionTypeLoadException e) { types = e.Types.Where(t => t != null).ToArray(); }
+            types
               .Where(t => t.IsClass && t.Namespace == typeof(Unit).Namespace)
               .ToList()
               .ForEach(t =>

@@ -1,6 +1,5 @@
-using BeltadorData;
+using AlveZa;
 using AlveZa.Components.Tags;
-using BeltadorLog;
 using LiveCharts;
 using LiveCharts.Wpf;
 using System;
@@ -142,7 +141,7 @@ namespace MeldeNor.HMI.Calibration
             {
                 // Values are added in the same order as the date labels, so point i sits above
                 // label i.
-                kFactorValues.Add(record.KFactorNew);
+                kFactorValues.Add((double)record.KFactorNew);
                 // Charge difference is requested minus measured. Requested 100 and measured 98.5
                 // plot as 1.5.
                 kFactorDifferenceValues.Add((double)(record.Requested - record.Measured));

@@ -1,7 +1,7 @@
-using BeltadorData;
+using AlveZa;
 using AlveZa.Components;
 using AlveZa.Components.Tags;
-using BeltadorGlobal;
+using AlveZa.Global;
 using FontAwesome.Sharp;
 using System;
 using System.Collections.Generic;

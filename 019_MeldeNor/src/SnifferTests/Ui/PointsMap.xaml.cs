@@ -1,6 +1,6 @@
 using MeldeNor.SnifferTests.Ui.Utilities;
-using BeltadorData;
-using BeltadorGlobal;
+using AlveZa;
+using AlveZa.Global;
 
 using Microsoft.Win32;
 

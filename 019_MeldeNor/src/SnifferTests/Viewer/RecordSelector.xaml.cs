@@ -262,7 +262,7 @@ namespace MeldeNor.SnifferTests.Viewer
             var criteria = new DataservData.CriterionCollection();            
             if (days > 0)
             {
-                var startCriterion = new DataservData.Criterion(OutputTable.Fields[OutputTable.DateField], DataservData.Criterion.CompareType.GreaterThanOrEqualTo, DateTime.Now.Subtract(TimeSpan.FromDays(days)));
+                var startCriterion = new DataservData.Criterion(OutputTable.Fields[OutputTable.DateField], DataservData.Criterion.CompareType.GreaterThanOrEqual, DateTime.Now.Subtract(TimeSpan.FromDays(days)));
                 criteria.Add(startCriterion);
             }
 
@@ -274,7 +274,7 @@ namespace MeldeNor.SnifferTests.Viewer
 
             if ((CircuitId == -1) && (!string.IsNullOrEmpty(filterText)))
             {
-                var filterCriterion = new DataservData.Criterion(OutputTable.Fields[filterField], DataservData.Criterion.CompareType.SQLLike, filterText);
+                var filterCriterion = new DataservData.Criterion(OutputTable.Fields[filterField], DataservData.Criterion.CompareType.Contains, filterText);
                 criteria.Add(filterCriterion);
             }
 

@@ -10,7 +10,7 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media;
 using System.Xml;
-using AlveZa.BeltadorData;
+using AlveZa.FenbeTro;
 using AlveZa.Global;
 using MeldeNor.SnifferTests.Ui;
 using MeldeNor.SnifferTests.Ui.Utilities;

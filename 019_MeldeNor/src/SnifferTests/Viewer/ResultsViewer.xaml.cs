@@ -78,7 +78,7 @@ namespace MeldeNor.SnifferTests.Viewer
 
                 // Each sniffer row is paired with its own Field and KeyField rows through the
                 // generated Table_Id.
-                var validTables = tables.Where((DataRow dr) => { return (dr != null); }).Select((DataRow dr) => { return new AlveZa.BeltadorData.Table(dr, ds.Tables["Field"].Select("Table_Id=" + dr["Table_Id"]?.ToString()), ds.Tables["KeyField"].Select("Table_Id=" + dr["Table_Id"]?.ToString())); }).ToList();
+                var validTables = tables.Where((DataRow dr) => { return (dr != null); }).Select((DataRow dr) => { return new AlveZa.FenbeTro.Table(dr, ds.Tables["Field"].Select("Table_Id=" + dr["Table_Id"]?.ToString()), ds.Tables["KeyField"].Select("Table_Id=" + dr["Table_Id"]?.ToString())); }).ToList();
 
                 // Only the first sniffer table is used to find a relation. Single quotes are
                 // doubled for the Select filter, so O'Brien becomes 'O''Brien'.
@@ -92,7 +92,7 @@ namespace MeldeNor.SnifferTests.Viewer
 
                     // OutputTable is set only when a relation names this table as a child;
                     // otherwise it keeps its previous value.
-                    PART_Selector.OutputTable = new AlveZa.BeltadorData.Table(OutputTable[0], ds.Tables["Field"].Select("Table_Id=" + OutputTable[0]["Table_Id"]?.ToString()), ds.Tables["KeyField"].Select("Table_Id=" + OutputTable[0]["Table_Id"]?.ToString()));
+                    PART_Selector.OutputTable = new AlveZa.FenbeTro.Table(OutputTable[0], ds.Tables["Field"].Select("Table_Id=" + OutputTable[0]["Table_Id"]?.ToString()), ds.Tables["KeyField"].Select("Table_Id=" + OutputTable[0]["Table_Id"]?.ToString()));
                 }
 
 

@@ -161,7 +161,7 @@ namespace MeldeNor.SnifferTests.Ui.Contexts
             {
                 HandlePasteTest();
             }, (_) => Clipboard.ContainsText() &&
-                      SnifferTest.TryFromXml(Clipboard.GetText(), out _));
+                      SnifferTest.TryFromXml(Clipboard.GetText(), out var _));
 
 
             // Goes through the SelectedTest setter, so a clicked test that isn't in the repo

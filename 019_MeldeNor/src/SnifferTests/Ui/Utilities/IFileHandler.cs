@@ -10,5 +10,11 @@ namespace MeldeNor.SnifferTests.Ui.Utilities
         void WriteFile(string fileName, string content);
         void WriteFile(string fileName, byte[] content);
         BeltaDorFile GetFile(string fileName);
+        /// <summary>Takes in one file the engine sent.</summary>
+        void Process(BeltaDorFile file);
+        /// <summary>Takes in a set of files the engine sent.</summary>
+        void Process(BeltadorFileCollection files);
+        void RequestAllHMIFiles();
+        void RequestSpecificFile(string fileName);
     }
 } 
