@@ -1,0 +1,51 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Linq;
+using System.Windows.Forms;
+using MeldeNor.HMI.Calibration;
+using Xunit;
+
+/// <summary>The calibration tiles over FluidCalibration rows.</summary>
+public class CalibrationTests
+{
+    static DataTable FluidCalibration()
+    {
+        var table = new DataTable("FluidCalibration");
+        table.Columns.Add("Id", typeof(int));
+        table.Columns.Add("ToolNumber", typeof(int));
+        table.Columns.Add("Date", typeof(DateTime));
+        foreach (string c in new[] { "Requested", "Measured", "Displayed", "KFactorPrevious", "KFactorNew" })
+            table.Columns.Add(c, typeof(decimal));
+        table.Columns.Add("Operator", typeof(string));
+        table.Columns.Add("Comment", typeof(string));
+        table.Rows.Add(2, 1, new DateTime(2024, 3, 5), 100m, 98.5m, 99m, 1.02m, 1.05m, "op", "");
+        table.Rows.Add(1, 1, new DateTime(2024, 1, 9), 100m, 97m, 98m, 1.00m, 1.02m, "op", "");
+        return table;
+    }
+
+    [Fact]
+    public void ToolPanel_ShowsTheNewestRecord_AndHandsItselfToTheHistoryButton()
+    {
+        var records = FluidCalibration().Rows.Cast<DataRow>().Select(r => new CalibrationRecord(r)).ToList();
+        ToolPanel shown = null;
+        var tool = new ToolConfiguration("1", "Coolant meter");
+        using (var panel = new ToolPanel(tool, null, records, p => shown = p, p => { }))
+        {
+            Assert.Equal("K-Factor: 1.05", Support.Field<Label>(panel, "KfactorLabel").Text);
+            Assert.Equal("Date: 03/05/2024", Support.Field<Label>(panel, "LastCalibratedLabel").Text);
+            Support.Field<Button>(panel, "HistoryButton").PerformClick();
+            Assert.Same(panel, shown);
+        }
+        using (var empty = new ToolPanel(tool, null, new List<CalibrationRecord>(), p => { }, p => { }))
+            Assert.Equal("No Calibration Records Yet!", Support.Field<Label>(empty, "KfactorLabel").Text);
+    }
+
+    [Fact]
+    public void CalibrationRecord_NeedsEveryField()
+    {
+        var table = FluidCalibration();
+        table.Columns.Remove("Comment");
+        Assert.Throws<InvalidConstraintException>(() => new CalibrationRecord(table.Rows[0]));
+    }
+}

@@ -1,0 +1,75 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Serialization;
+using MeldeNor.Engine.ManualOperation;
+using Xunit;
+
+/// <summary>The manual-operation sequence editor on a ManualOperation.xml of one sequence.</summary>
+public class OperationsTests
+{
+    static string Copy()
+    {
+        string folder = Support.NewFolder();
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "ManualOperation.xml"), folder + "ManualOperation.xml");
+        return folder;
+    }
+
+    static UIOperationSequence Saved(string folder)
+    {
+        using (var reader = File.OpenText(folder + "ManualOperation.xml"))
+            return (UIOperationSequence)new XmlSerializer(typeof(UIOperationSequence)).Deserialize(reader);
+    }
+
+    [Fact]
+    public void RemovingASpawnedOperation_ClearsTheLinksToIt_AndSaveWritesTheFile()
+    {
+        string folder = Copy();
+        using (var form = new OperationsForm(folder))
+        {
+            form.Show();
+            var tree = Support.Field<TreeView>(form, "operationTree");
+            TreeNode sequence = tree.Nodes.Cast<TreeNode>().Single();
+            Assert.Equal("Fill -> Start", sequence.Text);
+            Assert.Equal(new[] { "Start filling (Start)", "Open valve (Valve)" }, sequence.Nodes.Cast<TreeNode>().Select(n => n.Text));
+            Assert.Equal("Spawn: Valve", sequence.Nodes[0].Nodes[0].Text);
+
+            tree.SelectedNode = sequence.Nodes[1];
+            Support.Field<ToolStripMenuItem>(form, "removeToolStripMenuItem").PerformClick();
+            Assert.Empty(tree.Nodes.Find("Valve", true));
+
+            Support.Field<Button>(form, "button1").PerformClick();
+        }
+        var operations = Saved(folder).Sequences.Single().Operations;
+        Assert.Equal("Start", operations.Single().Name);
+        Assert.Null(operations.Single().SpawnOperation);
+    }
+
+    [Fact]
+    public void QuickOperation_AddsAPromptAndTheOperationItSpawns()
+    {
+        string folder = Copy();
+        using (var form = new OperationsForm(folder))
+        {
+            form.Show();
+            using (Support.WhenShown<QuickCreate>(q =>
+            {
+                Support.Field<CheckBox>(q, "checkBox1").Checked = true;
+                Support.Field<TextBox>(q, "textBox3").Text = "TAGGROUP::Demo::TAG::Setpoint";
+                Support.Field<TextBox>(q, "textBox4").Text = "TAGGROUP::Demo::TAG::Counter";
+                Support.Field<Button>(q, "button1").PerformClick();
+            }))
+                Support.Field<ToolStripMenuItem>(form, "quickOperationToolStripMenuItem").PerformClick();
+            Support.Field<Button>(form, "button1").PerformClick();
+        }
+        UISequence quick = Saved(folder).Sequences[1];
+        UIOperation prompt = quick.Operations[0], spawn = quick.Operations[1];
+        Assert.StartsWith("QuickSequence", quick.Name);
+        Assert.Equal(spawn.Name, prompt.SpawnOperation.Name);
+        Assert.Equal(((int)OperationType.Prompt).ToString(), prompt.Type);
+        Assert.Equal(((int)TriggerTypes.ParentOperation).ToString(), spawn.TriggerType);
+        Assert.Equal("TAGGROUP::Demo::TAG::Counter", spawn.WriteTags.Single().Name);
+        Assert.Equal("TAGGROUP::Demo::TAG::Setpoint", spawn.OperationFields.Single().Destination);
+    }
+}

@@ -1,0 +1,40 @@
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using MeldeNor.Toasts;
+using MeldeNor.Video;
+using Xunit;
+
+/// <summary>The recording viewer of an engine: remote recording and the trigger list it keeps in Video.xml.</summary>
+public class VideoTests
+{
+    [Fact]
+    public void RemoteRecording_StartsAndStopsOnTheEngine_AndClosingSavesTheTriggers()
+    {
+        using (var engine = new EngineRun())
+        {
+            var triggers = new DataSet("Triggers");
+            triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
+            var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
+            viewer.Show();
+
+            Support.Field<Button>(viewer, "button1").PerformClick();
+            Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
+            Assert.Equal(System.Drawing.Color.Red, Support.Field<Label>(viewer, "label1").ForeColor);
+            Support.Field<Button>(viewer, "button2").PerformClick();
+            Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Stopped"));
+
+            Support.Field<ToolStripMenuItem>(viewer, "addToolStripMenuItem").PerformClick();
+            var list = Support.Field<ListView>(viewer, "TriggerView");
+            list.Items[0].Selected = true;
+            Support.Field<TextBox>(viewer, "textBox1").Text = "TAGGROUP::Demo::TAG::Record";
+            viewer.Close();
+
+            Support.PumpUntil(() => File.Exists(engine.Data + "Video.xml"));
+            var saved = new DataSet();
+            saved.ReadXml(engine.Data + "Video.xml");
+            Assert.Equal("TAGGROUP::Demo::TAG::Record", saved.Tables["Trigger"].Rows[0]["Tag"]);
+        }
+    }
+}
