@@ -199,6 +199,13 @@ Public Class SecurityManager
                               End Function)
     End Function
 
+    ''' <summary>
+    ''' Whether the logged-in user holds the permission, asking for a login as HasPermissions does.
+    ''' </summary>
+    Public Shared Function CheckLoggedInUsersAccess(permissionname As String) As Task(Of Boolean)
+        Return getInstance().HasPermissions(permissionname, Nothing)
+    End Function
+
     Public Sub PrepForBackupSecurityDB()
         SQLiteSecurityConnector.getInstance().PrepForBackup()
     End Sub

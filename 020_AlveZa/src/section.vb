@@ -282,6 +282,8 @@ End Class
         Prompt_PasswordYes_PasswordNo
         Prompt_Yes_PasswordNo
         Delay
+        DisplayScreen
+        RunSequence
     End Enum
     ''' <summary>
     ''' Loaded from integer row values, so member order must stay stable.
@@ -481,6 +483,7 @@ End Class
         Input
         Output
         HMI
+        [Set]
     End Enum
 End Class
 
@@ -532,6 +535,8 @@ End Class
         PasswordYes_No
         PasswordNo_Yes
         PasswordYes_PasswordNo
+        NONE
+        OK_CANCEL
     End Enum
 
 End Class
