@@ -12,7 +12,7 @@ public class CalibrationTests
     static DataTable FluidCalibration()
     {
         var table = new DataTable("FluidCalibration");
-        table.Columns.Add("Id", typeof(int));
+        table.Columns.Add("Id", typeof(long)); // as the engine's AdvancedFluidCalibration table holds it
         table.Columns.Add("ToolNumber", typeof(int));
         table.Columns.Add("Date", typeof(DateTime));
         foreach (string c in new[] { "Requested", "Measured", "Displayed", "KFactorPrevious", "KFactorNew" })
@@ -39,6 +39,28 @@ public class CalibrationTests
         }
         using (var empty = new ToolPanel(tool, null, new List<CalibrationRecord>(), p => { }, p => { }))
             Assert.Equal("No Calibration Records Yet!", Support.Field<Label>(empty, "KfactorLabel").Text);
+    }
+
+    [Fact]
+    public void FluidCalibration_ShowsAPanelPerTool_WithItsRecords()
+    {
+        string path = Support.NewFolder() + "FluidCalibration.xml";
+        using (var writer = new System.IO.StreamWriter(path)) // as the calibration administration saves it
+            new System.Xml.Serialization.XmlSerializer(typeof(List<ToolConfiguration>)).Serialize(writer,
+                new List<ToolConfiguration> { new ToolConfiguration("1", "Coolant meter"), new ToolConfiguration("2", "Oil meter") });
+        var file = new AlveZa.BeltaDorFile(path);
+        var data = new DataSet();
+        data.Tables.Add(FluidCalibration());
+        string asked = null;
+        using (var form = new FluidCalibration("127.0.0.1", "19336", file, null, (string command, ref string message) => { asked = command; return data; }))
+        {
+            form.Show();
+            var panels = form.Controls[0].Controls.OfType<ToolPanel>().ToList();
+            Assert.Equal(new[] { "Coolant meter", "Oil meter" }, panels.Select(p => Support.Field<Label>(p, "ToolNameLabel").Text));
+            Assert.Equal("K-Factor: 1.05", Support.Field<Label>(panels[0], "KfactorLabel").Text);
+            Assert.Equal("No Calibration Records Yet!", Support.Field<Label>(panels[1], "KfactorLabel").Text);
+            Assert.Equal("http://127.0.0.1:19336/GetData?Table=AdvancedFluidCalibration", asked);
+        }
     }
 
     [Fact]

@@ -66,6 +66,20 @@ public class SnifferTests
     }
 
     [Fact]
+    public void Inficon_GivesTheRunFromItsIGuideTags()
+    {
+        var tags = Support.Tags("Inficon_Station1", ("InficonIGuideCurrentPoint", "1"), ("InficonIGuideGlobalLevel", "3.5"),
+            ("InficonIGuideLeakRate_Point_1", "0.2"), ("InficonIGuideLeakRate_Point_2", "0.5"));
+        var test = Test(1, "Door", 3);
+
+        test.SetValuesAndIndexFromInficon(tags);
+        Assert.Equal(1, test.CurrentPointIndex);
+        Assert.Equal(0.5, test.CurrentActualRate);
+        Assert.Equal(3.5, test.CurrentGlobalLeakRate);
+        Assert.Equal(new[] { 0.2, 0.5, 0 }, test.Points.Select(p => Math.Round(p.ActualRate, 5)));
+    }
+
+    [Fact]
     public void OutputCache_GetsOneRecordFilePerPoint()
     {
         string folder = Support.NewFolder();

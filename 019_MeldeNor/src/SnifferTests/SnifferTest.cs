@@ -4,6 +4,7 @@ using System.ComponentModel;
 using System.IO;
 using System.Linq;
 using System.Xml.Serialization;
+using AlveZa.Components.Tags;
 
 namespace MeldeNor.SnifferTests
 {
@@ -127,6 +128,27 @@ namespace MeldeNor.SnifferTests
             {
                 test = null;
                 return false;
+            }
+        }
+
+        /// <summary>
+        /// Takes the run from an Inficon's I-Guide tags (its device fields), in the first tag group holding
+        /// InficonIGuideCurrentPoint: that count of points done is the index of the point being sniffed,
+        /// InficonIGuideLeakRate_Point_n (n from 1) is point n-1's rate and InficonIGuideGlobalLevel the global one.
+        /// </summary>
+        public void SetValuesAndIndexFromInficon(TagList tagList)
+        {
+            var group = tagList.TagGroups.Cast<TagGroup>().FirstOrDefault(g => g.Tags.Get("InficonIGuideCurrentPoint") != null);
+            if (group == null) return;
+            CurrentPointIndex = Convert.ToInt32(group.Tags.Get("InficonIGuideCurrentPoint").Value);
+            var global = group.Tags.Get("InficonIGuideGlobalLevel");
+            if (global != null) CurrentGlobalLeakRate = Convert.ToDouble(global.Value);
+            for (int i = 0; i < Points.Count; i++)
+            {
+                var rate = group.Tags.Get($"InficonIGuideLeakRate_Point_{i + 1}");
+                if (rate == null) continue;
+                Points[i].ActualRate = Convert.ToDouble(rate.Value);
+                if (i == CurrentPointIndex) CurrentActualRate = Points[i].ActualRate;
             }
         }
 

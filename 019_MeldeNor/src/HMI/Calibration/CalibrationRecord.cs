@@ -18,14 +18,14 @@ namespace MeldeNor.HMI.Calibration {
 
       /// <summary>
       /// Every public property needs a column with the same name, or the constructor throws. Values
-      /// are assigned unconverted, so a column type that differs from the property type, or DBNull,
-      /// makes SetValue throw.
+      /// are converted to the property type (the engine's table holds Id as Int64); DBNull in a
+      /// number or date column throws.
       /// </summary>
       public CalibrationRecord(DataRow dataRow) {
          foreach (PropertyInfo property in GetType().GetProperties()) {
             string propertyName = property.Name;
             if (dataRow.Table.Columns.Contains(propertyName)) {
-               property.SetValue(this, dataRow[propertyName]);
+               property.SetValue(this, Convert.ChangeType(dataRow[propertyName], property.PropertyType));
             } else {
                throw new System.Data.InvalidConstraintException($"There is no table field named {propertyName} in the FluidCalibration table.");
             }
