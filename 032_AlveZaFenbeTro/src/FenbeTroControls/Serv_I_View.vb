@@ -1065,7 +1065,7 @@ Public Class Serv_I_View
                 If thisConverter Is Nothing = False AndAlso thisConverter.IsValid(sender.text) Then
 
                     'test for range
-                    If mItem.Parent IsNot Nothing AndAlso mItem.Parent.Tag IsNot Nothing Then
+                    If mItem.Parent IsNot Nothing AndAlso TypeOf mItem.Parent.Tag Is DataRow Then
                         Dim ht As DataRow = CType(mItem.Parent.Tag, DataRow)
                         ' The range applies only when the parent's Tag is a DataRow with both
                         ' RangeValidationMin and RangeValidationMax present and non-null. The

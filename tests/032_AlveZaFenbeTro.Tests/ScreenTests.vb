@@ -1,0 +1,162 @@
+Imports System.IO
+Imports AlveZa.FenbeTro.FenbeTroControls
+Imports Xunit
+
+Public Class ScreenTests
+    Private Shared Function StoredModels(dir As String) As String()
+        Dim ds As New DataSet
+        ds.ReadXml(dir & "Part.xml")
+        Return ds.Tables("Part").AsEnumerable.Select(Function(r) CStr(r("Serial")) & "=" & CStr(r("Model"))).ToArray
+    End Function
+
+    <Fact>
+    Public Sub TableDisplay_BrowsesEditsAndDeletesARemoteTable()
+        Dim dir As String = EngineData()
+        Dim list As New ListSystemTables
+        list.DisplayForm(EngineSystem())
+        Dim lvTables As ListView = Part(Of ListView)(list, "lvTables")
+        Assert.Equal("Part", lvTables.Items(0).Text)
+        lvTables.Items(0).Selected = True
+        Part(Of Button)(list, "cmdOpen").PerformClick()
+        Dim display As DataServTableDisplay = Application.OpenForms.OfType(Of DataServTableDisplay).Single()
+
+        Part(Of Button)(display, "cmdLoad").PerformClick()
+        Dim lvData As ListView = Part(Of ListView)(display, "lvData")
+        ' Sorted on the table's date field, newest first.
+        Assert.Equal({"2", "1"}, lvData.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+
+        lvData.Items(0).Selected = True
+        Part(Of ToolStripMenuItem)(display, "mnuListEdit").PerformClick()
+        Dim siv As Serv_I_View = Part(Of Serv_I_View)(display, "sivData")
+        Assert.True(siv.Visible)
+        ' A cell's text is checked against its field's type.
+        Dim weight As Serv_I_View_Subitem = siv.Items("Weight").SubItems(1)
+        weight.Text = "heavy"
+        Assert.True(weight.InError)
+        weight.Text = "3"
+        Assert.False(weight.InError)
+        siv.Items("Model").SubItems(1).Text = "M9"
+        Dim shown As List(Of String) = AnswerDialogs(Sub() Part(Of Button)(display, "cmdSaveChanges").PerformClick())
+        Assert.Contains(shown, Function(s) s.StartsWith("Database Update Complete"))
+        Assert.Equal({"S1=M1", "S2=M9"}, StoredModels(dir))
+
+        Part(Of Button)(display, "cmdBackToEdit").PerformClick()
+        lvData.Items(1).Selected = True
+        AnswerDialogs(Sub() Part(Of ToolStripMenuItem)(display, "mnuListDelete").PerformClick())
+        Assert.Equal({"S2=M9"}, StoredModels(dir))
+        display.Close()
+        list.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Viewer_ListsSystemsAndSavesANewOne()
+        Dim dir As String = NewFolder()
+        File.Copy(DataFolder & "System.xml", dir & "System.xml")
+        Dim viewer As New FenbeTroViewer
+        viewer.DisplayForm(dir)
+        Dim systems As ToolStripMenuItem = Part(Of ToolStripMenuItem)(viewer, "mnuSystems")
+        Assert.Equal({"Add New...", "Engine stand-in"}, systems.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+
+        AnswerDialogs(
+            Sub() Part(Of ToolStripMenuItem)(viewer, "mnuNewSystem").PerformClick(),
+            Function(f)
+                If TypeOf f IsNot SystemForm Then Return False
+                Part(Of TextBox)(f, "txtDisplay").Text = "Line 2"
+                Part(Of TextBox)(f, "txtHostName").Text = "line2"
+                f.BeginInvoke(New Action(AddressOf Part(Of Button)(f, "cmdSave").PerformClick))
+                Return True
+            End Function)
+        Assert.Equal("Line 2", systems.DropDownItems(2).Text)
+        Dim saved As New DataSet
+        saved.ReadXml(dir & "System.xml")
+        Assert.Equal({"Engine stand-in", "Line 2"}, saved.Tables("SYSTEM").AsEnumerable.Select(Function(r) CStr(r("Display"))))
+        viewer.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TableDisplay_LoadsAPageOfTheRowsTheSearchFormSelects()
+        EngineData()
+        Dim ds As DataSet = TableSet()
+        Dim dr As DataRow = ds.Tables("Table").Select("Name='Part'")(0)
+        Dim lookups As New DataSet
+        lookups.ReadXml(DataFolder & "IDLookups.xml")
+        Dim display As New DataServTableDisplay
+        display.Show(EngineSystem(), dr, dr.GetChildRows("Table_Field"), dr.GetChildRows("Table_KeyField"), lookups)
+
+        AnswerDialogs(Sub() Part(Of ToolStripMenuItem)(display, "mnuShowCriteria").PerformClick(),
+                      Function(f)
+                          If TypeOf f IsNot SearchForm Then Return False
+                          f.BeginInvoke(Sub()
+                                            Dim fields As ComboBox = Part(Of ComboBox)(f, "cboField")
+                                            fields.SelectedItem = fields.Items.Cast(Of ObjectComboItem).Single(Function(i) i.Display = "Serial Number")
+                                            Part(Of TextBox)(f, "txtSearch").Text = "S2"
+                                            Part(Of Button)(f, "cmdAddText").PerformClick()
+                                            Part(Of Button)(f, "cmdSearch").PerformClick()
+                                            f.Close()
+                                        End Sub)
+                          Return True
+                      End Function)
+        Part(Of ToolStripMenuItem)(display, "mnuCriteria").PerformClick()
+        Part(Of ToolStripMenuItem)(display, "mnuPageData").PerformClick()
+        Part(Of Button)(display, "cmdLoad").PerformClick()
+        Assert.Equal({"2"}, Part(Of ListView)(display, "lvData").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Assert.Equal("Page 1 of 1", Part(Of Label)(display, "lblDisplayPos").Text)
+        display.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnnotationForm_WritesANoteOnTheSelectedRow()
+        Dim dir As String = EngineData()
+        Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier") With {.AnnotationSourceTablefield = "SourceTable"}
+        AnswerDialogs(Sub() BeltadorTableAnnotationForm.ShowTableAnnotationForm("127.0.0.1", "19336", anno),
+                      Function(f)
+                          If TypeOf f IsNot BeltadorTableAnnotationForm Then Return False
+                          Dim rows As ListView = Part(Of ListView)(f, "SourceListView")
+                          Dim saved As Boolean = False
+                          Dim steps As Action = Nothing
+                          ' Waits for the rows, notes the row S2 and saves, then waits for the saved note and the refreshed list.
+                          steps = Sub()
+                                      Threading.Thread.Sleep(20)
+                                      If Not saved AndAlso rows.Items.Count > 0 Then
+                                          rows.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "S2").Selected = True
+                                          Part(Of TextBox)(f, "NoteTB").Text = "checked twice"
+                                          Part(Of TextBox)(f, "UserTB").Text = "op7"
+                                          Part(Of Button)(f, "MetroButton1").PerformClick()
+                                          saved = True
+                                      ElseIf saved AndAlso File.Exists(dir & "PartNote.xml") AndAlso rows.Items.Count > 0 AndAlso rows.SelectedItems.Count = 0 Then
+                                          f.Close()
+                                          Return
+                                      End If
+                                      f.BeginInvoke(steps)
+                                  End Sub
+                          f.BeginInvoke(steps)
+                          Return True
+                      End Function)
+        Dim notes As New DataSet
+        notes.ReadXml(dir & "PartNote.xml")
+        Dim note As DataRow = notes.Tables("PartNote").Rows.Cast(Of DataRow).Single()
+        Assert.Equal({"Part", "checked twice", "op7", "PartNotes", "S2"}, {"SourceTable", "Note", "User", "TableAnnotationName", "SourceIdentifier"}.Select(Function(c) CStr(note(c))))
+    End Sub
+
+    <Fact>
+    Public Sub XmlDiscovery_ScansAFileAndHandsOnTheChosenTable()
+        Dim picked As DataTable = Nothing
+        Dim pickedFile As String = Nothing
+        Dim discovery As New XMLDiscovery
+        AddHandler discovery.TableSelected, Sub(dt, file, schema)
+                                                picked = dt
+                                                pickedFile = file
+                                            End Sub
+        discovery.Show()
+        Part(Of TextBox)(discovery, "txtDataFile").Text = DataFolder & "Part.xml"
+        Part(Of ComboBox)(discovery, "ComboBox1").SelectedIndex = 1
+        Part(Of Button)(discovery, "cmdScan").PerformClick()
+        Dim tables As ListView = Part(Of ListView)(discovery, "lvTable")
+        Assert.Equal({"Part"}, tables.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        tables.Items(0).Selected = True
+        Part(Of Button)(discovery, "cmdSelectTable").PerformClick()
+        Assert.Equal(2, picked.Rows.Count)
+        Assert.Equal(DataFolder & "Part.xml", pickedFile)
+        discovery.Close()
+    End Sub
+End Class
