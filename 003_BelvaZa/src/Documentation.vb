@@ -7,7 +7,7 @@ Imports WelriVio
 Public Class Documentation
     Private NoteForm As DocumentationNoteDialog
 
-    Public Sub DisplayForm(myStation As BeltadorSystem)
+    Public Sub DisplayForm(myStation As DataservSystem)
         DisplayForm(myStation.IP, myStation.ListenPort, myStation.Display)
     End Sub
 

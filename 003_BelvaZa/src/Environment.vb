@@ -13,7 +13,7 @@ Public Class Environment
 
     End Sub
 
-    Public Sub DisplayForm(ByVal myStation As DorsaTia.BeltadorSystem, ByVal dsEnvironment As DataSet)
+    Public Sub DisplayForm(ByVal myStation As DorsaTia.DataservSystem, ByVal dsEnvironment As DataSet)
         Me.Text = ("Environment - " + (myStation.Display + (" (" _
                         + (myStation.HostName + (":" _
                         + (myStation.ListenPort + ")"))))))
@@ -59,7 +59,7 @@ Public Class Environment
             Me.WpF_CalveVelControl1.SetData(dsEnvironment, sHost, sPort)
             Me.Show()
         Catch ex As Exception
-            Dim msgDisplay As New MessageDisplay("Failed to retrieve Environment data", ex.Message, Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim msgDisplay As New MessageDisplay("Failed to retrieve Environment data", ex.Message, Theme.Themes.Error, ButtonType.Okay, Nothing)
             Me.Close()
             Me.Dispose()
         End Try

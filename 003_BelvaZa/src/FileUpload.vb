@@ -3,8 +3,8 @@ Public Class FileUpload
     Private _fuv As WelriVio.FileUploadView = Nothing
     Private _fuvm As WelriVio.FileUploadViewModel = Nothing
 
-    Private _host As String
-    Private _port As String
+    Private _host As String = "localhost"
+    Private _port As String = "19336"
 
     Private _originalrequest As AlveZa.Global.Models.FileUploadRequest
 
@@ -19,6 +19,14 @@ Public Class FileUpload
         _port = port
         _originalrequest = request
 
+    End Sub
+
+    ''' <summary>
+    ''' For a request the local engine sends (022's upload prompt): host and port keep their defaults.
+    ''' </summary>
+    Public Sub New(request As AlveZa.Global.Models.FileUploadRequest)
+        InitializeComponent()
+        _originalrequest = request
     End Sub
 
     ''' <summary>

@@ -8,13 +8,13 @@ Public Class FlowmeterStats
 #Region "Inner Types"
 
     Private Class DataTag
-        Public Sub New(ByVal system As BeltadorSystem, data As DataSet)
+        Public Sub New(ByVal system As DataservSystem, data As DataSet)
             Me.Station = system
             Me.SystemData = data
         End Sub
 
         Public Property SystemData As DataSet
-        Public Property Station As BeltadorSystem
+        Public Property Station As DataservSystem
 
         Public Function IsOldFlowmeter() As Boolean
             Return SystemData IsNot Nothing AndAlso SystemData.Tables.Contains("FLOWMETER")
@@ -37,7 +37,7 @@ Public Class FlowmeterStats
 #End Region
 
 #Region "Properties"
-    Private collection As NotifiableCollection(Of BeltadorSystem)
+    Private collection As NotifiableCollection(Of DataservSystem)
 
     Private meterList As New List(Of DataTag)
 
@@ -46,7 +46,7 @@ Public Class FlowmeterStats
     Private currentItem As ListViewItem
 #End Region
 
-    Sub New(ByVal collection As NotifiableCollection(Of BeltadorSystem))
+    Sub New(ByVal collection As NotifiableCollection(Of DataservSystem))
         InitializeComponent()
 
         Me.collection = collection
@@ -55,7 +55,7 @@ Public Class FlowmeterStats
 #Region "Initialization"
 
     Private Sub Init()
-        For Each ds As BeltadorSystem In collection
+        For Each ds As DataservSystem In collection
             If ds.Online Then
 
                 'get old flow meters first
@@ -127,7 +127,7 @@ Public Class FlowmeterStats
 
             tmr.Start()
         Catch ex As Exception
-            Dim msgDisp As New MessageDisplay("Error", ex.Message, Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim msgDisp As New MessageDisplay("Error", ex.Message, Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
     End Sub
 
@@ -142,15 +142,15 @@ Public Class FlowmeterStats
             If ds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
                 Dim tagGroup As Global.AlveZa.Components.Tags.TagGroup = CType(Global.AlveZa.Global.Functions.DeserializeFromBase64(ds.Tables("Response").Rows(0)("ObjectData")), Global.AlveZa.Components.Tags.TagGroup)
                 Dim totalTag As AlveZa.Components.Tags.Tag = tagGroup.Tags.Get(dr(If(dataTag.IsOldFlowmeter(), "TagPrefix", "Prefix")).ToString & "Mass Inventory")
-                QuantityUpdate(dataTag, totalTag.Value.ToString)
+                QuantityUpdate(dataTag, dr(If(dataTag.IsOldFlowmeter(), "Display", "Name")).ToString, totalTag.Value.ToString)
             End If
 
         Next
     End Sub
 
-    Private Sub QuantityUpdate(dataTag As DataTag, value As String)
+    Private Sub QuantityUpdate(dataTag As DataTag, meter As String, value As String)
         For Each lvi As ListViewItem In ListView1.Items
-            If lvi.Tag Is dataTag Then
+            If lvi.Tag Is dataTag AndAlso lvi.SubItems(1).Text = meter Then
                 lvi.SubItems(2).Text = value
                 Exit Sub
             End If

@@ -1,5 +1,5 @@
 Imports AlveZa
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 
 Public Class GraphingForm
     Public Sub New()

@@ -18,7 +18,7 @@ Public Class PrintImage
 
         pbPrint.Image = myPrintPreviewImage
 
-        FillEnumCombo(cboAlignment, CType(0, PrintAlignmentStyles), 0)
+        Functions.FillEnumCombo(cboAlignment, CType(0, PrintAlignmentStyles), 0)
 
         Dim myPrinterSettings As New PrinterSettings
         cboPrinter.DisplayMember = "Display"
@@ -173,34 +173,34 @@ Public Class PrintImage
         Dim myNewImageRectangle As New Rectangle
 
         Select Case CType(DirectCast(cboAlignment.SelectedItem, AlveZa.ComboItem).Value, PrintAlignmentStyles)
-            Case PrintAlignmentStyles.Bottom
+            Case PrintAlignmentStyles.Bottom_Center
                 ' "/" yields a Double that is rounded to even on assignment, so (501 - 100) / 2 =
                 ' 200.5 becomes 200. The result is negative when the image is larger than the
                 ' clip.
                 xPos_PrintPreview = (myClipRectangle.Width - myNewImageWidth) / 2
                 yPos_PrintPreview = myClipRectangle.Height - myNewImageHeight
-            Case PrintAlignmentStyles.BottomLeft
+            Case PrintAlignmentStyles.Bottom_Left
                 xPos_PrintPreview = 0
                 yPos_PrintPreview = myClipRectangle.Height - myNewImageHeight
-            Case PrintAlignmentStyles.BottomRight
+            Case PrintAlignmentStyles.Bottom_Right
                 xPos_PrintPreview = myClipRectangle.Width - myNewImageWidth
                 yPos_PrintPreview = myClipRectangle.Height - myNewImageHeight
-            Case PrintAlignmentStyles.Center
+            Case PrintAlignmentStyles.Middle_Center
                 xPos_PrintPreview = (myClipRectangle.Width - myNewImageWidth) / 2
                 yPos_PrintPreview = (myClipRectangle.Height - myNewImageHeight) / 2
-            Case PrintAlignmentStyles.Left
+            Case PrintAlignmentStyles.Middle_Left
                 xPos_PrintPreview = 0
                 yPos_PrintPreview = (myClipRectangle.Height - myNewImageHeight) / 2
-            Case PrintAlignmentStyles.Right
+            Case PrintAlignmentStyles.Middle_Right
                 xPos_PrintPreview = myClipRectangle.Width - myNewImageWidth
                 yPos_PrintPreview = (myClipRectangle.Height - myNewImageHeight) / 2
-            Case PrintAlignmentStyles.Top
+            Case PrintAlignmentStyles.Top_Center
                 xPos_PrintPreview = (myClipRectangle.Width - myNewImageWidth) / 2
                 yPos_PrintPreview = 0
-            Case PrintAlignmentStyles.TopLeft
+            Case PrintAlignmentStyles.Top_Left
                 xPos_PrintPreview = 0
                 yPos_PrintPreview = 0
-            Case PrintAlignmentStyles.TopRight
+            Case PrintAlignmentStyles.Top_Right
                 xPos_PrintPreview = myClipRectangle.Width - myNewImageWidth
                 yPos_PrintPreview = 0
             Case PrintAlignmentStyles.Absolute

@@ -33,7 +33,7 @@ Public Class UnitReport
     End Sub
 
     Private Sub UnitReport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim wpf_ctrl As New WelriVio.WPF_UnitReport With {.DataContext = _upd}
+        Dim wpf_ctrl As New WPF_UnitReport With {.DataContext = _upd}
 
         Me.WPF_UnitReport.Child = wpf_ctrl
 

@@ -57,7 +57,7 @@ Public Class frmEditPrint
             ' the layout's items instead of its variables.
             bVariableModeAvailable = False
             emCurrentEditMode = EditMode.Field
-            Dim mErr As New MessageDisplay("Error in layout", "Could not load layouts or find layout by name '" & lay.Name & "'.", Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim mErr As New MessageDisplay("Error in layout", "Could not load layouts or find layout by name '" & lay.Name & "'.", Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
 
         Dim newLayout As System.Windows.Forms.ToolStripMenuItem
@@ -320,7 +320,7 @@ Public Class frmEditPrint
             ' menu handler.
             GraphicsGlobal.OpenImageInWindows(pbPrint.Image)
         Catch ex As Exception
-            Dim mErr As New MessageDisplay("Failed to display image", ex.Message, Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim mErr As New MessageDisplay("Failed to display image", ex.Message, Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
     End Sub
 End Class

@@ -28,13 +28,13 @@ Public Class frmReprints
             Catch ex As Exception
 
                 'Display error
-                Dim msg As New DataservMessaging.MessageDisplay(ex.Message, ex.StackTrace, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                Dim msg As New BeltadorMessaging.MessageDisplay(ex.Message, ex.StackTrace, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             End Try
 
             'Show dialog
             Me.ShowDialog()
         Catch ex2 As Exception
-            Dim msg As New DataservMessaging.MessageDisplay("Failed to load data, closing form.", "Engine Not Responding", DataservMessaging.Theme.Themes.Caution, DataservMessaging.ButtonType.OK, Nothing)
+            Dim msg As New BeltadorMessaging.MessageDisplay("Failed to load data, closing form.", "Engine Not Responding", BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.Okay, Nothing)
             Me.Close()
             Me.Dispose()
         End Try
@@ -264,8 +264,8 @@ Public Class frmReprints
 
     End Sub
 
-    Private Function GetLayoutByName(ByVal name As String) As DataservPrintLayout
-        Return New DataservPrintLayout(dsPrintLayouts.Tables("LAYOUT").Select("Name='" & name.Replace("'", "''") & "'")(0))
+    Private Function GetLayoutByName(ByVal name As String) As BeltadorPrintLayout
+        Return New BeltadorPrintLayout(dsPrintLayouts.Tables("LAYOUT").Select("Name='" & name.Replace("'", "''") & "'")(0))
     End Function
 
     Private Sub FillTableView()
@@ -341,8 +341,8 @@ Public Class frmReprints
 
         'Build criteria
         Dim cc As CriterionCollection = New CriterionCollection
-        cc.Add(New Criterion(dfCode, Criterion.CompareType.Equals, 1, Nothing))
-        cc.Add(New Criterion(dfSerial, Criterion.CompareType.BeginsWith, sSerialNumber, Nothing))
+        cc.Add(New Criterion(dfCode, Criterion.CompareType.Equal, 1, Nothing))
+        cc.Add(New Criterion(dfSerial, Criterion.CompareType.StartsWith, sSerialNumber, Nothing))
 
         'Load records
         Dim sCriteria As String = SerializeToBase64(cc)
@@ -400,7 +400,7 @@ Public Class frmReprints
 
         'Build criteria
         Dim cc As CriterionCollection = New CriterionCollection
-        cc.Add(New Criterion(dfCode, Criterion.CompareType.Equals, 1, Nothing))
+        cc.Add(New Criterion(dfCode, Criterion.CompareType.Equal, 1, Nothing))
 
         'Load records
         Dim sCriteria As String = SerializeToBase64(cc)
@@ -460,8 +460,8 @@ Public Class frmReprints
 
         Try
             Dim cc As CriterionCollection = New CriterionCollection
-            cc.Add(New Criterion(dfSource, Criterion.CompareType.Equals, "Circuit", Nothing))
-            cc.Add(New Criterion(dfSourceID, Criterion.CompareType.Equals, drAddIt(sCircuitRelationField), Nothing))
+            cc.Add(New Criterion(dfSource, Criterion.CompareType.Equal, "Circuit", Nothing))
+            cc.Add(New Criterion(dfSourceID, Criterion.CompareType.Equal, drAddIt(sCircuitRelationField), Nothing))
 
             'Build criteria
             Dim sCriteria As String = SerializeToBase64(cc)
@@ -497,7 +497,7 @@ Public Class frmReprints
 
             End If
         Catch ex As Exception
-            Dim msg As New DataservMessaging.MessageDisplay(ex.Message, ex.StackTrace, DataservMessaging.Theme.Themes.Caution, DataservMessaging.ButtonType.OK, Nothing)
+            Dim msg As New BeltadorMessaging.MessageDisplay(ex.Message, ex.StackTrace, BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.Okay, Nothing)
         End Try
 
 
@@ -553,17 +553,17 @@ Public Class frmReprints
             Try
                 'Verify tag is set
                 If lvRecords.SelectedItems(0).Tag Is Nothing Then
-                    Dim msg As New DataservMessaging.MessageDisplay("Label Not Available For Selected Record.", "Record did not generate a PrintedItem.", DataservMessaging.Theme.Themes.Caution, DataservMessaging.ButtonType.OK, Nothing)
+                    Dim msg As New BeltadorMessaging.MessageDisplay("Label Not Available For Selected Record.", "Record did not generate a PrintedItem.", BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.Okay, Nothing)
                 Else
 
                     'Send to printer
                     Dim branch As DatabasePrintedItem = lvRecords.SelectedItems(0).Tag
-                    Dim pm As New TorveTro.DataservPrintManager(branch.Link, branch.Layout, branch.Mapping)
+                    Dim pm As New TorveTro.BeltadorPrintManager(branch.Link, branch.Layout, branch.Mapping)
                     pm.Print()
 
                 End If
             Catch ex2 As Exception
-                Dim msg As New DataservMessaging.MessageDisplay("Failed to print image:", ex2.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                Dim msg As New BeltadorMessaging.MessageDisplay("Failed to print image:", ex2.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             End Try
         End If
     End Sub
@@ -595,14 +595,14 @@ Public Class frmReprints
 
     Private Sub mnuDashboardPrint_Click(sender As Object, e As EventArgs) Handles mnuDashboardPrint.Click
         Dim frm As New PrintImage
-        frm.Show(pbPrint.Image.Clone())
+        frm.DisplayForm(pbPrint.Image.Clone())
     End Sub
 
     Private Sub mnuOpenInWindows_Click(sender As Object, e As EventArgs) Handles mnuOpenInWindows.Click
         Try
             TorveTro.GraphicsGlobal.OpenImageInWindows(pbPrint.Image)
         Catch ex2 As Exception
-            Dim msg As New DataservMessaging.MessageDisplay("Failed to display image:", ex2.Message, DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+            Dim msg As New BeltadorMessaging.MessageDisplay("Failed to display image:", ex2.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
         End Try
     End Sub
 
@@ -610,10 +610,10 @@ Public Class frmReprints
         If lvRecords.SelectedItems.Count <> 1 OrElse lvRecords.SelectedItems(0).Tag Is Nothing Then Exit Sub
         Dim pi As DatabasePrintedItem = lvRecords.SelectedItems(0).Tag
         Dim name As String = pi.Layout.Name
-        Dim currentlayout As DataservPrintLayout = GetLayoutByName(name)
-        If Not currentlayout.Equals(Nothing) Then
-            For Each dpv As DataservPrintVariable In pi.Layout.Variables
-                If Not currentlayout.Variables(dpv.Name).Equals(Nothing) Then
+        Dim currentlayout As BeltadorPrintLayout = GetLayoutByName(name)
+        If currentlayout IsNot Nothing Then
+            For Each dpv As BeltadorPrintVariable In pi.Layout.Variables
+                If currentlayout.Variables(dpv.Name) IsNot Nothing Then
                     If Not currentlayout.Variables(dpv.Name).Value.Equals(pi.Layout.Variables(dpv.Name).Value) Then
                         currentlayout.Variables(dpv.Name).Value = pi.Layout.Variables(dpv.Name).Value
                     End If

@@ -7,17 +7,17 @@ using System.Net;
 using System.Reflection;
 using System.Threading;
 using System.Threading.Tasks;
-using Dataserv.MessageQueue.ServerSideRegistrationHelper;
 using LanvoVo;
 using AlveZa;
 using AlveZa.Components.Communications;
 using AlveZa.Components.Tags;
 using AlveZa.FenbeTro;
-using DataservLookup;
 using CytaLio;
 using CytaLio.Device;
 using IxvoNix;
 using Attribute = System.Attribute;
+using Exception = System.Exception;
+using Rule = IxvoNix.Rule;
 
 namespace ZenraNex
 {
@@ -92,26 +92,26 @@ namespace ZenraNex
                     Tag.Tag_Type.INTEGER, -1, "", 0);
                 // AddOrUpdateIfNew lets repeated calls reuse the same trigger tag instead of
                 // adding a duplicate.
-                Context.DataservTaglist.AddOrUpdateIfNew(tagTrigger);
+                Context.BeltadorTaglist.AddOrUpdateIfNew(tagTrigger);
 
                 // Create an operation that will wait for that tag to be triggered.
-                Operation operationPrompt = new Operation("PluginImagePrompt", Operation.OperationType.MANUAL, "", Operation.TriggerTypes.CHANGE, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.INPUT, "")
+                Operation operationPrompt = new Operation("PluginImagePrompt", Operation.OperationType.Prompt_OK, "", Operation.TriggerTypes.PLCValue, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.Operation, "")
                 {
                     CommandGUID = String.Empty,
                 };
                 // The image is attached as a DISPLAY field, so the operator sees it without being
                 // asked for input.
-                operationPrompt.OperationFields.Add(new OperationField(imageParam, "", OperationField.OperationFieldDirection.DISPLAY, "", description, true, "Image", typeof(string)));
+                operationPrompt.OperationFields.Add(new OperationField(imageParam, "", OperationField.OperationFieldDirection.HMI, "", description, true, "Image", typeof(string)));
 
                 // The sequence is registered only once. Later calls do not replace the operation
                 // stored in it, but each call passes its own operation with the current image to
                 // IssueOperationRequest.
-                if (Context.DataservManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == "PluginImageSequence") == null)
+                if (Context.BeltadorManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == "PluginImageSequence") == null)
                 {
                     Sequence seq = new Sequence("PluginImageSequence");
                     seq.Operations.Add(operationPrompt);
                     seq.EntryPoint = "PluginImagePrompt";
-                    Context.DataservManualOperations.Add(seq);
+                    Context.BeltadorManualOperations.Add(seq);
                 }
 
                 // The tag value is set to 1 before it is written so that it matches the LITERAL::1
@@ -122,7 +122,7 @@ namespace ZenraNex
                 // This only checks the local tag object that was just set to 1. Once the write and
                 // the request return without throwing, the result is true, whether or not the
                 // operator has seen the image.
-                return ((float)tagTrigger.Value == 1f);
+                return (Convert.ToSingle(tagTrigger.Value) == 1f);
             }
             catch (Exception)
             {
@@ -140,7 +140,7 @@ namespace ZenraNex
             // This must match the trigger name used by ShowImageToUser. If the tag was never
             // created, nothing is written.
             var tagFullName = $"TAGGROUP::DATASERVTAGS::TAG::{"PluginImagePrompt"}";
-            var triggerTag = Context.DataservTaglist.Tag(tagFullName);
+            var triggerTag = Context.BeltadorTaglist.Tag(tagFullName);
             if (triggerTag != null)
             {
                 // The tag is written as -1 and then 0, which produces two value changes; the tag
@@ -195,11 +195,11 @@ namespace ZenraNex
                 "", "-1");
             // The trigger starts at 0 and the result at the string "-1". The string "-1" is the
             // "no answer yet" sentinel that the wait loop below looks for.
-            Context.DataservTaglist.AddOrUpdateIfNew(tagTrigger);
-            Context.DataservTaglist.AddOrUpdateIfNew(tagResult);
+            Context.BeltadorTaglist.AddOrUpdateIfNew(tagTrigger);
+            Context.BeltadorTaglist.AddOrUpdateIfNew(tagResult);
 
             // Create an operation that will wait for that tag to be triggered.
-            Operation operationPrompt = new Operation("PluginPrompt", Operation.OperationType.MANUAL, title, Operation.TriggerTypes.CHANGE, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.INPUT, "")
+            Operation operationPrompt = new Operation("PluginPrompt", Operation.OperationType.Prompt_OK, title, Operation.TriggerTypes.PLCValue, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.Operation, "")
             {
                 CommandGUID = String.Empty
             };
@@ -208,32 +208,32 @@ namespace ZenraNex
             if (fieldName != null)
             {
                 var (uiName, lookupList, dataType) = ParseFieldNameForLookupList(fieldName);
-                operationPrompt.OperationFields.Add(new OperationField(String.Empty, null, OperationField.OperationFieldDirection.INPUT,
+                operationPrompt.OperationFields.Add(new OperationField(String.Empty, null, OperationField.OperationFieldDirection.Input,
                                                         lookupList, uiName, true, "Value", dataType));
-                operationPrompt.OperationFields.Add(new OperationField("Value", "Value", OperationField.OperationFieldDirection.OUTPUT,
+                operationPrompt.OperationFields.Add(new OperationField("Value", "Value", OperationField.OperationFieldDirection.Output,
                                                         "", uiName, true, "ValueOut", typeof(string)));
             }
             // After the prompt, the spawned PluginPromptWrite operation copies the operator's
             // value into tagResultName; the wait loop depends on this.
             operationPrompt.SpawnOperations.Add(new SpawnOperation("PluginPromptWrite", "Operation.TriggerTypes.PLCValue",
                                                                    tagFullName, "LITERAL::1"));
-            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptWrite", Operation.OperationType.WRITE_TAG, title,
-                Operation.TriggerTypes.MANUAL, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
+            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptWrite", Operation.OperationType.PLCWrite, title,
+                Operation.TriggerTypes.UserInitiated, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
             {
                 WriteTags = new[] { tagResultName }
             };
-            operationPromptWriteUserInputToTag.OperationFields.Add(new OperationField(fieldName == null ? "LITERAL::1" : "Value", tagResultName, OperationField.OperationFieldDirection.INPUT, "",
+            operationPromptWriteUserInputToTag.OperationFields.Add(new OperationField(fieldName == null ? "LITERAL::1" : "Value", tagResultName, OperationField.OperationFieldDirection.Input, "",
                                                                             fieldName == null ? null : ParseFieldNameForLookupList(fieldName).uiLabel, true, "Value", typeof(string)));
             
             
             // If the user input prompt isn't already in the list of Manual Operations, add it.
-            if (Context.DataservManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == "PluginSequence") == null)
+            if (Context.BeltadorManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == "PluginSequence") == null)
             {
                 Sequence seq = new Sequence("PluginSequence");
                 seq.Operations.Add(operationPrompt);
                 seq.Operations.Add(operationPromptWriteUserInputToTag);
                 seq.EntryPoint = "PluginPrompt";
-                Context.DataservManualOperations.Add(seq);
+                Context.BeltadorManualOperations.Add(seq);
             }
 
             // The trigger is written as 1 to match the LITERAL::1 condition, then the prompt is
@@ -249,7 +249,7 @@ namespace ZenraNex
             SpinWait.SpinUntil(() =>
             {
                 // Read the Result Tag populated by the manual operation.
-                var tResult = Context.DataservTaglist.Tag(tagResultName).Value?.ToString();
+                var tResult = Context.BeltadorTaglist.Tag(tagResultName).Value?.ToString();
                 resultValue = tResult;
                 if (tResult == "-1") // Still waiting...
                 {
@@ -260,7 +260,7 @@ namespace ZenraNex
             });
 
             // Reset the result tags to the default value.
-            Context.DataservTaglist.Tag(tagResultName).Value = "-1";
+            Context.BeltadorTaglist.Tag(tagResultName).Value = "-1";
             // The trigger goes back to 0 so that the next call's write of 1 is a change again and
             // fires the CHANGE trigger.
             tagTrigger.Value = 0F;
@@ -301,20 +301,20 @@ namespace ZenraNex
 
             // Create a Trigger Tag.  This will trigger the Trigger thru a tag change
             Tag tagTrigger = new Tag("PluginPromptMany", "DATASERVTAGS", "", Tag.Tag_Type.INTEGER, -1, "", 0);
-            Context.DataservTaglist.AddOrUpdateIfNew(tagTrigger);
+            Context.BeltadorTaglist.AddOrUpdateIfNew(tagTrigger);
             
             // Create a Result Tag for each field to hold the operator's response
             for (int i = 0; i < fieldNames.Length; i++)
             {
                 // Every result tag starts at the "-1" sentinel, which means "no answer".
                 Tag tagResult = new Tag(resultTagNames[i], "DATASERVTAGS", "", Tag.Tag_Type.STRING, -1, "", "-1");
-                Context.DataservTaglist.AddOrUpdateIfNew(tagResult);
+                Context.BeltadorTaglist.AddOrUpdateIfNew(tagResult);
             }
 
             // Create an operation that will wait for the trigger tag to be triggered and prompt the operator.
             // Build the operation with multiple manufacturing dynamic fields (one per fieldName).
-            Operation operationPrompt = new Operation("PluginPromptMany", Operation.OperationType.MANUAL, title,
-                Operation.TriggerTypes.CHANGE, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.INPUT, "")
+            Operation operationPrompt = new Operation("PluginPromptMany", Operation.OperationType.Prompt_OK, title,
+                Operation.TriggerTypes.PLCValue, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.Operation, "")
             {
                 CommandGUID = String.Empty
             };
@@ -326,9 +326,9 @@ namespace ZenraNex
                 // Field ids are Value_0, Value_1 and so on. Each write field below reads the field
                 // with the same index, which keeps the results in the order of fieldNames.
                 string fieldId = $"Value_{i}";
-                operationPrompt.OperationFields.Add(new OperationField(fieldId, fieldId, OperationField.OperationFieldDirection.INPUT,
+                operationPrompt.OperationFields.Add(new OperationField(fieldId, fieldId, OperationField.OperationFieldDirection.Input,
                                                        lookupList, uiName, true, fieldId, dataType));
-                operationPrompt.OperationFields.Add(new OperationField(fieldId, fieldId, OperationField.OperationFieldDirection.OUTPUT,
+                operationPrompt.OperationFields.Add(new OperationField(fieldId, fieldId, OperationField.OperationFieldDirection.Output,
                                                        "", uiName, true, $"ValueOut_{i}", typeof(string)));
             }
 
@@ -336,7 +336,7 @@ namespace ZenraNex
             operationPrompt.SpawnOperations.Add(new SpawnOperation("PluginPromptManyWrite", "Operation.TriggerTypes.PLCValue", tagFullName, "LITERAL::1"));
 
             // WriteUserInputToTag current field values
-            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptManyWrite", Operation.OperationType.WRITE_TAG, title, Operation.TriggerTypes.CHANGE, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
+            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptManyWrite", Operation.OperationType.PLCWrite, title, Operation.TriggerTypes.PLCValue, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
             {
                 WriteTags = resultTagFullPaths
             };
@@ -347,18 +347,18 @@ namespace ZenraNex
                 string fieldId = $"Value_{i}";
                 var (uiName, _, _) = ParseFieldNameForLookupList(fieldNames[i]);
                 operationPromptWriteUserInputToTag.OperationFields.Add(new OperationField(fieldId, resultTagFullPaths[i],
-                                                       OperationField.OperationFieldDirection.INPUT, "", uiName + "_WriteDisplay", true, $"{fieldId}_Write", typeof(string)));
+                                                       OperationField.OperationFieldDirection.Input, "", uiName + "_WriteDisplay", true, $"{fieldId}_Write", typeof(string)));
             }
 
             // Add an operation to the seq that prompts the operator to respond
             var sequenceName = $"PluginSequenceMany_{fieldNames.Length}";
-            if (Context.DataservManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == sequenceName) == null)
+            if (Context.BeltadorManualOperations.Cast<Sequence>().FirstOrDefault(o => o.Name == sequenceName) == null)
             {
                 Sequence seq = new Sequence(sequenceName);
                 seq.Operations.Add(operationPrompt);
                 seq.Operations.Add(operationPromptWriteUserInputToTag);
                 seq.EntryPoint = "PluginPromptMany";
-                Context.DataservManualOperations.Add(seq);
+                Context.BeltadorManualOperations.Add(seq);
             }
 
             // Trigger the prompt
@@ -378,7 +378,7 @@ namespace ZenraNex
                 for (int i = 0; i < fieldNames.Length; i++)
                 {
                     // A missing tag or a null value counts as "-1" instead of throwing.
-                    var tResult = Context.DataservTaglist.Tag(resultTagFullPaths[i])?.Value?.ToString();
+                    var tResult = Context.BeltadorTaglist.Tag(resultTagFullPaths[i])?.Value?.ToString();
                     results[i] = tResult ?? "-1";
                     if (results[i] == "-1")
                     {
@@ -400,7 +400,7 @@ namespace ZenraNex
             {
                 // Reset only locally, so the next call with the same field count starts from the
                 // sentinels.
-                var tag = Context.DataservTaglist.Tag(resultTagFullPaths[i]);
+                var tag = Context.BeltadorTaglist.Tag(resultTagFullPaths[i]);
                 if (tag != null)
                 {
                     tag.Value = "-1";
@@ -426,7 +426,7 @@ namespace ZenraNex
             // The name and value are placed into the query without URL encoding, so & or = inside
             // them would split the parameters. Success is detected by looking for this text in the
             // response body.
-            return client.DownloadString($"http://localhost:{Context.DataservListener.Port}/UpdateEnvironmentItem?ITEMNAME={name}&ITEMVALUE={value}").Contains("Environment Updated Successfully");
+            return client.DownloadString($"http://localhost:{Context.BeltadorListener.Port}/UpdateEnvironmentItem?ITEMNAME={name}&ITEMVALUE={value}").Contains("Environment Updated Successfully");
         }
 
         /// <summary>
@@ -523,7 +523,7 @@ namespace ZenraNex
 
             // Every entry from a plugin is tagged PLUGINMASK, and nothing is logged if Context is
             // null.
-            Context?.Log.AddLogItem(message, AlveZa.LogItem.DataservEvents.PLUGINMASK, detailedMessage, stackTrace, severity);
+            Context?.Log.AddLogItem(message, AlveZa.LogItem.BeltadorEvents.PLUGINMASK, detailedMessage, stackTrace, severity);
         }
 
         /// <summary>
@@ -543,7 +543,7 @@ namespace ZenraNex
         {
             // The tag name and value go into the query unencoded. The call blocks until the local
             // listener responds, and an HTTP error surfaces as a WebException.
-            string url = $"http://localhost:{Context.DataservListener.Port}/Write?WriteStyle=KEYPAIR&{tag.FullName}={tag.Value}";
+            string url = $"http://localhost:{Context.BeltadorListener.Port}/Write?WriteStyle=KEYPAIR&{tag.FullName}={tag.Value}";
             WebClient wc = new WebClient();
             var response = wc.DownloadData(url);
         }
@@ -555,7 +555,7 @@ namespace ZenraNex
         /// <param name="newValue"></param>
         protected void WriteSpecificTag(string tagName, string newValue)
         {
-            string url = $"http://localhost:{Context.DataservListener.Port}/Write?WriteStyle=KEYPAIR&{tagName}={newValue}";
+            string url = $"http://localhost:{Context.BeltadorListener.Port}/Write?WriteStyle=KEYPAIR&{tagName}={newValue}";
             WebClient wc = new WebClient();
             var response = wc.DownloadData(url);
         }
@@ -604,7 +604,7 @@ namespace ZenraNex
         public virtual void UpdateContextTaglist(AlveZa.Components.Tags.TagList value)
         {
             // This replaces the list that every tag helper in this class reads.
-            Context.DataservTaglist = value;
+            Context.BeltadorTaglist = value;
         }
 
         /// <summary>
@@ -741,7 +741,7 @@ namespace ZenraNex
         /// <returns>Returns the overall status of the check, either Passed, Failed, Warning</returns>
         public virtual Rule.RuleCheckStatus OnWatchdogProcessed(RuleCollection rules, ref string message, ref bool showPrompt)
         {
-            return Rule.RuleCheckStatus.Passed;
+            return Rule.RuleCheckStatus.Pass;
         }
 
         /// <summary>
@@ -942,7 +942,7 @@ namespace ZenraNex
                 // The group name comes from the PluginData attribute, for example Plugin-MyPlugin.
                 // If the attribute is missing, First throws, and the catch below logs the error.
                 string path = "Plugin-" + ((PluginData)GetType().GetCustomAttributes().First(x => x is PluginData)).Name;
-                var tagGroups = Context.DataservTaglist.TagGroups;
+                var tagGroups = Context.BeltadorTaglist.TagGroups;
                 var group = tagGroups[path];
                 // The group is created the first time and then fetched again, so later code uses
                 // the stored instance.
@@ -986,7 +986,7 @@ namespace ZenraNex
             // Unlike SetValue, this does not catch a missing PluginData attribute, so that case
             // throws here.
             string path = "Plugin-" + ((PluginData)GetType().GetCustomAttributes().First(x => x is PluginData)).Name;
-            var tagGroups = Context.DataservTaglist.TagGroups;
+            var tagGroups = Context.BeltadorTaglist.TagGroups;
             // A missing group or tag returns default(T), so 0 and false cannot be told apart from
             // "never set".
             if (tagGroups[path] == null) return default;
@@ -1008,7 +1008,7 @@ namespace ZenraNex
         {
             // Builds the engine path, so a group L1 with a tag Speed becomes
             // TAGGROUP::L1::TAG::Speed.
-            return Context.DataservTaglist.Tag($"TAGGROUP::{TagGroup}::TAG::{TagName}");
+            return Context.BeltadorTaglist.Tag($"TAGGROUP::{TagGroup}::TAG::{TagName}");
             
         }
 
@@ -1019,7 +1019,7 @@ namespace ZenraNex
         /// <returns>Tag matching the full name of the tag</returns>
         protected virtual AlveZa.Components.Tags.Tag GetTag(string FullName)
         {
-            return Context.DataservTaglist.Tag(FullName);
+            return Context.BeltadorTaglist.Tag(FullName);
         }
 
         /// <summary>

@@ -2,7 +2,7 @@ using System.IO;
 using System.Reflection;
 using System.Xml.Serialization;
 using AlveZa;
-using AlveZa.BeltadorData;
+using AlveZa.FenbeTro;
 using Global = AlveZa.Global;
 
 namespace ZenraNex

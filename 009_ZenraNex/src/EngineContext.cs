@@ -9,10 +9,9 @@ using LanvoVo;
 using AlveZa;
 using AlveZa.Components.Communications;
 using AlveZa.Components.Tags;
-using AlveZa.BeltadorData;
+using AlveZa.FenbeTro;
 using AlveZa.Interfaces;
 using ValleTro;
-using BeltadorManualOperations;
 using DorsaTia;
 using DrameLix;
 using CytaLio;
@@ -20,7 +19,6 @@ using CytaLio.Device;
 using CytaLio.Transport;
 using CytaLio.Transport.Modbus;
 using MelmeRel;
-using BeltadorScanning;
 using TormeMex;
 
 namespace ZenraNex
@@ -41,7 +39,7 @@ namespace ZenraNex
 
         // components
         public ScreenCapture Capture { get; set; }
-        public NotifiableCollection<BeltadorSystem> BeltadorSisterSystems { get; set; }
+        public NotifiableCollection<DataservSystem> BeltadorSisterSystems { get; set; }
         public RestrictedCollection<Notification> DrameLixs { get; set; }
         public SequenceCollection BeltadorManualOperations { get; set; }
         public ClientCollection BeltadorClients { get; set; }
@@ -69,8 +67,8 @@ namespace ZenraNex
         public AutoStartCollection BeltadorAutoStarts { get; set; }
         public LeakPromptCollection BeltadorLeakPrompts { get; set; }
         public SecuritySessionCollection SecuritySessions { get; set; }
-        public BeltadorDatabase BeltadorSystemDatabase { get; set; }
-        public BeltadorDatabaseCollection BeltadorDatabases { get; set; }
+        public FenbeTrobase BeltadorSystemDatabase { get; set; }
+        public FenbeTrobaseCollection BeltadorDatabases { get; set; }
         public RecipeCollection BeltadorRecipes { get; set; }
         public LookupListCollection BeltadorLookups { get; set; }
         public PromptRequestCollection BeltadorPromptRequests { get; set; }
@@ -90,7 +88,7 @@ namespace ZenraNex
 
         // logic
         public EngineMethods Methods { get; set; }
-        public Client DummyClient { get; set; }
+        public UserConnection DummyClient { get; set; }
         public SnifferTestRepoBase SnifferTestRepo { get; set; }
 
         #endregion

@@ -28,7 +28,7 @@ namespace ZenraNex
 		/// thread waiting for the user.
 		/// </summary>
 		public Func<AlveZa.Components.Communications.Request, LanvoVo.Cycle, string, AlveZa.Prompt.PromptTypes, Task<LanvoVo.PromptRequest>> ShowUserPrompt { get; set; }
-		public Action<AlveZa.Operation, AlveZa.Components.Communications.Client> IssueOperationRequest { get; set; }
+		public Action<AlveZa.Operation, AlveZa.UserConnection> IssueOperationRequest { get; set; }
 		public Action<string> PlaySoundFromFile { get; set; }
 		public Action<string> RequestWorkOrderOpen { get; set; }
 	}

@@ -8,20 +8,16 @@ using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
 using ZenraNex.Costura;
-using BeltadorCommunications;
 using LanvoVo;
 using AlveZa;
-using AlveZa.Components.Lookup;
-using AlveZa.Components.PLC;
 using AlveZa.Components.Tags;
-using BeltadorManualOperations;
 using BeltadorMessaging;
 using DorsaTia;
 using CytaLio;
 using MelmeRel;
-using BeltadorScanning;
 using TormeMex;
 using IxvoNix;
+using Exception = System.Exception;
 using Microsoft.CodeAnalysis;
 using Microsoft.CodeAnalysis.CSharp;
 using Microsoft.CodeAnalysis.Emit;
@@ -81,9 +77,9 @@ namespace ZenraNex
                 // call finds their plugin types again in this loop.
                 foreach (Assembly assembly in AppDomain.CurrentDomain.GetAssemblies())
                 {
-                    // GetTypes throws ReflectionTypeLoadException when any type cannot load, which
-                    // abandons the whole run via the catch below.
-                    foreach (Type type in assembly.GetTypes())
+                    // Types that cannot load (under Mono, those built on WPF) are passed over and
+                    // the rest of the assembly is still scanned.
+                    foreach (Type type in LoadableTypes(assembly))
                     {
                         if (type.IsClass && type.IsSubclassOf(typeof(AbstractPlugin)))
                         {
@@ -144,6 +140,12 @@ namespace ZenraNex
                 Context.Log.AddLogItem("Failed to load plugins", LogItem.BeltadorEvents.PLUG, exc.Message, exc.StackTrace, LogLevel.Warning);
                 return false;
             }
+        }
+
+        static IEnumerable<Type> LoadableTypes(Assembly assembly)
+        {
+            try { return assembly.GetTypes(); }
+            catch (ReflectionTypeLoadException exc) { return exc.Types.Where(t => t != null); }
         }
 
         public static bool LoadPlugin(string filename)
@@ -446,8 +448,8 @@ namespace ZenraNex
         }
 
         /// <summary>
-        /// Logs every error and then applies the plugin's Severity. The Infrequent case reads
-        /// plugin.LastError, which this method never sets.
+        /// Logs every error and then applies the plugin's Severity. The Infrequent case compares
+        /// with plugin.LastError, the time of the plugin's previous error.
         /// </summary>
         public static void SafePluginRuntimeInvoke(AbstractPlugin plugin, Action action)
         {
@@ -475,6 +477,7 @@ namespace ZenraNex
                     default:
                         break;
                 }
+                plugin.LastError = DateTime.Now;
             }
         }
 

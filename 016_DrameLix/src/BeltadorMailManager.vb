@@ -26,7 +26,7 @@ Public Class BeltadorMailManager
     Public Shared Sub Reset()
         BeltadorMailManager.chInstance = New BeltadorMailManager
     End Sub
-    Private lBeltadorMailServers As New List(Of BeltadorMail)
+    Private lBeltadorMailServers As New List(Of DataservMail)
     ''' <summary>
     ''' Returns the live dictionary, so edits made through it skip the duplicate checks in
     ''' AddAddressGroup and AddAddressToGroup.
@@ -36,7 +36,7 @@ Public Class BeltadorMailManager
             Return dAddressGroups
         End Get
     End Property
-    Public ReadOnly Property MailServers() As List(Of BeltadorMail)
+    Public ReadOnly Property MailServers() As List(Of DataservMail)
         Get
             Return lBeltadorMailServers
         End Get
@@ -85,7 +85,7 @@ Public Class BeltadorMailManager
         ' The fallback server is added last and becomes the default through AddMailServer,
         ' replacing any DefaultServer read above.
         If (MailServers.Count = 0) Then
-            Dim mDMS As New BeltadorMail("GMail Default", LoadFromRemote)
+            Dim mDMS As New DataservMail("GMail Default", LoadFromRemote)
             mDMS.Name = "GMail Default"
             mDMS.Host = "smtp.gmail.com"
             mDMS.Port = 587
@@ -101,7 +101,7 @@ Public Class BeltadorMailManager
             ' Names are collected first because removing from lBeltadorMailServers inside its own
             ' For Each would throw.
             Dim ServerDeleteList As New List(Of String)
-            For Each DMS As BeltadorMail In lBeltadorMailServers
+            For Each DMS As DataservMail In lBeltadorMailServers
                 ' Single quotes are doubled for the filter expression, so O'Brien becomes
                 ' 'O''Brien'.
                 Dim DRS As DataRow() = ds.Tables("Servers").Select("Name='" & DMS.Name.Replace("'", "''") & "'")
@@ -116,8 +116,8 @@ Public Class BeltadorMailManager
 
             ' (2.) Reconcile updated servers
             For Each DR As DataRow In ds.Tables("Servers").Rows
-                Dim DMS As BeltadorMail = Nothing
-                For Each DMS1 As BeltadorMail In lBeltadorMailServers
+                Dim DMS As DataservMail = Nothing
+                For Each DMS1 As DataservMail In lBeltadorMailServers
                     If (DMS1.Name = DR.Item("Name")) Then
                         DMS1.ReconcileServer(DR)
                         DMS = DMS1
@@ -128,7 +128,7 @@ Public Class BeltadorMailManager
                 ' A row with no matching server is a new server, built with the LoadFromRemote
                 ' flag from the last Load.
                 If (DMS Is Nothing) Then
-                    Dim DMS1 As New BeltadorMail(CStr(DR.Item("Name")), bLoadFromRemote)
+                    Dim DMS1 As New DataservMail(CStr(DR.Item("Name")), bLoadFromRemote)
                     DMS1.Load(DR)
                     Me.AddMailServer(DMS1)
                 End If
@@ -195,7 +195,7 @@ Public Class BeltadorMailManager
         Return ds
     End Function
     Public Sub Kill()
-        For Each DMS As BeltadorMail In Me.lBeltadorMailServers
+        For Each DMS As DataservMail In Me.lBeltadorMailServers
             DMS.Close()
         Next DMS
     End Sub
@@ -258,7 +258,7 @@ Public Class BeltadorMailManager
             Next
         Next DR
     End Sub
-    Public Sub AddMailServer(ByVal dm As BeltadorMail)
+    Public Sub AddMailServer(ByVal dm As DataservMail)
         If Me.lBeltadorMailServers.Count = 0 Then
             Me.DefaultMailServer = dm.Name
         End If
@@ -270,7 +270,7 @@ Public Class BeltadorMailManager
         If n = "Default" Then
             n = Me.DefaultMailServer
         End If
-        Dim DMS As BeltadorMail = Me.lBeltadorMailServers.Where(Function(DMS1 As BeltadorMail) DMS1.Name = n).FirstOrDefault()
+        Dim DMS As DataservMail = Me.lBeltadorMailServers.Where(Function(DMS1 As DataservMail) DMS1.Name = n).FirstOrDefault()
         Me.lBeltadorMailServers.Remove(DMS)
         DMS.Close()
         ' If the removed server was the default, the first remaining server becomes default. If
@@ -285,7 +285,7 @@ Public Class BeltadorMailManager
     ''' <summary>
     ''' Unlike the overload that takes a name, this one does not call Close on the server.
     ''' </summary>
-    Public Sub RemoveMailServer(ByVal dm As BeltadorMail)
+    Public Sub RemoveMailServer(ByVal dm As DataservMail)
 
         Me.lBeltadorMailServers.Remove(dm)
 
@@ -296,18 +296,18 @@ Public Class BeltadorMailManager
             End If
         End If
     End Sub
-    Public Function GetMailServer(ByVal n As String) As BeltadorMail
+    Public Function GetMailServer(ByVal n As String) As DataservMail
         If n.Equals("Default", StringComparison.CurrentCultureIgnoreCase) Then
             n = Me.DefaultMailServer
         End If
         ' In Visual Basic, indexing a LINQ query uses ElementAtOrDefault, so this returns Nothing
         ' when no name matches.
-        Return Me.lBeltadorMailServers.Where(Function(DMS As BeltadorMail) DMS.Name = n)(0)
+        Return Me.lBeltadorMailServers.Where(Function(DMS As DataservMail) DMS.Name = n)(0)
     End Function
 
     Private Function SaveMailServers() As DataTable
         Dim dt As DataTable = Nothing
-        For Each DMS As BeltadorMail In Me.MailServers
+        For Each DMS As DataservMail In Me.MailServers
             If (dt Is Nothing) Then
                 ' The first server's row supplies the table and its schema, and later rows are
                 ' imported into it. With no servers, an empty "Servers" table with no columns is
@@ -324,7 +324,7 @@ Public Class BeltadorMailManager
     End Function
     Private Sub LoadServers(ByVal dt As DataTable)
         For Each DR As DataRow In dt.Rows
-            Dim DMS As New BeltadorMail(CStr(DR("Name")), bLoadFromRemote)
+            Dim DMS As New DataservMail(CStr(DR("Name")), bLoadFromRemote)
             DMS.Load(DR)
             Me.AddMailServer(DMS)
         Next DR
@@ -333,7 +333,7 @@ Public Class BeltadorMailManager
     Public Function SendMailThroughDefault(ByVal messageto As String, ByVal subject As String, ByVal message As String) As Integer
         ' The server is looked up through getInstance, not Me, so the current shared instance is
         ' always used.
-        Dim mMailServer As DrameLix.BeltadorMail = BeltadorMailManager.getInstance().GetMailServer("Default")
+        Dim mMailServer As DrameLix.DataservMail = BeltadorMailManager.getInstance().GetMailServer("Default")
         If (mMailServer Is Nothing) Then
             ' Returns 99 when there is no default server or the send throws, and 1 on success.
             Return 99

@@ -147,7 +147,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
 
             'Fix bits
             Try 'To get the value if the value is a bit
-                If (t.Type = AlveZa.Components.Tags.Tag.Tag_Type.Bit) Then
+                If (t.Type = AlveZa.Components.Tags.Tag.Tag_Type.BitPos) Then
                     ' Bit tags are taken from the word stored under the tag's Source key, shifted
                     ' right by BitPosition and masked to one bit. For example, a stored 10 (binary
                     ' 1010) with BitPosition 1 gives 5, and 5 And 1 is 1, so the value is True. If

@@ -1,6 +1,6 @@
 Imports System.Threading
-Imports System.Data.SqlClient
-Imports AlveZa.BeltadorData
+Imports Microsoft.Data.SqlClient
+Imports AlveZa.FenbeTro
 Imports System.Timers
 
 ''' <summary>
@@ -347,12 +347,12 @@ Public Class DataSourceMSSQL
                 Dim lower As Integer
                 Dim upper As Integer
                 ' The two ends may come in either order; only the first two parts are used.
-                If CInt(splt.Item(0)) < CInt(splt.Item(1)) Then
-                    lower = splt.Item(0)
-                    upper = splt.Item(1)
+                If CInt(splt(0)) < CInt(splt(1)) Then
+                    lower = splt(0)
+                    upper = splt(1)
                 Else
-                    lower = splt.Item(1)
-                    upper = splt.Item(0)
+                    lower = splt(1)
+                    upper = splt(0)
                 End If
                 ' Offsets start at 1 here because the index is Count minus the offset, so
                 ' "LAST 1-3" over 15 rows gives 14, 13 and 12.
@@ -380,12 +380,12 @@ Public Class DataSourceMSSQL
             'The inPut is 1-0 or 1-2-x-x etc.
             Dim lower As Integer
             Dim upper As Integer
-            If CInt(splt.Item(0)) < CInt(splt.Item(1)) Then
-                lower = splt.Item(0)
-                upper = splt.Item(1)
+            If CInt(splt(0)) < CInt(splt(1)) Then
+                lower = splt(0)
+                upper = splt(1)
             Else
-                lower = splt.Item(1)
-                upper = splt.Item(0)
+                lower = splt(1)
+                upper = splt(0)
             End If
             ' Absolute indices are clamped to 0 through Count-1, so "2-0" gives 0, 1 and 2,
             ' and "3-40" over 15 rows stops at 14.

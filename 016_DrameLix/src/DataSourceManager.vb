@@ -348,7 +348,7 @@ Public Class DataSourceManager
                             End Try
 
                             Dim sBody As String = sRuleHeader & sTimeHeader & sMessage & sFooter
-                            Dim dms As BeltadorMail = BeltadorMailManager.getInstance.GetMailServer(r.MailServer)
+                            Dim dms As DataservMail = BeltadorMailManager.getInstance.GetMailServer(r.MailServer)
 
                             If dms Is Nothing Then
                                 DrameLix_Info.getInstance.LogEvent(r.MailServer & " is Nothing.", DrameLix_Info.LogLevel.Notification, False)

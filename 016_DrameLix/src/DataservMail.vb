@@ -90,7 +90,7 @@ Public Class DataservMail
     Public Sub New(ByVal name As String, Optional DoNotStart As Boolean = False)
         Me.Name = name
         ncCredentials = New Net.NetworkCredential("", "")
-        ResendLocation = "MailFailures\Server_" & Me.Name & "\"
+        ResendLocation = IO.Path.Combine("MailFailures", "Server_" & Me.Name) & IO.Path.DirectorySeparatorChar
         bDoNotStart = DoNotStart
         If bDoNotStart = False Then
             Me.TimerSendLock = New Object
@@ -372,13 +372,13 @@ Public Class DataservMail
         End If
     End Sub
     Private Function ParseAddresses(ByVal address As String) As MailAddressCollection
-        Dim addresses As String() = (address & "," & DataservMailManager.getInstance.DefaultSendToAddress & ",").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+        Dim addresses As String() = (address & "," & BeltadorMailManager.getInstance.DefaultSendToAddress & ",").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         Dim mails As New MailAddressCollection
         For Each add As String In addresses
             'Attempt to parse the sting,
             If add.Contains("@") = False Then
                 'this is a group
-                For Each test As String In DataservMailManager.getInstance.GetAddressesFromGroup(add)
+                For Each test As String In BeltadorMailManager.getInstance.GetAddressesFromGroup(add)
                     Dim ma As New Net.Mail.MailAddress(test)
                     If mails.Contains(ma) = False Then
                         'New Address, add it to our list
@@ -413,7 +413,7 @@ Public Class DataservMail
             socket.Receive(bytes)
             Dim s As String = System.Text.Encoding.ASCII.GetString(bytes)
             DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
-            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpReplyCode.ServiceReadyFollows Then
+            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.ServiceReady Then
                 socket.Close()
                 Return False
             End If
@@ -426,7 +426,7 @@ Public Class DataservMail
             socket.Receive(bytes)
             s = System.Text.Encoding.ASCII.GetString(bytes)
             DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
-            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpReplyCode.OK Then
+            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.Ok Then
                 If Not s.Contains("SMTP") Then
                     socket.Close()
                     Return False
@@ -510,7 +510,7 @@ Public Class DataservMail
     Private Sub LoadFailedSends()
         Try
             DrameLix_Info.getInstance.LogEvent("Loading Unsent Mail from DataservMail: " & Name, DrameLix_Info.LogLevel.Notification, True)
-            ResendLocation = "MailFailures\Server_" & Me.Name & "\"
+            ResendLocation = IO.Path.Combine("MailFailures", "Server_" & Me.Name) & IO.Path.DirectorySeparatorChar
             If Not IO.Directory.Exists(ResendLocation) Then IO.Directory.CreateDirectory(ResendLocation)
             For Each fi As IO.FileInfo In New IO.DirectoryInfo(ResendLocation).GetFiles()
                 If fi.FullName.EndsWith("xml") Then
@@ -540,7 +540,7 @@ Public Class DataservMail
     End Sub
     Private Sub SaveSend(ByVal ms As MailStruct)
         DrameLix_Info.getInstance.LogEvent("Saving Mail from DataservMail: " & Name, DrameLix_Info.LogLevel.Notification, True)
-        ResendLocation = "MailFailures\Server_" & Me.Name & "\"
+        ResendLocation = IO.Path.Combine("MailFailures", "Server_" & Me.Name) & IO.Path.DirectorySeparatorChar
         If Not IO.Directory.Exists(ResendLocation) Then IO.Directory.CreateDirectory(ResendLocation)
         Dim ds As New DataSet
         Dim dt As New DataTable
@@ -570,7 +570,7 @@ Public Class DataservMail
     End Sub
     Private Sub DeleteSend(ByVal ms As MailStruct)
         DrameLix_Info.getInstance.LogEvent("Deleting Message: " & ms.guid.ToString, DrameLix_Info.LogLevel.Notification, True)
-        ResendLocation = "MailFailures\Server_" & Me.Name & "\"
+        ResendLocation = IO.Path.Combine("MailFailures", "Server_" & Me.Name) & IO.Path.DirectorySeparatorChar
         If IO.File.Exists(ResendLocation & ms.guid.ToString & ".xml") Then
             IO.File.Delete(ResendLocation & ms.guid.ToString & ".xml")
         End If

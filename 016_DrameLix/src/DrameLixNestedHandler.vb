@@ -150,7 +150,7 @@ Public Class DrameLixNestedHandler
                     DataSourceManager.getInstance.LoadRules(ds) 'NotificationRules
                 Case "Aliases.xml"
                     Dim ds As New System.Data.DataSet("NotificationRules")
-                    ds.ReadXmlSchema("Aliases.xml")
+                    ds.ReadXmlSchema("Aliases.xsd")
                     ds.ReadXml(fname)
                     DataSourceManager.getInstance.LoadAliases(ds) 'NotificationRules
                 ' Encrypted aliases are read without a schema, so ReadXml infers the table layout
@@ -196,13 +196,13 @@ Public Class DrameLixNestedHandler
         ' leaves the engine row blank, though it is still added below.
         If eLicenseLevel = NotificationLicenseLevels.LocalOnly Then
             drLocalDSE.SetField(Of String)("Name", "Local_DSE")
-            drLocalDSE.SetField(Of Integer)("Type", DataSource.SourceTypes.DataservEngine2)
+            drLocalDSE.SetField(Of Integer)("Type", DataSource.SourceType.DSE2_5)
             drLocalDSE.SetField(Of String)("Description", "Connection to local machine PLC")
             drLocalDSE.SetField(Of String)("Host", "localhost")
             drLocalDSE.SetField(Of Integer)("Port", 80)
         ElseIf eLicenseLevel = NotificationLicenseLevels.LocalOnly_WithDSE3 Then
             drLocalDSE.SetField(Of String)("Name", "Local_DSE")
-            drLocalDSE.SetField(Of Integer)("Type", DataSource.SourceTypes.DSE3)
+            drLocalDSE.SetField(Of Integer)("Type", DataSource.SourceType.DSE3)
             drLocalDSE.SetField(Of String)("Description", "Connection to local machine PLC")
             drLocalDSE.SetField(Of String)("Host", "localhost")
             drLocalDSE.SetField(Of Integer)("Port", 19336)
@@ -210,7 +210,7 @@ Public Class DrameLixNestedHandler
 
         Dim drLocalDB As DataRow = dtDataSource.NewRow
         drLocalDB.SetField(Of String)("Name", "Local_DB")
-        drLocalDB.SetField(Of Integer)("Type", DataSource.SourceTypes.AlleNixDatabase)
+        drLocalDB.SetField(Of Integer)("Type", DataSource.SourceType.MSSQL)
         drLocalDB.SetField(Of String)("Description", "Connection to local machine Database")
         drLocalDB.SetField(Of String)("ConnectionString", "database=DataServ;server=localhost;Application Name=DataServ.Net;Pwd=PASSWORD_PLACEHOLDER;User ID=cyretor")
         drLocalDB.SetField(Of Integer)("UpdatePeriod", 1000)
@@ -251,7 +251,7 @@ Public Class DrameLixNestedHandler
         End If
     End Sub
     Private Sub SaveConfiguration()
-        DataservMailManager.getInstance.Save()
+        BeltadorMailManager.getInstance.Save()
     End Sub
     Private Sub CloseAndDispose()
         If DataSourceManager.Exists Then DataSourceManager.getInstance.Kill()
@@ -261,9 +261,9 @@ Public Class DrameLixNestedHandler
         Dim ms As MemoryStream
         If Not File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "License.lic")) Then
             Dim frm As New TormeMex.InvalidLicenseForm("", "")
-            Dim md As New DataservMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
+            Dim md As New BeltadorMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
                                                        "Please follow the directions on the next screen to resolve license issue.",
-                                                       DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                                       BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             frm.SetMessage("No License Present, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
             frm.ShowDialog()
             Return False
@@ -280,9 +280,9 @@ Public Class DrameLixNestedHandler
         Catch ex As Exception
             DrameLix_Info.getInstance.LogEvent("Unable to Process License File: " & vbCrLf & "Message: " & ex.Message & vbCrLf & "Stack Trace: " & ex.StackTrace, LogLevel.Severe, False)
             Dim frm As New TormeMex.InvalidLicenseForm("", "")
-            Dim md As New DataservMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
+            Dim md As New BeltadorMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
                                                        "Please follow the directions on the next screen to resolve license issue.",
-                                                       DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                                       BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             frm.SetMessage("Unable to Process License File. Please Contact Serv-I-Quip, Inc. Please Include the Local Serial Below.")
             frm.ShowDialog()
             Return False
@@ -294,9 +294,9 @@ Public Class DrameLixNestedHandler
         ' license file to a single machine.
         If objlicserial <> SecurityManager.GenerateLocalSerial("") Then
             Dim frm As New TormeMex.InvalidLicenseForm("", "")
-            Dim md As New DataservMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
+            Dim md As New BeltadorMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
                                                        "Please follow the directions on the next screen to resolve license issue.",
-                                                       DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                                       BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             frm.SetMessage("License Not Valid for Current Machine, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
             frm.ShowDialog()
             Return False
@@ -322,9 +322,9 @@ Public Class DrameLixNestedHandler
             ' Reached for DataServEngine or any unknown type. The type, level and count copied
             ' above stay set even though validation fails.
             Dim frm As New TormeMex.InvalidLicenseForm("", "")
-            Dim md As New DataservMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
+            Dim md As New BeltadorMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
                                                        "Please follow the directions on the next screen to resolve license issue.",
-                                                       DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                                       BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             frm.SetMessage("License Not Valid for Current Application, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
             frm.ShowDialog()
             Return False
@@ -360,9 +360,9 @@ Public Class DrameLixNestedHandler
                 strLicensebyLevel = "Un-Supported Level"
         End Select
 
-        Dim md As New DataservMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
+        Dim md As New BeltadorMessaging.MessageDisplay("Notification Enabled but Unlicensed.",
                                                        "Please follow the directions on the next screen to resolve license issue.",
-                                                       DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+                                                       BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
         frm.SetMessage("Application:" & msg & ", Level: " & strLicensebyLevel & ", Allowed Number of Sources: " & NumberofAllowedDatasources & ". Please Contact Serv-I-Quip, Inc. for More Licensing Options. Include the Local Serial Below.")
         frm.ShowDialog()
     End Sub

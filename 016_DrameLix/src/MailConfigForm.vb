@@ -114,7 +114,7 @@ Public Class MailConfigForm
     Private Sub LoadServerTab()
         Me.MailServersListView.Items.Clear()
         Me.MailServersListView.Controls.Clear()
-        For Each serv As BeltadorMail In BeltadorMailManager.getInstance.MailServers
+        For Each serv As DataservMail In BeltadorMailManager.getInstance.MailServers
             Dim lvi As New ListViewItem(serv.Name)
             lvi.SubItems.Add(serv.Status)
             lvi.SubItems.Add("")
@@ -149,7 +149,7 @@ Public Class MailConfigForm
     Private Sub MailServersListView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MailServersListView.SelectedIndexChanged
         ResetErrorLabels()
 
-        Dim curServer As BeltadorMail
+        Dim curServer As DataservMail
         If MailServersListView.SelectedItems.Count > 0 Then
             curServer = MailServersListView.SelectedItems(0).Tag
 
@@ -176,10 +176,10 @@ Public Class MailConfigForm
         End If
         ' A name that already exists edits that server in place. CanAdd only decides whether a new
         ' server gets registered.
-        Dim serv As BeltadorMail = BeltadorMailManager.getInstance.GetMailServer(Me.tbServerName.Text)
+        Dim serv As DataservMail = BeltadorMailManager.getInstance.GetMailServer(Me.tbServerName.Text)
 
         If serv Is Nothing Then
-            serv = New BeltadorMail(Me.tbServerName.Text, bLoadFromRemote)
+            serv = New DataservMail(Me.tbServerName.Text, bLoadFromRemote)
             IsNew = True
         End If
 
@@ -227,7 +227,7 @@ Public Class MailConfigForm
         ResetErrorLabels()
 
         ' Tests the host and port typed in the boxes, so unsaved values can be checked.
-        If BeltadorMail.TestConnection(Me.tbServerHost.Text, Me.tbServerPort.Text) Then
+        If DataservMail.TestConnection(Me.tbServerHost.Text, Me.tbServerPort.Text) Then
             SetLabelToError(Me.ErrorLabel, "Connection Successful")
             ' Set after SetLabelToError, which always paints the label dark red.
             Me.ErrorLabel.ForeColor = Color.ForestGreen
@@ -438,7 +438,7 @@ Public Class MailConfigForm
                 ' The whole encrypted file travels base64-encoded in the query string, so the URL
                 ' grows with the configuration size.
                 Dim strConfigData As String = _
-                        BeltadorEscapeUriString("http://" & remoteHost & ":" & remotePort & "/UpdateMailConfiguration?File=" & _
+                        DataservEscapeUriString("http://" & remoteHost & ":" & remotePort & "/UpdateMailConfiguration?File=" & _
                                                 SerializeToBase64(configData))
 
                 Try

@@ -429,7 +429,7 @@ Public Class RuleConfigForm_LowRes
         MailList.Items.Clear()
         ' The saved list ends with a comma ("a@x,b@y,"), and RemoveEmptyEntries drops the empty
         ' last piece, leaving two entries.
-        Dim list As String() = rule.WhoToNotify.Split(",", StringSplitOptions.RemoveEmptyEntries)
+        Dim list As String() = rule.WhoToNotify.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
         For Each eMail As String In list
             MailList.Items.Add(eMail)
         Next

@@ -4,7 +4,7 @@ Imports AlveZa.Global
 Imports System.Timers
 Imports System.Xml
 Imports TormeMex
-Imports DataservMessaging
+Imports BeltadorMessaging
 Imports MeldeNor
 
 Public Class frmDrameLix
@@ -35,6 +35,7 @@ Public Class frmDrameLix
     Private eAllowedDataSources As Integer = 20 'how many sources the current copy of DNE is allowed to run. 2 sources for local / but not DrameLix Engine. All Other Licenses Can Run Up to 20 Sources and must be running DSE's any ones above 20.
     Public bFromInsideEngine As Boolean = False ' if the System is not being launched by the windows services this value will be false. This is set when the data source manager is started by the windows service.
     Dim bClosing = False 'used to see if we are closing or not to prevent the display from updating after we have started to close the program as it will crash the program.
+    Dim bLicenseFailed As Boolean = False 'set when the licence check fails: the program then closes without asking.
 
 #End Region
 
@@ -193,7 +194,7 @@ Public Class frmDrameLix
                         Using currentMemoryStream = CType(SecurityManager.Decrypt(tmp, True), MemoryStream) 'decrypts the configuration file from the stream.
                             currentMemoryStream.Position = 0 'sets position of stream to beginning
                             MailDataSet.ReadXml(currentMemoryStream) 'reads in the data settings xml to the dataset
-                            DataservMailManager.getInstance().Load(MailDataSet, False) 'loads the configuration into the mail manager class.
+                            BeltadorMailManager.getInstance().Load(MailDataSet, False) 'loads the configuration into the mail manager class.
                         End Using
                     End Using
 
@@ -248,7 +249,7 @@ Public Class frmDrameLix
                     MailDataSet.ReadXmlSchema("MailConfiguration.xsd")
 
                     MailDataSet.ReadXml(CONFIG_FILE_STRING)
-                    DataservMailManager.getInstance().Load(MailDataSet, False)
+                    BeltadorMailManager.getInstance().Load(MailDataSet, False)
 
                 Case "DataSources.xml"
                     Dim DatasourcesDataSet As New DataSet("DataSources") ' creates the data sources dataset
@@ -264,7 +265,7 @@ Public Class frmDrameLix
                     DataSourceManager.getInstance().LoadRules(RulesDataSet)
                 Case "Aliases.xml"
                     Dim AliasesDataSet As New DataSet("NotificationRules")
-                    AliasesDataSet.ReadXmlSchema("Aliases.xml")
+                    AliasesDataSet.ReadXmlSchema("Aliases.xsd")
                     AliasesDataSet.ReadXml(CONFIG_FILE_STRING)
                     DataSourceManager.getInstance().LoadAliases(AliasesDataSet)
                 Case "Aliases.encrypted"
@@ -439,7 +440,7 @@ Public Class frmDrameLix
     ''' Only the mail settings are saved here.
     ''' </summary>
     Private Sub SaveConfiguration()
-        DataservMailManager.getInstance().Save()
+        BeltadorMailManager.getInstance().Save()
 
     End Sub
 
@@ -491,21 +492,26 @@ Public Class frmDrameLix
     Private Async Sub IsClosing(ByVal sender As System.Object, ByVal e As EventArgs) Handles MyBase.FormClosing
         'when exit is called / This runs to clean up the application. 
         'This incorporates what the Finalizer and Sub Dispose was doing because it was racing and crashing the application.
+        ' A close made again below, once confirmed, goes ahead. A close for a failed licence is not
+        ' asked about.
+        If bClosing Then Return
+        If Not bLicenseFailed Then
+            ' The answers come after an Await, too late to cancel this close: it is cancelled now
+            ' and made again below when both pass.
+            CType(e, System.Windows.Forms.FormClosingEventArgs).Cancel = True
+            ' Confirmation is asked first and permission second. Closing goes ahead only when both
+            ' pass.
+            Dim [Continue] As MsgBoxResult = MsgBox("Are you sure you want to Exit DrameLix?", MsgBoxStyle.YesNo, "Exit DrameLix")
+
+            Dim PermissionsGranted As Boolean = Await LoginScreen.HasPermissions("ExitApplication", Me)
+
+            If [Continue] = MsgBoxResult.No OrElse PermissionsGranted = False Then
+                Return 'Cancel Closing.
+            End If
+        End If
         TrayIcon.Visible = False
         TrayIcon.Icon = Nothing
         TrayIcon.Dispose()
-        ' Confirmation is asked first and permission second. Closing goes ahead only when both
-        ' pass.
-        Dim [Continue] As MsgBoxResult = MsgBox("Are you sure you want to Exit DrameLix?", MsgBoxStyle.YesNo, "Exit DrameLix")
-
-        Dim PermissionsGranted As Boolean = Await LoginScreen.HasPermissions("ExitApplication", Me)
-
-        If [Continue] = MsgBoxResult.No OrElse PermissionsGranted = False Then
-            If TypeOf e Is FormClosingEventArgs Then
-                CType(e, System.Windows.Forms.FormClosingEventArgs).Cancel = True
-            End If
-            Return 'Cancel Closing.
-        End If
 
         DrameLix_Info.getInstance.LogEvent("Exiting DrameLix requested by " & mySecurityManager.LoggedInUserName, DrameLix_Info.LogLevel.Notification, False)
 
@@ -525,12 +531,10 @@ Public Class frmDrameLix
         If DataSourceManager.Exists = True Then
             DataSourceManager.getInstance.Kill()
         End If
-        DataservMailManager.getInstance.Kill()
+        BeltadorMailManager.getInstance.Kill()
 
 
-        If TypeOf e Is FormClosingEventArgs Then
-            CType(e, System.Windows.Forms.FormClosingEventArgs).Cancel = False
-        End If
+        If CType(e, System.Windows.Forms.FormClosingEventArgs).Cancel Then Me.Close()
         Application.DoEvents()
 
 
@@ -682,6 +686,7 @@ Public Class frmDrameLix
         ' decides whether the saved data sources are loaded as they are or replaced by the two
         ' local defaults. Until it runs, the level holds 0, which is LocalOnly.
         ValidateLicense()
+        If bLicenseFailed Then Return
         LoadConfiguration()
         ' Local-only levels hide the Data Sources menu, so the generated pair cannot be edited
         ' from this form.
@@ -701,11 +706,13 @@ Public Class frmDrameLix
         'checks to see if the license file exists. paths cannot be relative to the services apps position
         If File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "License.lic")) = False Then
             Dim InvalidLicenseForm As New TormeMex.InvalidLicenseForm("", "")
-            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             InvalidLicenseForm.SetMessage("No License Present, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
 
             InvalidLicenseForm.ShowDialog()
+            bLicenseFailed = True
             Me.Close()
+            Return
         End If
 
         'Read in the License file
@@ -719,10 +726,12 @@ Public Class frmDrameLix
         Catch ex As Exception
             DrameLix_Info.getInstance.LogEvent("Unable to Process License File: " & vbCrLf & "Message: " & ex.Message & vbCrLf & "Stack Trace: " & ex.StackTrace, DrameLix_Info.LogLevel.Severe, False)
             Dim InvalidLicenseForm As New TormeMex.InvalidLicenseForm("", "")
-            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             InvalidLicenseForm.SetMessage("Unable to Process License File. Please Contact Serv-I-Quip, Inc. Please Include the Local Serial Below.")
             InvalidLicenseForm.ShowDialog()
+            bLicenseFailed = True
             Me.Close()
+            Return
         End Try
 
         'If the Serial ID cant be matched. There may be an additional logging problem to catch here. because I think the local serial may change after format of OS. and Motherboard replacement to something not listed on the license.lic. if local serial can change. which i do not beleive it does. Need to find out why not since if it can change here is a legitmate re add call to the local serial to adapt the servvice to the unlicensed method.
@@ -734,11 +743,12 @@ Public Class frmDrameLix
         ' equal the serial generated locally.
         If SerialIDinLic <> SecurityManager.GenerateLocalSerial(LocalSerial) Then
             Dim InvalidLicenseForm As New TormeMex.InvalidLicenseForm("", "")
-            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             InvalidLicenseForm.SetMessage("License Not Valid for Current Machine, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
             InvalidLicenseForm.ShowDialog()
+            bLicenseFailed = True
             Me.Close()
-
+            Return
         End If
 
         'These lines would be what we need to implement for support of DSE3 / and a more flexible licensing scheme.
@@ -757,11 +767,11 @@ Public Class frmDrameLix
         If eLicenseType <> LicenseTypes.SuperLicense And eLicenseType <> LicenseTypes.DrameLix Then
             'if the license is not Super and Notification. This is a Engine License or something like that. / if you read in here and set an Engine Level it will fix it. I think...
             Dim InvalidLicenseForm As New TormeMex.InvalidLicenseForm("", "")
-            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+            Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             InvalidLicenseForm.SetMessage("License Not Valid for Current Application, Please Contact Serv-I-Quip, Inc. for Licensing Information. Include the Local Serial Below.")
             InvalidLicenseForm.ShowDialog()
+            bLicenseFailed = True
             Me.Close()
-
         End If
 
     End Sub
@@ -801,7 +811,7 @@ Public Class frmDrameLix
         End Select
 
 
-        Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, DataservMessaging.ButtonType.OK, Nothing)
+        Dim Md As New MessageDisplay("Notification Enabled but Unlicensed.", "Please follow the directions on the next screen to resolve license issue.", Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
         InvalidLicenseForm.SetMessage("Application:" & License & ", Level: " & LicenseType & ", Allowed Number of Sources: " & NumberofAllowedDatasources & ". Please Contact Serv-I-Quip, Inc. for More Licensing Options. Include the Local Serial Below.")
         InvalidLicenseForm.ShowDialog()
     End Sub

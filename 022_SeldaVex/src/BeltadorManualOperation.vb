@@ -280,7 +280,7 @@ Partial Public Class BeltadorManualOperation
         ' 1920 x 1080 gives 960 x 810.
         Me.Size = New Size(frmMainScreen.getInstance.Width * 0.5, frmMainScreen.getInstance.Height * 0.75)
 
-        Dim newFont As Font = New Font(ManualOperationHandler.getInstance.ManopFont_Family, ManualOperationHandler.getInstance.ManopFont_Size, ManualOperationHandler.getInstance.ManopFont_Style)
+        Dim newFont As Font = New Font(ManualOperationHandler.getInstance.ManopFont_Family, ManualOperationHandler.getInstance.ManopFont_Size, CType(ManualOperationHandler.getInstance.ManopFont_Style, FontStyle))
         Me.DisplayFont = newFont
         ' This must follow the DisplayFont assignment, which sets NameLabel to the base font. Any
         ' later DisplayFont assignment, from Create or the Font menu, puts the name label back to
@@ -1062,7 +1062,7 @@ Partial Public Class BeltadorManualOperation
             Me.DisplayLabel = New Label()
 
             Try
-                Me.DisplayLabel.Font = New Font(ManualOperationHandler.getInstance.ManopFont_Family, ManualOperationHandler.getInstance.ManopFont_Size, ManualOperationHandler.getInstance.ManopFont_Style)
+                Me.DisplayLabel.Font = New Font(ManualOperationHandler.getInstance.ManopFont_Family, ManualOperationHandler.getInstance.ManopFont_Size, CType(ManualOperationHandler.getInstance.ManopFont_Style, FontStyle))
             Catch ex As Exception
                 Me.DisplayLabel.Font = New Font("Arial", 8)
             End Try

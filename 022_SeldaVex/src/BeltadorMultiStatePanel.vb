@@ -8,6 +8,8 @@ Public Class BeltadorMultiStatePanel
     Inherits ReadDisplayObject
     Implements MultistateControlInterface
 
+    Private Delegate Sub UpdateObjectHandler()
+
     Protected cStates As DisplayStateCollection = New DisplayStateCollection
     Protected sWatchTag As String = ""
     Public currentState As DisplayState

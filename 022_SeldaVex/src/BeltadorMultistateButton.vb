@@ -296,7 +296,7 @@ Public Class BeltadorMultistateButton
                     conn.Write("GET /Write?WriteStyle=KEYPAIR&" & currentState.WriteTag & "=" & currentState.WriteValue)
                 End If
             Else 'If Dangerous is on, then write only if 'OK' is pressed
-                Dim result As PromptForm = New PromptForm().ShowPrompt("This Button Was Marked As Dangerous, Click 'OK' to Continue Executing.", "Dangerous Button Acknowledgement", PromptForm.PromptType.OK_Cancel, PromptForm.PromptThemes.Warning)
+                Dim result = New PromptForm().ShowPrompt("This Button Was Marked As Dangerous, Click 'OK' to Continue Executing.", "Dangerous Button Acknowledgement", PromptForm.PromptType.OK_Cancel, PromptForm.PromptThemes.Warning)
                 If result.Result = DialogResult.OK Then
 
                     If Not String.IsNullOrEmpty(currentState.WriteTag) Then

@@ -270,7 +270,7 @@ Partial Public Class BeltadorProgressBar
         Next
 
         If Not (streamList.Count = 2) Then
-            Call New MessageDisplay("Number of Tags Parsed From Selected Controls Incorrect", Theme.Themes.Caution, ButtonType.Okay, Nothing)
+            Dim m As New MessageDisplay("Number of Tags Parsed From Selected Controls Incorrect", Theme.Themes.Caution, ButtonType.Okay, Nothing)
             Return
         End If
 

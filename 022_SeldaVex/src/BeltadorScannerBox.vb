@@ -23,6 +23,14 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
         ManualMode = 5
     End Enum
 
+    ''' <summary>
+    ''' The kind of notice a scan entry panel asks to show.
+    ''' </summary>
+    Public Enum ScannerBoxNoticeType
+        Notice
+        [Error]
+    End Enum
+
     Public Class DisabledDisplayInfo
 
         Private sDisplayLabel As String
@@ -1039,7 +1047,13 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
     End Function
 
     Private Shared Function ApplicationIsActivated()
-        Dim activatedHandle As IntPtr = GetForegroundWindow()
+        Dim activatedHandle As IntPtr
+        Try
+            activatedHandle = GetForegroundWindow()
+        Catch ex As DllNotFoundException
+            ' Without user32 (Mono on Linux) the HMI's windows are taken as the active ones.
+            Return True
+        End Try
 
         If activatedHandle = IntPtr.Zero Then
             Return False            'No window is currently activated

@@ -242,7 +242,7 @@ Public Class BeltadorStatusBar
 
             AddHandler TagHandler.TagValueUpdatedEvent, AddressOf UpdateValues
         Catch ex As Exception
-            Call New MessageDisplay("Application Error", ex.Message & vbCrLf & ex.StackTrace, Theme.Themes.Error, ButtonType.Okay, Nothing)
+            Dim m As New MessageDisplay("Application Error", ex.Message & vbCrLf & ex.StackTrace, Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
 
         'Setup blink display object to make sure status reflects connection

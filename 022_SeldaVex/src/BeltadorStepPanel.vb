@@ -537,7 +537,7 @@ Public Class BeltadorStepPanel
         Else
             ret.Rows(0).SetField("errorbackground", Me.cErrorBackColor.ToArgb())
         End If
-        Dim tagsBuilder As New Text.StringBuilder
+        Dim tagsBuilder As New System.Text.StringBuilder
         For Each keyValue In dTagMap.ToList
             ' Each key is followed by ";", e.g. two tags give "A;B;". The keys include the fixed
             ' TAGGROUP tags Create adds, so those are saved too.
@@ -615,7 +615,7 @@ Public Class BeltadorStepPanel
         Catch ex As InvalidCastException
             tagsVar = {}
         End Try
-        For Each tag In tagsVar
+        For Each tag As String In tagsVar
             disp.AddTag(tag)
         Next
 

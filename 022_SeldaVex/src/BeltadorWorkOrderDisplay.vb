@@ -1,5 +1,5 @@
 Imports System.Net.Http
-Imports AlveZa.BeltadorData.WorkOrder.Models
+Imports AlveZa.FenbeTro.WorkOrder.Models
 Imports SeldaVex.Extensions
 Imports Microsoft.Web.WebView2.WinForms
 Imports Newtonsoft.Json
@@ -427,7 +427,7 @@ Public Class BeltadorWorkOrderDisplay
                     Case "InFront"
                         new_display_obj.InFront = values.Rows(0).Item(column.ColumnName)
                     Case "tags"
-                        For Each tag In CStr(values.Rows(0).Item(column.ColumnName)).Split(";", options:=StringSplitOptions.RemoveEmptyEntries)
+                        For Each tag As String In CStr(values.Rows(0).Item(column.ColumnName)).Split(";", options:=StringSplitOptions.RemoveEmptyEntries)
                             new_display_obj.AddTag(tag)
                         Next
                     Case "tagfor_WatchTag"

@@ -730,7 +730,7 @@ Partial Public Class ControlHandler
         disobj = DirectCast(sender, DisplayObject)
         If disobj Is Nothing Then Exit Sub
         ' The undo snapshot runs on the thread pool and is not awaited.
-        If CreateUndoState Then Task.Run(Sub() CreateUndoData(True))
+        If CreateUndoState Then Task.Run(Sub() CacheScreenData("Delete Control"))
 
         ' With several objects selected, the whole selection is deleted and sender is not used.
         ' The list is iterated as a copy.
@@ -747,29 +747,5 @@ Partial Public Class ControlHandler
 
     End Sub
 
-    Public Sub Me_CopyDataControl(sender As DisplayObject)
-
-        CopiedDO.Clear()
-
-        ' Several selected objects are all copied; otherwise sender is copied even when it is not
-        ' selected.
-        If CaptureControlList.Count > 1 Then
-            For Each d As DisplayObject In CaptureControlList.ToArray()
-                CopiedDO.Add(New KeyValuePair(Of DisplayObject, DisplayObject)(d, Nothing))
-                If d.Name.Contains("PROGRAMMED_DO") Then
-                    DCImports.copyActivatedEvent
-                End If
-
-            Next
-        Else
-            CopiedDO.Add(New KeyValuePair(Of DisplayObject, DisplayObject)(DirectCast(sender, DisplayObject), Nothing))
-            If sender.Name.Contains("PROGRAMMED_DO") Then
-                DCImports.copyActivatedEvent
-            End If
-        End If
-
-        ClearCaptureControlList()
-
-    End Sub
 
 End Class

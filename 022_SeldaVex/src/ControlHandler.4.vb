@@ -14,7 +14,7 @@ Partial Public Class ControlHandler
         Dim MinY As Integer = Integer.MaxValue
         ' Only rows sharing the first row's parent set the minimum origin. Nested rows keep
         ' coordinates relative to their own pasted parent.
-        For Each drMaster As DataRow In (From drMaster As DataRow In CopyTable.Rows Where drMaster("parent").Equals(CopyTable.Rows(0)("parent")))
+        For Each drMaster As DataRow In (From dr As DataRow In CopyTable.Rows Where dr("parent").Equals(CopyTable.Rows(0)("parent")))
             If drMaster("x") < MinX Then MinX = drMaster("x")
             If drMaster("y") < MinY Then MinY = drMaster("y")
         Next

@@ -16,7 +16,7 @@ Imports System.Drawing.Text
 Imports System.Net.NetworkInformation
 Imports Newtonsoft.Json.Linq
 Imports MibeNix
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports CytaLio
 Imports BeltadorLookup
 
@@ -218,6 +218,22 @@ Partial Public Class ControlHandler
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' Writes the screen's controls with the HMI settings into the screen file (the old copy goes to
+    ''' Backup) and sends it to the engine. OK when written; Cancel, after the error is shown, when not.
+    ''' </summary>
+    Public Function SaveToFileStream(screenName As String, screen As DataSet, hmiSettings As DataTable, comment As String, version As String) As Task(Of DialogResult)
+        Try
+            Dim file As DataSet = screen.Copy()
+            file.Tables.Add(hmiSettings.Copy())
+            FileHandler.getInstance.WriteFile(screenName, file.GetXml())
+            Return Task.FromResult(DialogResult.OK)
+        Catch ex As Exception
+            Dim message As New BeltadorMessaging.MessageDisplay("Screen Not Saved", $"Screen '{screenName}' (version {version}) could not be saved: {ex.Message}", BeltadorMessaging.Theme.Themes.Error)
+            Return Task.FromResult(DialogResult.Cancel)
+        End Try
+    End Function
 
 #Region "Transform Graphics"
 

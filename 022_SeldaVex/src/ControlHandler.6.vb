@@ -6,7 +6,7 @@ Partial Public Class ControlHandler
     ''' <summary>
     ''' A zero argument means "not given". A non-zero scaleScreenFactor overrides any target size.
     ''' </summary>
-    Private Async Sub ScaleScreen(Optional scaleScreenFactor As Double = 0, Optional scaleTargetWidth As Double = 0, Optional scaleTargetHeight As Double = 0)
+    Public Async Sub ScaleScreen(Optional scaleScreenFactor As Double = 0, Optional scaleTargetWidth As Double = 0, Optional scaleTargetHeight As Double = 0)
         ' Caches the screen data before any row is changed.
         CacheScreenData("Scale Screen")
         Dim mostRight As Double = Double.MinValue
@@ -142,7 +142,7 @@ Partial Public Class ControlHandler
     ''' <summary>
     ''' When dataSet is Nothing, the data is generated from the current screen.
     ''' </summary>
-    Private Async Sub FitControlsToGrid(dataSet As DataSet)
+    Public Async Sub FitControlsToGrid(dataSet As DataSet)
         CacheScreenData("FitControlsToGrid")
         Dim screenData As DataSet = dataSet
         If dataSet Is Nothing Then

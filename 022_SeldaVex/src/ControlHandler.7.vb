@@ -274,7 +274,7 @@ Partial Public Class ControlHandler
     ''' <summary>
     ''' Gathers the captured objects' data into CopyTable for a later paste.
     ''' </summary>
-    Private Async Sub Me_CopyDataControl(ctlState As DisplayObject)
+    Public Async Sub Me_CopyDataControl(ctlState As DisplayObject)
 
         ePasteStyle = PasteStyle.Cut
         'Erase the pointer to the clipboard
@@ -321,7 +321,7 @@ Partial Public Class ControlHandler
     ''' <summary>
     ''' Gathers the captured objects into CopyTable the same way as copy. No object is removed here.
     ''' </summary>
-    Private Async Sub Me_CutDataControl(ctlState As DisplayObject)
+    Public Async Sub Me_CutDataControl(ctlState As DisplayObject)
 
         'Erase the pointer to the clipboard
         Clipboard.Clear()

@@ -8,7 +8,6 @@ Imports CytaLio
 Imports BeltadorLookup
 Imports FontAwesome.Sharp
 Imports Newtonsoft.Json
-Imports ExCSS
 Imports System.Net.Http
 Imports MeldeNor
 Imports TelraNix

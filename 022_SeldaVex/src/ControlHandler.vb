@@ -39,27 +39,6 @@ Partial Public Class ControlHandler
     ''' Holds undo snapshots, oldest first. Each one is tagged with the action that caused it.
     ''' </summary>
     Friend Shared CachedDataSet As New LinkedList(Of Tuple(Of String, DataSet))
-    ''' <summary>
-    ''' Async Sub, so callers cannot await it. The snapshot is appended only after the DataSet has
-    ''' been built.
-    ''' </summary>
-    Public Shared Async Sub CacheScreenData(Optional action As String = "Unspecified")
-
-        Dim ldata = Await ControlHandler.GetInstance.GenerateScreenDataSet
-
-        Dim lMaxDataSets As Integer = gc_iMaxDatasets
-
-        ' The setting is used only when it is above 1. Otherwise the constant limit applies.
-        lMaxDataSets = If(My.Settings.MaxDataSets > 1, My.Settings.MaxDataSets, gc_iMaxDatasets)
-
-        ' Trimming runs before the add, so with a limit of 10 the list can hold 11 snapshots.
-        While CachedDataSet.Count > lMaxDataSets
-            CachedDataSet.RemoveFirst()
-        End While
-
-        CachedDataSet.AddLast(New Tuple(Of String, DataSet)(action, ldata))
-
-    End Sub
 
     Public WithEvents RefreshTimer As Timers.Timer
 
@@ -70,7 +49,6 @@ Partial Public Class ControlHandler
     ''' </summary>
     Public Event CaptureListChanged As CaptureListChangedEventHandler
 
-    Private rsPropList As Dictionary(Of String, ObjectLib.PropLibrary)
     Private assembly As Assembly
     Private methods As Dictionary(Of String, System.Reflection.MethodInfo)
     Private CreateDictionary As Dictionary(Of String, Func(Of DataTable, DisplayObject))
@@ -557,90 +535,7 @@ Partial Public Class ControlHandler
     End Function
 
     Friend Shared CacheLock As Object = New Object()
-    Public Async Function GenerateScreenDataSet() As Task(Of DataSet)
-        Dim lResult As DataSet = New DataSet
 
-
-        Dim ltblMainScreen As DataTable
-        ' The master form's table is built on the calling thread. Child tables are built on a
-        ' worker task.
-        ltblMainScreen = frmMasterForm.GetDataTable(lResult)
-
-        Dim liZOrder As Integer = 0
-
-        'for the MasterScreen only, what is the largest zOrder of any child control of (in this case) the MasterForm
-        For Each objCtl In Me.frmMasterForm.ContainedControls.Values
-            If Not objCtl Is Nothing Then
-                ' Uses only the master form's ContainedControls, not every managed control.
-                liZOrder = System.Math.Max(liZOrder, objCtl.ZOrder)
-            End If
-        Next
-        'Force jump to next available ZOrder (might not be necessary for the MasterForm)
-        liZOrder += 2
-
-        ' The master form gets the largest child ZOrder plus 2. Children at 3 and 7 give 9.
-        Me.frmMasterForm.ZOrder = liZOrder
-
-        Dim CreatentchildDataTable = New Action(Sub()
-                                                    ' Enumerating a ConcurrentDictionary does not throw
-                                                    ' if Add or Remove changes it during the loop.
-                                                    For Each ctl As DisplayObject In Me.ManagedControls.Values
-                                                        If Not ctl Is frmMasterForm Then
-                                                            Dim tblContained = ctl.GetDataTable(lResult)
-                                                        End If
-                                                    Next
-                                                End Sub)
-        Dim tobj As Task = Task.Run(CreatentchildDataTable)
-
-        Await tobj
-
-        Return lResult
-
-    End Function
-
-    ''' <summary>
-    ''' For all contained objects via ContainedControls property of the DisplayObject specified by the dataset Control_name column, a DataTable for use in loading the DataSet is generated.
-    ''' </summary>
-    ''' <returns>DataSet object containing all contained DisplayObjects and their corresponding descendents via ContainedControls for the dataset object</returns>
-    ''' <remarks>Only exposing the DataTable object (and not also the DisplayObject here)</remarks>
-    Public Async Function GenerateScreenDataSet(disobj As DisplayObject) As Task(Of DataSet)
-        Dim lResultTable As DataTable = disobj.GetDataTable
-
-        Dim lResult As DataSet
-        ' The result is whichever DataSet the object's table belongs to. It is Nothing if the
-        ' table is not part of a DataSet.
-        lResult = lResultTable.DataSet
-
-        Dim ltblMainScreen As DataTable
-        ltblMainScreen = disobj.GetDataTable()
-
-        Dim liZOrder As Integer = 0
-
-        'for the MasterScreen only, what is the largest zOrder of any child control of (in this case) the MasterForm
-        For Each objCtl In Me.ManagedControls.Values
-            If Not objCtl Is Nothing Then
-                liZOrder = System.Math.Max(liZOrder, objCtl.ZOrder)
-            End If
-        Next
-
-        ' Raised to at least the largest ZOrder among all managed controls, with no gap added.
-        ' Values 4 and 9 give 9.
-        disobj.ZOrder = Math.Max(disobj.ZOrder, liZOrder)
-
-        Dim CreatentchildDataTable = New Action(Sub()
-                                                    ' Only direct DisplayObject children are visited,
-                                                    ' and on a worker thread.
-                                                    For Each ctl As DisplayObject In disobj.Controls.OfType(Of DisplayObject)()
-                                                        Dim tblContained = ctl.GetDataTable(lResult)
-                                                    Next
-                                                End Sub)
-        Dim tobj As Task = Task.Run(CreatentchildDataTable)
-
-        Await tobj
-
-        Return lResult
-
-    End Function
 
 #End Region
 

@@ -52,6 +52,13 @@ Public Class FormHandler
         Return _fhInstance
     End Function
 
+    ''' <summary>
+    ''' A new run-analytics window on every call.
+    ''' </summary>
+    Public Function GetNewRunAnalyticsForm() As frmRunAnalytics
+        Return New frmRunAnalytics
+    End Function
+
     Public ReadOnly Property AddControlForm As frmAddDataControl
         Get
             ' Lazily created on the first request and reused for every later request.

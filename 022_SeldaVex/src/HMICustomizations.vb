@@ -3,7 +3,7 @@ Module HMICustomizations
 
     Public Function GetLacrosseStartCycleCommand(sbin As System.Text.StringBuilder) As System.Text.StringBuilder
 
-        Dim tdv As New SeldaVex.Customizations.MelremexDataVac
+        Dim tdv As New MelremexDataVac
         Dim opid = GetOPIDFromCommand(sbin)
         AddHandler tdv.SelectionMade, AddressOf AcceptMelremexSelection
         tdv.ShowDialog(opid)

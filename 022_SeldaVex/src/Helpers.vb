@@ -13,4 +13,24 @@ Module Helpers
         LockWindowUpdate(IntPtr.Zero)
     End Sub
 
+    ''' <summary>
+    ''' Find/Replace of the screen editor: replaces the text in the base texts and tags of the controls
+    ''' on the panel and reloads the screen from them.
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
+    Public Async Sub ReplaceString(panel As Panel, search As String, replace As String, createUndoState As Boolean)
+        Dim handler = ControlHandler.GetInstance()
+        Dim screen As DataSet = Await handler.GenerateScreenDataSet(CType(panel.Parent, DisplayObject))
+        For Each table As DataTable In screen.Tables
+            For Each row As DataRow In table.Rows
+                For Each column As DataColumn In table.Columns
+                    If (column.ColumnName.StartsWith("basetext") OrElse column.ColumnName.StartsWith("tag")) AndAlso TypeOf row(column) Is String Then
+                        row(column) = CStr(row(column)).Replace(search, replace)
+                    End If
+                Next
+            Next
+        Next
+        handler.LoadScreenFromDataSet(screen, True, False, createUndoState)
+    End Sub
+
 End Module

@@ -62,7 +62,7 @@ Public Class IOSwitch
         Dim rawReadTagValue As Object = False
         Dim nextResult As Boolean = False
         If Not ReadTag = "" Then
-            rawReadTagValue = BeltadorLookup.RegularExpression.Parse(Me.ReadTag, Nothing)
+            rawReadTagValue = RegularExpression.Parse(Me.ReadTag, Nothing)
         End If
         ' On means Boolean True, any numeric value equal to 1, or the string "1".
         If (TypeOf (rawReadTagValue) Is Boolean AndAlso rawReadTagValue) OrElse (IsNumeric(rawReadTagValue) AndAlso rawReadTagValue = 1) OrElse (rawReadTagValue = "1") Then

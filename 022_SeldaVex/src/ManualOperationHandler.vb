@@ -4,6 +4,7 @@ Imports SeldaVex.ControlHandler
 Imports SeldaVex.BeltadorManualOperation
 Imports System.Threading
 Imports AlveZa
+Imports Operation = AlveZa.Operation
 
 ''' <summary>
 ''' Loads manual operations and lookup lists, builds menu items and prompt controls, and shows

@@ -1,4 +1,4 @@
-Imports BeltadorScannerBox
+Imports SeldaVex.BeltadorScannerBox
 
 Public Class ScannerDisabledLabelDesigner
 

@@ -269,7 +269,7 @@ Public Class FileHandler
     Public Sub FileFailure(name As String, cause As String)
         ' Log
         Dim msg = $"HMI Failed to Process File Correctly, Local File was '{name}' Failure was '{cause}'."
-        DSEConnectionHandler.getInstance("localhost", 19336).LogToEngineAsync(msg, BeltadorLogging.LoggingGroup.FileSystemError)
+        DSEConnectionHandler.getInstance("localhost", 19336).LogToEngineAsync(msg, LogItem.BeltadorEvents.FileOperationFailed)
 
         ' Answering Yes re-requests the file. That delivery goes through Process and FileUpdate
         ' again, so a repeated failure prompts again each time. Answering No ends the cycle.

@@ -151,7 +151,7 @@ Public Class VirtualButton
         ' With no read tag, the state stays False and the off image is shown.
         Dim rawReadTagValue As Object = False
         If Not ReadTag = "" Then
-            rawReadTagValue = BeltadorLookup.RegularExpression.Parse(Me.ReadTag, Nothing)
+            rawReadTagValue = RegularExpression.Parse(Me.ReadTag, Nothing)
         End If
         Dim img As Image
         ' Counts as on for Boolean True, any numeric value equal to 1 (such as "1" or "1.0"), or
@@ -305,7 +305,7 @@ Public Class VirtualButton
         If Not ControlHandler.GetInstance.SafteyMode Then
             Dim rawReadTagValue
             If Not ReadTag = "" Then
-                rawReadTagValue = BeltadorLookup.RegularExpression.Parse(Me.ReadTag, Nothing)
+                rawReadTagValue = RegularExpression.Parse(Me.ReadTag, Nothing)
             End If
             ' Reads the state fresh at click time, using the same rule as UpdateDisplay. With no
             ' read tag the value stays Nothing, which never matches, so the button counts as off.

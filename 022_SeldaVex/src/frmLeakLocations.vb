@@ -1,12 +1,12 @@
-Imports AlveZa.LanvoVo
+Imports LanvoVo
 Imports AlveZa.Extensions
 Imports System.IO.Ports
 Imports AlveZa.BeltadorTag
 Imports AlveZa.Global
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports System.Threading
 Imports AlveZa.Global.Functions
-Imports AlveZa.BeltadorMessaging
+Imports BeltadorMessaging
 
 Public Class frmLeakLocations
 
@@ -455,7 +455,7 @@ Public Class frmLeakLocations
         'Pull Response
         Dim Errors As String = ""
         Dim Data As DataSet
-        Data = GetTableDataFromBeltadorEngine("http://" & Host & ":" & Port & "/GetData?" & "Table=LeakLocations&" & "Criteria=" & SerializeToBase64(objectCriterion), Errors)
+        Data = GetTableDataFromDataservEngine("http://" & Host & ":" & Port & "/GetData?" & "Table=LeakLocations&" & "Criteria=" & SerializeToBase64(objectCriterion), Errors)
 
         If Data Is Nothing = False AndAlso Data.Tables.Contains("LeakLocations") Then
 

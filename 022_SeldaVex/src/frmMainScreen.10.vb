@@ -1,5 +1,5 @@
 Imports System.Threading
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports MeldeNor
 Imports BelvaZa
 Imports JumpListHelpers
@@ -44,6 +44,24 @@ Partial Public Class frmMainScreen
         End If
     End Sub
 
+    ''' <summary>
+    ''' Shows the service screen at once, as a service value of the run-mode tag does.
+    ''' </summary>
+    Private Sub ChangeToServiceMode(state As Object)
+        SetServiceModeText("Run")
+        ModeState = CInt(ServiceModeValues(0))
+        CurrentScreen = sServiceScreenFile
+    End Sub
+
+    ''' <summary>
+    ''' Shows the run screen at once, as an auto value of the run-mode tag does.
+    ''' </summary>
+    Private Sub ChangeToRunMode(state As Object)
+        SetServiceModeText("Service")
+        ModeState = CInt(AutoModeValues(0))
+        CurrentScreen = sRunScreenFile
+    End Sub
+
     Private Async Sub RecipeManager(sender As System.Object, e As System.EventArgs)
         If Await LoginScreen.HasPermissions("EditRecipe", getInstance) Then
             If Me.InvokeRequired Then
@@ -69,8 +87,8 @@ Partial Public Class frmMainScreen
 
     Private Async Sub CanRunThisModelToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
         If Await LoginScreen.HasPermissions("CanRunThisModel", getInstance) Then
-            Dim rfrm As New StartACycleForm
-            rfrm.DisplayDialog(host, port)
+            Dim rfrm As New frmRunThisModelNative(host, port) With {.StartPosition = FormStartPosition.CenterParent}
+            rfrm.ShowDialog(Me)
         End If
     End Sub
 
@@ -125,7 +143,7 @@ Partial Public Class frmMainScreen
                     ' The Tag holds the whole DataRow, so the click handler receives the row
                     ' rather than just the name.
                     lHandler.Tag = QuickAccessItem
-                    AddHandler lHandler.Click, AddressOf CanRunThisModelQuickAccessToolStripMenuItem_Click
+                    AddHandler lHandler.Click, AddressOf RunThisModelToolStripMenuItem_Click
                     RunThisModelToolStripMenuItem.DropDownItems.Add(lHandler)
                 Next
             End If

@@ -8,7 +8,7 @@ Partial Public Class frmMainScreen
     Inherits JumpListHelpers.JumpListMainFormBase
 
 #Region "Subs"
-    Private Async Sub RunThisModelToolStripMenuItem_Click(sender As ToolStripMenuItem)
+    Private Async Sub RunThisModelToolStripMenuItem_Click(sender As ToolStripMenuItem, e As EventArgs)
         Dim dRowTmp = CType(sender.Tag, DataRow)
         Dim bAuthorized = False
 
@@ -56,6 +56,13 @@ Partial Public Class frmMainScreen
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Sends a start-cycle request handed on by a start window (the QUANOTO pilot run).
+    ''' </summary>
+    Private Sub StartNewFillCycle(sender As Object, command As String)
+        DSEConnectionHandler.Write(command)
     End Sub
 
     Private Async Sub analogCalibrationToolStripMenuItem_Click(sender As Object, e As EventArgs)
@@ -132,7 +139,7 @@ Partial Public Class frmMainScreen
                                                          For ndx = 0 To itemAnnotation.DropDownItems.Count - 1
 
                                                              Using tsmiSender As ToolStripMenuItem = itemAnnotation.DropDownItems(ndx)
-                                                                 RemoveHandler tsmiSender.Click, AddressOf AnnotationsToolStripMenuItem_Click
+                                                                 RemoveHandler tsmiSender.Click, AddressOf TableAnnotation_Click
                                                              End Using
                                                          Next
                                                      Catch ex As Exception
@@ -151,7 +158,7 @@ Partial Public Class frmMainScreen
                                                          itemAnnotation.DropDownItems.Add(tmi)
 
                                                          'add handler 
-                                                         AddHandler tmi.Click, AddressOf AnnotationsToolStripMenuItem_Click
+                                                         AddHandler tmi.Click, AddressOf TableAnnotation_Click
                                                      Next
                                                  ElseIf itemAnnotation IsNot Nothing Then
                                                      MainMenuStrip.Items.Remove(itemAnnotation)

@@ -1,4 +1,4 @@
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports MeldeNor
 Imports MeldeNor.Video
 Imports System.IO

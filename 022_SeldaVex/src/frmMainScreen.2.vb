@@ -4,11 +4,10 @@ Imports TelraNix
 Imports AlveZa
 Imports JumpListHelpers
 Imports BeltadorCommunications
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports System.IO
 Imports Oracle.ManagedDataAccess.Types
 Imports BeltadorManualOperations
-Imports ExCSS
 Imports BeltadorLookup
 
 ''' <summary>
@@ -309,7 +308,7 @@ Partial Public Class frmMainScreen
             AddHandler AppDomain.CurrentDomain.UnhandledException, AddressOf CurrentDomain_UnhandledExcpetion
 
             'SYSTEM STATUS FORM
-            Dim sysStatus As frmSystemStatus = FormHandler.getInstance.SystemStatus()
+            Dim sysStatus As frmStatus = FormHandler.getInstance.SystemStatus()
             Dim sysStatusName = sysStatus.Name
 
             'Setup main panel

@@ -276,7 +276,7 @@ Partial Public Class frmMainScreen
     ''' Exit goes through Close, so the Closing handler does the actual shutdown.
     ''' </summary>
     Private Sub ExitHMIToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitHMIToolStripMenuItem.Click
-        Analytics.Instance.Form("Exit HMI (Menu)")
+        DataservAnalytics.Analytics.Instance.Form("Exit HMI (Menu)")
         CloseHMI()
     End Sub
 
@@ -286,6 +286,22 @@ Partial Public Class frmMainScreen
 
     Private Async Sub SaveScreenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveScreenToolStripMenuItem.Click
         Await SaveScreen()
+    End Sub
+
+    ''' <summary>
+    ''' The version of each screen file as read, by screen name. Nothing records versions, so the
+    ''' screen name stands for the version when a screen is saved.
+    ''' </summary>
+    Private _CurrentXMLData As Dictionary(Of String, Task(Of Decimal)) = Nothing
+
+    ''' <summary>
+    ''' Saves the HMI settings this screen runs with to the HMI settings file, as the settings window's
+    ''' Apply does.
+    ''' </summary>
+    Private Sub SaveAdvancedScreenSpecificSettings()
+        Dim dsHmiSettings As New DataSet()
+        dsHmiSettings.Tables.Add(GenerateHMISettingTable())
+        FileHandler.getInstance.WriteFile(sHMISettingFile, dsHmiSettings.GetXml())
     End Sub
 
     Private Async Function SaveScreen() As Task
@@ -305,7 +321,7 @@ Partial Public Class frmMainScreen
         ' An empty run-mode tag is replaced with the plant default before the settings table is
         ' built, so the saved settings carry that default.
         If sRunModeTag = "" Then
-            sRunModeTag = Global.Settings.PlantModeTag
+            sRunModeTag = My.Settings.PlantModeTag
         End If
 
         Dim screens As DataSet = Await ControlHandler.GenerateScreenDataSet
@@ -760,7 +776,7 @@ Partial Public Class frmMainScreen
                                        ' item, so an empty Plugins menu never appears.
                                        If Not hasParent Then
                                            parentMenu = New ToolStripMenuItem("Plugins")
-                                           ToolsToolStripMenuItem.DropDownItems.Add(parentMenu)
+                                           FileToolStripMenuItem.DropDownItems.Add(parentMenu)
                                            hasParent = True
                                        End If
                                        parentMenu.DropDownItems.Add(mi)
@@ -786,7 +802,7 @@ Partial Public Class frmMainScreen
                     ' clicked.
                     Dim screenName As String = CurrentScreen
 
-                    Dim rTags = TagHandler.AutoTagList
+                    Dim rTags = TagHandler.Taglist
                     Dim req As String = "http://" & If(host = "", "localhost", host) & ":" & If(port = "", "19336", port) & "/RunHmiPlugin"
 
                     Dim reqP As New Dictionary(Of String, String)

@@ -23,11 +23,10 @@ Imports AlveZa.Security.OrganizationAuthenticator
 Imports TorveTro
 Imports DataservLookup
 Imports DataservManualOperations.ManualOperationFactory
-Imports DataservMessaging
+Imports BeltadorMessaging
 Imports PriveTra
 Imports MibeNix
 Imports DataservScanning
-Imports ExCSS
 Imports JumpListHelpers
 Imports Newtonsoft.Json
 Imports Microsoft.Web.WebView2.Core
@@ -136,7 +135,7 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
             If Not String.IsNullOrWhiteSpace(workOrderName) Then
                 ' Add the dynamic item to the new sub-menu
                 Dim workOrderItem As New ToolStripMenuItem(workOrderName) With {.Tag = workOrderName}
-                AddHandler workOrderItem.Click, AddressOf WorkOrderMenuItem_Click
+                AddHandler workOrderItem.Click, AddressOf OpenWorkOrder
                 DynamicWorkOrdersMenu.DropDownItems.Add(workOrderItem)
             End If
         Next
@@ -236,10 +235,10 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
         Dim mainScreen As frmMainScreen = getInstance()
         If mainScreen Is Nothing Then Return
         If mainScreen.InvokeRequired Then
-            mainScreen.BeginInvoke(New Action(Sub() RunWorkOrderOpenFromTrigger(workOrderId)))
+            mainScreen.BeginInvoke(New Action(Sub() LoadAndShowWorkOrder(workOrderId)))
             Return
         End If
-        RunWorkOrderOpenFromTrigger(workOrderId)
+        LoadAndShowWorkOrder(workOrderId)
     End Sub
 
     Private Function GetRemoteWorkOrderFiles() As List(Of FileInfo)
@@ -248,7 +247,7 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
             Dim url As String = $"http://{host}:{port}/GETDIRECTORYINFO?PATH=%%SPECIAL::CONFIGURATIONDATAPATH%%WorkOrders\&TYPE=System"
             Dim responseSet As New DataSet()
             responseSet.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-            responseSet.ReadDataservEngineXML(url)
+            responseSet.ReadBeltadorEngineXML(url)
             If responseSet.Tables.Contains("Response") AndAlso responseSet.Tables("Response").Rows.Count > 0 AndAlso responseSet.Tables("Response").Rows(0)("ResponseStatus").ToString() = "1" Then
                 Dim fileList As List(Of FileInfo) = TryCast(AlveZa.Global.Functions.DeserializeFromBase64(responseSet.Tables("Response").Rows(0)("ObjectData").ToString()), List(Of FileInfo))
                 If fileList IsNot Nothing Then
@@ -266,7 +265,7 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
     End Sub
 
     Private Sub TopLeftToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TopLeftToolStripMenuItem.Click
-        Me.ControlHandler.AlignControls(ControlHandler.AlignOptions.TopLeft)
+        Me.ControlHandler.AlignControls(ControlHandler.AlignOptions.Top Or ControlHandler.AlignOptions.Left)
     End Sub
 
     Private Sub TopToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TopToolStripMenuItem.Click

@@ -8,15 +8,12 @@ Imports JumpListHelpers
 Imports BeltadorLog
 Imports MibeNix
 Imports Oracle.ManagedDataAccess.Types
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports PriveTra
 
 Partial Public Class frmMainScreen
     Inherits JumpListMainFormBase
 
-    <DllImport("user32.dll", EntryPoint:="PrintWindow")>
-    Public Shared Function PrintWindow(hWnd As IntPtr, hdcBlt As IntPtr, nFlags As Integer) As Boolean
-    End Function
 
 
 #Region "Form Launchers"
@@ -36,7 +33,7 @@ Partial Public Class frmMainScreen
             ds.ReadBeltadorEngineXML("http://" & If(host = "", "localhost", host) & ":" & If(port = "", "19336", port) & "/GETRECIPES")
             ' Only the first Response row is used. Its ObjectData holds the recipe collection as a
             ' base64-serialized object.
-            Dim Recipes As LanvoVo.RecipeCollection = AlveZa.Global.DeserializeFromBase64(ds.Tables("Response").Rows(0).Item("ObjectData"))
+            Dim Recipes As LanvoVo.RecipeCollection = AlveZa.Global.Functions.DeserializeFromBase64(ds.Tables("Response").Rows(0).Item("ObjectData"))
 
             Dim RecipeNames As New List(Of String)
 
@@ -263,7 +260,7 @@ Partial Public Class frmMainScreen
                 Dim port As Integer = DSEConnectionHandler.getInstance("localhost", 19336).Port
                 ' The captured file travels base64-serialized inside the query string, together
                 ' with the original request text.
-                datafile.ReadBeltadorEngineXML(host, port, $"/RespondScreenRequest?OriginalRequest={RequestMessage}&File=" & AlveZa.Global.SerializeToBase64(File))
+                datafile.ReadBeltadorEngineXML(host, port, $"/RespondScreenRequest?OriginalRequest={RequestMessage}&File=" & AlveZa.Global.Functions.SerializeToBase64(File))
             Catch ex As Exception
                 ' An upload failure is reported as a system message. The capture itself is not
                 ' retried.
@@ -321,6 +318,26 @@ Partial Public Class frmMainScreen
 
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Site integrations that start cycles their own way; this program sets up neither, so a cycle is
+    ''' started through the Run This Model window.
+    ''' </summary>
+    Private IxnetorMode As Boolean = False
+    Private BUDHAMode As Boolean = False
+
+    Private Function IxnetorRequestStartCycleNew() As Task
+        RequestForStartCycle()
+        Return Task.CompletedTask
+    End Function
+
+    Private Sub RequestForStartCycleNew()
+        RequestForStartCycle()
+    End Sub
+
+    Private Sub RequestForStartCycle()
+        CanRunThisModelToolStripMenuItem_Click(Me, EventArgs.Empty)
     End Sub
 
 
@@ -522,14 +539,16 @@ Partial Public Class frmMainScreen
         End If
 
         If CustomizationHandler.IsEnabled("OptionCodes") Then
-            Dim fakeMenuItem As New ToolStripMenuItem
+            Dim fakeMenuItem As New FontAwesome.Sharp.IconMenuItem
+            OptionCodeByPass_MenuItem = fakeMenuItem
             fakeMenuItem.Text = "Manual Option Code Entry"
             AddHandler fakeMenuItem.Click, AddressOf OptionCodeByPass_MenuItem_MenuItem_Click
             MainMenuStrip.Items.Add(fakeMenuItem)
         End If
 
         If CustomizationHandler.IsEnabled("GalneLia") Then
-            Dim fakeMenuItem As New ToolStripMenuItem
+            Dim fakeMenuItem As New FontAwesome.Sharp.IconMenuItem
+            SolleRix_MenuItem = fakeMenuItem
             fakeMenuItem.Text = "Northwind Fixture Creator"
             AddHandler fakeMenuItem.Click, AddressOf SolleRix_MenuItem_MenuItem_Click
             MainMenuStrip.Items.Add(fakeMenuItem)
@@ -540,7 +559,8 @@ Partial Public Class frmMainScreen
         If CustomizationHandler.IsEnabled("QUANOTO - DLL Interface") Then
             Dim fakeTopLevelMenuItem As New ToolStripMenuItem
             fakeTopLevelMenuItem.Text = "QUANOTO"
-            Dim fakeMenuItem As New ToolStripMenuItem
+            Dim fakeMenuItem As New FontAwesome.Sharp.IconMenuItem
+            QUANOTO_PilotMode_MenuItem = fakeMenuItem
             fakeMenuItem.Text = "Pilot Run"
             AddHandler fakeMenuItem.Click, AddressOf QUANOTO_PilotMode_MenuItem_MenuItem_Click
             fakeTopLevelMenuItem.DropDownItems.Add(fakeMenuItem)

@@ -75,7 +75,7 @@ Partial Public Class frmMainScreen
     ''' existing file is left untouched.
     ''' </summary>
     Public Sub ReprocessFluidCalibration()
-        Dim df As DataServFile = FileHandler.GetFile("FluidCalibration.xml")
+        Dim df As BeltaDorFile = FileHandler.GetFile("FluidCalibration.xml")
         Dim sFilePath As String = Path.Combine(FileHandler.ACTIVE_FILE_PATH, "FluidCalibration.xml")
         If df Is Nothing Then
             Dim dsFluidCalibration As DataSet = New DataSet
@@ -118,7 +118,7 @@ Partial Public Class frmMainScreen
     ''' item per Calibration row.
     ''' </summary>
     Public Sub ReprocessAnalogCalibration()
-        Dim df As DataServFile = FileHandler.GetFile("AnalogCalibration.xml")
+        Dim df As BeltaDorFile = FileHandler.GetFile("AnalogCalibration.xml")
         Dim sFilePath As String = Path.Combine(FileHandler.ACTIVE_FILE_PATH, "AnalogCalibration.xml")
         If df Is Nothing Then
             Dim ds As DataSet = New DataSet
@@ -259,7 +259,7 @@ Partial Public Class frmMainScreen
 
                 AnalogCalibrationsToolStripMenuItem.DropDownItems.Add(newCalibratiopnMenuItem)
 
-                AddHandler newCalibratiopnMenuItem.Click, AddressOf AnalogCalibration_Click
+                AddHandler newCalibratiopnMenuItem.Click, AddressOf analogCalibrationToolStripMenuItem_Click
 
             Next
         Else
@@ -270,29 +270,12 @@ Partial Public Class frmMainScreen
 
     End Sub
 
-    Private Async Sub AnalogCalibration_Click(sender As Object, e As EventArgs)
-        Dim newAnalogCalibrationForm = FormHandler.getInstance.GetNewAnalogCalibrationForm()
-
-        ' CalibName must be set before InitialConfiguration, which runs next.
-        newAnalogCalibrationForm.CalibName = DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, DataRow).Item("Name")
-
-        newAnalogCalibrationForm.InitialConfiguration()
-        AddHandler newAnalogCalibrationForm.FormClosing, AddressOf AnalogCalibration_Menu_FormClosing
-
-        ' Making this form the MDI parent before Show opens the calibration window inside the main
-        ' screen.
-        newAnalogCalibrationForm.MdiParent = Me
-
-        newAnalogCalibrationForm.Show()
-
-    End Sub
-
     ''' <summary>
     ''' Creates DATASERVTABLEANNOTATIONS.XML if missing and checks that it reads against the schema
     ''' before starting the summary load.
     ''' </summary>
     Public Sub ReprocessTableAnnotations()
-        Dim df As DataServFile = FileHandler.GetFile("DATASERVTABLEANNOTATIONS.XML")
+        Dim df As BeltaDorFile = FileHandler.GetFile("DATASERVTABLEANNOTATIONS.XML")
         Dim sFilePath As String = Path.Combine(FileHandler.ACTIVE_FILE_PATH, "DATASERVTABLEANNOTATIONS.XML")
         Dim dsFrequentlyUsedTableAnnotations As DataSet
         If df Is Nothing Then
@@ -368,8 +351,8 @@ Partial Public Class frmMainScreen
             Exit Sub
         End Try
         ' Loading runs on a separate task. This method returns without waiting for the summaries.
-        Dim Loader As New Task(Async Sub()
-                                   Await LoadTableAnnotationSummaries()
+        Dim Loader As New Task(Sub()
+                                   LoadAnnotations(dsFrequentlyUsedTableAnnotations)
                                End Sub)
 
         Loader.Start()
@@ -537,7 +520,7 @@ Partial Public Class frmMainScreen
     End Sub
 
     Private Sub ToCurrentResolutionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ToCurrentResolutionToolStripMenuItem.Click
-        Me.ControlHandler.ScaleCurrentScreen(0, 0, 0)
+        Me.ControlHandler.ScaleScreen(0, 0, 0)
     End Sub
 
     Private Sub ByFactorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ByFactorToolStripMenuItem.Click
@@ -546,7 +529,7 @@ Partial Public Class frmMainScreen
         Dim response = InputBox("What is the Scale Factor", "Enter Scale Factor")
         Dim ScaleFactor As Double = 1.0
         If response <> "" AndAlso Double.TryParse(response, ScaleFactor) Then
-            Me.ControlHandler.ScaleCurrentScreen(ScaleFactor, 0, 0)
+            Me.ControlHandler.ScaleScreen(ScaleFactor, 0, 0)
         End If
     End Sub
 

@@ -23,7 +23,7 @@ Imports MeldeNor.Cycle
 Imports System.ComponentModel.Design
 Imports DataservAnalytics
 Imports AlveZa.Global.Models
-Imports DataservMessaging
+Imports BeltadorMessaging
 
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Text
@@ -99,8 +99,8 @@ Partial Public Class frmMainScreen
         _frmHMISetting.Dispose()
 
         If Not IsFontInstalled("Roboto") Then
-            Dim message As New DataservMessaging.MessageDisplay("You should install Roboto.ttf to go along with the Flat UI you are implementing.",
-                          DataservMessaging.Theme.Themes.Informative, DataservMessaging.ButtonType.Okay)
+            Dim message As New BeltadorMessaging.MessageDisplay("You should install Roboto.ttf to go along with the Flat UI you are implementing.",
+                          BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay)
         Else
             ControlHandler.GetInstance().SetAllFonts(New Font("Roboto", 12))
         End If
@@ -170,13 +170,6 @@ Partial Public Class frmMainScreen
     End Sub
 
 #Region "SetScreenExecutionState"
-    Enum EXECUTION_STATE As UInteger
-        ES_SYSTEM_REQUIRED = &H1
-        ES_DISPLAY_REQUIRED = &H2
-        ' Legacy flag, should not be used.
-        ES_USER_PRESENT = &H4
-        ES_CONTINUOUS = &H80000000UI
-    End Enum
 
     Private Sub PreventScreenLock()
         ' ES_CONTINUOUS keeps these flags in force until the next call, so the system and display
@@ -273,6 +266,17 @@ Partial Public Class frmMainScreen
         Return level
     End Function
 
+    ''' <summary>
+    ''' Writes the control and the controls inside it to an XML file the user picks, in the form
+    ''' Import Control(s) reads.
+    ''' </summary>
+    Private Sub ExportControls(control As DisplayObject)
+        Dim controlSet As DataSet = ControlHandler.GenerateScreenDataSet(control).Result
+        Using fDialog As New SaveFileDialog With {.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"}
+            If fDialog.ShowDialog() = DialogResult.OK Then controlSet.WriteXml(fDialog.FileName)
+        End Using
+    End Sub
+
 #Region "Network Sniffer Test"
 
     Private Function EditSnifferTest()
@@ -305,7 +309,7 @@ Partial Public Class frmMainScreen
         ' dialog is created on the UI thread through Invoke.
         If Not BelvaZa.FileUpload.Showing Then
             Me.getInstance().Invoke(Sub()
-                                        With New BelvaZa.FileUpload(request)
+                                        With New BelvaZa.FileUpload(host, port, request)
                                             .ShowDialog(Me)
                                         End With
                                     End Sub)
@@ -328,7 +332,7 @@ Partial Public Class frmMainScreen
             ds.ReadXmlSchema(New System.IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
             ' An empty host or port falls back to localhost:19336, the same defaults used by the
             ' DSEConnectionHandler calls elsewhere in this form.
-            ds.ReadDataservEngineXML("http://" & If(host = "", "localhost", host) & ":" & If(port = "", "19336", port) & "/GetCacheFailureStatus")
+            ds.ReadBeltadorEngineXML("http://" & If(host = "", "localhost", host) & ":" & If(port = "", "19336", port) & "/GetCacheFailureStatus")
 
             ' Response String Format: "FPS:2,Host 1 down, Host 2 down, Host 3 down, Host 4 down"
             ' Split into "FPS:2" and the multiple host messages
@@ -349,6 +353,22 @@ Partial Public Class frmMainScreen
         Catch ex As Exception
             ' No need to report, it'll try again in a bit
         End Try
+    End Sub
+
+    Private CacheStatusMenuItem As ToolStripMenuItem
+
+    ''' <summary>
+    ''' Shows the engine's re-transmission cache on the menu strip: a warning with the frames per
+    ''' second and the recent failures as its tool tip while there are failures, nothing otherwise.
+    ''' </summary>
+    Private Sub SetCacheStatusIcon(fps As Integer, recentFailure As String)
+        If CacheStatusMenuItem Is Nothing Then
+            CacheStatusMenuItem = New ToolStripMenuItem With {.Image = My.Resources.warning, .Alignment = ToolStripItemAlignment.Right}
+            MainMenuStrip.Items.Add(CacheStatusMenuItem)
+        End If
+        CacheStatusMenuItem.Text = $"Cache: {fps} FPS"
+        CacheStatusMenuItem.ToolTipText = recentFailure
+        CacheStatusMenuItem.Visible = Not String.IsNullOrWhiteSpace(recentFailure)
     End Sub
 
 #End Region
@@ -382,7 +402,7 @@ Partial Public Class frmMainScreen
 
 #Region "ControlPanel"
     Private Sub FluidCalibrationToolStripMenuItem_Click(sender As Object, e As EventArgs)
-        Dim file As DataServFile
+        Dim file As BeltaDorFile
         file = Me.FileHandler.GetFile("FluidCalibration.xml")
         ' GetFile returning Nothing covers both a missing and an empty file, and the prompt is not
         ' opened.
@@ -442,10 +462,26 @@ Partial Public Class frmMainScreen
         End Using
     End Function
 
+    ''' <summary>
+    ''' Asks the engine to apply the latest version now. Returns the engine's answer, or "Error" when
+    ''' the version cannot be read or the engine refuses.
+    ''' </summary>
+    Private Function RunUpdateProcess() As String
+        Try
+            Dim response As New DataSet
+            response.ReadBeltadorEngineXML(host, port, $"/ApplyDSVersionUpdate?Version={GetRemoteVersion()}")
+            Dim row As DataRow = response.Tables("Response").Rows(0)
+            If row("ResponseStatus").ToString() <> "1" Then Return "Error"
+            Return row("ObjectData").ToString()
+        Catch ex As Exception
+            Return "Error"
+        End Try
+    End Function
+
     Private Sub FinishUpdate(updateForm As Form, result As String)
         If result = "Error" Then
-            Dim message As New DataservMessaging.MessageDisplay("There was an error in downloading the application update. Please contact support.",
-                          DataservMessaging.Theme.Themes.Error, DataservMessaging.ButtonType.Okay)
+            Dim message As New BeltadorMessaging.MessageDisplay("There was an error in downloading the application update. Please contact support.",
+                          BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay)
             mnuUpdateAvailable.Visible = False
         End If
         updateForm.Close()

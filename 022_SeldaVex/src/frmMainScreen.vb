@@ -7,7 +7,6 @@ Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports AlveZa
 Imports BeltadorTag
-Imports ExCSS
 Imports FontAwesome.Sharp
 Imports JumpListHelpers
 Imports Microsoft.Win32
@@ -66,6 +65,11 @@ Partial Public Class frmMainScreen
     Private SecurityStaticPass As String
 
     Public GalvezaCustomForm As Customizations.CoilScanForm
+
+    ' The customization menu items that show their on/off state as a toggle icon.
+    Private OptionCodeByPass_MenuItem As IconMenuItem
+    Private SolleRix_MenuItem As IconMenuItem
+    Private QUANOTO_PilotMode_MenuItem As IconMenuItem
     ''' <summary>
     ''' Tokens already handed to a running load stay tied to the source they came from. Replacing
     ''' this field does not cancel that load; the old source has to be cancelled itself.

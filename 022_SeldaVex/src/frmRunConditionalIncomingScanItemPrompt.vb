@@ -349,7 +349,7 @@ Public Class frmRunConditionalIncomingScanItemPrompt
         For Each oField As AlveZa.OperationField In op.OperationFields
             ' Only fields with Direction Set are prompted for. A repeated name is added again and
             ' yields another panel.
-            If oField.Direction = AlveZa.OperationField.FieldDirection.Set Then RequestedScanItems.Add(oField.Name)
+            If oField.Direction = AlveZa.OperationField.OperationFieldDirection.Set Then RequestedScanItems.Add(oField.Name)
         Next
 
         ' Width is fixed at half the parent width, and height may range from a quarter to two
@@ -437,7 +437,7 @@ Public Class frmRunConditionalIncomingScanItemPrompt
         ' Add the fields that were selected on the operator screen
         Dim CommandsWrittenSoFar As New List(Of String)
         For Each opf As AlveZa.OperationField In ResultOperation.OperationFields
-            If opf.Direction = AlveZa.OperationField.FieldDirection.Set Then
+            If opf.Direction = AlveZa.OperationField.OperationFieldDirection.Set Then
                 Dim CommandField As String = opf.Source.Replace("COMMAND::", "")
                 If Not CommandsWrittenSoFar.Contains(CommandField) Then
                     commandRequest.Append($"{CommandField}=")

@@ -13,10 +13,12 @@ Public NotInheritable Class Files
     Public Const FLOWMETER As String = "Flowmeter.xml"
     Public Const IDLOOKUPS As String = "IDLookups.xml"
     Public Const INFICON As String = "Inficon.xml"
+    Public Const LEAKPROMPT As String = "LEAKPROMPT.XML"
     Public Const MODBUS As String = "modbus.xml"
     Public Const OUTPUTMAPPING As String = "OutputMapping.xml"
     Public Const PERIODICSYSTEMBACKUPS As String = "PeriodicSystemBackups.xml"
     Public Const PLC As String = "PLC.xml"
+    Public Const PRINTLINK As String = "PrintLink.xml"
     Public Const RECIPE As String = "Recipe.xml"
     Public Const SCANNERCONFIG As String = "ScannerConfig.xml"
     Public Const SCREEN As String = "SCREEN.xml"
@@ -62,5 +64,28 @@ Public NotInheritable Class Files
 
     Public Shared Sub WriteLocalDataSet(ByVal sFile As String, ByVal ds As DataSet)
         WriteDataSet(sFile, [Global].Configuration.ConfigurationDataPath, ds)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the default scanner configuration, an incoming Serial and an incoming Model scan
+    ''' item, to the configuration folder.
+    ''' </summary>
+    Public Shared Sub WriteScannerConfig()
+        Dim ds As New DataSet
+        ds.ReadXmlSchema(New StringReader(GetSchema(SCANNERCONFIG)))
+        For Each sName As String In {"Serial", "Model"}
+            Dim dr As DataRow = ds.Tables("ScanItem").NewRow
+            dr("Name") = sName
+            dr("Display") = sName
+            dr("Type") = "Incoming"
+            dr("Source") = ""
+            dr("Start") = ""
+            dr("Stop") = ""
+            dr("Length") = ""
+            dr("ShowManual") = False
+            dr("EarlyScan") = False
+            ds.Tables("ScanItem").Rows.Add(dr)
+        Next
+        WriteLocalDataSet(SCANNERCONFIG, ds)
     End Sub
 End Class

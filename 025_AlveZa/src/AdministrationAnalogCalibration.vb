@@ -1,4 +1,4 @@
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 
 Public Class AdministrationAnalogCalibration
     Private dsAnalogCalibs As DataSet
@@ -380,7 +380,7 @@ Public Class AdministrationAnalogCalibration
         ' device is selected.
         LoadDeviceInfo(Nothing)
 
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
     End Sub
 
     Private Sub CalibRoutineLV_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CalibRoutineLV.SelectedIndexChanged

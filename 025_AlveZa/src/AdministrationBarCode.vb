@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports Zen.Barcode
 Imports TorveTro
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 
 ''' <summary>
@@ -27,13 +27,13 @@ Public Class AdministrationBarCode
             ' " and "CodeQR ".
             If sym.StartsWith("Dmtx") Then
                 Dim d As New BeltadorBarcode_DataMatrix
-                Dim symbol As BarcodeSymbology
+                Dim symbol As BeltadorBarcodeFactory.BarcodeSymbology
                 ' The list position is used as the enum value, so the six Dmtx items must stay
                 ' first and in this order; reordering SymBox changes the scheme picked.
-                System.Enum.TryParse(Of BarcodeSymbology)(SymBox.SelectedIndex, symbol)
+                System.Enum.TryParse(Of BeltadorBarcodeFactory.BarcodeSymbology)(SymBox.SelectedIndex, symbol)
 
 
-                i = d.GetBarcode(symbol, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextBottomCenteredXAxis, Checksum.Checked)
+                i = d.GetBarcode(symbol, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
 
             ElseIf sym.StartsWith("Code11") Then
                 Dim dr As BarcodeDraw
@@ -44,14 +44,14 @@ Public Class AdministrationBarCode
                 If Checksum.Checked Then dr = BarcodeDrawFactory.Code25StandardWithChecksum Else dr = BarcodeDrawFactory.Code25StandardWithoutChecksum
                 i = DrawCenteredLabel(dr.Draw(txt, height, unitSizeValue), font, txt)
             ElseIf sym.StartsWith("Code39") Then
-                i = New Beltador_Code39().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, Checksum.Checked, GraphicsGlobal.TextLocations.TextBottomCenteredXAxis, -1)
+                i = New Beltador_Code39().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, Checksum.Checked, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, -1)
             ElseIf sym.StartsWith("Code93") Then
                 ' Code93, EAN-13, EAN-8 and QR ignore the Checksum box.
                 i = DrawCenteredLabel(BarcodeDrawFactory.Code93WithChecksum.Draw(txt, height, unitSizeValue), font, txt)
             ElseIf sym.StartsWith("Code128") Then
-                i = New Beltador_Code128().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextBottomCenteredXAxis)
+                i = New Beltador_Code128().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter)
             ElseIf sym.StartsWith("UPC") Then
-                i = New BeltadorBarcode_UPCa().GetBarcode(BeltadorBarcodeFactory.BarcodeSymbology.UPCaWithChecksum, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextBottomCenteredXAxis, Checksum.Checked)
+                i = New BeltadorBarcode_UPCa().GetBarcode(BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_UPC, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
             ElseIf sym.StartsWith("CodeEAN13") Then
                 i = DrawCenteredLabel(BarcodeDrawFactory.CodeEan13WithChecksum.Draw(txt, height, unitSizeValue), font, txt)
             ElseIf sym.StartsWith("CodeEAN8") Then

@@ -2,7 +2,7 @@ Option Explicit On
 Imports BeltadorGlobal
 Imports MeldeNor
 Imports LanvoVo
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports ZenvaTix
 Imports System.ComponentModel
 Imports BeltadorLookup.XMLDocument
@@ -13,7 +13,6 @@ Imports BeltadorFileTemplate.Components.Mapping
 
 Imports BeltadorTag
 Imports BeltadorManualOperations.Manual
-Imports IxvoNix
 Imports MibeNix.Lexical
 Imports CalveVel.Environment
 Imports System.Xml
@@ -57,7 +56,7 @@ Partial Public Class AdministrationCircuit
             End If
             ' The mapping dataset is saved on every real rename, even when no Source contained the
             ' old name.
-            WriteLocalDataSet(OUTPUTMAPPING, outputData)
+            Files.WriteLocalDataSet(Files.OUTPUTMAPPING, outputData)
         End If
     End Sub
 
@@ -92,7 +91,8 @@ Partial Public Class AdministrationCircuit
     ''' repeated name. It turns the name box red. Because the name is assigned first, the other
     ''' fields of the row are not written on that change.
     ''' </summary>
-    Private Sub SetDirty(sender As Object, e As EventArgs) Handles txtName.TextChanged, cboStartOn.SelectedIndexChanged, cboRecipe.SelectedIndexChanged, cboCycle.SelectedIndexChanged, txtSkipConditional.TextChanged
+    Private Sub SetDirty(sender As Object, e As EventArgs) Handles txtName.TextChanged, cboStartOn.SelectedIndexChanged, cboRecipe.SelectedIndexChanged, cboCycle.SelectedIndexChanged, txtSkipConditional.TextChanged,
+        SelectSNT.TextChanged, SelectFDW.TextChanged, SelectFDT.TextChanged, txtSerialScanItem.TextChanged, CircuitHistoryFailureTagTB.TextChanged, SelectESNT.TextChanged, CircuitHistoryFailureValueTB.TextChanged, CircuitIDTagTextBox.TextChanged, CircuitHistoryFailureFunctionTB.TextChanged, cbAllowCaptureManualMode.CheckedChanged
         Try
             txtName.BackColor = System.Drawing.SystemColors.Window
             If bChangingForm = False AndAlso lvCircuit.SelectedItems.Count = 1 Then

@@ -403,7 +403,7 @@ Partial Public Class AdministrationCircuit
 
                     ' The snapshot is refreshed only when the server reports Succeeded, so a
                     ' failed remote write is still seen as unsaved on the next save.
-                    If dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = BeltaDorResponseStatus.Succeeded Then
+                    If dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         'Success
                         dsCircuitDataset_Original = dsCircuitDataset.Copy
                     Else

@@ -1,6 +1,6 @@
 Imports BeltadorData.Audit
 Imports BeltadorData.Audit.Circuit
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Partial Public Class AdministrationCircuit
     Inherits System.Windows.Forms.Form
@@ -51,13 +51,14 @@ Partial Public Class AdministrationCircuit
     Private bChangingForm As Boolean = False
     Private hCopyList As Hashtable
     Private sDataPath As String
+    Public Delegate Sub Circuit_Dataset_AcceptedEventHandler(ByVal sender As Object, ByVal dsCircuitDataset As DataSet, ByVal sDataPath As String)
     Public Event Circuit_Dataset_Accepted As Circuit_Dataset_AcceptedEventHandler
     Public tempString As String = ""
     Public Sub New()
         InitializeComponent()
-        dsOutputMappings = ReadLocalDataSet(OUTPUTMAPPING)
-        outputData = ReadLocalDataSet(OUTPUTMAPPING)
-        dsPrintLink = ReadLocalDataSet(PRINTLINK)
+        dsOutputMappings = Files.ReadLocalDataSet(Files.OUTPUTMAPPING)
+        outputData = Files.ReadLocalDataSet(Files.OUTPUTMAPPING)
+        dsPrintLink = Files.ReadLocalDataSet(Files.PRINTLINK)
 
     End Sub
 
@@ -69,9 +70,9 @@ Partial Public Class AdministrationCircuit
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         DataPath = path
-        dsOutputMappings = ReadDataSet(OUTPUTMAPPING, GetSchema(OUTPUTMAPPING), path)
-        outputData = ReadDataSet(OUTPUTMAPPING, GetSchema(OUTPUTMAPPING), path)
-        dsPrintLink = ReadDataSet(PRINTLINK, GetSchema(PRINTLINK), path)
+        dsOutputMappings = Files.ReadDataSet(Files.OUTPUTMAPPING, Files.GetSchema(Files.OUTPUTMAPPING), path)
+        outputData = Files.ReadDataSet(Files.OUTPUTMAPPING, Files.GetSchema(Files.OUTPUTMAPPING), path)
+        dsPrintLink = Files.ReadDataSet(Files.PRINTLINK, Files.GetSchema(Files.PRINTLINK), path)
     End Sub
 
     Public Sub RaiseDatasetEvent(ByVal sender As Object, ByVal dsCircuitDataset As DataSet, ByVal sDataPath As String)
@@ -84,6 +85,14 @@ Partial Public Class AdministrationCircuit
         Me.dsCircuitDataset = dsCircuitDataset
         Me.sDataPath = sDataPath
         FillCircuits()
+    End Sub
+
+    ''' <summary>
+    ''' Renames the selected circuit through its name box (MultiCircuitCreator numbers the source
+    ''' circuit before copying it).
+    ''' </summary>
+    Public Sub SetName(ByVal name As String)
+        txtName.Text = name
     End Sub
 
     Public Property DataPath() As String

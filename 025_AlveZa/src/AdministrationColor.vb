@@ -1,4 +1,4 @@
-Imports BeltadorAnalytics.Analytics
+Imports DataservAnalytics.Analytics
 
 Public Class AdministrationColor
     Private dsColor As DataSet = Nothing ' LookupColor table

@@ -1,4 +1,4 @@
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports AlveZa.Global
 
 Public Class AdministrationCustomizations

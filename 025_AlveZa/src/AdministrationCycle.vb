@@ -1,9 +1,8 @@
 Imports System.IO
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorLookup
-Imports IxvoNix
 Imports CalveVel
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports AlveZa.Global
 
 Public Class AdministrationCycle
@@ -488,7 +487,7 @@ Public Class AdministrationCycle
                 With lvSelectedWatchdog.Items.Add(dsWatchdog.Tables("RULE").Rows(i)("Name").ToString)
                     ' Action holds a RuleActions value. GetName gives Nothing for a value outside
                     ' the enum, which leaves the Action column blank.
-                    .SubItems.Add([Enum].GetName(GetType(Rule.RuleActions), drTemp2(0)("Action")))
+                    .SubItems.Add([Enum].GetName(GetType(IxvoNix.Rule.RuleActions), drTemp2(0)("Action")))
                     .Tag = drTemp2(0)
                 End With
             End If
@@ -632,7 +631,7 @@ Public Class AdministrationCycle
                         ' The reply is read as a DataSet. The saved copy moves forward only on
                         ' Success, so a failed write still counts as a pending change when the
                         ' form closes.
-                        If ds.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success Then
+                        If ds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                             dsCycleDataset_Original = dsCycleDataset.Copy
                         Else
                             MsgBox("Failed to write Cycle Dataset: " & ds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
@@ -756,11 +755,11 @@ Public Class AdministrationCycle
         dr("Name") = cboWatchdog.SelectedItem.ToString  'watchdog name
         ' New rules start as Unset with an empty prompt. The action is then chosen in the popup
         ' combo.
-        dr("Action") = Rule.RuleActions.Unset
+        dr("Action") = IxvoNix.Rule.RuleActions.Ignore
         dr("Prompt") = ""
         dsCycleDataset.Tables("WATCHDOGRULE").Rows.Add(dr)
         Dim item = lvSelectedWatchdog.Items.Add(cboWatchdog.SelectedItem.ToString)
-        item.SubItems.Add(Rule.RuleActions.Unset.ToString)
+        item.SubItems.Add(IxvoNix.Rule.RuleActions.Ignore.ToString)
         item.Tag = dr
         ' The rule leaves the available list so it cannot be attached twice to the same cycle.
         cboWatchdog.Items.Remove(cboWatchdog.SelectedItem)
@@ -819,8 +818,8 @@ Public Class AdministrationCycle
     Private Sub SetCurrentAction(ByVal sender As Object, ByVal e As EventArgs)
         ' The selected ComboItem's Value is stored as the Action. The Action column is then
         ' redrawn from the enum name.
-        lvSelectedWatchdog.SelectedItems(0).Tag("Action") = CType(CType(sender, ComboBox).SelectedItem, AlveZa.Global.ComboItem).Value
-        lvSelectedWatchdog.SelectedItems(0).SubItems(1).Text = CType(lvSelectedWatchdog.SelectedItems(0).Tag("Action"), Rule.RuleActions).ToString
+        lvSelectedWatchdog.SelectedItems(0).Tag("Action") = CType(CType(sender, ComboBox).SelectedItem, ComboItem).Value
+        lvSelectedWatchdog.SelectedItems(0).SubItems(1).Text = CType(lvSelectedWatchdog.SelectedItems(0).Tag("Action"), IxvoNix.Rule.RuleActions).ToString
 
     End Sub
     ''' <summary>
@@ -835,7 +834,7 @@ Public Class AdministrationCycle
         cboWatchdogPopup.DropDownStyle = ComboBoxStyle.DropDown
         ' The row's current Action is passed so the combo opens on it. The SelectedIndexChanged
         ' handler is attached after filling, so this preselection does not write back.
-        Functions.FillEnumCombo(cboWatchdogPopup, Rule.RuleActions.Unset, CType(lvSelectedWatchdog.SelectedItems(0).Tag, DataRow)("Action"))
+        Functions.FillEnumCombo(cboWatchdogPopup, IxvoNix.Rule.RuleActions.Ignore, CType(lvSelectedWatchdog.SelectedItems(0).Tag, DataRow)("Action"))
         lvSelectedWatchdog.Controls.Add(cboWatchdogPopup) 'add the combo to the control
         AddHandler cboWatchdogPopup.SelectedIndexChanged, AddressOf SetCurrentAction
 
@@ -1006,7 +1005,7 @@ Public Class AdministrationCycle
         ' This name must match the one GenerateWatchdogRule builds. For example, cycle "Leak"
         ' gives "PromptBeforeReprocessing_Leak".
         dr("Name") = String.Format("PromptBeforeReprocessing_{0}", CType(lvCycle.SelectedItems(0).Tag, DataRow).Item("Name"))
-        dr("Action") = Rule.RuleActions.Prompt
+        dr("Action") = IxvoNix.Rule.RuleActions.Prompt
         dr("Prompt") = "This unit has already been successfully processed.  Would you like to reprocess?"
         dsCycleDataset.Tables("WATCHDOGRULE").Rows.Add(dr)
 
@@ -1171,7 +1170,7 @@ Public Class AdministrationCycle
                 Dim ds As New DataSet
                 Try
                     ds.ReadXml(serializedFile)
-                    If Not ds.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success Then
+                    If Not ds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         MsgBox("Failed to write Watchdog Dataset: " & ds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                         Exit Try
                     End If

@@ -27,7 +27,7 @@ Partial Class AdministrationEnvironment
         Me.cmdNew = New System.Windows.Forms.Button()
         Me.cmdDelete = New System.Windows.Forms.Button()
         Me.Generic = New System.Windows.Forms.TabPage()
-        Me.sivData = New AlveZa.BeltadorData.BeltaDorDataControls.Serv_I_View()
+        Me.sivData = New AlveZa.FenbeTro.FenbeTroControls.Serv_I_View()
         Me.TabControl1 = New System.Windows.Forms.TabControl()
         Me.Generic.SuspendLayout()
         Me.TabControl1.SuspendLayout()
@@ -130,6 +130,6 @@ Partial Class AdministrationEnvironment
     Friend WithEvents cmdNew As System.Windows.Forms.Button
     Friend WithEvents cmdDelete As System.Windows.Forms.Button
     Friend WithEvents Generic As System.Windows.Forms.TabPage
-    Friend WithEvents sivData As AlveZa.BeltadorData.BeltaDorDataControls.Serv_I_View
+    Friend WithEvents sivData As AlveZa.FenbeTro.FenbeTroControls.Serv_I_View
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
 End Class

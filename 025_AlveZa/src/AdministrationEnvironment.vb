@@ -1,6 +1,6 @@
 Imports AlveZa.[Global]
-Imports AlveZa.BeltadorData.BeltaDorDataControls
-Imports AlveZa.BeltadorData.BeltaDorDataControls.Serv_I_View_Subitem
+Imports AlveZa.FenbeTro.FenbeTroControls
+Imports AlveZa.FenbeTro.FenbeTroControls.Serv_I_View_Subitem
 
 Public Class AdministrationEnvironment
 
@@ -93,7 +93,7 @@ Public Class AdministrationEnvironment
     End Sub
 
     Private Sub AdministrationEvnironment_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         ' The order matters here. DataPath must be set before Load because InitData reads lookups
         ' from it. Columns must exist before items are filled. The handler is attached last so
         ' later saves from this form refill the views.
@@ -582,7 +582,7 @@ Public Class AdministrationEnvironment
                     ' here.
                     If colLookups.LookupSource(sEnvValue) Is Nothing AndAlso _
                         sDataTypes(si.Text) <> "System.Boolean" Then
-                        If Not SIV.Items(i).SubItems(j - 2).DisplayType = Serv_I_View_DisplayType.NOTSET Then
+                        If Not SIV.Items(i).SubItems(j - 2).DisplayType = Serv_I_View_DisplayType.PlainText Then
                             bChanged = True
                         Else
                             If dr("DataType") = sDataType Then
@@ -610,7 +610,7 @@ Public Class AdministrationEnvironment
                         SIV.Items(i).SubItems(j - 2).Text &= "~~~"
                         SIV.Items(i).SubItems(j - 2).Text = Replace(SIV.Items(i).SubItems(j - 2).Text, "~~~", "")
                     Else
-                        If SIV.Items(i).SubItems(j - 2).DisplayType = Serv_I_View_DisplayType.NOTSET Then
+                        If SIV.Items(i).SubItems(j - 2).DisplayType = Serv_I_View_DisplayType.PlainText Then
                             SIV.Items(i).SubItems(j - 2).ValidationType = Type.GetType(sDataTypes(si.Text))
                             SIV.Items(i).SubItems(j - 2).Text &= "~~~"
                             SIV.Items(i).SubItems(j - 2).Text = Replace(SIV.Items(i).SubItems(j - 2).Text, "~~~", "")

@@ -95,7 +95,7 @@ Public Class AdministrationFileTemplate
     End Sub
 
     Private Sub AdministrationFileTemplate_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
 
         bFormChanging = True
 
@@ -1087,7 +1087,7 @@ Public Class AdministrationFileTemplate
         Dim matchValues = foundMatches.Cast(Of Object).Select(Function(mo) CType(mo, System.Text.RegularExpressions.Match)).Select(Function(mo) mo.Groups(1).Value).ToList
 
         ' Closing releases the temp copy. Nothing was changed, so nothing is saved.
-        Template.Close()
+        Template.Dispose()
 
         UpdateMappings(matchValues)
 

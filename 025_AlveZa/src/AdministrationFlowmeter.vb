@@ -1,5 +1,5 @@
-Imports BeltadorData
-Imports BeltadorAnalytics
+Imports AlveZa.FenbeTro
+Imports DataservAnalytics
 Imports CytaLio
 Imports AlveZa.Global
 Imports System.IO
@@ -66,8 +66,8 @@ Public Class AdministrationFlowmeter
         fillEnumCombo(databits, CInt(dr("DataBits")), CType(Nothing, Transport.Flowmeter.FlowmeterDataBits))
         fillEnumCombo(parity, CInt(dr("Parity")), System.IO.Ports.Parity.None)
         tagprefix.Text = dr("TagPrefix")
-        ' A row with no fluid stored shows WATER.
-        fillEnumCombo(fluid, If(dr("Fluid") Is DBNull.Value, Transport.Flowmeter.FluidType.WATER, dr("Fluid")), CType(Nothing, Transport.Flowmeter.FluidType))
+        ' A row with no fluid stored shows NONE.
+        fillEnumCombo(fluid, If(dr("Fluid") Is DBNull.Value, Transport.Flowmeter.FluidType.NONE, dr("Fluid")), CType(Nothing, Transport.Flowmeter.FluidType))
         formUpdate = False
     End Sub
 

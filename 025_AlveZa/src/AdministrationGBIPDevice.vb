@@ -1,9 +1,9 @@
 Imports System.Windows.Forms
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorGlobal
 Imports MeldeNor
 Imports CytaLio
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports AlveZa.Global
 Imports System.IO.Ports
 
@@ -51,12 +51,12 @@ Public Class AdministrationGBIPDevice
             ' null therefore changes dsInficons, and the close prompt appears even without edits.
             If IsDBNull(InficonRow("DeviceName")) Then InficonRow("DeviceName") = 0
             ' Load model combo.
-            Functions.FillEnumCombo(Portbox, SharedSerialEnumerations.SerialPortType.SerialPort, CInt(InficonRow("PortType")))
+            Functions.FillEnumCombo(Portbox, SharedSerialEnumerations.SerialPortType.DefaultFramework, CInt(InficonRow("PortType")))
             Functions.FillEnumCombo(StopBits, System.IO.Ports.StopBits.One, CInt(InficonRow("StopBits")))
             Functions.FillEnumCombo(HandShake, System.IO.Ports.Handshake.None, CInt(InficonRow("Handshake")))
             Functions.FillEnumCombo(Parity, System.IO.Ports.Parity.None, CInt(InficonRow("Parity")))
 
-            Functions.FillEnumCombo(DeviceNameBox, Device.DeviceType.Unknown, CInt(InficonRow("DeviceName")))
+            Functions.FillEnumCombo(DeviceNameBox, Device.DeviceType.P3000, CInt(InficonRow("DeviceName")))
 
             ' Load name rows
 
@@ -189,7 +189,7 @@ Public Class AdministrationGBIPDevice
         newRow("DataBits") = "8"
         newRow("Terminator") = "CRLF"
         newRow("Optional") = False
-        newRow("DeviceName") = Device.DeviceType.Unknown
+        newRow("DeviceName") = Device.DeviceType.P3000
         dsInficons.Tables("INFICON").Rows.Add(newRow)
         LoadView()
     End Sub

@@ -112,7 +112,7 @@ Public Class AdministrationIDLookups
     End Sub
 
     Private Sub AdministrationIDLookups_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         'load list, source, item, and unknown state
         For i = 0 To dsIDLookups.Tables("LOOKUPLIST").Rows.Count - 1
             SetListRow(dsIDLookups.Tables("LOOKUPLIST").Rows(i))

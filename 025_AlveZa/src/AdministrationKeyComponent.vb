@@ -44,7 +44,7 @@ Public Class AdministrationKeyComponent
     End Property
 
     Private Sub AdministrationKeyComponent_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         For Each dr As DataRow In dsKeyComponent.Tables("COMPONENT").Rows
             AddComponentToListview(dr)
         Next

@@ -3,7 +3,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports AlveZa.Controls
 Imports AlveZa.Global.Functions
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class AdministrationLeakPrompts
     Private sDataPath As String
@@ -40,12 +40,12 @@ Public Class AdministrationLeakPrompts
 #Region "Events"
     Private Sub LoadData()
         Try
-            dsLeakPrompt = ReadDataSet(FILES.LEAKPROMPT, GetSchema(FILES.LEAKPROMPT), DataPath)
+            dsLeakPrompt = Files.ReadDataSet(Files.LEAKPROMPT, Files.GetSchema(FILES.LEAKPROMPT), DataPath)
             ' This snapshot is the baseline for unsaved-change checks. SaveData and the closing
             ' handler compare its XML with the working set, and only a successful save renews it.
             dsLeakPrompt_Original = dsLeakPrompt.Copy
-            dsCircuit = ReadDataSet(FILES.CIRCUIT, GetSchema(FILES.CIRCUIT), DataPath)
-            dsIDLookups = ReadDataSet(FILES.IDLOOKUPS, GetSchema(FILES.IDLOOKUPS), DataPath)
+            dsCircuit = Files.ReadDataSet(Files.CIRCUIT, Files.GetSchema(FILES.CIRCUIT), DataPath)
+            dsIDLookups = Files.ReadDataSet(Files.IDLOOKUPS, Files.GetSchema(FILES.IDLOOKUPS), DataPath)
         Catch ex As Exception
             MessageBox.Show(String.Format("Error Loading Data. Message: {0}", ex.Message))
         End Try

@@ -1,9 +1,9 @@
 Imports System.IO
 Imports AlveZa.Global
 Imports BeltadorGlobal
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorMessaging
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 ''' <summary>
 ''' Editor for the manual operation dataset: sequences, their operations, and each operation's
@@ -384,9 +384,9 @@ Public Class AdministrationManualOperation
 
                     Dim drTables As DataRow() = dsManualOperationDataset.Tables("Table").Select("OPERATION_Id=" & drRows(x)("OPERATION_Id"))
 
-                    ' A DB_Write operation without any Table row gets an error MessageDisplay each
+                    ' A DatabaseWrite operation without any Table row gets an error MessageDisplay each
                     ' time the operation list is filled.
-                    If iOperationType = Operation.OperationType.DB_Write Then
+                    If iOperationType = Operation.OperationType.DatabaseWrite Then
                         If drTables Is Nothing OrElse drTables.Count = 0 Then
                             'Notify user that they need to add table since this is set to DB_Write
                             Dim msgError As New MessageDisplay(String.Format("Table is empty for a DB write on Operation: {0}. Add a Table!", drRows(x)("Name")), Theme.Themes.Error)
@@ -916,7 +916,7 @@ Public Class AdministrationManualOperation
 
 
     Private Sub AddRoutine(sender As Object, e As EventArgs)
-        Dim dlgCalibrationBuilder As New Tools_CalibrationBuilder
+        Dim dlgCalibrationBuilder As New AdministrationAnalogCalibration
         dlgCalibrationBuilder.DataPath = DataPath
         dlgCalibrationBuilder.Show()
     End Sub
@@ -1076,9 +1076,9 @@ Public Class AdministrationManualOperation
             dr("Name") = name
             dr("Display") = "New Operation"
             dr("Trigger") = ""
-            ' New operations default to a Script type with an Outgoing trigger.
-            dr("TriggerType") = Operation.TriggerTypes.Outgoing
-            dr("Type") = Operation.OperationType.Script
+            ' New operations default to a PerformCustomAction type with a UserInitiated trigger.
+            dr("TriggerType") = Operation.TriggerTypes.UserInitiated
+            dr("Type") = Operation.OperationType.PerformCustomAction
             dr("TriggerValue") = ""
             If dsManualOperationDataset.Tables("OPERATION").Columns.Contains("SpecificScreen") Then
                 dr("SpecificScreen") = String.Empty

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Text
 Imports AlveZa.Global.Functions
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Partial Public Class AdministrationOutputMapping
 

@@ -4,10 +4,10 @@ Imports System.Xml
 Imports System.Xml.Serialization
 Imports AlveZa.Files
 Imports CytaLio
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorMessaging
 Imports BeltadorGlobal
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class AdministrationPLC
     ''' <summary>
@@ -118,8 +118,8 @@ Public Class AdministrationPLC
         ' reports back and no list item already holds it.
         Dim dr As DataRow = dsPLCDataset.Tables("PLC").NewRow
         dr.Item("PLCName") = "Untitled"
-        dr.Item("PLCType") = PLC.PLC_Type.AllenBradley_ControlLogix
-        dr.Item("DriverType") = PLC.Driver_Type.Net_Logix
+        dr.Item("PLCType") = CytaLio.PLC.PLC_Type.LOGIX
+        dr.Item("DriverType") = CytaLio.PLC.Driver_Type.ENETIP
         dr.Item("IP") = "192.168.101.149"
         EditRow(dr)
     End Sub
@@ -392,7 +392,7 @@ Public Class AdministrationPLC
             ' An existing entry with the generated name is left untouched and no new row is added.
             Dim existingCycleRows() As DataRow = cycleDataset.Tables("CYCLE").Select(String.Format("Name = '{0}Cycle'", simulatorName))
             If (Not existingCycleRows Is Nothing AndAlso existingCycleRows.Count > 0) Then
-                Dim cycleMessage As New MessageDisplay(String.Format("Cycle already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.OK, Nothing)
+                Dim cycleMessage As New MessageDisplay(String.Format("Cycle already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.Okay, Nothing)
             Else
                 Dim dr As DataRow = cycleDataset.Tables("CYCLE").NewRow
                 dr.SetField(Of String)("Name", String.Format("{0}Cycle", simulatorName))
@@ -406,7 +406,7 @@ Public Class AdministrationPLC
             Dim originalCircuitDataset As DataSet = circuitDataset.Copy
             Dim existingCircuitRows() As DataRow = circuitDataset.Tables("CIRCUIT").Select(String.Format("Name = '{0}Circuit'", simulatorName))
             If (Not existingCircuitRows Is Nothing AndAlso existingCircuitRows.Count > 0) Then
-                Dim circuitMessage As New MessageDisplay(String.Format("Circuit already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.OK, Nothing)
+                Dim circuitMessage As New MessageDisplay(String.Format("Circuit already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.Okay, Nothing)
             Else
                 Dim dr As DataRow = circuitDataset.Tables("CIRCUIT").NewRow
                 dr.SetField(Of String)("Name", String.Format("{0}Circuit", simulatorName))
@@ -522,7 +522,7 @@ Public Class AdministrationPLC
             MsgBox("Successfully Added Process Simulator Plugin")
         Catch exp As Exception
             ' Catches anything above, such as a missing CYCLE or CIRCUIT table or column.
-            Dim msgDisplay As New MessageDisplay("Could not create process simulator plugin and dependencies.", BeltadorMessaging.Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim msgDisplay As New MessageDisplay("Could not create process simulator plugin and dependencies.", BeltadorMessaging.Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
     End Sub
 

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 ''' <summary>
 ''' Edits the three system-defined backup rows (daily, weekly, monthly) of the PERIODICSYSTEMBACKUPS
 ''' data set. Changes are written when the form closes, unless Cancel was pressed.
@@ -85,7 +85,7 @@ Public Class AdministrationPeriodicBackups
             End If
 
         Catch ex As Exception
-            Dim mc As New BeltadorMessaging.MessageDisplay(String.Format("Error Loading Data. Message: {0}", ex.Message), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Ok, Nothing)
+            Dim mc As New BeltadorMessaging.MessageDisplay(String.Format("Error Loading Data. Message: {0}", ex.Message), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
         End Try
     End Sub
 
@@ -304,7 +304,7 @@ Public Class AdministrationPeriodicBackups
         Dim fbd As New System.Windows.Forms.FolderBrowserDialog
         ' The folder dialog browses this machine, which does not match a server reached over HTTP.
         If Me.DataPath.ToUpper.StartsWith("HTTP") Then
-            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Ok, Nothing)
+            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
             Exit Sub
         End If
         ' The current text is used as the start folder only when it passes the well-formed URI
@@ -322,7 +322,7 @@ Public Class AdministrationPeriodicBackups
     Private Sub weeklyBackupPathBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WeeklyBackupPathBrowseButton.Click
         Dim fbd As New System.Windows.Forms.FolderBrowserDialog
         If Me.DataPath.ToUpper.StartsWith("HTTP") Then
-            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Ok, Nothing)
+            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
             Exit Sub
         End If
         If Not String.IsNullOrEmpty(Me.WeeklyBackupPathTB.Text) AndAlso Uri.IsWellFormedUriString(Me.WeeklyBackupPathTB.Text, UriKind.RelativeOrAbsolute) Then
@@ -338,7 +338,7 @@ Public Class AdministrationPeriodicBackups
     Private Sub monthlyBackupPathBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MonthlyBackupPathBrowseButton.Click
         Dim fbd As New System.Windows.Forms.FolderBrowserDialog
         If Me.DataPath.ToUpper.StartsWith("HTTP") Then
-            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Ok, Nothing)
+            Dim mc As New BeltadorMessaging.MessageDisplay("Working remotely, browsing is not supported.", BeltadorMessaging.Theme.Themes.Informative, BeltadorMessaging.ButtonType.Okay, Nothing)
             Exit Sub
         End If
         If Not String.IsNullOrEmpty(Me.MonthlyBackupPathTB.Text) AndAlso Uri.IsWellFormedUriString(Me.MonthlyBackupPathTB.Text, UriKind.RelativeOrAbsolute) Then

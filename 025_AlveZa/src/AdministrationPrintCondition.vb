@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
 Imports AlveZa.Global
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports MibeNix
 
 Public Class AdministrationPrintCondition

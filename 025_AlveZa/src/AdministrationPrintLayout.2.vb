@@ -1,4 +1,4 @@
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorGlobal
 Imports TorveTro
 Imports System.Drawing.Printing
@@ -25,11 +25,6 @@ Partial Public Class AdministrationPrintLayout
     Private bEditingLayout As Boolean = False
     Private myBarcodeFactory As New BeltadorBarcodeFactory()
     Private DPI As Integer = 96
-    ''' <summary>
-    ''' Interval is 200 ms. Elapsed fires on a thread-pool thread, so handlers must marshal to the
-    ''' UI thread before touching controls.
-    ''' </summary>
-    Private Property LocationTimer As New System.Timers.Timer(200)
 
     Public Sub New()
         InitializeComponent()

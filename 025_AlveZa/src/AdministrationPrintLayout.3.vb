@@ -1,5 +1,5 @@
-Imports BeltadorAnalytics
-Imports BeltadorData
+Imports DataservAnalytics
+Imports AlveZa.FenbeTro
 Imports AlveZa.Global
 Imports AlveZa.Global.Functions
 Imports SeldaVex
@@ -107,9 +107,9 @@ Partial Public Class AdministrationPrintLayout
         doLayout.mnuContext.Items.Remove(doLayout.ToolStripSeparator1)
         doLayout.mnuContext.Items.Remove(doLayout.ToolStripSeparator2)
         doLayout.mnuContext.Items.Remove(doLayout.ToolStripSeparator3)
-        FillEnumCombo(cboLabelPosition, GraphicsGlobal.TextLocations.TopLeft, 0)
-        FillEnumCombo(cboSymbology, BeltadorBarcodeFactory.BarcodeSymbology.C128, 0)
-        FillEnumCombo(cboSourceType, GraphicsGlobal.ImageSourceTypes.PRESERVE, 0)
+        FillEnumCombo(cboLabelPosition, GraphicsGlobal.TextLocations.TextLocation_TopLeft, 0)
+        FillEnumCombo(cboSymbology, BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_Code128, 0)
+        FillEnumCombo(cboSourceType, GraphicsGlobal.ImageSourceTypes.Encapsulated, 0)
 
 
         ControlHandler = ControlHandler.GetInstance(doLayout)

@@ -283,7 +283,7 @@ Partial Public Class AdministrationPrintLayout
                 End Try
 
             Case "IMAGE"
-                If DirectCast(dr("sourcetype"), ImageSourceTypes) = ImageSourceTypes.Bitmap Then
+                If DirectCast(dr("sourcetype"), ImageSourceTypes) = ImageSourceTypes.Encapsulated Then
                     PrintRenderObject = TorveTro.GraphicsGlobal.GetCompressedBitmapFromSource(DirectCast(dr("sourcetype"), ImageSourceTypes), CType(dr("source"), String), CType(dr("width"), Integer), CType(dr("height"), Integer), CType(dr("rotation"), Integer))
                 Else
                     PrintRenderObject = TorveTro.GraphicsGlobal.GetBitmapFromSource(DirectCast(dr("sourcetype"), ImageSourceTypes), CType(dr("source"), String), CType(dr("width"), Integer), CType(dr("height"), Integer), CType(dr("rotation"), Integer))
@@ -309,10 +309,10 @@ Partial Public Class AdministrationPrintLayout
 
         End If
 
-        myObject.SourceType = ImageSourceTypes.Bitmap
+        myObject.SourceType = ImageSourceTypes.Encapsulated
         myObject.LayoutStyle = PictureBoxSizeMode.AutoSize
         ' The rendered bitmap reaches the control as a Base64 string in ForceSourceText, with the
-        ' source type set to Bitmap.
+        ' source type set to Encapsulated.
         myObject.ForceSourceText = [Global].Functions.SerializeToBase64(PrintRenderObject)
         ' Adds 6 px of padding; for example, a 100×40 render gives a 106×46 control.
         myObject.Width = PrintRenderObject.Width + 6
@@ -364,7 +364,8 @@ Partial Public Class AdministrationPrintLayout
             sReturn = Replace(sReturn, "%%" & dr("name") & "%%", dr("sampletext"))
         Next
 
-        Return sReturn
+        ' Replace gives Nothing for an empty text (a barcode without label text).
+        Return If(sReturn, "")
     End Function
 
     Private Sub UpdateLabel(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtLabelBase.TextChanged, _

@@ -1,5 +1,5 @@
 Imports SeldaVex
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports BeltadorGlobal
 
 Imports MeldeNor.ImageResizeDialog
@@ -355,7 +355,7 @@ Partial Public Class AdministrationPrintLayout
         pnlBarcodeLabelBack.Enabled = True
         pnlBarcodeLabelBack.BackColor = Color.FromArgb(CInt(dr.Item("textbackcolor")))
         ' Check digit stays disabled unless the row's symbology is Code_39.
-        If CType(CType(cboSymbology.SelectedItem, ComboItem).Value, BeltadorBarcodeFactory.BarcodeSymbology) = BeltadorBarcodeFactory.BarcodeSymbology.Code_39 Then
+        If CType(CType(cboSymbology.SelectedItem, ComboItem).Value, BeltadorBarcodeFactory.BarcodeSymbology) = BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_Code39 Then
             chkCheckDigit.Enabled = True
         End If
         chkCheckDigit.Checked = CBool(dr.Item("checkdigit"))
@@ -371,7 +371,7 @@ Partial Public Class AdministrationPrintLayout
         If bFormChanging OrElse lvBarcodes.SelectedItems.Count <= 0 Then Exit Sub
         ' Only Code_39 lets the user choose the check digit; for every other symbology it is
         ' forced on and disabled, and True is saved.
-        chkCheckDigit.Enabled = (CType(CType(cboSymbology.SelectedItem, ComboItem).Value, BeltadorBarcodeFactory.BarcodeSymbology) = BeltadorBarcodeFactory.BarcodeSymbology.Code_39)
+        chkCheckDigit.Enabled = (CType(CType(cboSymbology.SelectedItem, ComboItem).Value, BeltadorBarcodeFactory.BarcodeSymbology) = BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_Code39)
         ' Changing Checked here raises CheckedChanged, which re-enters this handler; that inner
         ' call saves the row before this one continues.
         If Not chkCheckDigit.Enabled Then
@@ -455,7 +455,7 @@ Partial Public Class AdministrationPrintLayout
         Next i
         chkRatio.Enabled = True
         ' Only file and folder sources have readable text; other source types show a placeholder.
-        If CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.ImageFile OrElse CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.ImageFolder Then  'image_FILE or image_FOLDER
+        If CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.FilePath OrElse CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.FilePath Then  'image_FILE or image_FOLDER
             txtImageSource.Enabled = True
             txtImageSource.Text = CStr(dr.Item("source"))
         Else
@@ -463,7 +463,7 @@ Partial Public Class AdministrationPrintLayout
             cmdBrowseImage.Enabled = False
         End If
         ' Browsing is offered for an image file or for no source yet.
-        If CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.ImageFile OrElse CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.None Then
+        If CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.FilePath OrElse CType(dr.Item("sourcetype"), GraphicsGlobal.ImageSourceTypes) = GraphicsGlobal.ImageSourceTypes.Encapsulated Then
             cmdBrowseImage.Enabled = True
         End If
         bFormChanging = False

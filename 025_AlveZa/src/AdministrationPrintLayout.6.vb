@@ -1,6 +1,6 @@
 Imports TorveTro
 Imports BeltadorLookup
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports SeldaVex
 Imports System.Windows.Forms
 Imports System.Drawing
@@ -42,7 +42,7 @@ Partial Public Class AdministrationPrintLayout
                 ' needed after this.
                 lvImages.SelectedItems(0).Tag("source") = GraphicsGlobal.GetCompressedBitmap(imgSource, False)
                 bFoundFile = True
-            ElseIf sourcetype = GraphicsGlobal.ImageSourceTypes.Physical Then
+            ElseIf sourcetype = GraphicsGlobal.ImageSourceTypes.FilePath Then
                 lvImages.SelectedItems(0).Tag("source") = ofdImage.FileName
                 txtImageSource.Text = ofdImage.FileName
                 bFoundFile = True
@@ -88,13 +88,13 @@ Partial Public Class AdministrationPrintLayout
         ' stored path or URL; a failed load leaves imgSource Nothing and falls through to the
         ' erase prompt.
         If CType(cboSourceType.SelectedItem, ComboItem).Value = GraphicsGlobal.ImageSourceTypes.Encapsulated Then
-            If drImage("sourcetype") = GraphicsGlobal.ImageSourceTypes.Physical Then
+            If drImage("sourcetype") = GraphicsGlobal.ImageSourceTypes.FilePath Then
                 Try
                     imgSource = Bitmap.FromFile(drImage("source"))
                 Catch ex As Exception
 
                 End Try
-            ElseIf drImage("sourcetype") = GraphicsGlobal.ImageSourceTypes.Webbased Then
+            ElseIf drImage("sourcetype") = GraphicsGlobal.ImageSourceTypes.HTTP Then
                 Try
                     imgSource = GraphicsGlobal.GetBitmapFromURL(drImage("source"))
                 Catch ex As Exception
@@ -150,7 +150,7 @@ Partial Public Class AdministrationPrintLayout
             Dim bmpImage As Bitmap = Nothing
             ' A loadable file supplies both the new source and its size; a missing file may still
             ' be applied with the existing size kept.
-            If dr("sourcetype") = GraphicsGlobal.ImageSourceTypes.Physical Then
+            If dr("sourcetype") = GraphicsGlobal.ImageSourceTypes.FilePath Then
                 If Not txtImageSource.Text Is Nothing AndAlso System.IO.File.Exists(txtImageSource.Text) Then
                     Try
                         bmpImage = Bitmap.FromFile(txtImageSource.Text)
@@ -168,7 +168,7 @@ Partial Public Class AdministrationPrintLayout
                     End If
 
                 End If
-            ElseIf dr("sourcetype") = GraphicsGlobal.ImageSourceTypes.Webbased Then
+            ElseIf dr("sourcetype") = GraphicsGlobal.ImageSourceTypes.HTTP Then
                 Try
                     bmpImage = GraphicsGlobal.GetBitmapFromURL(txtImageSource.Text)
                     bUpdateSize = True
@@ -230,8 +230,8 @@ Partial Public Class AdministrationPrintLayout
                 dr("backcolor") = Color.White.ToArgb
                 dr("textforecolor") = Color.Black.ToArgb
                 dr("textbackcolor") = Color.White.ToArgb
-                dr("symbology") = BeltadorBarcodeFactory.BarcodeSymbology.Code128
-                dr("textlocation") = GraphicsGlobal.TextLocations.Bottom
+                dr("symbology") = BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_Code128
+                dr("textlocation") = GraphicsGlobal.TextLocations.TextLocation_BottomCenter
                 dr("checkdigit") = False
                 dr("barheight") = 25
                 dr("unitsize") = 1

@@ -211,7 +211,7 @@ Partial Public Class AdministrationPrintLayout
             If Required.Any Then
                 Dim lbl As New Label With {
                 .Dock = DockStyle.Fill,
-                .TextAlign = ContentAlignment.MiddleCenter,
+                .TextAlign = System.Drawing.ContentAlignment.MiddleCenter,
                 .Font = New Font("Arial", 48),
                 .Text = $"Missing Required Type(s): {String.Join(", ", Required)}"
             }

@@ -4,7 +4,6 @@ Imports BeltadorTag
 Imports SeldaVex
 Imports TorveTro
 Imports CytaLio
-Imports IxvoNix
 Imports System.Timers
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -14,11 +13,5 @@ Partial Public Class AdministrationPrintLayout
     'Required by the Windows Form Designer
 
     Dim dsPrintMapping As DataSet
-
-    ''' <summary>
-    ''' The custom delegate fixes the handler signature to a single DataSet argument, not the usual
-    ''' sender and EventArgs pair. Subscribers must match it exactly.
-    ''' </summary>
-    Public Delegate Sub PrintLayout_Dataset_AcceptedEventHandler(ds As DataSet)
 
 End Class

@@ -65,7 +65,11 @@ Partial Public Class AdministrationPrintLayout
         FillLayouts()
     End Sub
 
-    Private WithEvents LocationTimer As Timers.Timer
+    ''' <summary>
+    ''' Interval is 200 ms. Elapsed fires on a thread-pool thread, so handlers must marshal to the
+    ''' UI thread before touching controls.
+    ''' </summary>
+    Private WithEvents LocationTimer As New Timers.Timer(200)
     ''' <summary>
     ''' Elapsed may fire off the UI thread. The timer is stopped first so a slow tick never overlaps
     ''' the next one.

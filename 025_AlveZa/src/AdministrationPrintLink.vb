@@ -300,7 +300,7 @@ Public Class AdministrationPrintLink
     End Sub
 
     Private Sub AdministrationPrintLink_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         Me.bFormChanging = True
 
         Me.dsPrintLayouts = New DataSet
@@ -312,10 +312,10 @@ Public Class AdministrationPrintLink
         Me.dsPrintMappings.ReadXmlSchema(New System.IO.StringReader(sSchema))
         Me.dsPrintMappings.ReadXml(Me.sDataPath & "PrintMapping.xml")
         'Fill the combo boxes
-        AlveZa.Global.Functions.FillObjectCombo(Me.cboMapping, Me.dsPrintMappings.Tables("PRINTMAPPING").Select)
-        AlveZa.Global.Functions.FillObjectCombo(Me.cboLayout, Me.dsPrintLayouts.Tables("LAYOUT").Select)
+        AlveZa.Global.Functions.FillObjectCombo(Me.cboMapping, Me.dsPrintMappings.Tables("PRINTMAPPING").Select, "")
+        AlveZa.Global.Functions.FillObjectCombo(Me.cboLayout, Me.dsPrintLayouts.Tables("LAYOUT").Select, "")
 
-        AlveZa.Global.Functions.FillEnumCombo(Me.cboAlignment, CType(0, Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles))
+        AlveZa.Global.Functions.FillEnumCombo(Me.cboAlignment, CType(0, Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles), 0)
         Me.cboPrinter.DisplayMember = "Display"
         Me.cboPrinter.ValueMember = "Value"
         Me.cboPrinter.Items.Add(New ObjectComboItem("Save Only (not printed)", "DSESaveOnly"))
@@ -541,13 +541,13 @@ Public Class AdministrationPrintLink
             Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Bottom_Right
                 xPos_PrintPreview = rectActualPrint.Width - ApparentWidth
                 yPos_PrintPreview = rectActualPrint.Height - ApparentHeight
-            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Center_Center
+            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Middle_Center
                 xPos_PrintPreview = (rectActualPrint.Width - ApparentWidth) / 2
                 yPos_PrintPreview = (rectActualPrint.Height - ApparentHeight) / 2
-            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Center_Left
+            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Middle_Left
                 xPos_PrintPreview = 0
                 yPos_PrintPreview = (rectActualPrint.Height - ApparentHeight) / 2
-            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Center_Right
+            Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Middle_Right
                 xPos_PrintPreview = rectActualPrint.Width - ApparentWidth
                 yPos_PrintPreview = (rectActualPrint.Height - ApparentHeight) / 2
             Case Global.TorveTro.GraphicsGlobal.PrintAlignmentStyles.Top_Center

@@ -39,7 +39,7 @@ Public Class AdministrationPrintMapping
     End Property
 
     Private Sub AdministrationPrintMapping_Load(sender As Object, e As EventArgs) Handles Me.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         FillMappings()
         ' This handler also runs when SaveData raises the event, so the mapping list is rebuilt
         ' after each save and the current selection is lost.

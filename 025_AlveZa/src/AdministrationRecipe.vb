@@ -56,7 +56,7 @@ Public Class AdministrationRecipe
     End Sub
 
     Private Sub AdministrationRecipe_Load(sender As Object, e As EventArgs) Handles Me.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         ' The flag stays set while controls are filled, so SetDirty and TableChanged do not write
         ' back into the recipe rows.
         bChangingForm = True
@@ -677,7 +677,7 @@ Public Class AdministrationRecipe
                         ' table carries ResponseStatus, and ObjectData is shown when the status is
                         ' not SUCCESS.
                         dsResponse.ReadXml(sCommand)
-                        If dsResponse.Tables(0).Rows(0)("ResponseStatus") = BeltadorTagCommandStatus.SUCCESS Then
+                        If dsResponse.Tables(0).Rows(0)("ResponseStatus") = 1 Then
                             ' The snapshot moves only on SUCCESS, so after a refused send the data
                             ' still differs and the close prompt appears again.
                             dsRecipe_Original = dsRecipe.Copy()

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Globalization
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class AdministrationRestore
 

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports AlveZa.Global
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Public Partial Class AdministrationScannerConfiguration
     Inherits System.Windows.Forms.Form
 
@@ -502,7 +502,7 @@ Public Partial Class AdministrationScannerConfiguration
         Dim dr As DataRow = Me.dsScannerDataset.Tables("Validation").NewRow
         ' The default rule uses the Function:operator:value form listed under Function List.
         dr.Item("Rule") = "Length:>:0"
-        dr.Item("Action") = ScanItemValidation.ValidationAction.Fail
+        dr.Item("Action") = ScanItemValidation.ValidationAction.Discard
         ' lvValidation is enabled only while exactly one scan item is selected, so
         ' SelectedItems(0) exists here.
         dr.Item("ScanItem_Id") = CType(Me.lvItem.SelectedItems(0).Tag, DataRow).Item("ScanItem_Id")
@@ -544,7 +544,7 @@ Public Partial Class AdministrationScannerConfiguration
                     dsResponse.ReadXml(sRequest)
                     ' The baseline is advanced only on an OK status, so a failed write still
                     ' counts as unsaved.
-                    If dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = RemoteCommand.CommandResponse.OK Then
+                    If dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         dsScannerDataset_Original = dsScannerDataset.Copy
                     Else
                         MsgBox("Failed to write Scanner Configuration Dataset: " & dsResponse.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Write Failure")

@@ -119,6 +119,6 @@ Public Class AdministrationScheduledTask
     End Sub
 
     Private Sub AdministrationScheduledTask_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Text)
+        DataservAnalytics.Analytics.Instance.Form(Text)
     End Sub
 End Class

@@ -90,11 +90,11 @@ Public Class AdministrationSnifferTest
         nTableRowToAdd("Display") = "Sniffer Test Results"
         nTableRowToAdd("ConnectionString") = nConnStr
         nTableRowToAdd("Databasename") = nTableRowToAdd("Name")
-        nTableRowToAdd("AppendMethod") = DataservData.Table.AppendMethods.Insert
-        nTableRowToAdd("StorageType") = DataservData.Table.DataStoreType.Database
+        nTableRowToAdd("AppendMethod") = FenbeTro.Table.AppendMethods.InsertOnly
+        nTableRowToAdd("StorageType") = FenbeTro.Table.DataStoreType.SQL
         nTableRowToAdd("CommandType") = CommandType.Text
         nTableRowToAdd("IdentityColumn") = "ResultId"
-        nTableRowToAdd("SchemaStyle") = DataservData.Table.SchemaStyle.None
+        nTableRowToAdd("SchemaStyle") = FenbeTro.Table.SchemaStyle.None
         nTableRowToAdd("SchemaLocation") = ""
         nTableRowToAdd("ShownInOutputView") = True
         nTableRowToAdd("IsSnifferTable") = True

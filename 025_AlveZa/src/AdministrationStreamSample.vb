@@ -1,7 +1,7 @@
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports System.IO
 Imports MelmeRel
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class AdministrationStreamSample
 

@@ -155,5 +155,30 @@ Partial Public Class AdministrationTable
     Private _storageChangedShouldPrompt = True
     Private _changesFromForm = False
 
+    Public Delegate Sub Table_Dataset_AcceptedEventHandler(ByVal sender As Object, ByVal dsTableDataset As DataSet, ByVal sDataPath As String)
+    Public Event Table_Dataset_Accepted As Table_Dataset_AcceptedEventHandler
+
+    Public Property DataPath() As String
+        Get
+            Return sDataPath
+        End Get
+        Set(value As String)
+            sDataPath = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Setting the dataset also takes the copy that SaveData compares against.
+    ''' </summary>
+    Public Property TableDataset() As DataSet
+        Get
+            Return dsTableDataset
+        End Get
+        Set(value As DataSet)
+            dsTableDataset = value
+            dsTableDataset_Original = dsTableDataset.Copy()
+        End Set
+    End Property
+
 #End Region
 End Class

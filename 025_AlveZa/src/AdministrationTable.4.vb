@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Xml
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports AlveZa.Global
 
 Partial Public Class AdministrationTable
@@ -198,11 +198,11 @@ Partial Public Class AdministrationTable
         ' the same shortcut offered when importing XML tables.
         drTable("ConnectionString") = "%%SPECIAL::CONFIGURATIONDATAPATH%%NewTable_" & Now.Ticks & ".xml"
         drTable("Databasename") = drTable("Name")
-        drTable("AppendMethod") = Table.AppendMethods.eUseView
-        drTable("StorageType") = Table.DataStoreType.eXMLFile
+        drTable("AppendMethod") = Table.AppendMethods.InsertCreateNew
+        drTable("StorageType") = Table.DataStoreType.XML
         drTable("CommandType") = CommandType.Text
         drTable("IdentityColumn") = ""
-        drTable("SchemaStyle") = Table.SchemaStyle.FullDataset
+        drTable("SchemaStyle") = Table.SchemaStyle.Inline
         drTable("SchemaLocation") = ""
         drTable("ShownInOutputView") = True
         ' The Table schema may lack a UseUTC column. Writing to a missing column would throw, so
@@ -222,9 +222,9 @@ Partial Public Class AdministrationTable
         If lvTable.SelectedItems.Count = 1 Then
             ' Only MS SQL stores can be tested. The text box contents are tested, so an edit that
             ' is not yet stored in the row is what gets checked.
-            Dim strg As BeltadorData.Table.DataStoreType = CType(lvTable.SelectedItems(0).Tag, DataRow).Item("StorageType")
+            Dim strg As FenbeTro.Table.DataStoreType = CType(lvTable.SelectedItems(0).Tag, DataRow).Item("StorageType")
             Select Case strg
-                Case BeltadorData.Table.DataStoreType.eMSSQLTable
+                Case FenbeTro.Table.DataStoreType.SQL
                     TestSQLConnection(txtConnectionString.Text)
                 Case Else
                     MsgBox("Not a valid data-store type for test...", vbOKOnly)
@@ -274,14 +274,14 @@ Partial Public Class AdministrationTable
             drTable("Name") = name
             drTable("DatabaseName") = name
             drTable("Display") = "Your Table is " & name
-            drTable("StorageType") = Table.DataStoreType.eOracleTable
+            drTable("StorageType") = Table.DataStoreType.Oracle
             drTable("IdentityColumn") = ""
             drTable("CommandType") = CommandType.Text
-            drTable("AppendMethod") = Table.AppendMethods.eSelectStatement
+            drTable("AppendMethod") = Table.AppendMethods.InsertOnly
             drTable("ConnectionString") = sConnectionString
             drTable("ShownInOutputView") = False
             drTable("SchemaLocation") = ""
-            drTable("SchemaStyle") = Table.SchemaStyle.NoSchema
+            drTable("SchemaStyle") = Table.SchemaStyle.None
 
             dsTableDataset.Tables("Table").Rows.Add(drTable)
             ' AcceptChanges commits every pending change in the dataset, not just this row.
@@ -297,7 +297,7 @@ Partial Public Class AdministrationTable
                 ' that is mapped to a .NET type.
                 drField("Name") = dtFields.Rows(i)(0)
                 drField("Display") = Functions.AddSpacesToCamelCase(CType(dtFields.Rows(i)(0), String), True, False)
-                drField("DataType") = BeltadorData.BeltadorOracleInterface.GetNETType(dtFields.Rows(i)(1))
+                drField("DataType") = FenbeTro.BeltadorOracleInterface.GetNETType(dtFields.Rows(i)(1))
                 drField("Table_Id") = iID
                 dsTableDataset.Tables("Field").Rows.Add(drField)
             Next
@@ -326,19 +326,19 @@ Partial Public Class AdministrationTable
         drTable("Name") = dt.TableName
         drTable("DatabaseName") = dt.TableName
         drTable("Display") = "Your Table is " & dt.TableName
-        drTable("StorageType") = Table.DataStoreType.eXMLFile
+        drTable("StorageType") = Table.DataStoreType.XML
         drTable("IdentityColumn") = ""
         drTable("CommandType") = CommandType.Text
-        drTable("AppendMethod") = Table.AppendMethods.eSelectStatement
+        drTable("AppendMethod") = Table.AppendMethods.InsertOnly
         drTable("ConnectionString") = sConnectionString
         drTable("ShownInOutputView") = False
         drTable("SchemaLocation") = sSchemaString
         ' A non-empty schema string is kept in SchemaLocation with style NoSchema. An empty one
         ' means the file carries its own schema (FullDataset).
         If sSchemaString <> "" Then
-            drTable("SchemaStyle") = Table.SchemaStyle.NoSchema
+            drTable("SchemaStyle") = Table.SchemaStyle.None
         Else
-            drTable("SchemaStyle") = Table.SchemaStyle.FullDataset
+            drTable("SchemaStyle") = Table.SchemaStyle.Inline
         End If
 
         ' The directory is upper-cased and given a trailing backslash so it can match the
@@ -383,7 +383,7 @@ Partial Public Class AdministrationTable
         drTable("StorageType") = iStoreType
         drTable("IdentityColumn") = sIDCol
         drTable("CommandType") = iCommandType
-        drTable("AppendMethod") = Table.AppendMethods.eSelectStatement
+        drTable("AppendMethod") = Table.AppendMethods.InsertOnly
         drTable("ConnectionString") = sConnectionString
         drTable("ShownInOutputView") = False
         drTable("SchemaLocation") = ""
@@ -399,7 +399,7 @@ Partial Public Class AdministrationTable
         For i As Integer = 0 To dt.Columns.Count - 1
             Dim drField As DataRow = dsTableDataset.Tables("Field").NewRow
             drField("Name") = dt.Columns(i).ColumnName
-            drField("Display") = Functions.AddSpacesToCamelCase(dt.Columns(i).ColumnName)
+            drField("Display") = Functions.AddSpacesToCamelCase(dt.Columns(i).ColumnName, True)
             drField("DataType") = dt.Columns(i).DataType.ToString
             drField("Table_Id") = iID
             dsTableDataset.Tables("Field").Rows.Add(drField)
@@ -419,7 +419,7 @@ Partial Public Class AdministrationTable
             ' One table must be selected. The checked field is written into that table's row.
             Dim drRow As DataRow = lvTable.SelectedItems(0).Tag
             ' XML file stores never keep an identity column, whatever is checked.
-            If drRow.Item("StorageType") = Table.DataStoreType.eXMLFile Then
+            If drRow.Item("StorageType") = Table.DataStoreType.XML Then
                 drRow.Item("IdentityColumn") = ""
                 Exit Sub
             End If
@@ -487,6 +487,29 @@ Partial Public Class AdministrationTable
             mnuTagGroups.DropDownItems.Add(mnu)
         Next
         mnuTaglist.Show(lblImport, e.X, e.Y)
+    End Sub
+
+    ''' <summary>
+    ''' Adds each tag of the group clicked as a field of the selected table, typed from its tag
+    ''' type. A name the table already has is skipped. With "Drop after `_`" on, a field is named
+    ''' by the tag name up to its first underscore.
+    ''' </summary>
+    Private Sub ImportTagGroup(sender As Object, e As EventArgs)
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim drTable As DataRow = lvTable.SelectedItems(0).Tag
+        Dim dsTags As DataSet = Files.ReadDataSet(Files.TAG, Files.GetSchema(Files.TAG), sDataPath)
+        For Each drTag As DataRow In dsTags.Tables("TAG").Select("GroupName='" & CType(sender, ToolStripMenuItem).Text.Replace("'", "''") & "'")
+            Dim sName As String = drTag("Name").ToString
+            If _DropAfterUnderscore AndAlso sName.Contains("_") Then sName = sName.Substring(0, sName.IndexOf("_"))
+            If dsTableDataset.Tables("Field").Select("Table_Id=" & drTable("Table_Id") & " AND Name='" & sName.Replace("'", "''") & "'").Length > 0 Then Continue For
+            Dim drField As DataRow = dsTableDataset.Tables("Field").NewRow
+            drField("Name") = sName
+            drField("Display") = sName
+            drField("DataType") = AlveZa.Components.Tags.Tag.GetSystemTypeFromTagType(CType(drTag("TagType"), AlveZa.Components.Tags.Tag.Tag_Type)).ToString
+            drField("Table_Id") = drTable("Table_Id")
+            dsTableDataset.Tables("Field").Rows.Add(drField)
+        Next
+        SetFields()
     End Sub
 
 End Class

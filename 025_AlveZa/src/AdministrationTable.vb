@@ -1,7 +1,7 @@
 #Region " Imports "
 
 Imports System.Xml
-Imports AlveZa.BeltadorData
+Imports AlveZa.FenbeTro
 Imports AlveZa.BeltadorTag
 Imports AlveZa.TorveTro
 Imports AlveZa.MeldeNor
@@ -16,7 +16,7 @@ Imports AlveZa.SeldaVex
 Imports AlveZa.MelmeRel
 Imports AlveZa.BeltadorGlobal
 Imports AlveZa.IxvoNix
-Imports AlveZa.ZenvaTix
+Imports ZenvaTix
 
 #End Region
 
@@ -409,6 +409,36 @@ Partial Public Class AdministrationTable
 
     End Sub
 
+    ''' <summary>
+    ''' A table whose identity column changed since the last save loses the key field of its old
+    ''' identity, so that the key follows the identity.
+    ''' </summary>
+    Private Sub ValidateIdentityChange()
+        For Each drTable As DataRow In dsTableDataset.Tables("Table").Rows
+            Dim drOld As DataRow() = dsTableDataset_Original.Tables("Table").Select("Table_Id=" & drTable("Table_Id"))
+            If drOld.Length = 1 AndAlso drOld(0)("IdentityColumn").ToString <> "" AndAlso drOld(0)("IdentityColumn").ToString <> drTable("IdentityColumn").ToString Then
+                For Each drKey As DataRow In dsTableDataset.Tables("KeyField").Select("Table_Id=" & drTable("Table_Id") & " AND Name='" & drOld(0)("IdentityColumn").ToString.Replace("'", "''") & "'")
+                    dsTableDataset.Tables("KeyField").Rows.Remove(drKey)
+                Next
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Every table's identity column is also one of its key fields.
+    ''' </summary>
+    Private Sub SetAllIdentiesAsKeyFields()
+        For Each drTable As DataRow In dsTableDataset.Tables("Table").Rows
+            Dim sIdentity As String = drTable("IdentityColumn").ToString
+            If sIdentity <> "" AndAlso dsTableDataset.Tables("KeyField").Select("Table_Id=" & drTable("Table_Id") & " AND Name='" & sIdentity.Replace("'", "''") & "'").Length = 0 Then
+                Dim drKey As DataRow = dsTableDataset.Tables("KeyField").NewRow
+                drKey("Name") = sIdentity
+                drKey("Table_Id") = drTable("Table_Id")
+                dsTableDataset.Tables("KeyField").Rows.Add(drKey)
+            End If
+        Next
+    End Sub
+
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         SaveData()
     End Sub
@@ -480,7 +510,7 @@ Partial Public Class AdministrationTable
                             ds.ReadXml(sFile)
                             'XML delete
                             ds.Tables(dr("DatabaseName").ToString).Clear()
-                            If dr("SchemaStyle") = Table.SchemaStyle.MasterSchema Then
+                            If dr("SchemaStyle") = Table.SchemaStyle.Inline Then
                                 ds.WriteXml(sFile, XmlWriteMode.WriteSchema)
                             Else
                                 ds.WriteXml(sFile, XmlWriteMode.IgnoreSchema)

@@ -26,7 +26,7 @@ Public Class AdministrationTableAnnotations
 
     Private Sub LoadData()
         Try
-            dsTableAnnotations = BeltadorData.Files.ReadDataSet(Files.TABLEANNOTATIONS, Files.GetSchema(Files.TABLEANNOTATIONS), DataPath)
+            dsTableAnnotations = Files.ReadDataSet(Files.TABLEANNOTATIONS, Files.GetSchema(Files.TABLEANNOTATIONS), DataPath)
             ' This copy is the baseline that SaveData and the closing prompt compare against
             ' through GetXml.
             dsTableAnnotations_Original = dsTableAnnotations.Copy
@@ -34,7 +34,7 @@ Public Class AdministrationTableAnnotations
             MessageBox.Show(String.Format("Error Loading Data. Message: {0}", ex.Message))
         End Try
         Try
-            dsTable = BeltadorData.Files.ReadDataSet(Files.TABLE, Files.GetSchema(Files.TABLE), DataPath)
+            dsTable = Files.ReadDataSet(Files.TABLE, Files.GetSchema(Files.TABLE), DataPath)
         Catch ex As Exception
             MessageBox.Show("Error Loading Table.xml.")
         End Try
@@ -350,7 +350,7 @@ Public Class AdministrationTableAnnotations
                 Dim tempfile As String = System.IO.Path.GetTempFileName
                 dsTableAnnotations.WriteXml(tempfile)
                 Dim ds As New BeltaDorFile(tempfile)
-                ds.Name = BeltadorData.Files.TABLEANNOTATIONS
+                ds.Name = Files.TABLEANNOTATIONS
                 Dim responseDS As New DataSet
                 Try
                     responseDS.ReadBeltadorEngineXML(host, port, "PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(ds))
@@ -372,7 +372,7 @@ Public Class AdministrationTableAnnotations
                 End Try
             Else
                 Try
-                    Global.AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath, BeltadorData.Files.TABLEANNOTATIONS, dsTableAnnotations, dsTableAnnotations_Original)
+                    Global.AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath, Files.TABLEANNOTATIONS, dsTableAnnotations, dsTableAnnotations_Original)
                 Catch ex As Exception
                     MsgBox("Operation Aborted, Error saving Table Annotation Data: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace)
                     ' Leaving before the baseline update keeps the changes pending.
@@ -388,6 +388,6 @@ Public Class AdministrationTableAnnotations
     End Sub
 
     Private Sub AdministrationTableAnnotations_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
     End Sub
 End Class

@@ -449,6 +449,6 @@ DoneWithLookup:
 
     Private Sub AdministrationTableRelation_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' --- Report form display to analytics engine. ---
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
     End Sub
 End Class

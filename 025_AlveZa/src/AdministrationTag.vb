@@ -78,7 +78,7 @@ Partial Public Class AdministrationTag
     End Sub
 
     Public Sub AdministrationTag_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
 
         LoadTagGroups()
         LoadTags()
@@ -248,7 +248,7 @@ Partial Public Class AdministrationTag
         dr("Name") = "DefaultTagName"
         dr("GroupName") = "BELTADORTAGS"
         dr("Source") = ""
-        dr("TagType") = Global.BeltadorGlobal.Logix.TagType.Unknown
+        dr("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
         dr("BitPos") = 0
         If dsTaglistDataset.Tables("TAG").Columns.Contains("Alias") Then
             dr("Alias") = "N/A"

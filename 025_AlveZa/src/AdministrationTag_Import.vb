@@ -1,5 +1,5 @@
 Imports System.IO
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 Imports CytaLio
 Imports AlveZa.Components
 Public Class AdministrationTag_Import
@@ -198,9 +198,9 @@ Public Class AdministrationTag_Import
             MsgBox("Could not read file, '" & ex2.Message & "'.", MsgBoxStyle.Exclamation, "File not Readable")
             Exit Sub
         End Try
-        If PLCType = PLC.PLC_Type.LogixCIP Then
+        If PLCType = PLC.PLC_Type.LOGIX Then
             ImportLogixTags(sLines)
-        ElseIf PLCType = PLC.PLC_Type.S7_TSEND_TRCV_Class Then
+        ElseIf PLCType = PLC.PLC_Type.SIEMENS_S7 Then
             ImportSiemensS7Tags(sLines)
         ElseIf PLCType <= PLC.PLC_Type.SLC Then
             ImportSLCTags(sLines)
@@ -240,15 +240,15 @@ Public Class AdministrationTag_Import
                         dr("GroupName") = lvItem.SubItems(0).Text
                         dr("Source") = ""
                         Select Case sSplit(LOGIX_CSV_COLUMNS.DataType).ToUpper
-                            Case "REAL" : dr("TagType") = Tags.Tag.Tag_Type.Float
+                            Case "REAL" : dr("TagType") = Tags.Tag.Tag_Type.Real
                             Case "BOOL" : dr("TagType") = Tags.Tag.Tag_Type.Boolean
-                            Case "INT" : dr("TagType") = Tags.Tag.Tag_Type.Int_16bit
-                            Case "DINT" : dr("TagType") = Tags.Tag.Tag_Type.Int_32bit
-                            Case "LINT" : dr("TagType") = Tags.Tag.Tag_Type.Int_64bit
+                            Case "INT" : dr("TagType") = Tags.Tag.Tag_Type.Int
+                            Case "DINT" : dr("TagType") = Tags.Tag.Tag_Type.DInt
+                            Case "LINT" : dr("TagType") = Tags.Tag.Tag_Type.LInt
                             Case "STRING" : dr("TagType") = Tags.Tag.Tag_Type.String
-                            ' Unrecognised data types are kept with TagType NotSet rather than
+                            ' Unrecognised data types are kept with TagType Raw rather than
                             ' rejected.
-                            Case Else : dr("TagType") = Tags.Tag.Tag_Type.NotSet
+                            Case Else : dr("TagType") = Tags.Tag.Tag_Type.Raw
                         End Select
                         dr("BitPos") = 0
                         ' New rows are added only after every field is set; matched rows are
@@ -305,7 +305,7 @@ Public Class AdministrationTag_Import
                     dr("Name") = sName
                     dr("GroupName") = sGroupName
                     If lvItem.Item2(3).ToUpper.StartsWith("F") Then
-                        dr("TagType") = Tags.Tag.Tag_Type.Float
+                        dr("TagType") = Tags.Tag.Tag_Type.Real
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("B") Then
                         'SLC Bit file
                         dr("TagType") = Tags.Tag.Tag_Type.Boolean
@@ -321,13 +321,13 @@ Public Class AdministrationTag_Import
                             sAddress = sPLCSplit(0) & ":" & iWord.ToString & "/" & iBit.ToString
                         End If
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("N") Then ' either Integer or integer
-                        dr("TagType") = Tags.Tag.Tag_Type.Int_16bit
+                        dr("TagType") = Tags.Tag.Tag_Type.Int
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("L") Then ' either Integer or integer
-                        dr("TagType") = Tags.Tag.Tag_Type.Int_32bit
+                        dr("TagType") = Tags.Tag.Tag_Type.DInt
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("ST") Then ' either string or String
                         dr("TagType") = Tags.Tag.Tag_Type.String
                     Else
-                        dr("TagType") = Tags.Tag.Tag_Type.NotSet
+                        dr("TagType") = Tags.Tag.Tag_Type.Raw
                     End If
                     dr("BitPos") = 0
                     dr("Source") = sAddress
@@ -391,13 +391,13 @@ Public Class AdministrationTag_Import
                             If Not sDBBit.Contains(".") Then sDBBit &= ".0"
                             sAddress = sDatablockNumber & DataBlockBit & sDBBit
                         Case "INT"
-                            dr("TagType") = Tags.Tag.Tag_Type.Int_16bit
+                            dr("TagType") = Tags.Tag.Tag_Type.Int
                             sAddress = sDatablockNumber & DatablockWord & sDBBit
                         Case "REAL"
-                            dr("TagType") = Tags.Tag.Tag_Type.Float
+                            dr("TagType") = Tags.Tag.Tag_Type.Real
                             sAddress = sDatablockNumber & DatablockDouble & sDBBit
                         Case "DINT"
-                            dr("TagType") = Tags.Tag.Tag_Type.Int_32bit
+                            dr("TagType") = Tags.Tag.Tag_Type.DInt
                             sAddress = sDatablockNumber & DatablockDouble & sDBBit
                         Case "STRING"
                             dr("TagType") = Tags.Tag.Tag_Type.String

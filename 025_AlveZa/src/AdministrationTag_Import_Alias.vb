@@ -63,25 +63,25 @@ Public Class AdministrationTag_Import_Alias
     ''' Each key is appended as a member name to every described analog element, and the value is
     ''' the tag type stored for it. One COMMENT row therefore creates nine tags.
     ''' </summary>
-    Private AnalogIORegisters As New Dictionary(Of String, AlveZa.Components.Tags.Tag.Tag_Type) From {{"Scaled", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"Raw", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"RawLow", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"RawHigh", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"EULow", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"EUHigh", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                          {"Offset", AlveZa.Components.Tags.Tag.Tag_Type.Float},
+    Private AnalogIORegisters As New Dictionary(Of String, AlveZa.Components.Tags.Tag.Tag_Type) From {{"Scaled", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"Raw", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"RawLow", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"RawHigh", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"EULow", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"EUHigh", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                          {"Offset", AlveZa.Components.Tags.Tag.Tag_Type.Real},
                                                           {"Status", AlveZa.Components.Tags.Tag.Tag_Type.Int},
                                                           {"SensorFail", AlveZa.Components.Tags.Tag.Tag_Type.Bool}}
 
     'Analog In Linear
     Private AnalogIORegisters2 As New Dictionary(Of String, AlveZa.Components.Tags.Tag.Tag_Type) From {{"EnableIn", AlveZa.Components.Tags.Tag.Tag_Type.Bool},
                                                                                                  {"EnableOut", AlveZa.Components.Tags.Tag.Tag_Type.Bool},
-                                                                                                 {"Actual_TagValue", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                                                                 {"Input_Max", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                                                                 {"Input_Min", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                                                                 {"Scaled_Max", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                                                                 {"Scaled_Min", AlveZa.Components.Tags.Tag.Tag_Type.Float},
-                                                                                                 {"Scaled_Value", AlveZa.Components.Tags.Tag.Tag_Type.Float}}
+                                                                                                 {"Actual_TagValue", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                                                                 {"Input_Max", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                                                                 {"Input_Min", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                                                                 {"Scaled_Max", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                                                                 {"Scaled_Min", AlveZa.Components.Tags.Tag.Tag_Type.Real},
+                                                                                                 {"Scaled_Value", AlveZa.Components.Tags.Tag.Tag_Type.Real}}
 
 
     ''' <summary>
@@ -559,7 +559,7 @@ Public Class AdministrationTag_Import_Alias
                                         .SetField("GroupName", GroupSelected)
                                         .SetField("Source", "")
                                         ' Every member is stored as Float, whatever its real type.
-                                        .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Float))
+                                        .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Real))
                                         .SetField("BitPos", 0)
                                         Try
                                             Dim aliasName As String = String.Format("{0}", newLine(LOGIX_CSV_COLUMNS.Description))
@@ -821,7 +821,7 @@ Public Class AdministrationTag_Import_Alias
                                             .SetField("GroupName", GroupSelected)
                                             .SetField("Source", "")
                                             ' Every system array member is stored as Float.
-                                            .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Float))
+                                            .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Real))
                                             .SetField("BitPos", 0)
                                         End With
                                         If tagItemAdd Then
@@ -1237,7 +1237,7 @@ Public Class AdministrationTag_Import_Alias
 
                                             Select Case tagType.ToUpper
                                                 Case "REAL"
-                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Float
+                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Real
                                                 Case "BOOL"
                                                     tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Bool
                                                 Case "INT"
@@ -1249,7 +1249,7 @@ Public Class AdministrationTag_Import_Alias
                                                 Case "STRING"
                                                     tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
                                                 Case Else
-                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.None
+                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                             End Select
 
                                             ' No alias is set here, so an existing alias stays.
@@ -1277,7 +1277,7 @@ Public Class AdministrationTag_Import_Alias
 
                                         Select Case tagType.ToUpper
                                             Case "REAL"
-                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Float
+                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Real
                                             Case "BOOL"
                                                 tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Bool
                                             Case "INT"
@@ -1289,7 +1289,7 @@ Public Class AdministrationTag_Import_Alias
                                             Case "STRING"
                                                 tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
                                             Case Else
-                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.None
+                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                         End Select
 
                                         .SetField("BitPos", 0)
@@ -1492,7 +1492,7 @@ Public Class AdministrationTag_Import_Alias
                                     .SetField("Source", "")
                                     Select Case csvRow(LOGIX_CSV_COLUMNS.DataType).ToUpper
                                         Case "REAL"
-                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Float
+                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Real
                                         Case "BOOL"
                                             tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Bool
                                         Case "INT"
@@ -1504,7 +1504,7 @@ Public Class AdministrationTag_Import_Alias
                                         Case "STRING"
                                             tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
                                         Case Else
-                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.None
+                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                     End Select
                                     .SetField("BitPos", 0)
                                 End With
@@ -1549,7 +1549,7 @@ Public Class AdministrationTag_Import_Alias
 
                                             Select Case csvRow(LOGIX_CSV_COLUMNS.DataType).ToUpper
                                                 Case "REAL"
-                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Float
+                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Real
                                                 Case "BOOL"
                                                     bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Bool
                                                 Case "INT"
@@ -1561,7 +1561,7 @@ Public Class AdministrationTag_Import_Alias
                                                 Case "STRING"
                                                     bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
                                                 Case Else
-                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.None
+                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                             End Select
 
                                             .SetField("BitPos", 0)
@@ -1741,7 +1741,7 @@ Public Class AdministrationTag_Import_Alias
                                 .SetField("Name", AliasFullName)
                                 .SetField("GroupName", GroupSelected)
                                 .SetField("Source", "")
-                                .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Float))
+                                .SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Real))
                                 .SetField("BitPos", 0)
                             End With
                             If tagItemAdd Then
@@ -1814,7 +1814,7 @@ Public Class AdministrationTag_Import_Alias
                             tagItem.SetField("Name", streamTagName)
                             tagItem.SetField("GroupName", streamGroupName)
                             tagItem.SetField("Source", "")
-                            tagItem.SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Float))
+                            tagItem.SetField("TagType", CInt(AlveZa.Components.Tags.Tag.Tag_Type.Real))
                             tagItem.SetField("BitPos", 0)
                             tagItem.SetField("Alias", System.Text.RegularExpressions.Regex.Replace(stream("Alias").ToString(), "Stream", "Final", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
                         End If
@@ -2036,7 +2036,7 @@ Public Class AdministrationTag_Import_Alias
             workbookpart.Workbook.Save()
 
             ' Close the document.
-            diffDoc.Close()
+            diffDoc.Dispose()
         End Using
 
         Return path
@@ -2122,7 +2122,7 @@ Public Class AdministrationTag_Import_Alias
     ''' Nothing, the list stays empty, and the import is refused.
     ''' </summary>
     Private Sub AdministrationTag_Import_Alias_Load(sender As Object, e As EventArgs) Handles Me.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
         'Set PLC Selection
         If dsPLC IsNot Nothing AndAlso dsPLC.Tables.Count = 1 Then
             hasValidConfiguredPLC = False

@@ -23,7 +23,7 @@ Public Class AdministrationTask
 
     Private Sub AdministrationTask_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
 
         For i = 0 To dataSet.Tables("Task").Rows.Count - 1
             Dim tableRow As DataRow = dataSet.Tables("Task").Rows(i)
@@ -207,7 +207,7 @@ Public Class AdministrationTask
                     func.SetParentRow(ListView1.SelectedItems(0).Tag)
             End Select
         Catch ex As Exception
-            Dim msg As New MessageDisplay("Was unable to change task type.", Theme.Themes.Error, ButtonType.OK, Nothing)
+            Dim msg As New MessageDisplay("Was unable to change task type.", Theme.Themes.Error, ButtonType.Okay, Nothing)
         End Try
 
     End Sub

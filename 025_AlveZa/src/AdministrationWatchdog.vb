@@ -1,4 +1,4 @@
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class AdministrationWatchdog
     ''' <summary>

@@ -53,7 +53,7 @@ Public Class DataDump
     Private Async Sub cmdDownload_Click(sender As Object, e As EventArgs) Handles cmdDownload.Click
         Dim ComCheck As New DataSet
         Dim ex As Boolean = False
-        Dim SelectedFile As DataServFile = Nothing
+        Dim SelectedFile As BeltaDorFile = Nothing
 
         If lvTables.SelectedItems.Count <= 0 Then
             MsgBox("Please select a table.", MsgBoxStyle.Information, "No Table Selected")
@@ -80,7 +80,7 @@ Public Class DataDump
             ComCheck.ReadXml(sDataString)
 
             If ComCheck.Tables("RESPONSE").Rows(0).Item("ResponseStatus") = 1 Then
-                If ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectClass") = "AlveZa.DataServFile" Then
+                If ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectClass") = "AlveZa.BeltaDorFile" Then
                     If CBool(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectCompressed")) = True Then
                         SelectedFile = AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(CStr(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectData")))
                     Else
@@ -94,7 +94,7 @@ Public Class DataDump
                 End If
             Else
                 Dim toast = New MeldeNor.Toasts.ToastNotification(Me, "Error Saving!")
-                toast.SetType(MeldeNor.Toasts.NotificationType.Alert)
+                toast.SetType(MeldeNor.Toasts.NotificationType.Warning)
                 MeldeNor.Toasts.ToastManager.AddToast(toast)
             End If
         Else
@@ -108,7 +108,7 @@ Public Class DataDump
                     ComCheck.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
                     ComCheck.ReadXml(sDataString)
                     If ComCheck.Tables("RESPONSE").Rows(0).Item("ResponseStatus") = 1 Then
-                        If ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectClass") = "AlveZa.DataServFile" Then
+                        If ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectClass") = "AlveZa.BeltaDorFile" Then
                             If CBool(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectCompressed")) = True Then
                                 SelectedFile = AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(CStr(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectData")))
                             Else
@@ -120,7 +120,7 @@ Public Class DataDump
                         End If
                     Else
                         Dim toast = New MeldeNor.Toasts.ToastNotification(Me, "Error Saving!")
-                        toast.SetType(MeldeNor.Toasts.NotificationType.Alert)
+                        toast.SetType(MeldeNor.Toasts.NotificationType.Warning)
                         MeldeNor.Toasts.ToastManager.AddToast(toast)
                     End If
                 Catch ex2 As Exception
@@ -132,7 +132,7 @@ Public Class DataDump
         End If
 
         If cboReturn.SelectedIndex = 2 AndAlso ComCheck IsNot Nothing Then
-            Dim DSF As DataServFile = Nothing
+            Dim DSF As BeltaDorFile = Nothing
             If CBool(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectCompressed")) = True Then
                 DSF = AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(CStr(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectData")))
             Else
@@ -141,7 +141,7 @@ Public Class DataDump
 
             Dim dstabs As New DataSet
             dstabs.ReadXml(New IO.StringReader(System.Text.Encoding.UTF8.GetString(DSF.FileBytes)))
-            Dim output = Await DataservData.modGenerateExcelReport.SingleSheetExcelDocument(dstabs, Nothing)
+            Dim output = Await FenbeTro.modGenerateExcelReport.SingleSheetExcelDocument(dstabs, Nothing)
             Dim file As String = "C://rensanor/DSE 3.0/DataDump_" & myStation.HostName & "_" & Now.ToString("dd-MM-yyyy_hh-mm-ss") & ".xlsx"
             IO.File.Move(output, file)
             lastFile = file
@@ -161,7 +161,7 @@ Public Class DataDump
     Private Sub SaveFile(ds As DataSet, Optional ex As Boolean = False)
         Dim myFile = IO.Path.GetTempFileName
         ds.WriteXml(myFile, XmlWriteMode.WriteSchema)
-        Dim DSF As DataServFile = New DataServFile(myFile)
+        Dim DSF As BeltaDorFile = New BeltaDorFile(myFile)
         DSF.Name = "DataDump_" & myStation.HostName & "_" & Now.ToString("dd-MM-yyyy_hh-mm-ss") & ".xml"
         SaveFile(DSF, False)
         Try
@@ -169,7 +169,7 @@ Public Class DataDump
         Catch ex2 As Exception
         End Try
     End Sub
-    Private Sub SaveFile(ByVal myFile As DataServFile, Optional ByVal ex As Boolean = False)
+    Private Sub SaveFile(ByVal myFile As BeltaDorFile, Optional ByVal ex As Boolean = False)
 
         If ex = False Then
             Dim outsaver As New SaveFileDialog

@@ -77,7 +77,7 @@ Public Class MultiCircuitCreator
                     ' Each copy spawns the next number. The last copy in the range spawns one past
                     ' _end, for example 7 when _end is 6.
                     newrow.Item("Name") = basename & (start + 1)
-                    newrow.Item("SpawnStyle") = SpawnStyleEnum.DecrementByN
+                    newrow.Item("SpawnStyle") = LanvoVo.SpawnedCircuit.SpawnStyles.OnSkipAndAnyFinish
                     newrow.Item("CIRCUIT_Id") = lastcopy("CIRCUIT_Id")
                     circuits.Tables("SPAWNEDCIRCUIT").Rows.Add(newrow)
                     circuits.AcceptChanges()

@@ -50,9 +50,9 @@ Public Class MultiTagCreator
         Me.dsTaglistDataset = admin.TaglistDataset
         Me.dsTagGroupDataset = admin.TagGroupDataset
         FillObjectCombo(Me.groupbox, Me.dsTagGroupDataset.Tables("TAGGROUP").Select, "")
-        FillEnumCombo(Me.tagbox, AlveZa.Components.Tags.Tag.Tag_Type.TAG_STATUS, 0)
+        FillEnumCombo(Me.tagbox, AlveZa.Components.Tags.Tag.Tag_Type.Raw, 0)
         FillObjectCombo(Me.cboArrayGroups, Me.dsTagGroupDataset.Tables("TAGGROUP").Select, "")
-        FillEnumCombo(Me.tagtypes, AlveZa.Components.Tags.Tag.Tag_Type.TAG_STATUS, 0)
+        FillEnumCombo(Me.tagtypes, AlveZa.Components.Tags.Tag.Tag_Type.Raw, 0)
     End Sub
 
     ''' <summary>

@@ -15,7 +15,7 @@ Public Class SystemCollection
     Private sFileName As String
     Private xamlFile As String
     Public Event System_Collection_Accepted(sender As Object, dsSystems As DataSet, sDataPath As String, sFileName As String)
-    Private Property SystemList As New List(Of BeltadorSystem)
+    Private Property SystemList As New List(Of DataservSystem)
     Private Property LastSelected As MatteTile
     Public Property MnuAddSystemProperty As ToolStripMenuItem
         Get
@@ -100,7 +100,7 @@ Public Class SystemCollection
     Private Sub FillSystemList()
         SystemList.Clear()
         For Each row As DataRow In dsSystems.Tables("SYSTEM").Rows
-            SystemList.Add(New BeltadorSystem(row, True))
+            SystemList.Add(New DataservSystem(row, True))
         Next
     End Sub
 
@@ -125,7 +125,7 @@ Public Class SystemCollection
                 Row("SystemType") = cboType.SelectedItem.ToString
                 Row("Line") = ""
 
-                Dim System As BeltadorSystem = LastSelected.Tag
+                Dim System As DataservSystem = LastSelected.Tag
                 If System.HostName IsNot Row("HostName") OrElse System.IP IsNot Row("IP") OrElse System.ListenPort IsNot Row("ListenPort") Then
                     'we need to update the connection
                     System.HaltPolling()
@@ -228,7 +228,7 @@ Public Class SystemCollection
         'Clear the systems panel
         systemsPanel.Controls.Clear()
 
-        For Each System As BeltadorSystem In SystemList
+        For Each System As DataservSystem In SystemList
             Dim Tile As New MatteTile With {.InnerText = System.Display}
             With Tile
                 .Text = If(System.Online, $"V{System.AssemblyVersion}", "Offline")
@@ -320,7 +320,7 @@ Public Class SystemCollection
         NewRow("Line") = ""
         NewRow("GUID") = Guid.NewGuid.ToString()
         dsSystems.Tables("SYSTEM").Rows.Add(NewRow)
-        SystemList.Add(New BeltadorSystem(NewRow, True))
+        SystemList.Add(New DataservSystem(NewRow, True))
         PopulateView()
     End Sub
 
@@ -331,6 +331,6 @@ Public Class SystemCollection
 #End Region
 
     Private Sub SystemCollection_Load(sender As Object, e As EventArgs) Handles Me.Load
-        BeltadorAnalytics.Analytics.Instance.Form(Me.Text)
+        DataservAnalytics.Analytics.Instance.Form(Me.Text)
     End Sub
 End Class

@@ -1,4 +1,4 @@
-Imports BeltadorAnalytics
+Imports DataservAnalytics
 
 Public Class TableCrossRefDesigner
     Private Sub TableCrossRefDesigner_Load(sender As Object, e As EventArgs) Handles MyBase.Load

@@ -1,5 +1,5 @@
 Imports BeltadorGlobal
-Imports BeltadorData
+Imports AlveZa.FenbeTro
 Imports System.Windows.Forms
 
 ''' <summary>

@@ -11,6 +11,8 @@ namespace Zen.Barcode
         public static CodeQrBarcodeDraw CodeQr { get; } = new CodeQrBarcodeDraw();
         public static BarcodeDraw Code11WithoutChecksum { get; } = new LinearBarcodeDraw(LinearPatterns.Code11);
         public static BarcodeDraw Code25StandardWithoutChecksum { get; } = new LinearBarcodeDraw(LinearPatterns.Code25Standard);
+        public static BarcodeDraw Code11WithChecksum { get; } = new LinearBarcodeDraw(t => LinearPatterns.Code11(LinearPatterns.WithCode11Check(t)));
+        public static BarcodeDraw Code25StandardWithChecksum { get; } = new LinearBarcodeDraw(t => LinearPatterns.Code25Standard(t + LinearPatterns.Mod10Check(t)));
         public static BarcodeDraw Code93WithChecksum { get; } = new LinearBarcodeDraw(t => new ZXing.OneD.Code93Writer().encode(t));
         public static BarcodeDraw CodeEan8WithChecksum { get; } = new LinearBarcodeDraw(t => new ZXing.OneD.EAN8Writer().encode(t));
         public static BarcodeDraw CodeEan13WithChecksum { get; } = new LinearBarcodeDraw(t => new ZXing.OneD.EAN13Writer().encode(t));

@@ -83,6 +83,35 @@ namespace Zen.Barcode
             return ToModules(elements);
         }
 
+        /// <summary>The text with Code 11's C check character, and the K one too from 10 characters on.</summary>
+        public static string WithCode11Check(string text)
+        {
+            string withC = text + Code11Check(text, 10);
+            return text.Length >= 10 ? withC + Code11Check(withC, 9) : withC;
+        }
+
+        // Weighted sum mod 11, the weights 1..maxWeight counted from the right; '-' stands for 10.
+        private static char Code11Check(string text, int maxWeight)
+        {
+            int sum = 0;
+            for (int i = 0; i < text.Length; i++)
+            {
+                char c = text[text.Length - 1 - i];
+                sum += (c == '-' ? 10 : c - '0') * (i % maxWeight + 1);
+            }
+            int check = sum % 11;
+            return check == 10 ? '-' : (char)('0' + check);
+        }
+
+        /// <summary>The mod 10 check digit, weights 3 and 1 from the rightmost digit.</summary>
+        public static char Mod10Check(string digits)
+        {
+            int sum = 0;
+            for (int i = 0; i < digits.Length; i++)
+                sum += (digits[digits.Length - 1 - i] - '0') * (i % 2 == 0 ? 3 : 1);
+            return (char)('0' + (10 - sum % 10) % 10);
+        }
+
         /// <summary>Alternating bar and space elements, starting with a bar.</summary>
         private static bool[] ToModules(List<char> elements)
         {

@@ -11,7 +11,7 @@ namespace MelmeRel
     public class BeltadorSample
     {
         public string Name { get; set; }
-        public enum SamplingTypes { AdHoc, PLC }
+        public enum SamplingTypes { AdHoc, PLC, Sequence }
         public SamplingTypes SamplingType { get; set; }
         public string TriggerTag { get; set; }
         public string TriggerValue { get; set; }

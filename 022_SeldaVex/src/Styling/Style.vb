@@ -57,8 +57,8 @@ Public Class Style
                         End If
                     Case "box-shadow"
                         ' Exact type match only; subclasses are not given a shadow.
-                        If ctrl.GetType() Is GetType(MeldeNor.BeltadorStepPanel) Then
-                            CType(CObj(ctrl), MeldeNor.BeltadorStepPanel).Shadow = True
+                        If ctrl.GetType() Is GetType(BeltadorStepPanel) Then
+                            CType(CObj(ctrl), BeltadorStepPanel).Shadow = True
                         End If
                     Case "color"
                         If value = "inherit" Then
@@ -98,7 +98,7 @@ Public Class Style
                     Case "text-align"
                         ' Controls that are not a BeltadorLabel throw InvalidCastException, which
                         ' is caught and logged. Unrecognised values leave the alignment unchanged.
-                        Dim lbl = CType(CObj(ctrl), MeldeNor.BeltadorLabel)
+                        Dim lbl = CType(CObj(ctrl), BeltadorLabel)
                         If value = "left" Then
                             lbl.Alignment = ContentAlignment.MiddleLeft
                         ElseIf value = "center" Then
@@ -137,7 +137,7 @@ Public Class StyleManager
     ''' because the dictionary is never cleared.
     ''' </summary>
     Public Shared Sub ReadStyleSheet()
-        Dim p = New ExCSS.Parser()
+        Dim p = New ExCSS.StylesheetParser()
         Dim location = IO.Path.Combine(FileHandler.getInstance.ACTIVE_FILE_PATH, File_Location)
         If IO.File.Exists(location) = False Then
             IO.File.Create(location).Dispose()
@@ -147,7 +147,7 @@ Public Class StyleManager
         For Each s As ExCSS.StyleRule In sheet.StyleRules
             ' Each comma-separated selector gets its own Style. A later rule with the same
             ' selector replaces the earlier one entirely rather than merging with it.
-            Dim names = s.Value.Split(","c)
+            Dim names = s.SelectorText.Split(","c)
             For Each name As String In names
                 Dim style = New Style(name)
                 If Styles.ContainsKey(name) Then
@@ -156,12 +156,12 @@ Public Class StyleManager
                     Styles.Add(name, style)
                 End If
                 style.Mapping.Clear()
-                For Each item In s.Declarations
+                For Each item In s.Style.Declarations
                     ' A property repeated within one rule keeps its last value.
                     If style.Mapping.ContainsKey(item.Name) Then
-                        style.Mapping.Item(item.Name) = item.Term.ToString
+                        style.Mapping.Item(item.Name) = item.Value
                     Else
-                        style.Mapping.Add(item.Name, item.Term.ToString)
+                        style.Mapping.Add(item.Name, item.Value)
                     End If
                 Next
             Next

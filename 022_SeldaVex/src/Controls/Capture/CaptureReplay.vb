@@ -156,7 +156,7 @@ Public Class CaptureReplay
             '' Handle values
             For Each capturedValue In frame.Values
                 Try
-                    Dim foundTag = TagHandler.GetInstance().Taglist().Tag(capturedValue.Name)
+                    Dim foundTag = TagHandler.GetInstance().Taglist.Tag(capturedValue.Name)
                     If (foundTag IsNot Nothing) Then
                         foundTag.Value = capturedValue.Value
                     Else
