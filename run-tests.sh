@@ -10,7 +10,7 @@ mkdir -p out
 passed=0; failed=0; status=0
 for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 's#.*[\\/]##; s#\.[cv][sb]proj$##'); do
   dll=tests/$name/bin/Debug/net48/$name.dll
-  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -xml "out/$name.xml" || status=1
+  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml" || status=1
   if [ -f "out/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)

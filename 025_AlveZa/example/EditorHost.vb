@@ -15,7 +15,8 @@ Public Class EditorHost
     Private Shared ReadOnly DatasetFiles As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase) From {
         {"EnvironmentDataSet", AlveZa.Files.ENVIRONMENT}, {"FileTemplates", "FileTemplate.xml"}, {"FlowMeterDataSet", AlveZa.Files.FLOWMETER},
         {"IDLookupDataset", AlveZa.Files.IDLOOKUPS}, {"LayoutDataset", "PrintLayout.xml"}, {"ScannerDataset", AlveZa.Files.SCANNERCONFIG},
-        {"TaglistDataset", AlveZa.Files.TAG}, {"TaskDataSet", "ScheduledTask.xml"}}
+        {"TaglistDataset", AlveZa.Files.TAG}, {"TaskDataSet", "ScheduledTask.xml"}, {"StreamSampleDataset", "StreamSampling.xml"},
+        {"dsCustoms", AlveZa.Files.CUSTOMIZATIONS}, {"Data", "AutoStart.xml"}}
 
     Public ReadOnly Property Editor As Form
     Public ReadOnly Property DataPath As String
@@ -37,6 +38,16 @@ Public Class EditorHost
         Dim ctorPath As ConstructorInfo = tEditor.GetConstructor({GetType(String)})
         Editor = CType(If(ctorPath IsNot Nothing, ctorPath.Invoke({DataPath}), Activator.CreateInstance(tEditor)), Form)
         tEditor.GetProperty("DataPath")?.SetValue(Editor, DataPath)
+        ' An editor that takes its path and dataset in public fields (sDataPath, dsCustoms...) gets them
+        ' there; it writes its file itself.
+        For Each f As FieldInfo In tEditor.GetFields()
+            Dim sFile As String = Nothing
+            If f.Name.EndsWith("DataPath", StringComparison.OrdinalIgnoreCase) AndAlso f.FieldType.IsAssignableFrom(GetType(String)) Then
+                f.SetValue(Editor, DataPath)
+            ElseIf f.FieldType Is GetType(DataSet) AndAlso DatasetFiles.TryGetValue(f.Name, sFile) Then
+                f.SetValue(Editor, AlveZa.Files.ReadDataSet(sFile, AlveZa.Files.GetSchema(sFile), DataPath))
+            End If
+        Next
 
         For Each p As PropertyInfo In tEditor.GetProperties()
             If p.PropertyType IsNot GetType(DataSet) OrElse Not p.CanWrite OrElse p.GetIndexParameters.Length > 0 Then Continue For

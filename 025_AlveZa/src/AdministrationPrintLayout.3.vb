@@ -508,7 +508,7 @@ Partial Public Class AdministrationPrintLayout
     ''' This handles both width and height changes and writes dpi and revision too, so every
     ''' dimension field is rewritten from the controls.
     ''' </summary>
-    Private Sub udWidth_ValueChanged(sender As Object, e As EventArgs) Handles udWidth.ValueChanged, udHeight.ValueChanged
+    Private Sub udWidth_ValueChanged(sender As Object, e As EventArgs) Handles udWidth.ValueChanged, udHeight.ValueChanged, udDPI.ValueChanged, txtRevision.TextChanged
         If Not bFormChanging AndAlso lvLayouts.SelectedItems.Count > 0 Then
             Dim dr As Data.DataRow = lvLayouts.SelectedItems(0).Tag
 

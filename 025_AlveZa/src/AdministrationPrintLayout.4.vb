@@ -373,7 +373,7 @@ Partial Public Class AdministrationPrintLayout
                                                                                                 pnlLabelBack.BackColorChanged, _
                                                                                                  udLabelX.ValueChanged, _
                                                                                                   udLabelY.ValueChanged, _
-                                                                                                   cboLabelRotation.SelectedIndexChanged
+                                                                                                   cboLabelRotation.SelectedIndexChanged, udForcedHeight.ValueChanged
         ' Any failure ends the update silently. Columns already assigned before the failure stay
         ' changed.
         Try
@@ -517,7 +517,7 @@ Partial Public Class AdministrationPrintLayout
     End Sub
 
     Private Sub ColorPanelClicked(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlBarcodeBackcolor.Click, pnlBarcodeForecolor.Click, pnlBarcodeLabelBack.Click, pnlBarcodeLabelFore.Click _
-                                                                                                                                                    , pnlLabelFore.Click, pnlLabelBack.Click
+                                                                                                                                                    , pnlLabelFore.Click, pnlLabelBack.Click, pnlShapeBorderColor.Click, pnlShapeInsideColor.Click
         Dim cd As ColorDialog = [Global].Functions.GetColorDialog()
         cd.Color = CType(sender, Control).BackColor
 

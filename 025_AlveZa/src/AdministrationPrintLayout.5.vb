@@ -71,7 +71,7 @@ Partial Public Class AdministrationPrintLayout
         End Try
     End Sub
 
-    Private Sub mnuImageObject_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub mnuImageObject_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles mnuImageObject.Opening
         If iCapturedControls <> 1 Then
             e.Cancel = True
         End If

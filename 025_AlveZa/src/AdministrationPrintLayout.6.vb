@@ -336,7 +336,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub lvShapes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lvShapes_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvShapes.SelectedIndexChanged
 
         ' Only a single selected shape is editable; with none or several, the editors are disabled
         ' and keep their last values.
@@ -379,9 +379,9 @@ Partial Public Class AdministrationPrintLayout
         bFormChanging = False
     End Sub
 
-    Private Sub UpdateShape(ByVal sender As Object, ByVal e As System.EventArgs) Handles udShapeWidth.ValueChanged, udShapeHeight.ValueChanged, cboShapeType.SelectedIndexChanged, udShapeY.ValueChanged, udShapeX.ValueChanged
+    Private Sub UpdateShape(ByVal sender As Object, ByVal e As System.EventArgs) Handles udShapeWidth.ValueChanged, udShapeHeight.ValueChanged, cboShapeType.SelectedIndexChanged, udShapeY.ValueChanged, udShapeX.ValueChanged, udBorderWeight.ValueChanged, pnlShapeBorderColor.BackColorChanged, pnlShapeInsideColor.BackColorChanged
         ' Every editor value is written back on any change, including the colour panels and border
-        ' weight, which do not raise this handler themselves.
+        ' weight.
         If bFormChanging = False AndAlso lvShapes.SelectedItems.Count > 0 Then
             Dim dr As DataRow = lvShapes.SelectedItems(0).Tag
             dr("x") = udShapeX.Value
@@ -409,7 +409,7 @@ Partial Public Class AdministrationPrintLayout
         End If
     End Sub
 
-    Private Sub mnuCopyLayout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuCopyLayout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyLayout.Click
 
         If lvLayouts.SelectedItems.Count <> 1 Then Return
 
@@ -488,7 +488,7 @@ Partial Public Class AdministrationPrintLayout
             End If
         End If
     End Sub
-    Private Sub cmdSetDefaultHeight_Click(sender As Object, e As EventArgs)
+    Private Sub cmdSetDefaultHeight_Click(sender As Object, e As EventArgs) Handles cmdSetDefaultHeight.Click
         If lvLabels.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvLabels.SelectedItems(0).Tag
@@ -502,7 +502,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub cmdPreview_Click(sender As Object, e As EventArgs)
+    Private Sub cmdPreview_Click(sender As Object, e As EventArgs) Handles cmdPreview.Click
 
         If lvLayouts.SelectedItems.Count <> 1 Then Return
 
@@ -510,12 +510,12 @@ Partial Public Class AdministrationPrintLayout
         ' Variables get sample text so the preview shows content instead of empty fields.
         dpl.Variables.ApplySampleText()
         ' Each preview overwrites the same sample file.
-        dpl.Render.Save("LayoutSample.bmp")
+        dpl.Render.Save(AppDomain.CurrentDomain.BaseDirectory & "LayoutSample.bmp")
         Diagnostics.Process.Start(AppDomain.CurrentDomain.BaseDirectory & "LayoutSample.bmp")
 
     End Sub
 
-    Private Sub cmdCloneSelected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdCloneSelected_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCloneSelected.Click
 
         If lvLayouts.SelectedItems.Count <> 1 Then Return
 
@@ -557,12 +557,12 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub cmdTextUp_Click(sender As Object, e As EventArgs)
+    Private Sub cmdTextUp_Click(sender As Object, e As EventArgs) Handles cmdTextUp.Click
         ' A negative grid step moves all text up by one grid cell.
         MoveAllText(-ControlHandler.GridSize)
     End Sub
 
-    Private Sub cmdTextDown_Click(sender As Object, e As EventArgs)
+    Private Sub cmdTextDown_Click(sender As Object, e As EventArgs) Handles cmdTextDown.Click
         MoveAllText(ControlHandler.GridSize)
     End Sub
 

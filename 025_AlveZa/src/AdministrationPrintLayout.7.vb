@@ -55,12 +55,18 @@ Partial Public Class AdministrationPrintLayout
         End Select
 
     End Sub
-    Private Sub mnuPrintMapping_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-
-
+    Private Sub mnuPrintMapping_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintMapping.Click
+        ' The mapping editor works on this form's mapping dataset; once it saves, the mapping
+        ' submenu is rebuilt from it.
+        Dim frmMapping As New AdministrationPrintMapping With {.DataPath = sDataPath, .PrintMappingDataset = dsPrintMapping}
+        AddHandler frmMapping.PrintMapping_Dataset_Accepted, Sub(o, ds, sPath)
+                                                                 mnuPrintMapping.DropDownItems.Clear()
+                                                                 AppendMappingMenus()
+                                                             End Sub
+        frmMapping.Show()
     End Sub
 
-    Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged
         Try
             ' Convert.ToInt32 rounds a fractional Decimal, with halves going to the nearest even
             ' number.
@@ -71,7 +77,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
         ControlHandler.GetInstance.DrawGrid = CheckBox1.Checked
     End Sub
 
@@ -97,7 +103,7 @@ Partial Public Class AdministrationPrintLayout
         End If
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' Does nothing until doLayout is assigned.
         doLayout?.DisplayPanel.Refresh()
 
@@ -126,7 +132,7 @@ Partial Public Class AdministrationPrintLayout
     ''' The row is updated first and the list text is read back from it, so the list shows exactly
     ''' the stored value.
     ''' </summary>
-    Private Sub NormalToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub NormalToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles NormalToolStripMenuItem.Click
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvVariables.SelectedItems(0).Tag
@@ -134,7 +140,7 @@ Partial Public Class AdministrationPrintLayout
         lvVariables.SelectedItems(0).SubItems(1) = New ListViewItem.ListViewSubItem() With {.Text = dr("type")}
 
     End Sub
-    Private Sub DateToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DateToolStripMenuItem.Click
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvVariables.SelectedItems(0).Tag
@@ -143,7 +149,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub TitleToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TitleToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TitleToolStripMenuItem.Click
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvVariables.SelectedItems(0).Tag
@@ -152,7 +158,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub SerialToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SerialToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SerialToolStripMenuItem.Click
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvVariables.SelectedItems(0).Tag
@@ -161,7 +167,7 @@ Partial Public Class AdministrationPrintLayout
 
     End Sub
 
-    Private Sub ModelToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ModelToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ModelToolStripMenuItem.Click
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim dr As DataRow = lvVariables.SelectedItems(0).Tag
@@ -174,7 +180,7 @@ Partial Public Class AdministrationPrintLayout
     ''' Builds a preview dialog with one tab per template. The real dataset changes only if a
     ''' template's Select button is clicked; closing the dialog any other way leaves it untouched.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs)
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         If lvLayouts.SelectedItems.Count = 0 Then
             MessageBox.Show("Select a layout!")
             Return

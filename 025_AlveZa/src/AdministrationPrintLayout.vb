@@ -118,7 +118,7 @@ Partial Public Class AdministrationPrintLayout
         ControlHandler.Remove(doLayout)
         ControlHandler = Nothing
     End Sub
-    Private Sub AdministrationPrintLayout_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub AdministrationPrintLayout_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Changes are detected by comparing the full XML of both datasets. Both must be set before
         ' the form closes.
         If dsPrintLayout.GetXml <> dsPrintLayout_Original.GetXml Then

@@ -137,8 +137,8 @@ Public Class AdministrationSnifferTest
         dsTableDataset.Tables("Field").Rows.Add(f)
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs)
-        SetEnabled(Not GetEnabled())
+    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
+        SetEnabled(CheckBox1.Checked)
     End Sub
 
     Private Sub AdministrationSnifferTest_Load(sender As Object, e As EventArgs) Handles MyBase.Load

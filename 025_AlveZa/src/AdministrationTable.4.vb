@@ -105,7 +105,7 @@ Partial Public Class AdministrationTable
         End If
     End Sub
 
-    Private Sub lvFields_KeyUp(sender As Object, e As KeyEventArgs)
+    Private Sub lvFields_KeyUp(sender As Object, e As KeyEventArgs) Handles lvFields.KeyUp
         If e.KeyCode = Keys.Delete AndAlso lvFields.SelectedItems.Count > 0 Then
             DeleteSelectedFields()
         End If
@@ -138,20 +138,20 @@ Partial Public Class AdministrationTable
         lvFields.Items(iNewIndex).Selected = True
     End Sub
 
-    Private Sub mnuFieldUp_Click(sender As Object, e As EventArgs)
+    Private Sub mnuFieldUp_Click(sender As Object, e As EventArgs) Handles mnuFieldUp.Click
         ' Exactly one field must be selected, and it must not already be first.
         If lvFields.SelectedItems.Count = 1 AndAlso lvFields.SelectedItems(0).Index > 0 Then
             SwapFields(lvFields.SelectedItems(0).Index, lvFields.SelectedItems(0).Index - 1)
         End If
     End Sub
 
-    Private Sub mnuFieldDown_Click(sender As Object, e As EventArgs)
+    Private Sub mnuFieldDown_Click(sender As Object, e As EventArgs) Handles mnuFieldDown.Click
         If lvFields.SelectedItems.Count = 1 AndAlso lvFields.SelectedItems(0).Index < lvFields.Items.Count - 1 Then
             SwapFields(lvFields.SelectedItems(0).Index, lvFields.SelectedItems(0).Index + 1)
         End If
     End Sub
 
-    Private Sub mnuMoveTop_Click(sender As Object, e As EventArgs)
+    Private Sub mnuMoveTop_Click(sender As Object, e As EventArgs) Handles mnuMoveTop.Click
         If lvFields.SelectedItems.Count = 1 AndAlso lvFields.SelectedItems(0).Index > 0 Then
             ' This is a swap with the first field, not a shift. With A,B,C,D and D selected, the
             ' result is D,B,C,A.
@@ -159,7 +159,7 @@ Partial Public Class AdministrationTable
         End If
     End Sub
 
-    Private Sub mnuMoveBottom_Click(sender As Object, e As EventArgs)
+    Private Sub mnuMoveBottom_Click(sender As Object, e As EventArgs) Handles mnuMoveBottom.Click
         If lvFields.SelectedItems.Count = 1 AndAlso lvFields.SelectedItems(0).Index < lvFields.Items.Count - 1 Then
             ' This is a swap with the last field. With A,B,C,D and A selected, the result is
             ' D,B,C,A.
@@ -167,13 +167,13 @@ Partial Public Class AdministrationTable
         End If
     End Sub
 
-    Private Sub lvFields_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub lvFields_MouseDown(sender As Object, e As MouseEventArgs) Handles lvFields.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
             mnuField.Show(lvFields, e.X, e.Y)
         End If
     End Sub
 
-    Private Sub lvFields_ItemCheck(sender As Object, e As ItemCheckEventArgs)
+    Private Sub lvFields_ItemCheck(sender As Object, e As ItemCheckEventArgs) Handles lvFields.ItemCheck
         Try
             ' While several fields are selected, any check change is reverted. This keeps a click
             ' in a multi-selection from moving the identity mark.
@@ -184,7 +184,7 @@ Partial Public Class AdministrationTable
         End Try
     End Sub
 
-    Private Sub cmdAddTable_Click(sender As Object, e As EventArgs)
+    Private Sub cmdAddTable_Click(sender As Object, e As EventArgs) Handles cmdAddTable.Click, AddToolStripMenuItem.Click
         AddTable()
     End Sub
 
@@ -218,7 +218,7 @@ Partial Public Class AdministrationTable
 
     End Sub
 
-    Private Sub lblTest_Click(sender As Object, e As EventArgs)
+    Private Sub lblTest_Click(sender As Object, e As EventArgs) Handles lblTest.Click
         If lvTable.SelectedItems.Count = 1 Then
             ' Only MS SQL stores can be tested. The text box contents are tested, so an edit that
             ' is not yet stored in the row is what gets checked.
@@ -244,7 +244,7 @@ Partial Public Class AdministrationTable
         End Try
     End Sub
 
-    Private Sub mnuTableRelations_Click(sender As Object, e As EventArgs)
+    Private Sub mnuTableRelations_Click(sender As Object, e As EventArgs) Handles mnuTableRelations.Click
         If lvTable.SelectedItems.Count = 1 Then
             Dim frmR As New AdministrationTableRelation
             frmR.MdiParent = Me.MdiParent
@@ -253,7 +253,7 @@ Partial Public Class AdministrationTable
 
     End Sub
 
-    Private Sub mnuDiscoverSQL_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDiscoverSQL_Click(sender As Object, e As EventArgs) Handles mnuDiscoverSQL.Click
         Dim sd As New SQLDiscovery()
         ' The handler stays attached for the dialog's lifetime, so each table chosen there is
         ' imported.
@@ -261,7 +261,7 @@ Partial Public Class AdministrationTable
         sd.Show()
     End Sub
 
-    Private Sub mnuDiscoverXML_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDiscoverXML_Click(sender As Object, e As EventArgs) Handles mnuDiscoverXML.Click
         Dim xd As New XMLDiscovery()
         AddHandler xd.TableSelected, AddressOf ImportDiscoveredTable_XML
         xd.Show()
@@ -310,13 +310,13 @@ Partial Public Class AdministrationTable
         End Try
     End Sub
 
-    Private Sub mnuDiscoverOracle_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDiscoverOracle_Click(sender As Object, e As EventArgs) Handles mnuDiscoverOracle.Click
         Dim sd As New OracleDiscovery()
         AddHandler sd.TableSelected, AddressOf OracleTableImport
         sd.Show()
     End Sub
 
-    Private Sub lblDiscovery_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub lblDiscovery_MouseDown(sender As Object, e As MouseEventArgs) Handles lblDiscovery.MouseDown
         mnuDiscovery.Show(lblDiscovery, e.X, e.Y)
     End Sub
 
@@ -410,7 +410,7 @@ Partial Public Class AdministrationTable
 
     End Sub
 
-    Private Sub lvFields_ItemChecked(sender As Object, e As ItemCheckedEventArgs)
+    Private Sub lvFields_ItemChecked(sender As Object, e As ItemCheckedEventArgs) Handles lvFields.ItemChecked
         ' Unchecking the other items below raises ItemChecked again. The flag makes those nested
         ' calls do nothing, so at most one field stays checked as the identity column.
         If Not bChangingForm Then
@@ -421,6 +421,7 @@ Partial Public Class AdministrationTable
             ' XML file stores never keep an identity column, whatever is checked.
             If drRow.Item("StorageType") = Table.DataStoreType.XML Then
                 drRow.Item("IdentityColumn") = ""
+                bChangingForm = False
                 Exit Sub
             End If
             If e.Item.Checked Then
@@ -438,12 +439,12 @@ Partial Public Class AdministrationTable
         End If
     End Sub
 
-    Private Sub txtIdentity_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txtIdentity_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtIdentity.KeyPress
         ' Every keystroke is discarded. The identity box is only filled by checking a field.
         e.Handled = True
     End Sub
 
-    Private Sub lblImport_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub lblImport_MouseDown(sender As Object, e As MouseEventArgs) Handles lblImport.MouseDown
         ShowTagMenu(sender, e)
     End Sub
 

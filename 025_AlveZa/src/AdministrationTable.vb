@@ -247,7 +247,7 @@ Partial Public Class AdministrationTable
         lvFields.Enabled = False
     End Sub
 
-    Private Sub lvTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub lvTable_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvTable.SelectedIndexChanged
         bChangingForm = True
         ' A selection of two or more items leaves the details as they were.
         If lvTable.SelectedItems.Count = 1 Then
@@ -349,8 +349,6 @@ Partial Public Class AdministrationTable
             ' A name box whose background is neither white nor the Window colour blocks the save.
             Exit Sub
         Else
-            bAccepted = True
-
             ' The prefix test ignores case, so HTTPS paths also take the remote branch.
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
                 Dim uri As New Uri(sDataPath)
@@ -369,7 +367,7 @@ Partial Public Class AdministrationTable
                     ' A ResponseStatus of 1 counts as success. Any other value shows the
                     ' ObjectData text.
                     If ds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
-                        RaiseEvent Table_Dataset_Accepted(Me, dsTableDataset, sDataPath)
+                        bAccepted = True
                         ' The saved copy is replaced only on success, so a failed write is
                         ' detected as unsaved next time.
                         dsTableDataset_Original = dsTableDataset.Copy
@@ -396,13 +394,13 @@ Partial Public Class AdministrationTable
                     Exit Sub
                 End Try
                 dsTableDataset_Original = dsTableDataset.Copy
+                bAccepted = True
 
             End If
 
         End If
 
-        ' This is reached after any remote attempt, successful or not, and after a successful
-        ' local write.
+        ' Raised once, after a successful remote or local write.
         If bAccepted Then
             RaiseEvent Table_Dataset_Accepted(Me, dsTableDataset, sDataPath)
         End If
@@ -439,11 +437,11 @@ Partial Public Class AdministrationTable
         Next
     End Sub
 
-    Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         SaveData()
     End Sub
 
-    Private Sub mnuDeleteTable_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDeleteTable.Click
+    Private Sub mnuDeleteTable_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuDeleteTable.Click, cmdDeleteTable.Click
         If lvTable.SelectedItems.Count = 1 Then
             If MsgBox(String.Format("Are you sure you would like to delete `{0}`?", lvTable.SelectedItems(0).Text), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 DeleteTable(lvTable.SelectedItems(0).Tag)
@@ -451,7 +449,7 @@ Partial Public Class AdministrationTable
         End If
     End Sub
 
-    Private Sub lvTable_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub lvTable_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles lvTable.KeyUp
         ' The Delete key skips the name confirmation and goes straight to the data prompt.
         If e.KeyCode = Keys.Delete AndAlso lvTable.SelectedItems.Count = 1 Then DeleteTable(lvTable.SelectedItems(0).Tag)
     End Sub
@@ -574,6 +572,245 @@ Partial Public Class AdministrationTable
         Next
         Exit Sub
     End Sub
+#End Region
+
+#Region " FORM "
+
+    Private Sub AdministrationTable_Load(sender As Object, e As EventArgs) Handles Me.Load
+        bChangingForm = True
+        FillTables()
+        bChangingForm = False
+    End Sub
+
+    Private Sub AdministrationTable_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        If dsTableDataset.GetXml <> dsTableDataset_Original.GetXml Then
+            Select Case MsgBox("Table information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
+                Case MsgBoxResult.Yes
+                    SaveData()
+                Case MsgBoxResult.Cancel
+                    e.Cancel = True
+            End Select
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Copies the whole form into the selected table row, unless the form is being filled.
+    ''' </summary>
+    Private Sub SetDirty(sender As Object, e As EventArgs) Handles cboSchema.SelectedIndexChanged,
+        chkShowInOutput.CheckedChanged, txtCodeField.TextChanged, txtDateField.TextChanged, txtModelField.TextChanged,
+        txtSchema.TextChanged, txtSerialField.TextChanged, txtTemplateFile.TextChanged
+        If bChangingForm OrElse _changesFromForm Then Exit Sub
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        SetTableRow(lvTable.SelectedItems(0).Tag)
+    End Sub
+
+#End Region
+
+#Region " TABLE MENU "
+
+    Private Sub RenameTableToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RenameTableToolStripMenuItem.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim dr As DataRow = lvTable.SelectedItems(0).Tag
+        Dim sName As String = InputBox("Enter the new name of the table.", "Rename Table", dr("Name").ToString)
+        If sName = "" OrElse sName = dr("Name").ToString Then Exit Sub
+        Try
+            dr("Name") = sName
+        Catch ex As System.Data.ConstraintException
+            MsgBox("A table named '" & sName & "' already exists.", MsgBoxStyle.Exclamation, "Rename Table")
+            Exit Sub
+        End Try
+        UpdatedTables.Add(lvTable.SelectedItems(0).Text)
+        bChangingForm = True
+        txtName.Text = sName
+        bChangingForm = False
+    End Sub
+
+    ''' <summary>
+    ''' Makes the store's table match the selected definition (Table.ValidateTable), creating it
+    ''' when it is missing.
+    ''' </summary>
+    Private Sub mnuCreateTable_Click(sender As Object, e As EventArgs) Handles mnuCreateTable.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim dr As DataRow = lvTable.SelectedItems(0).Tag
+        If Table.ValidateTable(dr, sDataPath, dsTableDataset) Then
+            MsgBox("The table '" & dr("Display") & "' is valid.", MsgBoxStyle.Information, "Validate")
+        Else
+            MsgBox("The table '" & dr("Display") & "' could not be validated.", MsgBoxStyle.Exclamation, "Validate")
+        End If
+    End Sub
+
+    Private Sub mnuCheckExists_Click(sender As Object, e As EventArgs) Handles mnuCheckExists.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim dr As DataRow = lvTable.SelectedItems(0).Tag
+        Try
+            If GetTableDatabase(dr).TableExists(dr("DatabaseName").ToString) Then
+                MsgBox("The table '" & dr("Display") & "' exists.", MsgBoxStyle.Information, "Check Exists")
+            Else
+                MsgBox("The table '" & dr("Display") & "' does not exist.", MsgBoxStyle.Exclamation, "Check Exists")
+            End If
+        Catch ex As Exception
+            MsgBox("Could not check the table: " & ex.Message, MsgBoxStyle.Exclamation, "Check Exists")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes every row of the selected table from its store; the definition stays.
+    ''' </summary>
+    Private Sub TruncateRowsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TruncateRowsToolStripMenuItem.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim dr As DataRow = lvTable.SelectedItems(0).Tag
+        If MsgBox(String.Format("Are you sure you would like to remove all rows of `{0}`?", dr("Display")), MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+        Try
+            Dim Db As FenbeTrobase = GetTableDatabase(dr)
+            If dr("StorageType") = Table.DataStoreType.XML Then
+                Dim thisTable As New Table(dr, dsTableDataset.Tables("Field").Select("Table_Id=" & dr("Table_Id")), dsTableDataset.Tables("KeyField").Select("Table_Id=" & dr("Table_Id")))
+                For Each drRow As DataRow In Db.GetData(thisTable, "", System.ComponentModel.ListSortDirection.Ascending).Rows
+                    Db.DeleteData(thisTable, drRow)
+                Next
+            Else
+                Db.QuickNonQuery(String.Format("DELETE FROM {0}", dr("DatabaseName")))
+            End If
+            MsgBox(String.Format("Rows left in `{0}`: {1}", dr("Display"), Db.RowsInTable(dr("DatabaseName").ToString)), MsgBoxStyle.Information, "Truncate Rows")
+        Catch ex As Exception
+            MsgBox("Rows were not removed: " & ex.Message, MsgBoxStyle.Exclamation, "Truncate Rows")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The store of a table row, with the configuration path token resolved.
+    ''' </summary>
+    Private Function GetTableDatabase(ByVal dr As DataRow) As FenbeTrobase
+        Dim sConnection As String = Replace(dr("ConnectionString").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath, Compare:=CompareMethod.Text)
+        Select Case CType(dr("StorageType"), Table.DataStoreType)
+            Case Table.DataStoreType.SQL
+                Return New BeltadorSQLInterface(sConnection)
+            Case Table.DataStoreType.XML
+                Return New BeltadorXMLInterface(sConnection, Replace(dr("SchemaLocation").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath, Compare:=CompareMethod.Text), dr("SchemaStyle")) With {.StorageType = Table.DataStoreType.XML}
+            Case Table.DataStoreType.SQLite
+                Return New BeltadorSQLiteInterface(sConnection) With {.StorageType = Table.DataStoreType.SQLite}
+            Case Table.DataStoreType.MySQL
+                Return New FenbeTrobase_MySQL(sConnection)
+            Case Table.DataStoreType.ODBC
+                Return New BeltadorODBCInterface(sConnection)
+            Case Else
+                Throw New NotSupportedException("Unsupported Storage Type")
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' Adds (or resets) the definitions of the calibration record tables that calibration routines
+    ''' write to.
+    ''' </summary>
+    Private Sub CreateCalibrationRoutineToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CreateCalibrationRoutineToolStripMenuItem.Click
+        Table.AddMeterCalibrationRecordDefinitiontoTableDataset(dsTableDataset)
+        Table.AddAnalogCalibrationRecordDefinitionToTableDataset(dsTableDataset)
+        FillTables()
+    End Sub
+
+    ''' <summary>
+    ''' Replaces a text in the connection string of every table.
+    ''' </summary>
+    Private Sub ReplaceAllToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReplaceAllToolStripMenuItem.Click
+        Dim sReplace As String = InputBox("Enter text to replace in the connection strings of all tables.", "Replace All", txtConnectionString.Text)
+        If sReplace = "" Then Exit Sub
+        Dim sWith As String = InputBox("Enter replacement text.", "Replace All", sReplace)
+        For Each dr As DataRow In dsTableDataset.Tables("Table").Rows
+            dr("ConnectionString") = Replace(dr("ConnectionString").ToString, sReplace, sWith)
+        Next
+        If lvTable.SelectedItems.Count = 1 Then txtConnectionString.Text = DirectCast(lvTable.SelectedItems(0).Tag, DataRow)("ConnectionString")
+    End Sub
+
+#End Region
+
+#Region " FIELD MENU "
+
+    ''' <summary>
+    ''' Copies the selected fields, with a text of their name and description replaced.
+    ''' </summary>
+    Private Sub CopyToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem.Click
+        If lvTable.SelectedItems.Count <> 1 OrElse lvFields.SelectedItems.Count = 0 Then Exit Sub
+        Dim FindString As String = InputBox("Edit Field Name to create Replace Search Pattern:", "Select What to Replace", DirectCast(lvFields.SelectedItems(0).Tag, DataRow)("Name"))
+        If FindString = "" Then
+            MsgBox("No replacement pattern selected, copy aborted.", vbInformation, "Replace String Required")
+            Exit Sub
+        End If
+        Dim ReplaceString As String = InputBox("Change Replacement Source to show New Value", "Replace With...", FindString)
+        If FindString = ReplaceString Then
+            If MsgBox("Replacement Pattern and Replacement Source are usually different.  Continue Anyway?", MsgBoxStyle.YesNo, "Duplicate Field") = MsgBoxResult.No Then Exit Sub
+        End If
+        For Each drOld As DataRow In (From lvi As ListViewItem In lvFields.SelectedItems Select DirectCast(lvi.Tag, DataRow)).ToList
+            Dim drNew As DataRow = dsTableDataset.Tables("Field").NewRow
+            For Each dc As DataColumn In drNew.Table.Columns
+                If Not dc.AutoIncrement Then drNew(dc) = drOld(dc)
+            Next
+            drNew("Name") = Replace(drOld("Name").ToString, FindString, ReplaceString)
+            drNew("Display") = Replace(drOld("Display").ToString, FindString, ReplaceString)
+            HandleFieldUpdate(Nothing, drNew)
+        Next
+        UpdatedTables.Add(lvTable.SelectedItems(0).Text)
+    End Sub
+
+    ''' <summary>
+    ''' Replaces or erases a text in the description (Display) or the name of every listed field.
+    ''' </summary>
+    Private Sub mnuReplaceErase_Click(sender As Object, e As EventArgs) Handles DescriptionToolStripMenuItem.Click, NameToolStripMenuItem.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        Dim sColumn As String = If(sender Is NameToolStripMenuItem, "Name", "Display")
+        Dim sReplace As String = InputBox("Enter text to remove or replace in field " & sColumn.ToLower & "s.", "Replace")
+        If sReplace = "" Then Exit Sub
+        Dim sWith As String = InputBox("Enter replacement text, leave blank for removal.")
+        Dim drTable As DataRow = lvTable.SelectedItems(0).Tag
+        For Each lvi As ListViewItem In lvFields.Items
+            Dim dr As DataRow = lvi.Tag
+            Dim sOld As String = dr(sColumn).ToString
+            dr(sColumn) = Trim(Replace(sOld, sReplace, sWith))
+            ' The identity column follows its field's new name.
+            If sColumn = "Name" AndAlso drTable("IdentityColumn").ToString = sOld Then drTable("IdentityColumn") = dr("Name")
+            SetField(dr)
+        Next
+        UpdatedTables.Add(lvTable.SelectedItems(0).Text)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the selected fields to the table's primary key, or removes those already in it.
+    ''' </summary>
+    Private Sub mnuAddToKey_Click(sender As Object, e As EventArgs) Handles mnuAddToKey.Click
+        If lvTable.SelectedItems.Count <> 1 Then Exit Sub
+        For Each lvi As ListViewItem In lvFields.SelectedItems
+            Dim dr As DataRow = lvi.Tag
+            Dim drs As DataRow() = dsTableDataset.Tables("KeyField").Select("Table_Id=" & dr("Table_Id") & " AND Name='" & dr("Name").ToString.Replace("'", "''") & "'")
+            If drs.Length > 0 Then
+                For Each drKey As DataRow In drs
+                    dsTableDataset.Tables("KeyField").Rows.Remove(drKey)
+                Next
+            Else
+                Dim drKey As DataRow = dsTableDataset.Tables("KeyField").NewRow
+                drKey("Name") = dr("Name")
+                drKey("Table_Id") = dr("Table_Id")
+                dsTableDataset.Tables("KeyField").Rows.Add(drKey)
+            End If
+            SetField(dr)
+        Next
+        UpdatedTables.Add(lvTable.SelectedItems(0).Text)
+    End Sub
+
+    ''' <summary>
+    ''' Puts the selected field's name into the code, serial, model or date field box.
+    ''' </summary>
+    Private Sub mnuSetTableField_Click(sender As Object, e As EventArgs) Handles mnuCodeField.Click, mnuSetSerialField.Click, mnuSetModelField.Click, mnuSetDateField.Click
+        If lvFields.SelectedItems.Count <> 1 Then Exit Sub
+        Dim sName As String = DirectCast(lvFields.SelectedItems(0).Tag, DataRow)("Name")
+        If sender Is mnuCodeField Then
+            txtCodeField.Text = sName
+        ElseIf sender Is mnuSetSerialField Then
+            txtSerialField.Text = sName
+        ElseIf sender Is mnuSetModelField Then
+            txtModelField.Text = sName
+        Else
+            txtDateField.Text = sName
+        End If
+    End Sub
+
 #End Region
 
 End Class

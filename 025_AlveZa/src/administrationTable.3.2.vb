@@ -192,17 +192,17 @@ Partial Public Class AdministrationTable
         Return newNode
     End Function
 
-    Private Sub cmdAddField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdAddField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddField.Click
         If lvTable.SelectedItems.Count = 1 Then AddField()
     End Sub
-    Private Sub mnuAddField_Click(sender As Object, e As EventArgs)
+    Private Sub mnuAddField_Click(sender As Object, e As EventArgs) Handles mnuAddField.Click
         If lvTable.SelectedItems.Count = 1 Then
             AddField()
             ' The table is recorded by its list text, and the HashSet ignores repeats.
             UpdatedTables.Add(lvTable.SelectedItems(0).Text)
         End If
     End Sub
-    Private Sub mnuGenericOutputFields_Click(sender As Object, e As EventArgs)
+    Private Sub mnuGenericOutputFields_Click(sender As Object, e As EventArgs) Handles mnuGenericOutputFields.Click
         Dim newRow As DataRow, drs() As DataRow, sQuery As String, bUseUTC As Boolean
         If lvTable.SelectedItems.Count = 1 Then
             newRow = Nothing
@@ -306,7 +306,7 @@ Partial Public Class AdministrationTable
             txtDateField.Text = "RunDate"
         End If
     End Sub
-    Private Sub mnuGenericRecipeFields_Click(sender As Object, e As EventArgs)
+    Private Sub mnuGenericRecipeFields_Click(sender As Object, e As EventArgs) Handles mnuGenericRecipeFields.Click
         Dim newRow As DataRow
         newRow = Nothing
 
@@ -347,19 +347,19 @@ Partial Public Class AdministrationTable
         HandleFieldUpdate(Nothing, newRow)
     End Sub
 
-    Private Sub cmdEditField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdEditField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditField.Click
         If lvFields.SelectedItems.Count = 1 Then EditField(lvFields.SelectedItems(0).Tag)
     End Sub
-    Private Sub mnuEditField_Click(sender As Object, e As EventArgs)
+    Private Sub mnuEditField_Click(sender As Object, e As EventArgs) Handles mnuEditField.Click
         If lvFields.SelectedItems.Count = 1 Then EditField(lvFields.SelectedItems(0).Tag)
     End Sub
-    Private Sub cmdDeleteField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdDeleteField_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDeleteField.Click
         DeleteSelectedFields()
     End Sub
-    Private Sub mnuMoveToEnvironment_Click(sender As Object, e As EventArgs)
+    Private Sub mnuMoveToEnvironment_Click(sender As Object, e As EventArgs) Handles mnuMoveToEnvironment.Click
         MoveSelectedFieldsToEnvironment()
     End Sub
-    Private Sub mnuDeleteField_Click(sender As Object, e As EventArgs)
+    Private Sub mnuDeleteField_Click(sender As Object, e As EventArgs) Handles mnuDeleteField.Click
         DeleteSelectedFields()
         UpdatedTables.Add(lvTable.SelectedItems(0).Text)
     End Sub

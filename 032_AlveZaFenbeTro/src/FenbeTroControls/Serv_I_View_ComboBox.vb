@@ -49,7 +49,7 @@ Public Class Serv_I_View_ComboBox
 
                 'Paint the scrollbar arrow
                 ArrowRectangle = New Rectangle(SBPoint.X, SBPoint.Y, SBSize.Width, SBSize.Height)
-                ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+                DrawDropDownButton(g)
 
 
                 g.Dispose()
@@ -57,6 +57,18 @@ Public Class Serv_I_View_ComboBox
         End Set
 
     End Property
+
+    ''' <summary>
+    ''' Draws the arrow button. Where visual styles are not available (as under Mono) ComboBoxRenderer
+    ''' cannot draw, and the classic combo button is drawn instead.
+    ''' </summary>
+    Private Sub DrawDropDownButton(ByVal g As Graphics)
+        If ComboBoxRenderer.IsSupported Then
+            ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+        Else
+            ControlPaint.DrawComboButton(g, ArrowRectangle, If(CurrentState = ComboBoxState.Pressed, ButtonState.Pushed, ButtonState.Normal))
+        End If
+    End Sub
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         MyBase.WndProc(m)
@@ -97,7 +109,7 @@ Public Class Serv_I_View_ComboBox
 
                 'Paint the scrollbar arrow
                 ArrowRectangle = New Rectangle(SBPoint.X, SBPoint.Y, SBSize.Width, SBSize.Height)
-                ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+                DrawDropDownButton(g)
 
                 g.Dispose()
 
@@ -114,7 +126,7 @@ Public Class Serv_I_View_ComboBox
                     Else
                         CurrentState = ComboBoxState.Normal
                     End If
-                    ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+                    DrawDropDownButton(g)
                 End If
 
                 'Release device context
@@ -128,7 +140,7 @@ Public Class Serv_I_View_ComboBox
                 'Is the mouse over the button?
                 If ArrowRectangle.Contains(Me.PointToClient(Control.MousePosition)) Then
                     CurrentState = ComboBoxState.Pressed
-                    ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+                    DrawDropDownButton(g)
                 End If
 
                 'Release device context
@@ -145,7 +157,7 @@ Public Class Serv_I_View_ComboBox
                 Else
                     CurrentState = ComboBoxState.Normal
                 End If
-                ComboBoxRenderer.DrawDropDownButton(g, ArrowRectangle, CurrentState)
+                DrawDropDownButton(g)
 
                 'Release device context
                 g.Dispose()

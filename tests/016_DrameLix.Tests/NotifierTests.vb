@@ -1,0 +1,43 @@
+Imports System.Net.Mail
+
+''' <summary>
+''' The notifier's jobs behind the licence check: a rule on a DSE 3 data source (the engine stand-in) mails
+''' through the loopback SMTP server.
+''' </summary>
+Public Class NotifierTests
+
+    Public Sub New()
+        UseWorkFolder()
+    End Sub
+
+    <Fact>
+    Public Sub RuleOnDse3Source_MailsOnceWhenItBecomesTrue()
+        Dim port As Integer = StartEngine()
+        Using smtp As New SmtpSink
+            BeltadorMailManager.Reset()
+            Dim server As New DataservMail("Local") With {.Host = "127.0.0.1", .Port = CStr(smtp.Port), .SendAddress = New MailAddress("dramelix@localhost")}
+            BeltadorMailManager.getInstance().AddMailServer(server)
+
+            DataSourceManager.LoadRemote("127.0.0.1", CStr(port))
+            Dim manager As DataSourceManager = DataSourceManager.getInstance()
+            manager.DataSources.Add(New DataSourceDSE3 With {.Name = "Line", .DSEHost = "127.0.0.1", .DSEPort = port})
+            manager.AddRule(New DrameLixRule("Counter high", "DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter>5", True,
+                                             "Counter is %%DS::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter%%", "ops@localhost", True))
+            PumpUntil(Function() manager.DataSources("Line").Connected)
+            Thread.Sleep(1000)
+            Assert.Empty(smtp.Messages)
+
+            Dim ds As New DataSet
+            ds.ReadBeltadorEngineXML("127.0.0.1", port, "/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=7", 5000)
+            PumpUntil(Function() smtp.Messages.Count > 0)
+            Thread.Sleep(4000)
+
+            Assert.Equal(1, smtp.Messages.Count)
+            Dim mail As String = smtp.Messages.First()
+            Assert.Contains("Counter high", mail)
+            Assert.Contains("Counter is 7", mail)
+            Assert.Contains("ops@localhost", mail)
+            server.Close()
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,90 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+Public Class OtherEditorsTests
+    Private Shared ReadOnly Config As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config")
+
+    ''' <summary>
+    ''' A copy of the example's Config folder, the data folder the editors open on.
+    ''' </summary>
+    Private Shared Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "025_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        For Each sFile As String In Directory.GetFiles(Config)
+            File.Copy(sFile, Path.Combine(folder, Path.GetFileName(sFile)))
+        Next
+        Return folder
+    End Function
+
+    Private Shared Function GetDataset(ByVal editor As Form, ByVal sMember As String) As DataSet
+        Dim p As PropertyInfo = editor.GetType.GetProperty(sMember)
+        Return CType(If(p IsNot Nothing, p.GetValue(editor), editor.GetType.GetField(sMember).GetValue(editor)), DataSet)
+    End Function
+
+    ''' <summary>
+    ''' Each editor opened by the example's host on the data folder: a value changed in its
+    ''' dataset and saved the editor's way (its Save button, or the save its close prompt runs)
+    ''' reaches its file.
+    ''' </summary>
+    <Theory>
+    <InlineData("AdministrationEnvironment", "EnvironmentDataSet", "Environment.xml", "ENVIRONMENTITEM", "Value", "cmdSave")>
+    <InlineData("AdministrationStreamSample", "StreamSampleDataset", "StreamSampling.xml", "SAMPLING", "TriggerValue", "cmdSave")>
+    <InlineData("AdministrationTask", "TaskDataSet", "ScheduledTask.xml", "Task", "Display", "SaveData")>
+    <InlineData("AdministrationKeyComponent", "KeyComponentDataset", "KeyComponent.xml", "COMPONENT", "DISPLAY", "SaveData")>
+    <InlineData("AdministrationCustomizations", "dsCustoms", "Customizations.xml", "Customization", "Description", "SaveData")>
+    Public Sub EditSavedInTheEditorReachesItsFile(sEditor As String, sDataset As String, sFile As String, sTable As String, sColumn As String, sSave As String)
+        Dim folder As String = NewFolder()
+        Dim editor As Form = New AdministrationExample.EditorHost(sEditor, folder).Editor
+        editor.Show()
+        GetDataset(editor, sDataset).Tables(sTable).Rows(0)(sColumn) = "7"
+        Select Case sSave
+            Case "SaveData" : editor.GetType.GetMethod("SaveData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(editor, Nothing)
+            Case Else : CType(editor.Controls.Find(sSave, True)(0), Button).PerformClick()
+        End Select
+        editor.Dispose()
+
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(folder, sFile))
+        Assert.Equal("7", ds.Tables(sTable).Rows(0)(sColumn).ToString)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
+    ''' The auto start editor writes the trigger value typed for the selected source to
+    ''' AutoStart.xml when it closes.
+    ''' </summary>
+    <Fact>
+    Public Sub AutoStartTriggerValueIsSavedOnClose()
+        Dim folder As String = NewFolder()
+        Dim editor As Form = New AdministrationExample.EditorHost("AdministrationAutoStart", folder).Editor
+        editor.Show()
+        CType(editor.Controls.Find("NameView", True)(0), ListView).Items(0).Selected = True
+        editor.Controls.Find("TVal", True)(0).Text = "7"
+        editor.Close()
+
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(folder, "AutoStart.xml"))
+        Assert.Equal("7", ds.Tables("AUTOSTARTSOURCE").Rows(0)("TRIGGERVALUE").ToString)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ''' <summary>
+    ''' The sniffer test's Enabled box sets SnifferTestEnabled, which its Save writes to
+    ''' Environment.xml.
+    ''' </summary>
+    <Fact>
+    Public Sub SnifferTestEnabledBoxIsSavedToEnvironment()
+        Dim folder As String = NewFolder()
+        Dim editor As New AlveZa.AdministrationSnifferTest(folder & Path.DirectorySeparatorChar)
+        editor.Show()
+        CType(editor.Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
+        CType(editor.Controls.Find("Button1", True)(0), Button).PerformClick()
+        editor.Dispose()
+
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(folder, "Environment.xml"))
+        Assert.Equal("True", ds.Tables("ENVIRONMENTITEM").Select("Name='SnifferTestEnabled'")(0)("Value").ToString)
+        Directory.Delete(folder, True)
+    End Sub
+End Class
