@@ -41,7 +41,7 @@ Partial Public Class AdministrationCircuit
 
 	Private Function HasOutputMapping(ByVal arg As String)
 		For Each dr As DataRow In outputData.Tables("Mapping").Rows
-			Return DirectCast(dr("Source"), String).Split(CChar(":")).Any(Function(str) str = arg)
+			If DirectCast(dr("Source"), String).Split(CChar(":")).Any(Function(str) str = arg) Then Return True
 		Next
 		' An empty mapping table counts as no mapping.
 		Return False

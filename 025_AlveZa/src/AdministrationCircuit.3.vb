@@ -530,4 +530,130 @@ Partial Public Class AdministrationCircuit
         End If
     End Sub
 
+    Private Sub cmdAddMapping_Click(sender As Object, e As EventArgs) Handles cmdAddMapping.Click
+        ' Nothing is added unless a mapping is chosen in the combo.
+        If cboOutputMappings.SelectedIndex < 0 Then Exit Sub
+        Dim drNewItem As DataRow = dsCircuitDataset.Tables("OUTPUTMAPPING").NewRow
+        drNewItem.Item("Name") = CType(cboOutputMappings.SelectedItem, ObjectComboItem).Value
+        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
+        dsCircuitDataset.Tables("OUTPUTMAPPING").Rows.Add(drNewItem)
+        SetOutputMappings()
+    End Sub
+
+    Private Sub cmdDeleteMapping_Click(sender As Object, e As EventArgs) Handles cmdDeleteMapping.Click, mnuDeleteMapping.Click
+        If lvOutput.SelectedItems.Count = 1 Then
+            dsCircuitDataset.Tables("OUTPUTMAPPING").Rows.Remove(lvOutput.SelectedItems.Item(0).Tag)
+            SetOutputMappings()
+        End If
+    End Sub
+
+    Private Sub lvOutput_KeyUp(sender As Object, e As KeyEventArgs) Handles lvOutput.KeyUp
+        If e.KeyCode = Keys.Delete Then cmdDeleteMapping_Click(sender, e)
+    End Sub
+
+    Private Sub cmdAddPrintLink_Click(sender As Object, e As EventArgs) Handles cmdAddPrintLink.Click
+        If cboPrintLinks.SelectedIndex < 0 Then Exit Sub
+        Dim drNewItem As DataRow = dsCircuitDataset.Tables("PRINTLINK").NewRow
+        drNewItem.Item("name") = CType(cboPrintLinks.SelectedItem, ObjectComboItem).Display
+        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
+        dsCircuitDataset.Tables("PRINTLINK").Rows.Add(drNewItem)
+        SetPrintLinks()
+    End Sub
+
+    ''' <summary>
+    ''' Every selected link goes; removing a link also removes its print conditions.
+    ''' </summary>
+    Private Sub cmdDeletePrintLink_Click(sender As Object, e As EventArgs) Handles cmdDeletePrintLink.Click, mnuDelete.Click
+        For Each lvi As ListViewItem In lvPrintLink.SelectedItems
+            dsCircuitDataset.Tables("PRINTLINK").Rows.Remove(lvi.Tag)
+        Next
+        SetPrintLinks()
+    End Sub
+
+    Private Sub lvPrintLink_KeyUp(sender As Object, e As KeyEventArgs) Handles lvPrintLink.KeyUp
+        If e.KeyCode = Keys.Delete Then cmdDeletePrintLink_Click(sender, e)
+    End Sub
+
+    Private Sub mnuEdit_Click(sender As Object, e As EventArgs) Handles mnuEdit.Click
+        If lvPrintLink.SelectedItems.Count = 1 Then EditConditions(lvPrintLink.SelectedItems.Item(0).Tag)
+    End Sub
+
+    Private Sub cmdAddTemplate_Click(sender As Object, e As EventArgs) Handles cmdAddTemplate.Click
+        If cboFileTemplates.SelectedIndex < 0 Then Exit Sub
+        Dim drNewItem As DataRow = dsCircuitDataset.Tables("FILETEMPLATE").NewRow
+        drNewItem.Item("name") = CType(cboFileTemplates.SelectedItem, ObjectComboItem).Value
+        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
+        dsCircuitDataset.Tables("FILETEMPLATE").Rows.Add(drNewItem)
+        SetFileTemplates()
+    End Sub
+
+    Private Sub cmdDeleteTemplate_Click(sender As Object, e As EventArgs) Handles cmdDeleteTemplate.Click, mnuDeleteTemplate.Click
+        If lvTemplate.SelectedItems.Count = 1 Then
+            dsCircuitDataset.Tables("FILETEMPLATE").Rows.Remove(lvTemplate.SelectedItems.Item(0).Tag)
+            SetFileTemplates()
+        End If
+    End Sub
+
+    Private Sub lvTemplate_KeyUp(sender As Object, e As KeyEventArgs) Handles lvTemplate.KeyUp
+        If e.KeyCode = Keys.Delete Then cmdDeleteTemplate_Click(sender, e)
+    End Sub
+
+    Private Sub mnuEditTemplate_Click(sender As Object, e As EventArgs) Handles mnuEditTemplate.Click
+        If lvTemplate.SelectedItems.Count = 1 Then EditConditions(lvTemplate.SelectedItems.Item(0).Tag)
+    End Sub
+
+    ''' <summary>
+    ''' The circuit's print link or file template row keeps its conditions (PRINTCONDITION,
+    ''' FILESAVECONDITION) in this dataset; the dialog edits them there.
+    ''' </summary>
+    Private Sub EditConditions(drParent As DataRow)
+        Dim frm As New AdministrationPrintCondition
+        frm.DisplayDialog(Files.ReadDataSet(Files.TAG, Files.GetSchema(Files.TAG), sDataPath), Files.ReadDataSet(Files.ENVIRONMENT, Files.GetSchema(Files.ENVIRONMENT), sDataPath), drParent)
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click, AddMantToolStripMenuItem.Click
+        If lvCircuit.SelectedItems.Count <> 1 Then Exit Sub
+        Dim frm As New MultiCircuitCreator(CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow), Me)
+        frm.ShowDialog(Me)
+    End Sub
+
+    ''' <summary>
+    ''' The copy is named Name_Copy and takes the circuit's mappings, print links, file templates and
+    ''' spawned circuits (with their conditions); it is then selected.
+    ''' </summary>
+    Private Sub mnuCopyCircuit_Click(sender As Object, e As EventArgs) Handles mnuCopyCircuit.Click
+        If lvCircuit.SelectedItems.Count <> 1 Then Exit Sub
+        Try
+            Dim drCurrent As DataRow = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow)
+            Dim drNew As DataRow = drCurrent.Table.NewRow
+            For Each col As DataColumn In drCurrent.Table.Columns
+                If Not col.AutoIncrement Then drNew(col) = drCurrent(col)
+            Next
+            drNew("Name") = drCurrent("Name") & "_Copy"
+            drCurrent.Table.Rows.Add(drNew)
+            CopyChildRows(drCurrent, drNew)
+
+            Dim li As ListViewItem = lvCircuit.Items.Add(drNew("Name"))
+            li.Tag = drNew
+            lvCircuit.SelectedItems.Clear()
+            li.Selected = True
+        Catch ex As Exception
+            MsgBox(ex.Message & vbCrLf & ex.StackTrace)
+        End Try
+    End Sub
+
+    Private Sub CopyChildRows(drSource As DataRow, drCopy As DataRow)
+        For Each rel As DataRelation In drSource.Table.ChildRelations
+            For Each drChild As DataRow In drSource.GetChildRows(rel)
+                Dim drNew As DataRow = rel.ChildTable.NewRow
+                For Each col As DataColumn In rel.ChildTable.Columns
+                    If Not col.AutoIncrement Then drNew(col) = drChild(col)
+                Next
+                drNew.SetParentRow(drCopy, rel)
+                rel.ChildTable.Rows.Add(drNew)
+                CopyChildRows(drChild, drNew)
+            Next
+        Next
+    End Sub
+
 End Class

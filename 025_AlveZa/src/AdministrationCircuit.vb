@@ -147,6 +147,85 @@ Partial Public Class AdministrationCircuit
         Next
     End Sub
 
+    Private Sub FDTBTN_Click(sender As Object, e As EventArgs) Handles FDTBTN.Click
+        _source = 0
+        ShowPicker()
+    End Sub
+
+    Private Sub FDWBTN_Click(sender As Object, e As EventArgs) Handles FDWBTN.Click
+        _source = 1
+        ShowPicker()
+    End Sub
+
+    Private Sub SNTBTN_Click(sender As Object, e As EventArgs) Handles SNTBTN.Click
+        _source = 2
+        ShowPicker()
+    End Sub
+
+    Private Sub ESNTBTN_Click(sender As Object, e As EventArgs) Handles ESNTBTN.Click
+        _source = 3
+        ShowPicker()
+    End Sub
+
+    Private Sub CircuitIDTagButton_Click(sender As Object, e As EventArgs) Handles CircuitIDTagButton.Click
+        _source = 4
+        ShowPicker()
+    End Sub
+
+    Private Sub CircuitHistoryFailureTagBTN_Click(sender As Object, e As EventArgs) Handles CircuitHistoryFailureTagBTN.Click
+        _source = 5
+        ShowPicker()
+    End Sub
+
+    Private Sub CircuitHistoryFailureValueBTN_Click(sender As Object, e As EventArgs) Handles CircuitHistoryFailureValueBTN.Click
+        _source = 6
+        ShowPicker()
+    End Sub
+
+    Private Sub CircuitHistoryFailureFunctionBTN_Click(sender As Object, e As EventArgs) Handles CircuitHistoryFailureFunctionBTN.Click
+        _source = 7
+        ShowPicker()
+    End Sub
+
+    Private Sub ShowPicker()
+        Try
+            ' A live picker is reused; one that has been closed is made again from DataPath.
+            If _picker Is Nothing OrElse _picker.IsDisposed Then
+                _picker = New AdministrationUniversalTagPicker
+                _picker.DisplayForm(DataPath)
+            End If
+
+            _picker.Visible = True
+        Catch ex As Exception
+            MsgBox(ex.Message & vbCrLf & ex.StackTrace)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Setting Text raises TextChanged, so SetDirty writes the chosen tag into the selected circuit
+    ''' row.
+    ''' </summary>
+    Private Sub SourceChanged(data As String) Handles _picker.OnSelection
+        Select Case _source
+            Case 0
+                SelectFDT.Text = data
+            Case 1
+                SelectFDW.Text = data
+            Case 2
+                SelectSNT.Text = data
+            Case 3
+                SelectESNT.Text = data
+            Case 4
+                CircuitIDTagTextBox.Text = data
+            Case 5
+                CircuitHistoryFailureTagTB.Text = data
+            Case 6
+                CircuitHistoryFailureValueTB.Text = data
+            Case 7
+                CircuitHistoryFailureFunctionTB.Text = data
+        End Select
+    End Sub
+
     Private Sub FillCircuits()
 
         Dim sSelected As String = ""

@@ -110,7 +110,7 @@ Public Class MultiCircuitCreator
         End Try
         ' Saving still runs after an exception, so any copies made before the failure are written
         ' out.
-        MyBase.Dispose()
+        Close()
         'Save to local
         Files.WriteLocalDataSet(Files.CIRCUIT, circuits)
         ' Output mappings and recipes live in their own files, separate from the circuit set.
