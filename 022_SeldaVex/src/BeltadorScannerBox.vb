@@ -1050,8 +1050,8 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
         Dim activatedHandle As IntPtr
         Try
             activatedHandle = GetForegroundWindow()
-        Catch ex As DllNotFoundException
-            ' Without user32 (Mono on Linux) the HMI's windows are taken as the active ones.
+        Catch ex As TypeLoadException
+            ' Without user32's entry (Mono on Linux) the HMI's windows are taken as the active ones.
             Return True
         End Try
 

@@ -197,7 +197,11 @@ Public Class PromptForm
         ' having it off.
         If (Environment.OSVersion.Version.Major >= 6) Then
             Dim enabled As Integer = 0
-            NativeMethods.DwmIsCompositionEnabled(enabled)
+            Try
+                NativeMethods.DwmIsCompositionEnabled(enabled)
+            Catch ex As DllNotFoundException
+                ' No dwmapi (Mono on Linux, whose kernel version may pass the check above): no composition.
+            End Try
             aeroEnabled = (enabled = 1)
         Else
             aeroEnabled = False

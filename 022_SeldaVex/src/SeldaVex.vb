@@ -14,7 +14,7 @@ Imports BeltadorTag
 Partial Public Class frmMainScreen
     Inherits JumpListHelpers.JumpListMainFormBase
 
-    Private Async Sub StartUpdateProcess()
+    Private Async Sub StartUpdateProcess() Handles mnuApplyUpdate.Click
         Dim updateForm As Form
         Dim updateResult As String
         Dim statusLabel As Label

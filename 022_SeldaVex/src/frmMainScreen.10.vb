@@ -26,7 +26,7 @@ Partial Public Class frmMainScreen
         End If
     End Sub
 
-    Private Async Sub ToggleMode(sender As System.Object, e As System.EventArgs)
+    Private Async Sub ToggleMode(sender As System.Object, e As System.EventArgs) Handles ServiceModeToolStripMenuItem.Click
         ' Entering service mode requires the EnterServiceMode permission; leaving it back to run
         ' mode skips the permission check.
         If Not ServiceModeValues.Contains(ModeState.ToString) Then
@@ -62,17 +62,17 @@ Partial Public Class frmMainScreen
         CurrentScreen = sRunScreenFile
     End Sub
 
-    Private Async Sub RecipeManager(sender As System.Object, e As System.EventArgs)
+    Private Async Sub RecipeManager(sender As System.Object, e As System.EventArgs) Handles ViewRecipesToolStripMenuItem.Click
         If Await LoginScreen.HasPermissions("EditRecipe", getInstance) Then
             If Me.InvokeRequired Then
-                Me.Invoke(ShowRecipeWindow)
+                Me.Invoke(Sub() ShowRecipeWindow())
             Else
                 ShowRecipeWindow()
             End If
         End If
     End Sub
 
-    Private Async Sub EnvironmentConfig(sender As System.Object, e As System.EventArgs)
+    Private Async Sub EnvironmentConfig(sender As System.Object, e As System.EventArgs) Handles EnvironmentSettingsToolStripMenuItem.Click
         If Await LoginScreen.HasPermissions("EditEnvironment", getInstance) Then
             Analytics.Instance.Form("View Environment")
             ShowEnvironmentWindow()
@@ -87,12 +87,12 @@ Partial Public Class frmMainScreen
 
     Private Async Sub CanRunThisModelToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
         If Await LoginScreen.HasPermissions("CanRunThisModel", getInstance) Then
-            Dim rfrm As New frmRunThisModelNative(host, port) With {.StartPosition = FormStartPosition.CenterParent}
-            rfrm.ShowDialog(Me)
+            Dim rfrm As New StartACycleForm
+            rfrm.DisplayDialog(host, port)
         End If
     End Sub
 
-    Private Async Sub KeyComponentstoolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Async Sub KeyComponentstoolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuKeyComponent.Click
         If Await LoginScreen.HasPermissions("EditKeyComponents", getInstance) Then
             Analytics.Instance.Form("View Key Components")
             Dim keywin As New BelvaZa.KeyComponent
@@ -100,12 +100,12 @@ Partial Public Class frmMainScreen
         End If
     End Sub
 
-    Private Async Sub JustLoginToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Async Sub JustLoginToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles LoginToolStripMenuItem.Click
         ' The permission result is discarded, and nothing here depends on it.
         Await LoginScreen.HasPermissions("JustLogin", Nothing)
     End Sub
 
-    Private Async Sub ReprintsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Async Sub ReprintsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuReprints.Click
         Dim LTag As String = "TAGGROUP::Beltador Environment Items::TAG::EnablePrinting_PasswordProtected"
 
         Dim LEnableByPassword As String = TagHandler.GetValueForTag(LTag)

@@ -171,7 +171,7 @@ Partial Public Class frmMainScreen
 
 #End Region ' Subs
 
-    Private Async Sub ManualRunModelsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Async Sub ManualRunModelsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RunThisModelToolStripMenuItem.Click
 
         If Await LoginScreen.HasPermissions("CanRunThisModel", frmMainScreen.getInstance) Then
             Dim runThisModelNativeObj = New frmRunThisModelNative(host, port)
@@ -187,7 +187,7 @@ Partial Public Class frmMainScreen
 
     End Sub
 
-    Private Async Sub WipeAllCyclesToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Async Sub WipeAllCyclesToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuWipeAllCycles.Click
 
         Dim frm = New BeltadorMessaging.MessageDisplay("Warning, see below", "This action will cause a loss of historical data for any cycles now in progress, are you sure you wish to continue?", BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.YesNo)
         ' Only a Yes result continues. The permission check comes after the confirmation.
@@ -206,7 +206,7 @@ Partial Public Class frmMainScreen
 
     End Sub
 
-    Private Async Sub Form1_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Async Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ' Every shortcut acts only in edit mode. F1 toggles the grid, and Invalidate repaints the
         ' panel so the change shows at once.
         If e.KeyCode = Keys.F1 AndAlso ControlHandler.EditMode Then

@@ -9,7 +9,7 @@ Partial Public Class frmMainScreen
     ''' <summary>
     ''' Nothing is logged or opened until the permission check returns True.
     ''' </summary>
-    Private Async Sub mnuRecord_Click(sender As Object, e As EventArgs)
+    Private Async Sub mnuRecord_Click(sender As Object, e As EventArgs) Handles RecordScreenToolStripMenuItem.Click
         'Authentication check here
         If (Await LoginScreen.HasPermissions("recordScreen", frmMainScreen.getInstance())) = True Then
             'Log analytics
@@ -69,10 +69,10 @@ Partial Public Class frmMainScreen
 
     End Sub
 
-    Private Async Sub ShowRevisionsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Async Sub ShowRevisionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ViewRevisionsToolStripMenuItem.Click
         If (Await LoginScreen.HasPermissions("EditRecipe", frmMainScreen.getInstance())) = True Then
             If (Me.InvokeRequired) Then
-                Me.Invoke(ShowRevisions())
+                Me.Invoke(Sub() ShowRevisions())
             Else
                 ShowRevisions()
             End If
@@ -97,10 +97,10 @@ Partial Public Class frmMainScreen
         End If
     End Sub
 
-    Private Async Sub EditSnifferTestToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Async Sub EditSnifferTestToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuSnifferTestEditor.Click
         If (Await LoginScreen.HasPermissions("EditSnifferTest", frmMainScreen.getInstance())) Then
             If (Me.InvokeRequired) Then
-                Me.Invoke(EditSnifferTest())
+                Me.Invoke(Sub() EditSnifferTest())
             Else
                 EditSnifferTest()
             End If
@@ -171,7 +171,7 @@ Partial Public Class frmMainScreen
         End If
 
     End Sub
-    Private Async Sub mnuResumeCapture_Click(sender As Object, e As EventArgs)
+    Private Async Sub mnuResumeCapture_Click(sender As Object, e As EventArgs) Handles CaptureDataToolStripMenuItem.Click
         ' Capture uses its own "recordCapture" permission, separate from "recordScreen".
         If (Await LoginScreen.HasPermissions("recordCapture", frmMainScreen.getInstance())) = True Then
             'Log analytics
@@ -198,7 +198,7 @@ Partial Public Class frmMainScreen
         Dim view As SeldaVex.Controls.Capture.CaptureReplay = CType(sender, SeldaVex.Controls.Capture.CaptureReplay)
         Me.Controls.Remove(view)
     End Sub
-    Private Async Sub mnuUpdates_Click(sender As Object, e As EventArgs)
+    Private Async Sub mnuUpdates_Click(sender As Object, e As EventArgs) Handles mnuIgnoreAllUpdates.Click
         If (Await LoginScreen.HasPermissions("UpdateSoftware", Me)) = True Then
             ' Version=All asks the server to ignore every update, not just the current one.
             Dim ignoreAddress = String.Format("http://{0}:{1}/IgnoreDSVersionUpdate?Version=All", Me.host, Me.port)
@@ -247,7 +247,7 @@ Partial Public Class frmMainScreen
         End If
 
     End Sub
-    Private Async Sub mnuIgnoreCurrentUpdate_Click(sender As Object, e As EventArgs)
+    Private Async Sub mnuIgnoreCurrentUpdate_Click(sender As Object, e As EventArgs) Handles mnuIgnoreCurrentUpdate.Click
         If (Await LoginScreen.HasPermissions("UpdateSoftware", Me)) = True Then
             Dim check As New DataSet
             Dim schema As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &

@@ -331,12 +331,12 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
         Me.ControlHandler.PropogateFormatString()
     End Sub
 
-    Private Sub ContentAlignmentToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ContentAlignmentToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ContentAlignmentToolStripMenuItem.Click
         ControlHandler.CacheScreenData("Content Alignment")
         Me.ControlHandler.PropagateTextAlignment()
     End Sub
 
-    Private Sub AllStyleToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub AllStyleToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AllStyleToolStripMenuItem.Click
         ControlHandler.CacheScreenData("Color Changed")
         Me.ControlHandler.PropogateBackgroundColor()
         Me.ControlHandler.PropogateForegroundColor()

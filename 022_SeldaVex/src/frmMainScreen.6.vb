@@ -322,7 +322,7 @@ Partial Public Class frmMainScreen
 
     ''' <summary>
     ''' Site integrations that start cycles their own way; this program sets up neither, so a cycle is
-    ''' started through the Run This Model window.
+    ''' started through the Start a Cycle window.
     ''' </summary>
     Private IxnetorMode As Boolean = False
     Private BUDHAMode As Boolean = False
@@ -516,7 +516,7 @@ Partial Public Class frmMainScreen
 
 #End Region
 
-    Private Sub HandleCreateCircuitPanelMenuItemClick(sender As System.Windows.Forms.ToolStripMenuItem, e As System.EventArgs)
+    Private Sub HandleCreateCircuitPanelMenuItemClick(sender As System.Windows.Forms.ToolStripMenuItem, e As System.EventArgs) Handles CreateCircuitPanelToolStripMenuItem.Click
         FormHandler.getInstance.CircuitPanelDesigner.ShowDialog()
     End Sub
 

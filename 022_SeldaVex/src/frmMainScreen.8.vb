@@ -124,7 +124,7 @@ Partial Public Class frmMainScreen
         MainMenuStrip.ImageScalingSize = New Size(24, 24)
     End Sub
 
-    Private Sub PropogateAllOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub PropogateAllOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PropogateAllOptionsToolStripMenuItem.Click
         ' The screen is cached before any property is propagated so that one undo entry restores
         ' the state from before the whole batch.
         ControlHandler.CacheScreenData("Propagate All Control Settings")
@@ -139,7 +139,7 @@ Partial Public Class frmMainScreen
 
     End Sub
 
-    Private Sub CSSStyleNameToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub CSSStyleNameToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CSSStyleNameToolStripMenuItem.Click
         Me.ControlHandler.PropagateCssStyle()
     End Sub
 
@@ -154,7 +154,7 @@ Partial Public Class frmMainScreen
 
 #End Region
 
-    Private Sub FindReplaceToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub FindReplaceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FindReplaceToolStripMenuItem.Click
         FindAndReplace()
     End Sub
 
@@ -178,7 +178,7 @@ Partial Public Class frmMainScreen
     End Sub
 #End Region
 
-    Private Sub ImportControlsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ImportControlsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImportControlsToolStripMenuItem.Click
         Dim fDialog As OpenFileDialog = New OpenFileDialog()
         fDialog.InitialDirectory = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)
         fDialog.Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*"
@@ -202,7 +202,7 @@ Partial Public Class frmMainScreen
         End If
     End Sub
 
-    Private Sub ExportControlsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ExportControlsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportControlsToolStripMenuItem.Click
         Dim control As DisplayObject = doMainScreen
         Dim selected = From ctrl In doMainScreen.DisplayControls.Cast(Of DisplayObject)
                        Where ctrl.Selected
@@ -290,7 +290,7 @@ Partial Public Class frmMainScreen
         Return True
     End Function
 
-    Private Sub SnifferHistoryToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SnifferHistoryToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SnifferHistoryToolStripMenuItem.Click
         ' The repository is assigned before the viewer is created so that the viewer starts with a
         ' repository.
         RecordViewer.Repo = DSEConnectionHandler.getInstance("localhost", 19336).SnifferTestsRepo
@@ -375,7 +375,7 @@ Partial Public Class frmMainScreen
 
 #Region "ExitMenuOPtion"
 
-    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
         'AlveZa no longer being initiated from DSE7 by command line. Close it here.
         Dim Processes() As Process = System.Diagnostics.Process.GetProcessesByName("AlveZa")
         If Processes Is Nothing OrElse Processes.Length = 0 Then
@@ -401,7 +401,7 @@ Partial Public Class frmMainScreen
 #End Region
 
 #Region "ControlPanel"
-    Private Sub FluidCalibrationToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub FluidCalibrationToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuFluidCalibration.Click
         Dim file As BeltaDorFile
         file = Me.FileHandler.GetFile("FluidCalibration.xml")
         ' GetFile returning Nothing covers both a missing and an empty file, and the prompt is not
@@ -435,12 +435,12 @@ Partial Public Class frmMainScreen
 
 #Region "Seperate Program Applications"
 
-    Private Sub ProcessSwitchImporterToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ProcessSwitchImporterToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ProcessSwitchGeneratorToolStripMenuItem.Click
         Dim processSwitchWindow As ProcessSwitchImporter = New ProcessSwitchImporter()
         processSwitchWindow.ShowDialog()
     End Sub
 
-    Private Sub ServiceModeGeneratorToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ServiceModeGeneratorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ServiceModeGeneratorToolStripMenuItem.Click
         Dim serviceModeWindow As ServiceModeImporter = New ServiceModeImporter()
         serviceModeWindow.ShowDialog()
     End Sub
@@ -450,7 +450,7 @@ Partial Public Class frmMainScreen
 #Region "Application Updates"
 
     Private Function GetRemoteVersion() As String
-        Dim versionUrl As String = "https://softwareupdate.example/DSE%203.0%20Latest%20Binaries/version.txt"
+        Dim versionUrl As String = My.Settings.UpdateSource & "version.txt"
         Using client As New System.Net.WebClient()
             Dim remoteVersion As String = client.DownloadString(versionUrl)
             If String.IsNullOrEmpty(remoteVersion) Then
@@ -494,19 +494,19 @@ Partial Public Class frmMainScreen
 
 #Region "Space Evenly"
 
-    Private Sub HorizontalToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub HorizontalToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HorizontalToolStripMenuItem.Click
         Me.ControlHandler.ParentalHorizontalSpaceEvenly()
     End Sub
 
-    Private Sub VerticalToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub VerticalToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VerticalToolStripMenuItem.Click
         Me.ControlHandler.ParentalVerticalSpaceEvenly()
     End Sub
 
-    Private Sub HorizontalToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub HorizontalToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles HorizontalToolStripMenuItem1.Click
         Me.ControlHandler.SelectiveHorizontalSpaceEvenly()
     End Sub
 
-    Private Sub VerticalToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub VerticalToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles VerticalToolStripMenuItem1.Click
         Me.ControlHandler.SelectiveVerticalSpaceEvenly()
     End Sub
 

@@ -63,8 +63,8 @@ namespace EngineStandIn
         private TagList tags = new TagList();
         private bool capturing, recording;
         private static readonly HashSet<string> Acknowledged = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
-        { "RunThisModel", "StartCycle", "ResetAllCycles", "Restart", "TOGGLEVISIBILITY", "IgnoreDSVersionUpdate",
-          "CancelDSUpdateTimer", "RequestTableAnnotationRun", "UpdatePendingScanItem" };
+        { "RunThisModel", "StartCycle", "ResetAllCycles", "Restart", "TOGGLEVISIBILITY",
+          "CancelDSUpdateTimer", "ApplyDSVersionUpdate", "RequestTableAnnotationRun", "UpdatePendingScanItem" };
 
         public Engine(string dataPath)
         {
@@ -352,6 +352,22 @@ namespace EngineStandIn
                 case "STOPRECORDING":
                     recording = cmd.Equals("STARTRECORDING", StringComparison.OrdinalIgnoreCase);
                     return One("Recording " + (recording ? "Started" : "Stopped"));
+                case "GETRECIPES":
+                    {
+                        // The recipes of Recipe.xml, each with its fields, as the HMI's recipe window reads them.
+                        var ds = new DataSet();
+                        ds.ReadXmlSchema(new StringReader(Files.GetSchema(Files.RECIPE)));
+                        ds.ReadXml(Resolve(Files.RECIPE));
+                        var recipes = new LanvoVo.RecipeCollection();
+                        foreach (DataRow r in ds.Tables["RECIPE"].Rows) recipes.Add(new LanvoVo.Recipe(r, r.GetChildRows(ds.Tables["RECIPE"].ChildRelations[0])));
+                        return One(ToBase64(recipes), typeof(LanvoVo.RecipeCollection).FullName);
+                    }
+                case "IGNOREDSVERSIONUPDATE":
+                    // The stand-in has no update timer: it only answers in the words the HMI reads.
+                    return One("All".Equals(Arg("VERSION"), StringComparison.OrdinalIgnoreCase) ? "All Version Updates Ignored" : "Current Version Update Ignored");
+                case "GETCACHEFAILURESTATUS":
+                    // No re-transmission cache here: no frames waiting and no failures.
+                    return One("FPS:0");
                 case "WORKORDER":
                     {
                         string dir = Resolve("WorkOrders");
@@ -543,6 +559,8 @@ namespace EngineStandIn
     {
         public override Type BindToType(string assemblyName, string typeName)
         {
+            // The data layer's criteria are read by field name, whether or not that layer is loaded here.
+            if (assemblyName.StartsWith("032_AlveZaFenbeTro,")) return typeof(Bag);
             try { return Type.GetType(typeName + ", " + assemblyName) ?? typeof(Bag); }
             catch (Exception) { return typeof(Bag); }
         }

@@ -10,6 +10,10 @@ Module Program
     Public Sub Main()
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
+        ' Mono completes a synchronous web request on pool threads, while the refresh timer's handlers
+        ' hold pool threads waiting on the UI thread: enough ready threads keep a request made from the
+        ' UI thread from stalling. .NET on Windows needs none of this.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Threading.ThreadPool.SetMinThreads(100, 100)
 
         Dim appversion = Path.GetFileName(System.Windows.Forms.Application.ExecutablePath)
 

@@ -28,6 +28,18 @@ Namespace My
                 Return CType(Me("PlantModeTag"), String)
             End Get
         End Property
+
+        ''' <summary>
+        ''' The folder the software updates are published in, its version.txt naming the latest one: a web
+        ''' address or a local folder (file:///...). Set in SeldaVex.exe.config.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("https://softwareupdate.example/DSE%203.0%20Latest%20Binaries/")>
+        Public ReadOnly Property UpdateSource() As String
+            Get
+                Return CType(Me("UpdateSource"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -1,0 +1,177 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>
+''' The HMI against the engine stand-in, started here on a free port: its tag store, the main screen and the
+''' menu commands. The connection, the security manager and the main screen are one instance per process.
+''' </summary>
+Public Class StartPathTests
+
+    Private Shared ReadOnly EngineLog As New Tee(Console.Out)
+    Private Shared ReadOnly Port As Integer = StartEngine()
+    Private Shared main As SeldaVex.frmMainScreen
+
+    Private Shared Function StartEngine() As Integer
+        Dim data As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
+        Dim sample As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleData")
+        For Each f As String In Directory.GetFiles(sample, "*", SearchOption.AllDirectories)
+            Dim copy As String = Path.Combine(data, f.Substring(sample.Length).TrimStart("/"c, "\"c))
+            Directory.CreateDirectory(Path.GetDirectoryName(copy))
+            File.Copy(f, copy)
+        Next
+        ' The stand-in writes each command it answers to the console; the lines are kept here as well.
+        Console.SetOut(TextWriter.Synchronized(EngineLog))
+        Return New EngineStandIn.Engine(data).Listen(0)
+    End Function
+
+    ''' <summary>The main screen, started once as the program starts it, with an administrator logged in.</summary>
+    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
+        If main Is Nothing Then
+            Dim folder As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(folder)
+            Environment.CurrentDirectory = folder
+            ' A local security store (its default accounts) stands in for the engine's security service.
+            Dim sm = TormeMex.SecurityManager.getInstance()
+            sm.Mode = TormeMex.SecurityManager.Location_Mode.Local
+            sm.LogoutTime = 60 * 60 * 1000
+            sm.SetLoggedInUser(sm.GetUser("cyretor"))
+            SeldaVex.DSEConnectionHandler.getInstance("localhost", Port)
+            main = SeldaVex.frmMainScreen.getInstance()
+            ' The runner's command line has no /PORT: the engine's port is given as the switch would give it.
+            GetType(SeldaVex.frmMainScreen).GetField("port", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(main, CStr(Port))
+            main.Show()
+            Assert.True(WaitFor(Function() TextsIn(main).Any(Function(t) t.StartsWith("Counter:")), 30), "The sample screen was not loaded.")
+        End If
+        Return main
+    End Function
+
+    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    Private Shared Function TextsIn(c As Control) As IEnumerable(Of String)
+        Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(AddressOf TextsIn))
+    End Function
+
+    Private Shared Sub Click(menuItem As String)
+        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
+    End Sub
+
+    ''' <summary>Once a form of type T shows, answer runs on it.</summary>
+    Private Shared Function WhenShown(Of T As Form)(answer As Action(Of T)) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                                If f IsNot Nothing Then
+                                    tm.Stop()
+                                    answer(f)
+                                End If
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    Private Shared Function EngineGot(command As String) As Boolean
+        Return WaitFor(Function() EngineLog.ToString().Contains(command), 10)
+    End Function
+
+    <Fact>
+    Public Sub EngineTagValue_ReachesTheHmiTagStore()
+        ' As the main screen starts: the connection, then the tag reads of the refresh timer.
+        Dim dse = SeldaVex.DSEConnectionHandler.getInstance("localhost", Port)
+        dse.Write("GET /Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Message=Seven")
+        dse.Write("GET /Read?TagScope=Taglist")
+
+        WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Demo::TAG::Message")) = "Seven", 10)
+        Assert.Equal("Seven", CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Demo::TAG::Message")))
+    End Sub
+
+    <Fact>
+    Public Sub WrittenValue_ShowsOnTheMainScreen()
+        Dim screen = MainScreen()
+        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=42")
+        Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Counter: 42 (")), 20))
+    End Sub
+
+    <Fact>
+    Public Sub ModeTag_SwitchesTheScreens_AndServiceModeMenuWritesTheServiceTag()
+        Dim screen = MainScreen()
+        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")
+        Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Service Screen")), 20))
+        wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=1")
+        Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Counter:")), 20))
+
+        Click("ServiceModeToolStripMenuItem")
+        Assert.True(EngineGot("Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::InServiceMode=1"))
+    End Sub
+
+    <Fact>
+    Public Sub StartACycle_SendsTheScanItemsAndTheOperator()
+        MainScreen()
+        WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("ScannerConfig.xml") IsNot Nothing, 10)
+        Using WhenShown(Of SeldaVex.StartACycleForm)(Sub(f)
+                                                         For Each box In f.Controls.OfType(Of TextBox)
+                                                             box.Text = "7"
+                                                         Next
+                                                         CType(f.AcceptButton, Button).PerformClick()
+                                                     End Sub)
+            Click("StartACycleToolStripMenuItem")
+        End Using
+        Assert.True(EngineGot("StartCycle?Serial=7&OPID=7&Name="))
+    End Sub
+
+    <Fact>
+    Public Sub WipeAllCycles_IsConfirmedFirst()
+        MainScreen()
+        ' Each message is answered as it shows: No to the first warning, Yes to the second, then the notice.
+        Dim answers As New Queue(Of DialogResult)({DialogResult.No, DialogResult.Yes, DialogResult.OK})
+        Using tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    Dim m = Application.OpenForms.OfType(Of BeltadorMessaging.MessageDisplay)().FirstOrDefault(Function(o) o.Visible AndAlso o.DialogResult = DialogResult.None)
+                                    If m IsNot Nothing AndAlso answers.Count > 0 Then m.DialogResult = answers.Dequeue()
+                                End Sub
+            tm.Start()
+            Click("mnuWipeAllCycles")
+            Assert.DoesNotContain("ResetAllCycles", EngineLog.ToString())
+            Click("mnuWipeAllCycles")
+            Assert.True(EngineGot("ResetAllCycles"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IgnoreCurrentUpdate_SendsTheVersionOfTheUpdateSource()
+        MainScreen()
+        Dim source As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, "version.txt"), "3.0.7" & vbCrLf)
+        Dim settings = CType(GetType(SeldaVex.frmMainScreen).Assembly.GetType("SeldaVex.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings("UpdateSource") = New Uri(source & "/").AbsoluteUri
+        Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
+            Click("mnuIgnoreCurrentUpdate")
+            Assert.True(EngineGot("IgnoreDSVersionUpdate?Version=3.0.7 -> 1 Current Version Update Ignored"))
+        End Using
+    End Sub
+
+
+    Private Class Tee
+        Inherits StringWriter
+        Private ReadOnly out As TextWriter
+        Public Sub New(out As TextWriter)
+            Me.out = out
+        End Sub
+        Public Overrides Sub Write(value As Char)
+            MyBase.Write(value)
+            out.Write(value)
+        End Sub
+        Public Overrides Sub Write(value As String)
+            MyBase.Write(value)
+            out.Write(value)
+        End Sub
+    End Class
+
+End Class
