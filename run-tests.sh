@@ -6,11 +6,20 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build Embedded.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
-mkdir -p out
+mkdir -p out && rm -f out/*.xml
+# One X server for the whole run (the WinForms tests need a display).
+if [ -z "${DISPLAY:-}" ]; then
+  display=:$((90 + RANDOM % 400))
+  Xvfb $display -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+  xvfb=$!
+  trap 'kill $xvfb 2>/dev/null' EXIT
+  export DISPLAY=$display
+  sleep 2
+fi
 passed=0; failed=0; status=0
 for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 's#.*[\\/]##; s#\.[cv][sb]proj$##'); do
   dll=tests/$name/bin/Debug/net48/$name.dll
-  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml" || status=1
+  timeout 900 mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml" || status=1
   if [ -f "out/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
