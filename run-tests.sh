@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds the whole solution and runs every test assembly under tests/ with xunit's console runner
-# on mono, under Xvfb; ends with one line "N passed, N failed".
+# on mono, on one Xvfb display; ends with one line "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
