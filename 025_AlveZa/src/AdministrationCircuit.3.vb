@@ -530,13 +530,18 @@ Partial Public Class AdministrationCircuit
         End If
     End Sub
 
+    ' Adds a row named sName to the selected circuit's child table sTable.
+    Private Sub AddCircuitRow(sTable As String, sName As Object)
+        Dim drNewItem As DataRow = dsCircuitDataset.Tables(sTable).NewRow
+        drNewItem.Item("Name") = sName
+        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
+        dsCircuitDataset.Tables(sTable).Rows.Add(drNewItem)
+    End Sub
+
     Private Sub cmdAddMapping_Click(sender As Object, e As EventArgs) Handles cmdAddMapping.Click
         ' Nothing is added unless a mapping is chosen in the combo.
         If cboOutputMappings.SelectedIndex < 0 Then Exit Sub
-        Dim drNewItem As DataRow = dsCircuitDataset.Tables("OUTPUTMAPPING").NewRow
-        drNewItem.Item("Name") = CType(cboOutputMappings.SelectedItem, ObjectComboItem).Value
-        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
-        dsCircuitDataset.Tables("OUTPUTMAPPING").Rows.Add(drNewItem)
+        AddCircuitRow("OUTPUTMAPPING", CType(cboOutputMappings.SelectedItem, ObjectComboItem).Value)
         SetOutputMappings()
     End Sub
 
@@ -553,10 +558,7 @@ Partial Public Class AdministrationCircuit
 
     Private Sub cmdAddPrintLink_Click(sender As Object, e As EventArgs) Handles cmdAddPrintLink.Click
         If cboPrintLinks.SelectedIndex < 0 Then Exit Sub
-        Dim drNewItem As DataRow = dsCircuitDataset.Tables("PRINTLINK").NewRow
-        drNewItem.Item("name") = CType(cboPrintLinks.SelectedItem, ObjectComboItem).Display
-        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
-        dsCircuitDataset.Tables("PRINTLINK").Rows.Add(drNewItem)
+        AddCircuitRow("PRINTLINK", CType(cboPrintLinks.SelectedItem, ObjectComboItem).Display)
         SetPrintLinks()
     End Sub
 
@@ -580,10 +582,7 @@ Partial Public Class AdministrationCircuit
 
     Private Sub cmdAddTemplate_Click(sender As Object, e As EventArgs) Handles cmdAddTemplate.Click
         If cboFileTemplates.SelectedIndex < 0 Then Exit Sub
-        Dim drNewItem As DataRow = dsCircuitDataset.Tables("FILETEMPLATE").NewRow
-        drNewItem.Item("name") = CType(cboFileTemplates.SelectedItem, ObjectComboItem).Value
-        drNewItem.Item("CIRCUIT_Id") = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
-        dsCircuitDataset.Tables("FILETEMPLATE").Rows.Add(drNewItem)
+        AddCircuitRow("FILETEMPLATE", CType(cboFileTemplates.SelectedItem, ObjectComboItem).Value)
         SetFileTemplates()
     End Sub
 
