@@ -16,17 +16,24 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=$display
   sleep 2
 fi
-passed=0; failed=0; status=0
+passed=0; failed=0; status=0; bad=""
 for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 's#.*[\\/]##; s#\.[cv][sb]proj$##'); do
   dll=tests/$name/bin/Debug/net48/$name.dll
-  timeout 900 mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml" || status=1
+  for try in 1 2; do
+    timeout 900 mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml"; rc=$?
+    # A runner that dies before it writes its results (rare, at AppDomain unload under mono) gets one more run.
+    [ -f "out/$name.xml" ] && break || echo "no results from $name (exit $rc)"
+  done
+  [ $rc -eq 0 ] || status=1
   if [ -f "out/$name.xml" ]; then
     p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
     f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
     passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
+    [ "${f:-0}" -eq 0 ] || bad="$bad $name"
   else
-    failed=$((failed + 1)); status=1
+    failed=$((failed + 1)); status=1; bad="$bad $name(no-results)"
   fi
 done
+[ -z "$bad" ] || echo "failing:$bad"
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ] && exit $status || exit 1

@@ -28,6 +28,8 @@ Partial Public Class AdministrationTable
     ''' </summary>
     Public Sub New()
         InitializeComponent()
+        ' Mono's text box puts up its own edit menu while it has one, in place of ContextMenuStrip.
+        txtConnectionString.ContextMenu = Nothing
     End Sub
 
     'Form overrides dispose to clean up the component list.

@@ -130,6 +130,10 @@ Partial Public Class AdministrationTable
             drMove(dc.ColumnName) = drCursor(dc.ColumnName)
             drCursor(dc.ColumnName) = drNew(dc.ColumnName)
         Next
+        ' The names moved with the rows, so no key field is renamed: the list shows the new names
+        ' before SetField looks for a rename.
+        lvFields.Items(iCurrentIndex).SubItems(2).Text = drCursor("Name")
+        lvFields.Items(iNewIndex).SubItems(2).Text = drMove("Name")
         SetField(drCursor)
         SetField(drMove)
         ' The selection follows the moved values, so pressing Up or Down again keeps moving the
@@ -341,11 +345,11 @@ Partial Public Class AdministrationTable
             drTable("SchemaStyle") = Table.SchemaStyle.Inline
         End If
 
-        ' The directory is upper-cased and given a trailing backslash so it can match the
+        ' The directory is upper-cased and given a trailing separator so it can match the
         ' configuration path regardless of case. For example, "c:\data\tags.xml" becomes
         ' "C:\DATA\".
         Dim sConnDirectory As String = Path.GetDirectoryName(sConnectionString).ToUpper
-        If Not sConnDirectory.EndsWith("\") Then sConnDirectory &= "\"
+        If Not sConnDirectory.EndsWith(Path.DirectorySeparatorChar) Then sConnDirectory &= Path.DirectorySeparatorChar
         If sConnDirectory = Configuration.ConfigurationDataPath.ToUpper Then
             If (MsgBox("Would you like to replace '" & sConnDirectory & "' with the special path shortcut?", vbYesNo + vbQuestion, "Special Path Detected") = vbYes) Then
                 ' Only the file name is kept after the token. A file in a subfolder of the
@@ -446,6 +450,11 @@ Partial Public Class AdministrationTable
 
     Private Sub lblImport_MouseDown(sender As Object, e As MouseEventArgs) Handles lblImport.MouseDown
         ShowTagMenu(sender, e)
+    End Sub
+
+    Private Sub DropAfterToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DropAfterToolStripMenuItem.Click
+        _DropAfterUnderscore = Not _DropAfterUnderscore
+        DropAfterToolStripMenuItem.Checked = _DropAfterUnderscore
     End Sub
 
     ''' <summary>

@@ -493,13 +493,12 @@ Partial Public Class AdministrationTable
                             End Try
                         End If
                     Case 2
-                        ' The whole string is upper-cased before the token is replaced, so the
-                        ' resulting path is in upper case.
-                        Dim sFile As String = Replace(dr("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath)
+                        ' The token is matched in any letter case; the file name keeps its own.
+                        Dim sFile As String = Replace(dr("ConnectionString").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath, Compare:=CompareMethod.Text)
                         Dim _
                             sSchemaFile As String = _
-                               Replace(dr("SchemaLocation").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%",
-                                       sDataPath)
+                               Replace(dr("SchemaLocation").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%",
+                                       sDataPath, Compare:=CompareMethod.Text)
 
                         Dim Db As New BeltadorXMLInterface(sFile, sSchemaFile, dr("SchemaStyle"))
                         If Db.CanConnect(sErrMsg) Then
@@ -594,14 +593,25 @@ Partial Public Class AdministrationTable
     End Sub
 
     ''' <summary>
-    ''' Copies the whole form into the selected table row, unless the form is being filled.
+    ''' Copies the whole form into the selected table row, unless the form is being filled. A name
+    ''' another table has turns the name box red, and SaveData will not write while it is red.
     ''' </summary>
     Private Sub SetDirty(sender As Object, e As EventArgs) Handles cboSchema.SelectedIndexChanged,
         chkShowInOutput.CheckedChanged, txtCodeField.TextChanged, txtDateField.TextChanged, txtModelField.TextChanged,
-        txtSchema.TextChanged, txtSerialField.TextChanged, txtTemplateFile.TextChanged
+        txtSchema.TextChanged, txtSerialField.TextChanged, txtTemplateFile.TextChanged, txtName.TextChanged,
+        txtDisplay.TextChanged, txtConnectionString.TextChanged, txtDatabaseName.TextChanged,
+        cboAppendMethod.SelectedIndexChanged, cboStorageType.SelectedIndexChanged, cboCommandType.SelectedIndexChanged,
+        cboCacheStyle.SelectedIndexChanged, cboLocalCache.SelectedIndexChanged, cboFailoverType.SelectedIndexChanged,
+        DisableTableProcessingCheckBox.CheckedChanged, AutoLoadCheck.CheckedChanged, UseUTCCB.CheckedChanged,
+        LoadRangeNumeric.ValueChanged
         If bChangingForm OrElse _changesFromForm Then Exit Sub
         If lvTable.SelectedItems.Count <> 1 Then Exit Sub
-        SetTableRow(lvTable.SelectedItems(0).Tag)
+        txtName.BackColor = System.Drawing.SystemColors.Window
+        Try
+            SetTableRow(lvTable.SelectedItems(0).Tag)
+        Catch ex As System.Data.ConstraintException
+            txtName.BackColor = System.Drawing.Color.IndianRed
+        End Try
     End Sub
 
 #End Region

@@ -1714,18 +1714,15 @@ Imports System.ComponentModel
                     ddi = New BeltadorSQLInterface(drThisTable("ConnectionString"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.SQL
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.XML
-                    ' Replace is case-sensitive here, so the connection string and schema location
-                    ' are upper-cased first to match the upper-case placeholder token. Everything
-                    ' except DataPath comes out upper-case. For example,
-                    ' "%%special::configurationdatapath%%\t.xml" becomes DataPath & "\T.XML".
-                    Dim sRealConnectionString As String = Replace(drThisTable("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath)
-                    Dim sRealSchemaLocation As String = Replace(drThisTable("SchemaLocation").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath)
+                    ' The placeholder token is matched in any letter case; the file names keep theirs.
+                    Dim sRealConnectionString As String = Replace(drThisTable("ConnectionString").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath, Compare:=CompareMethod.Text)
+                    Dim sRealSchemaLocation As String = Replace(drThisTable("SchemaLocation").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath, Compare:=CompareMethod.Text)
                     ddi = New BeltadorXMLInterface(sRealConnectionString, sRealSchemaLocation, drThisTable("SchemaStyle"))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.XML
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.SQLite
-                    ' The SQLite connection string gets the same upper-casing and placeholder
-                    ' substitution as the XML paths above.
-                    ddi = New BeltadorSQLiteInterface(Replace(drThisTable("ConnectionString").ToString.ToUpper, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath))
+                    ' The SQLite connection string gets the same placeholder substitution as the
+                    ' XML paths above.
+                    ddi = New BeltadorSQLiteInterface(Replace(drThisTable("ConnectionString").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", DataPath, Compare:=CompareMethod.Text))
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.SQLite
 
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.OracleManaged

@@ -25,7 +25,7 @@ Public Class MailTests
 
             BeltadorMailManager.Reset()
             BeltadorMailManager.getInstance().Load(saved)
-            PumpUntil(Function() smtp.Messages.Count > 0)
+            PumpUntil(Function() smtp.Messages.Count > 0 AndAlso Directory.GetFiles(Path.Combine("MailFailures", "Server_Plant")).Length = 0)
             BeltadorMailManager.getInstance().Kill()
 
             Assert.Equal("Plant", BeltadorMailManager.getInstance().DefaultMailServer)
