@@ -290,7 +290,7 @@ Public Class AdministrationAnalogCalibration
                 Dim sTempFile As String = System.IO.Path.GetTempFileName()
                 dsAnalogCalibs.WriteXml(sTempFile)
                 Dim objFile As New BeltaDorFile(sTempFile)
-                objFile.Name = "ANALOGCALIBRATION.xml"
+                objFile.Name = "AnalogCalibration.xml"
                 Dim sPutRequest As String = "http://" & sHostIP & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(objFile)
 
                 Dim dsResponse As New DataSet
@@ -316,7 +316,7 @@ Public Class AdministrationAnalogCalibration
             Else
                 'Local data source
                 Try
-                    AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath, "ANALOGCALIBRATION.xml", dsAnalogCalibs, dsAnalogCalibs_Original)
+                    AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath, "AnalogCalibration.xml", dsAnalogCalibs, dsAnalogCalibs_Original)
 
                 Catch ex As Exception
                     MsgBox("Operation Aborted, Error saving Analog Calibration Backup Data: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace)

@@ -116,7 +116,7 @@ Partial Public Class AdministrationPrintLayout
     ''' Checks only the entry whose text equals the variable's stored type. Every other entry is
     ''' unchecked.
     ''' </summary>
-    Private Sub TypeToolStripMenuItem_DropDownOpening(sender As Object, e As EventArgs)
+    Private Sub TypeToolStripMenuItem_DropDownOpening(sender As Object, e As EventArgs) Handles TypeToolStripMenuItem.DropDownOpening
         If lvVariables.SelectedItems.Count <> 1 Then Return
 
         Dim sType As Object = CType(lvVariables.SelectedItems(0).Tag, DataRow)("type")

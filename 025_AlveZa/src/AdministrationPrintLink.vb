@@ -77,8 +77,16 @@ Public Class AdministrationPrintLink
 
         Dim savedDataRow As DataRow = Me.lvPrintLink.SelectedItems(0).Tag
         Dim MyPrintDocument As New Printing.PrintDocument
-        MyPrintDocument.PrinterSettings.PrinterName = CType(cboPrinter.SelectedItem, ObjectComboItem).Value
+        Try
+            MyPrintDocument.PrinterSettings.PrinterName = CType(cboPrinter.SelectedItem, ObjectComboItem).Value
+        Catch ex As NullReferenceException
+            ' Mono throws here for a printer it does not have (Save Only, Printer Not Present); the
+            ' name is taken all the same, as on Windows.
+        End Try
         Me.bFormChanging = True
+        ' Mono gives no paper sizes or resolutions for such a printer (InvalidPrinterException);
+        ' both lists then stay empty.
+        Try
         'While the printer settings have selected the pl's printer,
         'we can set the paper combobox and the resolution combobox.
         'We use these printer settings to set these comboboxes
@@ -90,10 +98,13 @@ Public Class AdministrationPrintLink
                 cboPaper.SelectedIndex = idxInserted
             End If
         Next i
+        Catch ex As InvalidPrinterException
+        End Try
         'Set this printer's possible resolutions now.
         cboResolution.Items.Clear()
         cboResolution.DisplayMember = "Display"
         cboResolution.ValueMember = "Value"
+        Try
         For i As Integer = 0 To MyPrintDocument.PrinterSettings.PrinterResolutions.Count - 1
             Dim pr As System.Drawing.Printing.PrinterResolution = MyPrintDocument.PrinterSettings.PrinterResolutions(i)
             If pr.Kind = Drawing.Printing.PrinterResolutionKind.Custom Then
@@ -109,6 +120,8 @@ Public Class AdministrationPrintLink
             End If
             pr = Nothing
         Next
+        Catch ex As InvalidPrinterException
+        End Try
         Me.bFormChanging = False
 
     End Sub
@@ -426,7 +439,12 @@ Public Class AdministrationPrintLink
 
         Me.myPrintPreviewBitmap = prDocument.Render
         ''set the printer name and the printer settings.
-        Me.myPrintpPreviewDocument.PrinterSettings.PrinterName = drPrintPreviewLinkRow("PRINTER")
+        Try
+            Me.myPrintpPreviewDocument.PrinterSettings.PrinterName = drPrintPreviewLinkRow("PRINTER")
+        Catch ex As NullReferenceException
+            ' Mono, for a printer it does not have: see cboPrinter_SelectedIndexChanged.
+        End Try
+        Try
         'first set the PRINTER settings
         '1. select the appropriate paper size
         For Each itm As System.Drawing.Printing.PaperSize In Me.myPrintpPreviewDocument.PrinterSettings.PaperSizes
@@ -448,6 +466,8 @@ Public Class AdministrationPrintLink
                 Exit For
             End If
         Next
+        Catch ex As InvalidPrinterException
+        End Try
         ''set the page settings 4 layout, color, margins
         '4 landscape
         Me.myPrintpPreviewDocument.DefaultPageSettings.Landscape = CBool(Me.drPrintPreviewLinkRow("LANDSCAPE"))

@@ -257,6 +257,12 @@ Partial Public Class AdministrationTable
 
     End Sub
 
+    Private Sub AnnotationsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnotationsToolStripMenuItem.Click
+        Dim frmA As New AdministrationTableAnnotations(sDataPath)
+        frmA.MdiParent = Me.MdiParent
+        frmA.Show()
+    End Sub
+
     Private Sub mnuDiscoverSQL_Click(sender As Object, e As EventArgs) Handles mnuDiscoverSQL.Click
         Dim sd As New SQLDiscovery()
         ' The handler stays attached for the dialog's lifetime, so each table chosen there is

@@ -1,0 +1,210 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Table relations and annotations, cycle, recipe, output mapping (with its generator), file
+''' template, print link, print mapping, print condition and the label designer's variable type
+''' menu, each opened the way the program joins it (the example's host, or the editor that opens
+''' it) on a copy of the example's Config folder; each test checks what the save wrote.
+''' </summary>
+Public Class EditorsGroupATests
+    Implements IDisposable
+
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "025a_" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(folder)
+        For Each sFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config"))
+            File.Copy(sFile, Path.Combine(folder, Path.GetFileName(sFile)))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+            f.Dispose()
+        Next
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Function Open(ByVal sEditor As String) As Form
+        Dim editor As Form = New AdministrationExample.EditorHost(sEditor, folder).Editor
+        editor.Show()
+        Return editor
+    End Function
+
+    ''' <summary>A control, menu item or other WithEvents member of the form.</summary>
+    Private Shared Function Item(Of T)(ByVal f As Form, ByVal sName As String) As T
+        Return CType(f.GetType.GetProperty(sName, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), T)
+    End Function
+
+    Private Shared Function OpenForm(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T).Single
+    End Function
+
+    ''' <summary>Runs act on the dialog the call opens modally, once it is up.</summary>
+    Private Shared Sub WithDialog(ByVal act As Action, ByVal open As Action)
+        Dim tmr As New Timer With {.Interval = 50}
+        AddHandler tmr.Tick, Sub()
+                                 tmr.Stop()
+                                 act()
+                             End Sub
+        tmr.Start()
+        open()
+    End Sub
+
+    Private Function Saved(ByVal sFile As String) As DataSet
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(folder, sFile))
+        Return ds
+    End Function
+
+    <Fact>
+    Public Sub RelationAddedFromTheTableEditorIsSaved()
+        Dim table As Form = Open("AdministrationTable")
+        Item(Of ListView)(table, "lvTable").Items(0).Selected = True
+        Item(Of ToolStripMenuItem)(table, "mnuTableRelations").PerformClick()
+        Dim frm As AlveZa.AdministrationTableRelation = OpenForm(Of AlveZa.AdministrationTableRelation)()
+        Item(Of ListView)(frm, "lvParentTable").Items(0).Selected = True
+        Item(Of ListView)(frm, "lvChildTable").Items(0).Selected = True
+        Item(Of ListView)(frm, "lvParentFields").Items(0).Selected = True
+        Item(Of ListView)(frm, "lvChildFields").Items(1).Selected = True
+        Item(Of Button)(frm, "cmdAdd").PerformClick()
+        Item(Of Button)(frm, "cmdSave").PerformClick()
+
+        Dim dr As DataRow = Saved("TableRelation.xml").Tables("Field").Rows(0)
+        Assert.Equal({"Model_ID", "Model"}, {dr("ParentField"), dr("ChildField")})
+    End Sub
+
+    <Fact>
+    Public Sub AnnotationEditedFromTheTableEditorIsSaved()
+        Dim table As Form = Open("AdministrationTable")
+        Item(Of ToolStripMenuItem)(table, "AnnotationsToolStripMenuItem").PerformClick()
+        Dim frm As AlveZa.AdministrationTableAnnotations = OpenForm(Of AlveZa.AdministrationTableAnnotations)()
+        Item(Of TextBox)(frm, "AnnotationDisplayTB").Text = "Notes"
+        Item(Of ListView)(frm, "SourceDisplayColumnsLV").Items(2).Checked = True
+        Item(Of Button)(frm, "SaveBtn").PerformClick()
+
+        Dim dr As DataRow = Saved(AlveZa.Files.TABLEANNOTATIONS).Tables("ANNOTATION").Rows(0)
+        Assert.Equal({"Notes", "Model;FillVolume"}, {dr("Display"), dr("SourceDisplayColumns")})
+    End Sub
+
+    <Fact>
+    Public Sub CycleStartIdentityIsSaved()
+        Dim editor As Form = Open("AdministrationCycle")
+        Item(Of ListView)(editor, "lvCycle").Items(0).Selected = True
+        Item(Of TextBox)(editor, "txtStartCycleIdentity").Text = "5"
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("5", Saved("Cycle.xml").Tables("CYCLE").Rows(0)("StartCycleIdentity"))
+    End Sub
+
+    <Fact>
+    Public Sub RecipeDisplayIsSaved()
+        Dim editor As Form = Open("AdministrationRecipe")
+        Item(Of ListView)(editor, "lvRecipe").Items(0).Selected = True
+        Item(Of TextBox)(editor, "txtDisplay").Text = "Model List"
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("Model List", Saved("Recipe.xml").Tables("RECIPE").Rows(0)("Display"))
+    End Sub
+
+    ''' <summary>
+    ''' From Scratch opens the generator on the mapping's table; its Accept replaces the mapping's
+    ''' fields with one per table field but the identity column.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneratorFieldsReplaceTheOutputMapping()
+        Dim editor As Form = Open("AdministrationOutputMapping")
+        Item(Of ListView)(editor, "lvOutput").Items(0).Selected = True
+        WithDialog(Sub() Item(Of Button)(OpenForm(Of AlveZa.Tools_OutputGenerator)(), "cmdAccept").PerformClick(),
+                   Sub() Item(Of Button)(editor, "cmdFromScratch").PerformClick())
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal({"Model", "FillVolume"}, Saved("OutputMapping.xml").Tables("Mapping").Rows.Cast(Of DataRow).Select(Function(r) r("Destination").ToString))
+    End Sub
+
+    ''' <summary>
+    ''' Parse Mappings reads the %%placeholders%% of the DOCX template (one split across runs) into
+    ''' the template's mappings.
+    ''' </summary>
+    <Fact>
+    Public Sub MappingsParsedFromTheWordTemplateAreSaved()
+        Dim editor As Form = Open("AdministrationFileTemplate")
+        Item(Of ListView)(editor, "lvTemplates").Items(0).Selected = True
+        Item(Of Button)(editor, "ParseMappingsFromTemplateBtn").PerformClick()
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal({"Serial", "Model"}, Saved("FileTemplate.xml").Tables("TemplateMapping").Rows.Cast(Of DataRow).Select(Function(r) r("DestinationIdentifier").ToString))
+    End Sub
+
+    ''' <summary>
+    ''' A link to the save-only printer opens (Mono has no paper sizes for it) and its copies are
+    ''' saved.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintLinkCopiesAreSaved()
+        Dim editor As Form = Open("AdministrationPrintLink")
+        Item(Of ListView)(editor, "lvPrintLink").Items(0).Selected = True
+        Item(Of NumericUpDown)(editor, "udCopies").Value = 3
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("3", Saved("PrintLink.xml").Tables("PRINTLINK").Rows(0)("COPIES"))
+    End Sub
+
+    ''' <summary>
+    ''' The mapping editor opened from the label designer imports the layout's variables it lacks.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintMappingImportsTheLayoutVariables()
+        Dim layout As Form = Open("AdministrationPrintLayout")
+        Item(Of ToolStripMenuItem)(layout, "mnuPrintMapping").PerformClick()
+        Dim frm As AlveZa.AdministrationPrintMapping = OpenForm(Of AlveZa.AdministrationPrintMapping)()
+        Item(Of ListView)(frm, "lvPrintMappings").Items(0).Selected = True
+        Item(Of ToolStripMenuItem)(frm, "mnuImport").DropDownItems(0).PerformClick()
+        Item(Of Button)(frm, "cmdSave").PerformClick()
+
+        Dim fields = Saved("PrintMapping.xml").Tables("FIELD").Rows.Cast(Of DataRow)
+        Assert.Equal({"Serial", "Model"}, fields.Select(Function(r) r("variable").ToString))
+        Assert.Equal("LITERAL::M-100", fields.Last()("source"))
+    End Sub
+
+    ''' <summary>
+    ''' Edit on a circuit's print link opens the condition dialog; its Add puts the default
+    ''' condition under the link, which the circuit's save writes.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintConditionAddedToACircuitLinkIsSaved()
+        Dim editor As Form = Open("AdministrationCircuit")
+        Item(Of ListView)(editor, "lvCircuit").Items(0).Selected = True
+        Dim cbo As ComboBox = Item(Of ComboBox)(editor, "cboPrintLinks")
+        cbo.SelectedIndex = 0
+        Item(Of Button)(editor, "cmdAddPrintLink").PerformClick()
+        Item(Of ListView)(editor, "lvPrintLink").Items(0).Selected = True
+        WithDialog(Sub()
+                       Dim frm As Form = OpenForm(Of AlveZa.AdministrationPrintCondition)()
+                       Item(Of Button)(frm, "cmdAdd").PerformClick()
+                       frm.Close()
+                   End Sub,
+                   Sub() Item(Of ToolStripMenuItem)(editor, "mnuEdit").PerformClick())
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("LITERAL::1=LITERAL::1,LITERAL::TRUE,LITERAL::FALSE", Saved("Circuit.xml").Tables("PRINTCONDITION").Rows(0)("condition"))
+    End Sub
+
+    ''' <summary>
+    ''' The variable's Type menu checks the type the variable has.
+    ''' </summary>
+    <Fact>
+    Public Sub TypeMenuChecksTheVariablesType()
+        Dim layout As Form = Open("AdministrationPrintLayout")
+        Item(Of ListView)(layout, "lvLayouts").Items(0).Selected = True
+        Item(Of ListView)(layout, "lvVariables").Items(0).Selected = True
+        Item(Of ToolStripMenuItem)(layout, "SerialToolStripMenuItem").PerformClick()
+        Item(Of ContextMenuStrip)(layout, "mnuVariable").Show(layout, Point.Empty)
+        Item(Of ToolStripMenuItem)(layout, "TypeToolStripMenuItem").ShowDropDown()
+
+        Dim types = Item(Of ToolStripMenuItem)(layout, "TypeToolStripMenuItem").DropDownItems.Cast(Of ToolStripMenuItem)
+        Assert.Equal({"Serial"}, types.Where(Function(t) t.Checked).Select(Function(t) t.Text))
+    End Sub
+End Class
