@@ -343,6 +343,7 @@ Partial Public Class ControlHandler
 
         AddEditEvents(frmMasterForm)
         AddHandler frmMasterForm.KeyDown, AddressOf ProcessKeyDown
+        AddHandler frmMainScreen.getInstance.KeyDown, AddressOf ControlHandler_KeyDown
         AddHandler frmMasterForm.KeyUp, AddressOf ProcessKeyUp
         For Each con As DisplayObject In ManagedControls.Values
             AddEditEvents(con)

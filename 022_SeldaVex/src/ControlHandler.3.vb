@@ -20,6 +20,7 @@ Partial Public Class ControlHandler
     Private Sub SetToUnEdit()
         RemoveEditEvents(Me.frmMasterForm)
         RemoveHandler frmMasterForm.KeyDown, AddressOf ProcessKeyDown
+        RemoveHandler frmMainScreen.getInstance.KeyDown, AddressOf ControlHandler_KeyDown
         RemoveHandler frmMasterForm.KeyUp, AddressOf ProcessKeyUp
 
         For Each objDispObj As DisplayObject In ManagedControls.Values

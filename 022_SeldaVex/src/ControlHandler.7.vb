@@ -276,7 +276,7 @@ Partial Public Class ControlHandler
     ''' </summary>
     Public Async Sub Me_CopyDataControl(ctlState As DisplayObject)
 
-        ePasteStyle = PasteStyle.Cut
+        ePasteStyle = PasteStyle.Copy
         'Erase the pointer to the clipboard
         Clipboard.Clear()
         ' CopyTable is cleared so a new copy replaces the old rows instead of merging into them.
@@ -325,7 +325,7 @@ Partial Public Class ControlHandler
 
         'Erase the pointer to the clipboard
         Clipboard.Clear()
-        ePasteStyle = PasteStyle.Copy
+        ePasteStyle = PasteStyle.Cut
         CopyTable.Clear()
 
         'Fill the Datatable with all of the other controls

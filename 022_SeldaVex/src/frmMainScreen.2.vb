@@ -653,6 +653,7 @@ Partial Public Class frmMainScreen
                       End Sub)
             Return
         End If
+        ToggleEdit(Not ControlHandler.EditMode, caller)
     End Sub
 
     Public Sub ToggleEdit()

@@ -624,7 +624,9 @@ Partial Public Class frmMainScreen
             ' need to turn off and on edit mode to refresh controls from server
             ' need to screencapture screen back to default view
 
-            ControlHandler.EditMode = ControlHandler.EditMode
+            Dim editing As Boolean = ControlHandler.EditMode
+            ControlHandler.EditMode = False
+            ControlHandler.EditMode = editing
 
             _isLoadingScreen = False
 

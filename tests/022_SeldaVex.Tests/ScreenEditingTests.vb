@@ -1,0 +1,180 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Screen editing in the running HMI: the Config and Form Editor menus and ControlHandler's editing jobs
+''' on labels each test puts on the screen. The main screen and the engine stand-in are the ones
+''' StartPathTests starts (one per process).
+''' </summary>
+Public Class ScreenEditingTests
+
+    Private Shared Function Shared_(Of T)(name As String) As T
+        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
+        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
+    End Function
+
+    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
+        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
+    End Function
+
+    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
+        Get
+            MainScreen()
+            Return SeldaVex.ControlHandler.GetInstance()
+        End Get
+    End Property
+
+    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    Private Shared Sub Click(menuItem As String)
+        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
+    End Sub
+
+    ''' <summary>Answers each input box or message with OK (with the text given, if any) while the test runs.</summary>
+    Private Shared Function AnswerInputBoxes(Optional text As String = Nothing) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso o.Modal)
+                                If f Is Nothing Then Return
+                                Dim box = f.Controls.OfType(Of TextBox).FirstOrDefault()
+                                If box IsNot Nothing AndAlso text IsNot Nothing Then box.Text = text
+                                f.DialogResult = DialogResult.OK
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    ''' <summary>Puts labels on the main screen (x,y,width,height each), selected, the last one leading.</summary>
+    Private Shared Function MadeLabels(ParamArray bounds As Rectangle()) As SeldaVex.DisplayObject()
+        Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim table As DataTable = SeldaVex.BeltadorLabel.CreationFields()
+        table.Rows.Clear()
+        For i As Integer = 0 To bounds.Length - 1
+            table.Rows.Add("BeltadorLabel", $"lblMade{i}_{key}", "doMainScreen", bounds(i).X, bounds(i).Y, 0, bounds(i).Width, bounds(i).Height, True,
+                           Color.White.ToArgb, Color.Black.ToArgb, False, i Mod 3, "", $"Made {i} {key}", "Arial", 0, 10 + i, 32, "BeltadorLabel", False)
+        Next
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        ' A click on the screen's background clears the selection first.
+        Handler.ProcessMouseClick(Handler.MasterForm.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Handler.LoadScreenFromDataSet(ds, False, True, False)
+        Return Enumerable.Range(0, bounds.Length).Select(Function(i) Handler.GetDisplayObject($"lblMade{i}_{key}")).ToArray()
+    End Function
+
+    Private Shared Function EngineScreenFile() As String
+        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Shared_(Of Integer)("Port")}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        Return File.ReadAllText(Path.Combine(XDocument.Parse(answer).Descendants("ObjectData").First().Value, "SCREEN.xml"))
+    End Function
+
+    <Fact>
+    Public Sub EditMode_CtrlS_SavesTheScreenToTheEngine_AndLoadMainScreenReloadsIt()
+        If Not Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        Assert.True(WaitFor(Function() Handler.EditMode, 5), "Config > Edit Mode did not enter edit mode.")
+        Dim made = MadeLabels(New Rectangle(500, 300, 120, 40))(0)
+        Dim name As String = made.Name
+        made.Location = New Point(530, 310)
+
+        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Assert.True(WaitFor(Function() EngineScreenFile().Contains(name), 10), "SCREEN.xml in the engine's folder lacks the new label.")
+        Assert.False(Handler.EditMode)
+
+        Handler.Remove(made)
+        Click("LoadMainScreenToolStripMenuItem")
+        Assert.True(WaitFor(Function() Handler.GetDisplayObject(name) IsNot Nothing, 10))
+        Assert.Equal(New Point(530, 310), Handler.GetDisplayObject(name).Location)
+    End Sub
+
+    <Fact>
+    Public Sub FitToGrid_SnapsTheControls_AndUndoRestoresThem()
+        Dim made = MadeLabels(New Rectangle(53, 300, 47, 17))(0)
+        Click("FitToGridToolStripMenuItem")
+        Dim name As String = made.Name
+        Assert.True(WaitFor(Function() Handler.GetDisplayObject(name).Height = 20, 10))
+        Assert.Equal(40, Handler.GetDisplayObject(name).Width)
+
+        Dim undo = CType(GetType(SeldaVex.frmMainScreen).GetProperty("UndoToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
+        undo.ShowDropDown()
+        Dim before = undo.DropDownItems.Cast(Of ToolStripItem).Last(Function(i) i.Text = "FitControlsToGrid")
+        before.PerformClick()
+        undo.HideDropDown()
+        Assert.True(WaitFor(Function() Handler.GetDisplayObject(name)?.Height = 17, 10))
+    End Sub
+
+    <Fact>
+    Public Sub AlignSizeAndSpaceEvenly_FollowTheLeader()
+        Dim made = MadeLabels(New Rectangle(100, 400, 60, 30), New Rectangle(140, 450, 80, 40), New Rectangle(120, 600, 100, 50))
+        Click("LeftToolStripMenuItem")
+        Assert.All(made, Sub(d) Assert.Equal(120, d.Left))
+        Click("BothToolStripMenuItem1")
+        Assert.All(made, Sub(d) Assert.Equal(New Size(100, 50), d.Size))
+        Using AnswerInputBoxes()
+            Click("VerticalToolStripMenuItem1")
+        End Using
+        Dim gaps = made.OrderBy(Function(d) d.Top).Zip(made.OrderBy(Function(d) d.Top).Skip(1), Function(a, b) b.Top - a.Bottom).ToArray()
+        Assert.Equal(gaps(0), gaps(1))
+    End Sub
+
+    <Fact>
+    Public Sub PropagateAllOptions_CopiesTheLeadersStyle()
+        Dim made = MadeLabels(New Rectangle(100, 300, 60, 30), New Rectangle(200, 300, 80, 40))
+        made(1).BackgroundColor = Color.Orange
+        made(1).Alignment = ContentAlignment.BottomRight
+        Click("PropogateAllOptionsToolStripMenuItem")
+        Assert.Equal(Color.Orange.ToArgb, made(0).BackgroundColor.ToArgb)
+        Assert.Equal(made(1).DisplayBorderStyle, made(0).DisplayBorderStyle)
+        Assert.Equal(made(1).TextFont.Size, made(0).TextFont.Size)
+        Assert.Equal(ContentAlignment.BottomRight, made(0).Alignment)
+        Assert.Equal(New Size(80, 40), made(0).Size)
+    End Sub
+
+    <Fact>
+    Public Sub ScaleByFactor_AndRemoveAllBorders()
+        Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
+        Dim name As String = made.Name
+        Using AnswerInputBoxes("2")
+            Click("ByFactorToolStripMenuItem")
+            Assert.True(WaitFor(Function() Handler.GetDisplayObject(name)?.Width = 120, 10))
+            ' Removing the borders applies the flat look, and tells when its font is missing.
+            Click("RemoveAllBordersToolStripMenuItem")
+        End Using
+        Assert.Equal(BorderStyle.None, Handler.GetDisplayObject(name).DisplayBorderStyle)
+    End Sub
+
+    <Fact>
+    Public Sub FindReplace_ChangesTheBaseText()
+        Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
+        Dim name As String = made.Name
+        Dim text As String = CType(made, SeldaVex.BeltadorLabel).BaseText
+        Handler.FindReplace(text, "Replaced " & name)
+        Assert.True(WaitFor(Function() CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorLabel)?.BaseText = "Replaced " & name, 10))
+    End Sub
+
+    <Fact>
+    Public Sub CopyPasteDelete_AndArrowKeys_EditTheSelection()
+        Dim made = MadeLabels(New Rectangle(300, 500, 60, 30))(0)
+        Dim count As Integer = Handler.MasterForm.DisplayControls.Count
+        Handler.Me_CopyDataControl(made)
+        Handler.Me_PasteDataControl(Handler.MasterForm)
+        Assert.True(WaitFor(Function() Handler.MasterForm.DisplayControls.Count = count + 1, 5))
+        Assert.Same(made, Handler.GetDisplayObject(made.Name))
+
+        ' In edit mode a click selects the control, and arrow keys on the main window move it by the grid.
+        If Not Handler.EditMode Then Handler.EditMode = True
+        Handler.ProcessMouseClick(made.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Right)})
+        Handler.EditMode = False
+        Assert.Equal(300 + Handler.GridSize, made.Left)
+
+        Handler.Me_DeleteControl(made)
+        Assert.Null(Handler.GetDisplayObject(made.Name))
+    End Sub
+
+End Class
