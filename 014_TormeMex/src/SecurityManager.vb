@@ -293,7 +293,7 @@ Public Class SecurityManager
 
                                                        Try
                                                            Using wClient As New WebClient()
-                                                               Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(wClient.OpenRead(remoteServerLogStatus))
+                                                               Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(wClient.DownloadString(remoteServerLogStatus)))
                                                                Dim d As New DataSet()
                                                                d.ReadXml(xml)
                                                            End Using
@@ -313,7 +313,7 @@ Public Class SecurityManager
         Try
 
             Using wClient As New WebClient()
-                Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(wClient.OpenRead(remV))
+                Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(wClient.DownloadString(remV)))
                 Dim d As New DataSet()
                 d.ReadXml(xml)
                 If CInt(d.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(d.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then
@@ -856,7 +856,7 @@ Public Class SecurityManager
             remV = "http://" & sRemoteHost & ":" & iRemotePort & "/Status?Type=DASHBOARD&AssemblyVersion=" & VersionString()
             Try
                 Using wClient As New WebClient()
-                    Dim xml As XmlReader = XmlReader.Create(wClient.OpenRead(remV))
+                    Dim xml As XmlReader = XmlReader.Create(New StringReader(wClient.DownloadString(remV)))
                     Dim d As New DataSet()
                     d.ReadXml(xml)
                     If CInt(d.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(d.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then

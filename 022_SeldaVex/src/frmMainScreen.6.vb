@@ -53,16 +53,10 @@ Partial Public Class frmMainScreen
             ' A single visible recipe opens directly and skips the selector. Zero or several fall
             ' through to the branches below.
             If Recipes.Count = 1 Then
-                'Load Recipe
-                Dim RecipeForm As New BelvaZa.Recipe
-                ' The sniffer repository always comes from the localhost:19336 handler instance,
-                ' whatever the host and port fields hold.
-                RecipeForm.SnifferRepo = DSEConnectionHandler.getInstance("localhost", 19336).SnifferTestsRepo
-                RecipeForm.StartPosition = FormStartPosition.CenterScreen
-                ' When the recipe form closes, the main screen is repainted.
-                AddHandler RecipeForm.FormClosed, AddressOf KillArtifacts
+                'Load Recipe (in RecipeSelected: a method that names the recipe form's type is not compiled under
+                ' Mono, where its WPF host does not load, so this one must not name it)
                 Try
-                    RecipeForm.DisplayForm(If(host = "", "localhost", host), If(port = "", "19336", port), Recipes.Item(0).Name, TormeMex.SecurityManager.getInstance.LoggedInUserName)
+                    RecipeSelected(Recipes.Item(0).Name)
                 Catch ex As Exception
                     Dim MD As New BeltadorMessaging.MessageDisplay($"Failed to Open Recipe Form: {ex.Message}", $"{ex.StackTrace}", BeltadorMessaging.Theme.Themes.Error, ButtonType.Okay)
                 End Try
@@ -93,8 +87,11 @@ Partial Public Class frmMainScreen
     Private Function RecipeSelected(name As String)
         'Load Recipe
         Dim RecipeForm As New BelvaZa.Recipe
+        ' The sniffer repository always comes from the localhost:19336 handler instance,
+        ' whatever the host and port fields hold.
         RecipeForm.SnifferRepo = DSEConnectionHandler.getInstance("localhost", 19336).SnifferTestsRepo
         RecipeForm.StartPosition = FormStartPosition.CenterScreen
+        ' When the recipe form closes, the main screen is repainted.
         AddHandler RecipeForm.FormClosed, AddressOf KillArtifacts
         RecipeForm.DisplayForm(If(host = "", "localhost", host), If(port = "", "19336", port), name, TormeMex.SecurityManager.getInstance.LoggedInUserName)
     End Function

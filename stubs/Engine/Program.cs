@@ -23,7 +23,8 @@ using System.Xml.Linq;
 using AlveZa;
 using AlveZa.Components.Tags;
 
-[assembly: System.Reflection.AssemblyVersion("3.0.0.0")]
+// The security client (014) talks HTTP to engines of build 5 and later (build 4 and earlier: TLS on a raw socket).
+[assembly: System.Reflection.AssemblyVersion("3.0.5.0")]
 
 namespace EngineStandIn
 {
@@ -62,6 +63,8 @@ namespace EngineStandIn
         private readonly object sync = new object();
         private TagList tags = new TagList();
         private bool capturing, recording;
+        // Security sessions: key -> user name ("" for a session that names no user).
+        private readonly Dictionary<string, string> sessions = new Dictionary<string, string>();
         private static readonly HashSet<string> Acknowledged = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         { "RunThisModel", "StartCycle", "ResetAllCycles", "Restart", "TOGGLEVISIBILITY",
           "CancelDSUpdateTimer", "ApplyDSVersionUpdate", "RequestTableAnnotationRun", "UpdatePendingScanItem" };
@@ -368,6 +371,53 @@ namespace EngineStandIn
                 case "GETCACHEFAILURESTATUS":
                     // No re-transmission cache here: no frames waiting and no failures.
                     return One("FPS:0");
+                case "SECURITYSTARTSESSION":
+                    {
+                        // The password comes encrypted (014's SecurityManager.Encrypt) and is checked against the
+                        // user's salted hash; a non-persistent session names no user (the client checks the password).
+                        string key = Guid.NewGuid().ToString();
+                        if (!"True".Equals(Arg("NONPERSISTENT"), StringComparison.OrdinalIgnoreCase))
+                        {
+                            DataRow user = SecurityUser(ReadDataSet("Security.xml"), Arg("USERNAME"));
+                            string password = TormeMex.SecurityManager.Decrypt((Arg("PASSWORD") ?? "").Replace(' ', '+'));
+                            if (user == null || TormeMex.modSecurity.HashAndSalt(password, user["salt"].ToString()) != user["hash"].ToString())
+                                return One("The username or password are incorrect.");
+                        }
+                        sessions[key] = Arg("USERNAME") ?? "";
+                        return One("VALID:" + key);
+                    }
+                case "SECURITYUSERREQUEST":
+                    {
+                        if (!sessions.ContainsKey(Arg("SESSIONKEY") ?? "")) return Fail($"Security session '{Arg("SESSIONKEY")}' is not valid.");
+                        var security = ReadDataSet("Security.xml");
+                        DataRow user = SecurityUser(security, Arg("USERNAME"));
+                        // Every permission named in the file is known; the user's and its groups' grants allow it.
+                        var levels = new TormeMex.PermissionLevels();
+                        var groups = security.Tables["Security_Groups"].AsEnumerable().Where(g => user != null && g["username"].ToString().Equals(user["username"].ToString(), StringComparison.OrdinalIgnoreCase)).Select(g => g["groupname"].ToString()).ToList();
+                        foreach (DataRow p in security.Tables["Permissions"].Rows)
+                            levels.UpdatePermission(p["permissions_string"].ToString(), false);
+                        foreach (DataRow p in security.Tables["Permissions"].Rows)
+                            if (user != null && (Field(p, "username").Equals(user["username"].ToString(), StringComparison.OrdinalIgnoreCase) || groups.Contains(Field(p, "groupname"))))
+                                levels.UpdatePermission(p["permissions_string"].ToString(), true);
+                        if (user == null) return One(ToBase64(new TormeMex.BeltadorUser("NotAUser", "", "", false, levels)), typeof(TormeMex.BeltadorUser).FullName);
+                        levels.UpdatePermission("JustLogin", true);
+                        levels.UpdatePermission("CanStartRemoteSecuritySession", true);
+                        return One(ToBase64(new TormeMex.BeltadorUser(user, levels)), typeof(TormeMex.BeltadorUser).FullName);
+                    }
+                case "SECURITYPERMISSIONNOTFOUND":
+                    {
+                        // A permission asked for that the file does not name yet joins it, allowed to no one.
+                        var security = ReadDataSet("Security.xml");
+                        var permissions = security.Tables["Permissions"];
+                        if (!permissions.AsEnumerable().Any(p => p["permissions_string"].ToString() == Arg("PERMISSION")))
+                        {
+                            DataRow row = permissions.NewRow();
+                            row["permissions_string"] = Arg("PERMISSION");
+                            permissions.Rows.Add(row);
+                            security.WriteXml(Resolve("Security.xml"));
+                        }
+                        return One($"Permission '{Arg("PERMISSION")}' Registered.");
+                    }
                 case "WORKORDER":
                     {
                         string dir = Resolve("WorkOrders");
@@ -430,6 +480,11 @@ namespace EngineStandIn
             ds.ReadXml(Resolve(name));
             return ds;
         }
+
+        private static string Field(DataRow row, string column) => row.Table.Columns.Contains(column) ? row[column].ToString() : "";
+
+        private static DataRow SecurityUser(DataSet security, string name) =>
+            security.Tables["Security_Users"].AsEnumerable().FirstOrDefault(u => u["username"].ToString().Equals(name ?? "", StringComparison.OrdinalIgnoreCase));
 
         private void LoadTags()
         {

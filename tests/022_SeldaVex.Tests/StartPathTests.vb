@@ -7,8 +7,8 @@ Imports Xunit
 ''' </summary>
 Public Class StartPathTests
 
-    Private Shared ReadOnly EngineLog As New Tee(Console.Out)
-    Private Shared ReadOnly Port As Integer = StartEngine()
+    Friend Shared ReadOnly EngineLog As New Tee(Console.Out)
+    Friend Shared ReadOnly Port As Integer = StartEngine()
     Private Shared main As SeldaVex.frmMainScreen
 
     Private Shared Function StartEngine() As Integer
@@ -25,7 +25,7 @@ Public Class StartPathTests
     End Function
 
     ''' <summary>The main screen, started once as the program starts it, with an administrator logged in.</summary>
-    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
+    Friend Shared Function MainScreen() As SeldaVex.frmMainScreen
         If main Is Nothing Then
             Dim folder As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(folder)
@@ -45,7 +45,7 @@ Public Class StartPathTests
         Return main
     End Function
 
-    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
+    Friend Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
         Dim deadline As Date = Now.AddSeconds(seconds)
         While Not condition() AndAlso Now < deadline
             Application.DoEvents()
@@ -54,16 +54,16 @@ Public Class StartPathTests
         Return condition()
     End Function
 
-    Private Shared Function TextsIn(c As Control) As IEnumerable(Of String)
+    Friend Shared Function TextsIn(c As Control) As IEnumerable(Of String)
         Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(AddressOf TextsIn))
     End Function
 
-    Private Shared Sub Click(menuItem As String)
+    Friend Shared Sub Click(menuItem As String)
         CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
     End Sub
 
     ''' <summary>Once a form of type T shows, answer runs on it.</summary>
-    Private Shared Function WhenShown(Of T As Form)(answer As Action(Of T)) As Timer
+    Friend Shared Function WhenShown(Of T As Form)(answer As Action(Of T)) As Timer
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
                                 Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
@@ -76,7 +76,7 @@ Public Class StartPathTests
         Return tm
     End Function
 
-    Private Shared Function EngineGot(command As String) As Boolean
+    Friend Shared Function EngineGot(command As String) As Boolean
         Return WaitFor(Function() EngineLog.ToString().Contains(command), 10)
     End Function
 
@@ -158,7 +158,7 @@ Public Class StartPathTests
     End Sub
 
 
-    Private Class Tee
+    Friend Class Tee
         Inherits StringWriter
         Private ReadOnly out As TextWriter
         Public Sub New(out As TextWriter)

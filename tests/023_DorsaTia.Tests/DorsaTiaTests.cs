@@ -118,7 +118,7 @@ public class DorsaTiaTests : IDisposable
 
         Assert.True(online.Wait(15000));
         Assert.True(Station.Online);
-        Assert.Equal("3.0.0.0", Station.AssemblyVersion);
+        Assert.Equal("3.0.5.0", Station.AssemblyVersion);
     }
 
     [Fact]

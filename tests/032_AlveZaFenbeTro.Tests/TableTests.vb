@@ -28,7 +28,7 @@ Public Class TableTests
         Assert.Contains(shown, Function(s) s.Contains("it will be created"))
         Assert.Equal(8, ds.Tables("Field").Select("Table_Id=" & cycle("Table_Id")).Length)
         Dim stored As New DataSet
-        stored.ReadXml(Directory.GetFiles(dir).Single(Function(f) Path.GetFileName(f) = "CYCLEDATA.XML"), XmlReadMode.ReadSchema)
+        stored.ReadXml(Directory.GetFiles(dir).Single(Function(f) Path.GetFileName(f) = "CycleData.xml"), XmlReadMode.ReadSchema)
         Assert.Equal({"Cycle_ID"}, stored.Tables("Cycle").PrimaryKey.Select(Function(c) c.ColumnName))
         Assert.Equal(GetType(Boolean), stored.Tables("Cycle").Columns("IsRunThisModel").DataType)
     End Sub

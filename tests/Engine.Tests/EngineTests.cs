@@ -50,7 +50,7 @@ public class EngineTests : IDisposable
     [Fact]
     public void Status_GivesTheEngineVersion()
     {
-        Assert.Equal("3.0.0.0", Functions.GetEngineAssemblyVersionByDataPath($"http://127.0.0.1:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%"));
+        Assert.Equal("3.0.5.0", Functions.GetEngineAssemblyVersionByDataPath($"http://127.0.0.1:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%"));
     }
 
     [Fact]
