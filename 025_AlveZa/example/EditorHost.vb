@@ -60,6 +60,18 @@ Public Class EditorHost
             datasets.Add(New KeyValuePair(Of PropertyInfo, String)(p, sFile))
         Next
 
+        ' The editors shown through their DisplayForm get their datasets there; each writes its file itself.
+        Dim Read = Function(sFile As String) AlveZa.Files.ReadDataSet(sFile, AlveZa.Files.GetSchema(sFile), DataPath)
+        Select Case True
+            Case TypeOf Editor Is AlveZa.AdministrationWatchdog
+                CType(Editor, AlveZa.AdministrationWatchdog).DisplayForm(Read(AlveZa.Files.WATCHDOG), Read(AlveZa.Files.SCANNERCONFIG), Read(AlveZa.Files.TABLE))
+            Case TypeOf Editor Is AlveZa.SystemCollection
+                CType(Editor, AlveZa.SystemCollection).DisplayForm(Read("System.xml"), DataPath, "System.xml", DataPath & "RecipeScreen.xaml")
+            Case TypeOf Editor Is AlveZa.DataDump
+                ' The data dump reads from the engine on this machine at the URL's port.
+                CType(Editor, AlveZa.DataDump).DisplayForm(If(bRemote, New Uri(DataPath).Port, 19336))
+        End Select
+
         ' Each ..._Dataset_Accepted event gets a handler of its own delegate type that calls WriteBack.
         For Each ev As EventInfo In tEditor.GetEvents()
             If Not ev.Name.EndsWith("_Dataset_Accepted") Then Continue For

@@ -144,7 +144,7 @@ Public Class AdministrationGBIPDevice
         End If
     End Sub
 
-    Private Sub ControlChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PortNum.TextChanged, OptionYes.CheckedChanged, Terminator.TextChanged, DataBits.TextChanged, BaudRate.TextChanged, Portbox.SelectedIndexChanged, StopBits.SelectedIndexChanged, HandShake.SelectedIndexChanged, Parity.SelectedIndexChanged
+    Private Sub ControlChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PortNum.TextChanged, OptionYes.CheckedChanged, Terminator.TextChanged, DataBits.TextChanged, BaudRate.TextChanged, Portbox.SelectedIndexChanged, StopBits.SelectedIndexChanged, HandShake.SelectedIndexChanged, Parity.SelectedIndexChanged, DeviceNameBox.SelectedIndexChanged
         If InficonView.SelectedItems.Count = 0 Then Return
         Dim InficonRow As DataRow = InficonView.SelectedItems(0).Tag
         If InficonRow IsNot Nothing And Not formUpdating Then

@@ -18,7 +18,7 @@ Public Class AdministrationRestore
             ' timestamp.
             File.Move($"Config/{fileName}.xml", $"Config/Backup/{fileName}.{Now.ToString("yyyy-MM-dd-HH-mm-ss")}.xml")
             File.Copy($"Config/Backup/{fileExtension}.xml", $"Config/{fileName}.xml")
-            MsgBox($"Set {fileName}.{Now.ToString("yyyy-MM-dd-HH-mm-ss")} as the current file. Previous file has been backed up.")
+            MsgBox($"Set {fileExtension} as the current file. Previous file has been backed up.")
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -65,9 +65,9 @@ Public Class AdministrationRestore
         If FileView.SelectedItems.Count > 0 Then
             Dim files = Directory.GetFiles("Config/Backup/")
             If files IsNot Nothing Then
-                ' Matches names case-insensitively by substring, and takes the second
-                ' dot-separated part as the timestamp.
-                list.AddRange(From file In files Where file.ToLower.Contains(FileView.SelectedItems(0).Text.ToLower) Select time = file.Split(".")(1) Where time IsNot Nothing)
+                ' Matches the whole name before the first dot (Tag is not TagGroup), and takes the
+                ' second dot-separated part as the timestamp.
+                list.AddRange(From file In files Where Path.GetFileName(file).StartsWith(FileView.SelectedItems(0).Text & ".", StringComparison.OrdinalIgnoreCase) Select time = file.Split(".")(1) Where time IsNot Nothing)
             End If
         End If
 

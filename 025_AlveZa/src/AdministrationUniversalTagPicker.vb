@@ -401,7 +401,7 @@ Public Class AdministrationUniversalTagPicker
                 If recipeRows.Length >= 1 Then
                     ' RECIPE_Id links RecipeField rows to their RECIPE row.
                     Dim recipeFields() As DataRow = dsRecipes.Tables("RecipeField").Select("RECIPE_Id=" & recipeRows(0).Item("RECIPE_Id"))
-                    returnValue.AddRange(From drField As DataRow In recipeFields Select sPrefix & drField("Source"))
+                    returnValue.AddRange(From drField As DataRow In recipeFields Select sPrefix & CStr(drField("Source")))
                 End If
             End If
         Next
@@ -426,7 +426,7 @@ Public Class AdministrationUniversalTagPicker
                     ' the source table exists. Otherwise the list stays empty.
                     If tableRow.Length = 1 Then
                         Dim fields() As DataRow = dsTable.Tables("Field").Select("Table_Id=" & tableRow(0).Item("Table_Id"))
-                        returnValue.AddRange(From drField As DataRow In fields Select sPrefix & drField("Name"))
+                        returnValue.AddRange(From drField As DataRow In fields Select sPrefix & CStr(drField("Name")))
                     End If
                 End If
             End If

@@ -120,9 +120,12 @@ Public Class AdministrationWatchdog
     End Sub
 
     Private Sub LoadRules()
+        ' Checking the new items raises ItemChecked where the list already has its handle (Mono).
+        bFormChanging = True
         For Each drRule As DataRow In dsWatchdog.Tables("RULE").Rows
             AddRuleToListView(drRule)
         Next
+        bFormChanging = False
     End Sub
 
     Private Sub AddRuleToListView(drRule As DataRow)

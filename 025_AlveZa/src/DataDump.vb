@@ -5,9 +5,10 @@ Public Class DataDump
         myStation.ListenPort = port
         Me.Text = "Download Data From " & myStation.Display & " (" & myStation.HostToRead & ":" & myStation.ListenPort & ")"
 
-        Threading.ThreadPool.QueueUserWorkItem(Sub() LoadTableInformation())
-
+        ' Shown first: the loader's BeginInvoke needs the window handle.
         MyBase.Show()
+
+        Threading.ThreadPool.QueueUserWorkItem(Sub() LoadTableInformation())
     End Sub
 
 #Region " Station Wrapper Class "

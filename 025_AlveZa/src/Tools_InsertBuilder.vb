@@ -53,14 +53,21 @@ Public Class Tools_InsertBuilder
     'Cursor control
     Private Sub txtText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtText.LostFocus
         ' Keeps the insertion point visible while the tag list has focus.
-        CreateCaret(txtText.Handle, Nothing, 1, 13) 'Create new caret
-        SetCaretPos(CaratPos.X, CaratPos.Y) 'change position of caret from insertion point needed to End of Line needed
-        ShowCaret(txtText.Handle) 'Display caret 
+        Try
+            CreateCaret(txtText.Handle, Nothing, 1, 13) 'Create new caret
+            SetCaretPos(CaratPos.X, CaratPos.Y) 'change position of caret from insertion point needed to End of Line needed
+            ShowCaret(txtText.Handle) 'Display caret 
+        Catch ex As TypeLoadException
+            ' No user32 caret calls (Mono on Linux: DllNotFound/EntryPointNotFound): no caret without focus.
+        End Try
     End Sub
 
     Private Sub txtText_MouseCaptureChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtText.MouseCaptureChanged
         ' Only mouse capture changes record the caret position, not key presses.
-        GetCaretPos(CaratPos)
+        Try
+            GetCaretPos(CaratPos)
+        Catch ex As TypeLoadException
+        End Try
     End Sub
 
     Private Sub cmdAccept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAccept.Click

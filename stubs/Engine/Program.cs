@@ -290,6 +290,21 @@ namespace EngineStandIn
                         var result = new DataSet();
                         result.Tables.Add(table.Clone());
                         foreach (DataRow r in rows) result.Tables[0].ImportRow(r);
+                        string format = Arg("RETURNFORMAT");
+                        if (format != null)
+                        {
+                            // An export (the data dump) comes back as a file: the rows as CSV under a line of column names,
+                            // or as XML with its schema.
+                            string tmp = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
+                            if (format.Equals("CSV", StringComparison.OrdinalIgnoreCase))
+                                File.WriteAllLines(tmp, new[] { string.Join(",", result.Tables[0].Columns.Cast<DataColumn>().Select(c => Csv(c.ColumnName))) }
+                                    .Concat(result.Tables[0].AsEnumerable().Select(r => string.Join(",", r.ItemArray.Select(Csv)))));
+                            else
+                                result.WriteXml(tmp, XmlWriteMode.WriteSchema);
+                            var export = new BeltaDorFile(tmp) { Name = result.Tables[0].TableName + "." + format.ToLowerInvariant() };
+                            File.Delete(tmp);
+                            return One(ToBase64(export), typeof(BeltaDorFile).FullName);
+                        }
                         return new List<Answer> { new Answer(ToBase64(result, true), "System.DataSet") { Compressed = true } };
                     }
                 case "GETROWCOUNT":
@@ -531,6 +546,12 @@ namespace EngineStandIn
         {
             table.AcceptChanges();
             table.DataSet.WriteXml(TableFile(definition, table.TableName));
+        }
+
+        private static string Csv(object value)
+        {
+            string s = Convert.ToString(value);
+            return s.IndexOfAny(new[] { ',', '"', '\r', '\n' }) < 0 ? s : "\"" + s.Replace("\"", "\"\"") + "\"";
         }
 
         private static string Cell(DataRow row, string key)

@@ -268,7 +268,7 @@ Public Class EditorsGroupBTests
     Public Sub CalibrationToolsImportedAddedAndEditedAreSaved()
         Open("AdministrationCalibration")
         Dim menu As MenuStrip = Part(Of MenuStrip)(editor, "MenuStrip1")
-        CType(menu.Items("ImportToolsToolStripMenuItem"), ToolStripMenuItem).DropDownItems(0).PerformClick()
+        CType(menu.Items("ImportToolsToolStripMenuItem"), ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = "Tools").PerformClick()
         menu.Items("AddNewToolToolStripMenuItem").PerformClick()
         Part(Of ComboBox)(editor, "FlowUnitCombo").SelectedItem = "Liters"
         Part(Of TextBox)(editor, "ToolDescription").Text = "Rinse Nozzle"
