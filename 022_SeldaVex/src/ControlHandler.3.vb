@@ -255,6 +255,8 @@ Partial Public Class ControlHandler
 
 
     Public Sub ProcessMouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+        ' A reload (undo, paste) can take the focused control away; a click gives the keys back to this screen.
+        If Not frmMasterForm.ContainsFocus Then frmMasterForm.Focus()
 
         Dim disobj As DisplayObject = GetParentDisplayObject(DirectCast(sender, Control))
         Dim disobj2 As DisplayObject

@@ -256,14 +256,7 @@ Partial Public Class ControlHandler
 
                 End If
 
-            Case Keys.S
-                If My.Computer.Keyboard.CtrlKeyDown Then
-                    ' Ctrl+S writes the whole screen dataset as XML under the current screen's
-                    ' name.
-                    Dim dsScreenData = Await ControlHandler.GetInstance.GenerateScreenDataSet
-                    FileHandler.getInstance.WriteFile(frmMainScreen.getInstance.CurrentScreen, dsScreenData.GetXml)
-
-                End If
+            ' Ctrl+S is the main window's SaveScreen (Form1_KeyDown), on the same KeyDown.
 
         End Select
 

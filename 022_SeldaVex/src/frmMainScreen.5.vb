@@ -76,9 +76,12 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
         If Me.ControlHandler.EditMode Then
             If (Now - lastCmdKey).TotalMilliseconds > 16 Then
                 If msg.Msg.Equals(&H100) OrElse msg.Msg.Equals(&H104) Then
+                    ' Arrows would move the focus before any KeyDown, so the main window's KeyDown gets them here.
+                    If e.KeyCode >= Keys.Left AndAlso e.KeyCode <= Keys.Down Then OnKeyDown(New KeyEventArgs(keyData))
                     Me.ControlHandler.ProcessKeyDown(Me, e)
                     lastCmdKey = Now
-                    Return ret
+                    ' A key ProcessKeyDown took (arrows, Ctrl+Z) goes no further, so it acts once.
+                    Return ret OrElse e.Handled
                 ElseIf msg.Msg.Equals(&H101) Then
                     Me.ControlHandler.ProcessKeyUp(Me, e)
                 End If

@@ -848,7 +848,7 @@ Public Class AdministrationIDLookups
 
     ''' <summary>
     ''' Does nothing when the XML matches the snapshot. An HTTP path sends the dataset to the engine
-    ''' server. Any other path writes IdLookups.xml with a backup.
+    ''' server. Any other path writes IDLookups.xml with a backup.
     ''' </summary>
     Private Sub SaveData()
         If dsIDLookups.GetXml <> dsIDLookups_Original.GetXml Then
@@ -894,7 +894,7 @@ Public Class AdministrationIDLookups
                     ' On failure the method exits before the snapshot is updated, so closing the
                     ' form still asks to save.
                     AlveZa.Global.Functions.WriteDatasetWithBackup(sDataPath,
-                                                            "IdLookups.xml",
+                                                            Files.IDLOOKUPS,
                                                             dsIDLookups,
                                                             dsIDLookups_Original)
                 Catch ex As Exception

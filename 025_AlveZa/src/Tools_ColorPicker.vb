@@ -90,6 +90,7 @@ Public Class Tools_ColorPicker
     Private Sub SetDisplay()
 
         'Set the default foreground/background color
+        colBeltadorLookupColors.Clear()
         For I As Integer = 0 To dsColors.Tables("LookupColor").Rows.Count - 1
             colBeltadorLookupColors.Add(New LookupColor(dsColors.Tables("LookupColor").Rows(I)))
         Next

@@ -190,7 +190,7 @@ Public Class EditorsGroupBTests
         Assert.Equal(CInt(CytaLio.PLC.PLC_Type.LOGIX).ToString, dr("PLCType").ToString)
     End Sub
 
-    Private Shared Function GetAll(ByVal c As Control) As IEnumerable(Of Control)
+    Friend Shared Function GetAll(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(GetAll(x)))
     End Function
 
@@ -243,7 +243,7 @@ Public Class EditorsGroupBTests
     End Sub
 
     ''' <summary>Raises a control's event as its input would (OnMouseDoubleClick, OnKeyUp...).</summary>
-    Private Shared Sub Raise(ByVal c As Control, ByVal sMethod As String, ByVal e As EventArgs)
+    Friend Shared Sub Raise(ByVal c As Control, ByVal sMethod As String, ByVal e As EventArgs)
         GetType(Control).GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {e})
     End Sub
 

@@ -10,7 +10,7 @@ Imports Xunit
 Public Class EditorsGroupCTests
     Private Shared ReadOnly Config As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config")
 
-    Private Shared Function NewFolder() As String
+    Friend Shared Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "025c_" & Guid.NewGuid.ToString("N"), "Config")
         For Each sFile As String In Directory.GetFiles(Config, "*", SearchOption.AllDirectories)
             Dim sCopy As String = Path.Combine(folder, sFile.Substring(Config.Length + 1))
@@ -20,17 +20,17 @@ Public Class EditorsGroupCTests
         Return folder
     End Function
 
-    Private Shared Function Open(ByVal sEditor As String, ByVal sPath As String) As Form
+    Friend Shared Function Open(ByVal sEditor As String, ByVal sPath As String) As Form
         Dim editor As Form = New AdministrationExample.EditorHost(sEditor, sPath).Editor
         editor.Show()
         Return editor
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal sName As String) As T
+    Friend Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal sName As String) As T
         Return CType(parent.Controls.Find(sName, True)(0), T)
     End Function
 
-    Private Shared Function Member(ByVal target As Object, ByVal sName As String) As Object
+    Friend Shared Function Member(ByVal target As Object, ByVal sName As String) As Object
         Return target.GetType.GetField(sName, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).GetValue(target)
     End Function
 
@@ -43,7 +43,7 @@ Public Class EditorsGroupCTests
     ''' Acts on the next modal window (a message box, a file dialog or a picker) once it shows, while
     ''' the code that opened it waits.
     ''' </summary>
-    Private Shared Sub WhenShown(ByVal isIt As Func(Of Form, Boolean), ByVal act As Action(Of Form))
+    Friend Shared Sub WhenShown(ByVal isIt As Func(Of Form, Boolean), ByVal act As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso isIt(f))
@@ -55,12 +55,12 @@ Public Class EditorsGroupCTests
     End Sub
 
     ''' <summary>Presses the button of the next message box whose text is sButton (Yes, OK...).</summary>
-    Private Shared Sub Answer(ByVal sButton As String)
+    Friend Shared Sub Answer(ByVal sButton As String)
         WhenShown(Function(f) f.GetType.Name = "MessageBoxForm",
                   Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick())
     End Sub
 
-    Private Shared Function ReadXml(ByVal sFile As String) As DataSet
+    Friend Shared Function ReadXml(ByVal sFile As String) As DataSet
         Dim ds As New DataSet
         ds.ReadXml(sFile)
         Return ds

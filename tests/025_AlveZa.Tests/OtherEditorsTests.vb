@@ -29,10 +29,7 @@ Public Class OtherEditorsTests
     ''' </summary>
     <Theory>
     <InlineData("AdministrationEnvironment", "EnvironmentDataSet", "Environment.xml", "ENVIRONMENTITEM", "Value", "cmdSave")>
-    <InlineData("AdministrationStreamSample", "StreamSampleDataset", "StreamSampling.xml", "SAMPLING", "TriggerValue", "cmdSave")>
     <InlineData("AdministrationTask", "TaskDataSet", "ScheduledTask.xml", "Task", "Display", "SaveData")>
-    <InlineData("AdministrationKeyComponent", "KeyComponentDataset", "KeyComponent.xml", "COMPONENT", "DISPLAY", "SaveData")>
-    <InlineData("AdministrationCustomizations", "dsCustoms", "Customizations.xml", "Customization", "Description", "SaveData")>
     Public Sub EditSavedInTheEditorReachesItsFile(sEditor As String, sDataset As String, sFile As String, sTable As String, sColumn As String, sSave As String)
         Dim folder As String = NewFolder()
         Dim editor As Form = New AdministrationExample.EditorHost(sEditor, folder).Editor

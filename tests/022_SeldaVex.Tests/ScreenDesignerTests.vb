@@ -1,0 +1,139 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The edit keys as the main window takes them, and the Form Editor's designers on the running main screen
+''' (the one StartPathTests starts).
+''' </summary>
+Public Class ScreenDesignerTests
+
+    Private Shared Function Shared_(Of T)(name As String) As T
+        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
+        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
+    End Function
+
+    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
+        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
+    End Function
+
+    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
+        Get
+            MainScreen()
+            Return SeldaVex.ControlHandler.GetInstance()
+        End Get
+    End Property
+
+    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Double) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    Private Shared Sub Click(menuItem As String)
+        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
+    End Sub
+
+    Private Shared Function Shown(Of T As Form)() As T
+        Dim f As T = Nothing
+        WaitFor(Function()
+                    f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                    Return f IsNot Nothing
+                End Function, 5)
+        Return f
+    End Function
+
+    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Function Added(Of T As SeldaVex.DisplayObject)(before As IEnumerable(Of Control)) As T()
+        Return Handler.MasterForm.DisplayControls.OfType(Of T).Except(before.OfType(Of T)).ToArray()
+    End Function
+
+    ''' <summary>A label of the main screen, selected, in edit mode.</summary>
+    Private Shared Function SelectedLabel() As SeldaVex.DisplayObject
+        If Not Handler.EditMode Then Handler.EditMode = True
+        Dim table As DataTable = SeldaVex.BeltadorLabel.CreationFields()
+        Dim name As String = "lblKeys_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name
+        table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("x") = 400
+        table.Rows(0)("y") = 300
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        Handler.ProcessMouseClick(Handler.MasterForm.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        Handler.LoadScreenFromDataSet(ds, False, True, False)
+        Return Handler.GetDisplayObject(name)
+    End Function
+
+    <Fact>
+    Public Sub EditKeys_ArrowsMoveTheSelection_AndCtrlSSavesOnce()
+        Dim made = SelectedLabel()
+        ' An arrow reaches the main window as a command key; taken there, it moves the selection and not the focus.
+        Dim msg = Message.Create(MainScreen().Handle, &H100, New IntPtr(Keys.Right), IntPtr.Zero)
+        Dim args As Object() = {msg, Keys.Right}
+        Assert.True(CBool(GetType(SeldaVex.frmMainScreen).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), args)))
+        Assert.Equal(400 + Handler.GridSize, made.Left)
+
+        Dim log As IO.StringWriter = Shared_(Of IO.StringWriter)("EngineLog")
+        Dim saves = Function() (log.ToString().Length - log.ToString().Replace("File 'SCREEN.xml' Saved.", "").Length) \ "File 'SCREEN.xml' Saved.".Length
+        Dim before As Integer = saves()
+        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Assert.True(WaitFor(Function() saves() > before, 10))
+        WaitFor(Function() False, 1)
+        Assert.Equal(before + 1, saves())
+    End Sub
+
+    <Fact>
+    Public Sub InputAndOutputDesigners_CreateMultistateControlsForTheTags()
+        If Not Handler.EditMode Then Handler.EditMode = True
+        Dim before = Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
+        Click("CreateInputControlsToolStripMenuItem")
+        Dim input = Shown(Of SeldaVex.InputMultistateDesigner)()
+        Find(Of NumericUpDown)(input, "InputLengthUD").Value = 1
+        Find(Of ListView)(input, "lvReadTags").Items(0).SubItems(1).Text = "TAGGROUP::Demo::TAG::Mode"
+        Find(Of Button)(input, "Button1").PerformClick()
+        input.Close()
+        Dim label = Added(Of SeldaVex.BeltadorMultistateLabel)(before).Single()
+        Assert.Equal({"Slot 01 - Input 00 - Spare Input", "Slot 01 - Input 00 - Spare Input"}, label.DisplayStates.Cast(Of SeldaVex.DisplayState).Select(Function(s) s.DisplayText))
+
+        Click("CreateOutputControlsToolStripMenuItem")
+        Dim output = Shown(Of SeldaVex.OutputMultistateButtonDesigner)()
+        Find(Of NumericUpDown)(output, "OutputLengthUD").Value = 1
+        Find(Of ListView)(output, "lvReadTags").Items(0).SubItems(1).Text = "TAGGROUP::Demo::TAG::Mode"
+        Find(Of ListView)(output, "LvWriteTags").Items(0).SubItems(1).Text = "TAGGROUP::Demo::TAG::Counter"
+        Find(Of Button)(output, "btnCreate").PerformClick()
+        output.Close()
+        Dim button = Added(Of SeldaVex.BeltadorMultistateButton)(before).Single()
+        ' Off writes the turn-on value and On the turn-off value; Counter holds no Boolean, so they are 1 and 0.
+        Assert.Equal({"TAGGROUP::Demo::TAG::Counter=1", "TAGGROUP::Demo::TAG::Counter=0"}, button.DisplayStates.Cast(Of SeldaVex.DisplayState).Select(Function(s) s.WriteTag & "=" & s.WriteValue))
+    End Sub
+
+    <Fact>
+    Public Sub HmiSettings_Apply_SavesTheColoursToTheSettingsFile()
+        MainScreen()
+        Dim tags = SeldaVex.TagHandler.GetInstance()
+        Dim was As Color = tags.ActiveBackgroundColor
+        ' A colour picked on the Colors tab goes into the tag handler; Apply writes it to the settings file.
+        tags.ActiveBackgroundColor = Color.FromArgb(255, 127, 36, 28)
+        Using tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    Dim f = Application.OpenForms.OfType(Of SeldaVex.frmHMISetting)().FirstOrDefault(Function(o) o.Visible)
+                                    If f Is Nothing Then Return
+                                    tm.Stop()
+                                    Find(Of Button)(f, "btnApply").PerformClick()
+                                    f.DialogResult = DialogResult.Cancel
+                                End Sub
+            tm.Start()
+            Click("HMISettingsToolStripMenuItem")
+        End Using
+        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Shared_(Of Integer)("Port")}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        Dim settings As String = IO.Path.Combine(XDocument.Parse(answer).Descendants("ObjectData").First().Value, "HMI_Settings.xml")
+        Assert.True(WaitFor(Function() IO.File.ReadAllText(settings).Contains($"<ActiveBackgroundColor>{Color.FromArgb(255, 127, 36, 28).ToArgb}</ActiveBackgroundColor>"), 10))
+        tags.ActiveBackgroundColor = was
+    End Sub
+
+End Class
