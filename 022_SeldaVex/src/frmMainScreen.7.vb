@@ -111,6 +111,8 @@ Partial Public Class frmMainScreen
             ' The write time is set to a fixed old value, so any copy written since then is newer.
             File.SetLastWriteTime(sFilePath, New DateTime(2000, 1, 1))
         End If
+        ' The menu item opens the tools of a file delivered by the engine.
+        mnuFluidCalibration.Visible = df IsNot Nothing
     End Sub
 
     ''' <summary>
@@ -249,7 +251,9 @@ Partial Public Class frmMainScreen
             Exit Sub
         End Try
 
+        AnalogCalibrationsToolStripMenuItem.DropDownItems.Clear()
         If ds2.Tables("Calibration").Rows.Count > 0 Then
+            AnalogCalibrationsToolStripMenuItem.Visible = True
             For Each drRecord As DataRow In ds2.Tables("Calibration").Rows
                 Dim newCalibratiopnMenuItem As New ToolStripMenuItem
 
@@ -627,13 +631,13 @@ Partial Public Class frmMainScreen
 #End Region
 
     ''' <summary>
-    ''' Each F4 press opens a new run-analytics window inside this MDI form.
+    ''' Each F4 press opens a new run-analytics window owned by this form (which is no MDI container).
     ''' </summary>
     Private Async Sub frmMainScreen_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.F4 Then
             Dim newRunAnalyticsForm As frmRunAnalytics = FormHandler.getInstance.GetNewRunAnalyticsForm()
 
-            newRunAnalyticsForm.MdiParent = Me
+            newRunAnalyticsForm.Owner = Me
 
             newRunAnalyticsForm.Show()
 

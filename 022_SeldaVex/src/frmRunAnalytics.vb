@@ -21,7 +21,7 @@ Public Class frmRunAnalytics
     Private Sub ShowFigures() Handles tmrRefresh.Tick
         lvFigures.BeginUpdate()
         lvFigures.Items.Clear()
-        For Each t As AlveZa.Components.Tags.Tag In TagHandler.GetInstance.Taglist.TagGroups("SeldaVex").Tags
+        For Each t As AlveZa.Components.Tags.Tag In TagHandler.GetInstance.Taglist.TagGroups("SeldaVex").Tags.Values
             lvFigures.Items.Add(New ListViewItem({t.Name, Convert.ToString(t.Value)}))
         Next
         lvFigures.EndUpdate()

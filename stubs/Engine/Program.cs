@@ -507,6 +507,13 @@ namespace EngineStandIn
             var rows = Typed("TAGS", "TAG", "Name", "GroupName", "Source", "TagType:int", "BitPos:int", "Alias", "InitialValue");
             if (File.Exists(Resolve("TagGroup.xml"))) groups.ReadXml(Resolve("TagGroup.xml"), XmlReadMode.IgnoreSchema);
             if (File.Exists(Resolve("Tag.xml"))) rows.ReadXml(Resolve("Tag.xml"), XmlReadMode.IgnoreSchema);
+            // The engine shows its environment items as the tag group "Beltador Environment Items" (string tags).
+            if (File.Exists(Resolve("Environment.xml")))
+            {
+                groups.Tables[0].Rows.Add("Beltador Environment Items", "ENVIRONMENT", 1000L, "");
+                foreach (DataRow item in ReadDataSet("Environment.xml").Tables["ENVIRONMENTITEM"].Rows)
+                    rows.Tables[0].Rows.Add(item["Name"], "Beltador Environment Items", "N/A", 7, 0, null, item["Value"]);
+            }
             var list = new TagList();
             foreach (DataRow g in groups.Tables[0].Rows)
                 list.TagGroups.Add(new TagGroup(g, rows.Tables[0].AsEnumerable().Where(t => t["GroupName"].Equals(g["GroupName"])).ToArray()));

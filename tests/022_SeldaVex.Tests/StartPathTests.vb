@@ -19,9 +19,31 @@ Public Class StartPathTests
             Directory.CreateDirectory(Path.GetDirectoryName(copy))
             File.Copy(f, copy)
         Next
-        ' The stand-in writes each command it answers to the console; the lines are kept here as well.
+        ' The stand-in runs as its own process, as the engine does, so that the HMI's blocked pool threads cannot
+        ' starve it; each command it answers comes back on its console and is kept here.
         Console.SetOut(TextWriter.Synchronized(EngineLog))
-        Return New EngineStandIn.Engine(data).Listen(0)
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim p As Integer = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EngineStandIn.exe")
+        Dim engine As New Process With {.StartInfo = New ProcessStartInfo("mono", $"""{exe}"" --port {p} --data ""{data}""") With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .RedirectStandardInput = True}}
+        AddHandler engine.OutputDataReceived, Sub(sender, e) If e.Data IsNot Nothing Then Console.WriteLine(e.Data)
+        engine.Start()
+        engine.BeginOutputReadLine()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() engine.Kill()
+        Dim started As Date = Now
+        Do
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", p)
+                End Using
+                Exit Do
+            Catch ex As Net.Sockets.SocketException When Now < started.AddSeconds(20)
+                Threading.Thread.Sleep(100)
+            End Try
+        Loop
+        Return p
     End Function
 
     ''' <summary>The main screen, started once as the program starts it, with an administrator logged in.</summary>
@@ -30,6 +52,8 @@ Public Class StartPathTests
             Dim folder As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(folder)
             Environment.CurrentDirectory = folder
+            ' As Program.Main does under Mono: the UI thread's synchronous web requests need free pool threads.
+            Threading.ThreadPool.SetMinThreads(100, 100)
             ' A local security store (its default accounts) stands in for the engine's security service.
             Dim sm = TormeMex.SecurityManager.getInstance()
             sm.Mode = TormeMex.SecurityManager.Location_Mode.Local

@@ -12,10 +12,14 @@ Public Class FocusTextBox
         ' Base paints the frame first, so drawing afterwards keeps the border on top.
         MyBase.WndProc(m)
         If m.Msg = WM_NCPAINT AndAlso Focused Then
-            Using g = Graphics.FromHdc(GetWindowDC(Handle))
-                ' Minus one keeps the outline inside the window's pixel bounds.
-                g.DrawRectangle(Pens.DarkBlue, 0, 0, Width - 1, Height - 1)
-            End Using
+            Try
+                Using g = Graphics.FromHdc(GetWindowDC(Handle))
+                    ' Minus one keeps the outline inside the window's pixel bounds.
+                    g.DrawRectangle(Pens.DarkBlue, 0, 0, Width - 1, Height - 1)
+                End Using
+            Catch ex As TypeLoadException
+                ' Without user32's entry (Mono on Linux) the focused box keeps its plain frame.
+            End Try
         End If
     End Sub
 

@@ -1,0 +1,80 @@
+Imports System.IO
+Imports Xunit
+Imports SeldaVex.Tests.StartPathTests
+
+''' <summary>
+''' The status console, the screenshot and the run analytics, each reached as the operator reaches it on the main
+''' screen that StartPathTests starts against the engine stand-in. (Show engine ends the process, and a permission
+''' refused to the operator needs the program's login, so both are run in the program only.)
+''' </summary>
+Public Class OperatorMenuTests2
+
+    Private Shared Sub Raise(target As Control, onEvent As String, e As EventArgs)
+        GetType(Control).GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
+    End Sub
+
+    Private Shared Function Member(Of T)(owner As Object, name As String) As T
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim p = owner.GetType().GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(owner), owner.GetType().GetField(name, flags).GetValue(owner)), T)
+    End Function
+
+    <Fact>
+    Public Sub StatusConsole_SendsOnlyAGetOrPostCommandToTheEngine()
+        Dim screen = MainScreen()
+        ' The console opens on a double click of the status bar.
+        Raise(Member(Of Control)(screen, "BeltadorStatusBar1"), "OnDoubleClick", EventArgs.Empty)
+        Dim statusConsole = SeldaVex.FormHandler.getInstance.SystemStatus
+        Assert.True(statusConsole.Visible)
+        Dim command = Member(Of TextBox)(statusConsole, "tbCommand")
+
+        command.Text = "get /STATUS?Type=Refused"
+        Raise(command, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        command.Text = "GET /STATUS?Type=Console"
+        Raise(command, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Assert.True(EngineGot("STATUS?Type=Console -> 1"))
+        Assert.DoesNotContain("Type=Refused", EngineLog.ToString())
+        statusConsole.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Screenshot_SavesTheWindow_AndIsRecordedByAnalytics()
+        Dim screen = MainScreen()
+        Dim analytics = DataservAnalytics.Analytics.Instance
+        analytics.Collect = True
+        analytics.Start("YOUR_ANALYTICS_APP_ID")
+        Dim saved As String = Path.Combine(Environment.CurrentDirectory, "Screenshots")
+        ' The save dialog keeps its suggested name and folder; then the notice is answered.
+        Using tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    Dim d = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")
+                                    If d IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick()
+                                End Sub
+            tm.Start()
+            Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
+                Try
+                    Click("ScreenshotToolStripMenuItem")
+                Finally
+                    analytics.Collect = False
+                End Try
+            End Using
+        End Using
+        Dim shot = Directory.GetFiles(saved, "*.xml_*").Single()
+        Using image = Drawing.Image.FromFile(shot)
+            Assert.Equal(screen.Bounds.Size, image.Size)
+        End Using
+        Assert.Contains(CountlySDK.CountlyCommon.CountlyBase.Recorded, Function(r) r.EndsWith("event Form: Screenshot count=1"))
+    End Sub
+
+    <Fact>
+    Public Sub F4_OpensTheRunAnalyticsOfTheHmi()
+        Dim screen = MainScreen()
+        Raise(screen, "OnKeyDown", New KeyEventArgs(Keys.F4))
+        Dim shown = Application.OpenForms.OfType(Of SeldaVex.frmRunAnalytics)().Single()
+        Dim figures = Member(Of ListView)(shown, "lvFigures")
+        ' The engine answers, so the connection figure reads ConnectionGood.
+        Assert.Contains(figures.Items.Cast(Of ListViewItem), Function(i) i.Text = "System Connection Status" AndAlso i.SubItems(1).Text = CStr(CInt(SeldaVex.BeltadorStatusBar.ConnectionStatuses.ConnectionGood)))
+        shown.Close()
+    End Sub
+
+End Class

@@ -1,0 +1,233 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The HMI's process screens, prompts and customizations, run from its menus and triggers against the
+''' engine stand-in. The main screen and the engine connection are one per process: these tests use the
+''' ones StartPathTests starts.
+''' </summary>
+Public Class ProcessScreenTests
+
+    Private Shared Function Shared_(Of T)(name As String) As T
+        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
+        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
+    End Function
+
+    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
+        ' As Program.Main does under Mono: synchronous web requests need free pool threads.
+        Threading.ThreadPool.SetMinThreads(100, 100)
+        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
+    End Function
+
+    Private Shared ReadOnly Property Port As Integer
+        Get
+            Return Shared_(Of Integer)("Port")
+        End Get
+    End Property
+
+    Private Shared Function EngineGot(command As String) As Boolean
+        Return WaitFor(Function() Shared_(Of StringWriter)("EngineLog").ToString().Contains(command), 10)
+    End Function
+
+    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not condition() AndAlso Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    Private Shared Function Shown(Of T As Form)() As T
+        Dim f As T = Nothing
+        WaitFor(Function()
+                    f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                    Return f IsNot Nothing
+                End Function, 10)
+        Return f
+    End Function
+
+    ''' <summary>Once a form of type T shows, answer runs on it (for dialogs that block the caller).</summary>
+    Private Shared Function WhenShown(Of T As Form)(answer As Action(Of T)) As Timer
+        Dim tm As New Timer With {.Interval = 50}
+        AddHandler tm.Tick, Sub()
+                                Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                                If f IsNot Nothing Then
+                                    tm.Stop()
+                                    answer(f)
+                                End If
+                            End Sub
+        tm.Start()
+        Return tm
+    End Function
+
+    Private Shared Function TextsIn(c As Control) As IEnumerable(Of String)
+        Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(AddressOf TextsIn))
+    End Function
+
+    Private Shared Function Field(Of T)(owner As Object, name As String) As T
+        Return CType(owner.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner), T)
+    End Function
+
+    Private Shared Function MenuItem(name As String) As ToolStripMenuItem
+        Return CType(GetType(SeldaVex.frmMainScreen).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
+    End Function
+
+    Private Shared Function EngineTag(name As String) As String
+        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{name}")
+        Return XDocument.Parse(answer).Descendants("ObjectData").First().Value
+    End Function
+
+    ''' <summary>Puts a file into the stand-in's data folder and has the HMI fetch it, as it does on a change.</summary>
+    Private Shared Sub DeliverFile(name As String, content As String)
+        Dim data As String = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        data = XDocument.Parse(data).Descendants("ObjectData").First().Value
+        File.WriteAllText(Path.Combine(data, name), content)
+        SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
+    End Sub
+
+    <Fact>
+    Public Sub AnalogCalibration_ShowsTheLiveValues_AndWritesTheNewRange()
+        Dim item As ToolStripItem = Nothing
+        Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
+        MainScreen()
+        Assert.True(WaitFor(Function()
+                                item = menu.DropDownItems.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = "Pressure Transducer")
+                                Return item IsNot Nothing
+                            End Function, 10))
+        Assert.True(menu.Available)
+        item.PerformClick()
+        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)()
+        Try
+            Assert.True(WaitFor(Function() Field(Of Label)(form, "_RawValueLabel").Text = "512" AndAlso Field(Of Label)(form, "_ScaledValueLabel").Text = "50", 10))
+            Field(Of TextBox)(form, "_RawMinTB").Text = "100"
+            Field(Of TextBox)(form, "_RawMaxTB").Text = "900"
+            Field(Of TextBox)(form, "_ScaledMinTB").Text = "0"
+            Field(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
+            Field(Of TextBox)(form, "_CommentNameTB").Text = "op7"
+            Field(Of Button)(form, "_btnCalibrate").PerformClick()
+            Assert.True(EngineGot("KEYPAIR&TAGGROUP::Analog::TAG::Number=3&TAGGROUP::Analog::TAG::RawMin=100&TAGGROUP::Analog::TAG::RawMax... -> 1 Wrote 5 Tag(s)."))
+            Assert.Equal({"900", "150"}, {EngineTag("Analog::TAG::RawMax"), EngineTag("Analog::TAG::ScaledMax")})
+            ' The record of the calibration is kept once the PLC has had its time (5 s).
+            Assert.True(EngineGot("SetData?Table=AnalogCalibrationRecord&Insert=True&AnalogName_NEW=Inlet"))
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    Private Shared Function Customizations(ParamArray switches As String()) As String
+        Return "<Beltador_Customization>" & String.Concat(switches.Select(Function(s) $"<Customization><Name>{s.Split("|"c)(0)}</Name><Enabled>true</Enabled><Location>0</Location><Type>0</Type><Description /><CustomData>{s.Split("|"c).Last()}</CustomData><License>_</License></Customization>")) & "</Beltador_Customization>"
+    End Function
+
+    Private Shared Function TopMenu(text As String) As ToolStripMenuItem
+        Dim item As ToolStripMenuItem = Nothing
+        WaitFor(Function()
+                    item = MainScreen().Controls.OfType(Of MenuStrip).First().Items.OfType(Of ToolStripMenuItem).LastOrDefault(Function(i) i.Text = text)
+                    Return item IsNot Nothing
+                End Function, 10)
+        Return item
+    End Function
+
+    <Fact>
+    Public Sub CustomizationMenus_SwitchOptionCodeBypass_TankFixture_PilotMode_AndRunTheBottleUtility()
+        MainScreen()
+        Dim marker As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
+        Dim utility As String = marker & ".sh"
+        File.WriteAllText(utility, "#!/bin/sh" & vbLf & $"touch {marker}" & vbLf)
+        Process.Start("chmod", $"+x {utility}").WaitForExit()
+        DeliverFile("Customizations.xml", Customizations("OptionCodes", "GalneLia", "QUANOTO - DLL Interface", "BrineNex_RunBottleUtility_MenuItem|" & utility))
+
+        Dim before = {SeldaVex.OptionCodeHandler.getInstance().GetByPassCurrentStatus(), SeldaVex.SolleRixHandler.getInstance().IsTankFixture(), SeldaVex.QUANOTOSpecialtySystems.getInstance().GetPilotMode()}
+        TopMenu("Manual Option Code Entry").PerformClick()
+        TopMenu("Northwind Fixture Creator").PerformClick()
+        TopMenu("QUANOTO").DropDownItems(0).PerformClick()
+        Assert.True(WaitFor(Function() SeldaVex.OptionCodeHandler.getInstance().GetByPassCurrentStatus() <> before(0) AndAlso
+                                      SeldaVex.SolleRixHandler.getInstance().IsTankFixture() <> before(1) AndAlso
+                                      SeldaVex.QUANOTOSpecialtySystems.getInstance().GetPilotMode() <> before(2), 5))
+
+        TopMenu("Run Bottle Shot Utility").PerformClick()
+        Assert.True(WaitFor(Function() File.Exists(marker), 5))
+    End Sub
+
+    <Fact>
+    Public Sub CoilScanCustomization_OpensTheCoilScanWhenTheLeakStepIsReached()
+        MainScreen()
+        DeliverFile("Customizations.xml", Customizations("Galveza_LeakTest|11"))
+        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::LeakStreams::TAG::DSLeakTest1.STREAM[1]=11")
+        Dim form = Shown(Of SeldaVex.Customizations.CoilScanForm)()
+        Assert.NotNull(form)
+        Assert.Equal(Port.ToString(), form.Port)
+        form.Close()
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    <Fact>
+    Public Sub RequestHmiFiles_AsksForHostAndPort_ThenFetchesTheFiles()
+        MainScreen()
+        Dim asked As String = Nothing
+        Using WhenShown(Of SeldaVex.RequestHostAndPortForm)(Sub(f)
+                                                                asked = f.Host & ":" & f.Port
+                                                                f.DialogResult = DialogResult.OK
+                                                            End Sub)
+            Dim since As Integer = Shared_(Of StringWriter)("EngineLog").ToString().Length
+            MenuItem("RequestHMIFilesToolStripMenuItem").PerformClick()
+            Assert.Equal("localhost:" & Port, asked)
+            Assert.True(WaitFor(Function() Shared_(Of StringWriter)("EngineLog").ToString().Substring(since).Contains("ScannerConfig.xml -> 1"), 10))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableFile_PromptsToPullTheEngineVersionAgain()
+        Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
+        MainScreen()
+        Dim data As String = XDocument.Parse(New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim good As String = File.ReadAllText(Path.Combine(data, "AnalogCalibration.xml"))
+        Dim message As String = Nothing
+        Using WhenShown(Of SeldaVex.PromptForm)(Sub(p)
+                                                    message = String.Join(" ", TextsIn(p))
+                                                    File.WriteAllText(Path.Combine(data, "AnalogCalibration.xml"), good)
+                                                    AllControls(p).OfType(Of Button).First(Function(b) b.Text = "Yes").PerformClick()
+                                                End Sub)
+            DeliverFile("AnalogCalibration.xml", good.Replace("</Calibration_ID>", "</Calibration>"))
+            Assert.True(WaitFor(Function() message IsNot Nothing AndAlso menu.DropDownItems.Count = 1, 10))
+        End Using
+        Assert.Contains("Failed to Process File 'AnalogCalibration.xml'", message)
+        Assert.Equal("Pressure Transducer", menu.DropDownItems(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub OperatorIdCheck_ByTheEnginesRegex()
+        MainScreen()
+        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=True")
+        Try
+            Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation")) = "True", 10))
+            Assert.True(SeldaVex.BeltadorOperatorBox.CheckValidation("12345"))
+            Assert.False(SeldaVex.BeltadorOperatorBox.CheckValidation("12a45"))
+        Finally
+            wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=False")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FluidCalibration_ShowsEachToolWithItsLatestKFactor()
+        MainScreen()
+        Dim menu = MenuItem("mnuFluidCalibration")
+        Assert.True(WaitFor(Function() menu.Available, 10))
+        Dim texts As String() = Nothing
+        Using WhenShown(Of MeldeNor.HMI.Calibration.FluidCalibration)(Sub(f)
+                                                                           texts = TextsIn(f).ToArray()
+                                                                           f.Close()
+                                                                       End Sub)
+            menu.PerformClick()
+        End Using
+        Assert.Contains("Oil Fill Tool", texts)
+        Assert.Contains("Coolant Fill Tool", texts)
+        Assert.Contains(texts, Function(t) t.Contains("1.02"))
+        Assert.Contains("No Calibration Records Yet!", texts)
+    End Sub
+
+End Class
