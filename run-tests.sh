@@ -19,24 +19,31 @@ fi
 passed=0; failed=0; status=0; bad=""
 for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 's#.*[\\/]##; s#\.[cv][sb]proj$##'); do
   dll=tests/$name/bin/Debug/net48/$name.dll
-  # An assembly that hangs, dies before writing its results, or fails gets up to two more runs, each one named
-  # here: 022's tests drive the live HMI, whose timers and engine reads race under mono.
-  for try in 1 2 3; do
-    rm -f "out/$name.xml"
-    timeout 300 mono "$runner" "$dll" -noshadow -nologo -parallel none -xml "out/$name.xml"; rc=$?
-    [ $rc -eq 0 ] && [ -f "out/$name.xml" ] && break
-    echo "RETRY: $name run $try ended with exit $rc"
+  # 022's tests drive the live HMI (one per process): each test class runs in a process of its own.
+  units="-"
+  [ "$name" = 022_SeldaVex.Tests ] && units=$(sed -n 's/^Public Class \([A-Za-z0-9_]*\).*/SeldaVex.Tests.\1/p' tests/$name/*.vb)
+  for unit in $units; do
+    xml=out/$name.xml; filter=""
+    [ "$unit" = "-" ] || { xml=out/$name.$unit.xml; filter="-class $unit"; }
+    # A run that hangs (300 s), dies before writing its results, or fails gets up to two more, each one named here:
+    # the HMI's refresh timers, synchronous engine reads and Invoke calls race under mono.
+    for try in 1 2 3; do
+      rm -f "$xml"
+      timeout 300 mono "$runner" "$dll" $filter -noshadow -nologo -parallel none -xml "$xml"; rc=$?
+      [ $rc -eq 0 ] && [ -f "$xml" ] && break
+      echo "RETRY: $name $unit run $try ended with exit $rc"
+    done
+    [ $rc -eq 0 ] || status=1
+    pkill -f 'EngineStandIn.exe --port [0-9]* --data .*SeldaVexTests_' 2>/dev/null   # left by a killed run
+    if [ -f "$xml" ]; then
+      p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+      f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+      passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
+      [ "${f:-0}" -eq 0 ] || bad="$bad $name"
+    else
+      failed=$((failed + 1)); status=1; bad="$bad $name(no-results)"
+    fi
   done
-  [ $rc -eq 0 ] || status=1
-  pkill -f 'EngineStandIn.exe --port [0-9]* --data .*SeldaVexTests_' 2>/dev/null   # left by a killed run
-  if [ -f "out/$name.xml" ]; then
-    p=$(grep -o 'passed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
-    f=$(grep -o 'failed="[0-9]*"' "out/$name.xml" | head -1 | tr -dc 0-9)
-    passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
-    [ "${f:-0}" -eq 0 ] || bad="$bad $name"
-  else
-    failed=$((failed + 1)); status=1; bad="$bad $name(no-results)"
-  fi
 done
 [ -z "$bad" ] || echo "failing:$bad"
 echo "$passed passed, $failed failed"

@@ -741,7 +741,7 @@ Public Class BeltadorStepPanel
         ' because VB concatenates an enum as its number.
         tab.Rows.Add(
             "BeltadorStepPanel", "shouldhavethis", "needthistoo",
-            1, 1, 0, 100, 100, True, Windows.Forms.BorderStyle.FixedSingle,
+            1, 1, 0, 100, 100, True, CInt(Windows.Forms.BorderStyle.FixedSingle),
             "[NULL]", "[NULL]", "[NULL]", "[NULL]", "[NULL]",
             "[NULL]", "[NULL]", "[NULL]", "", "",
             "", "", "", "LITERAL::" & StepPanelState.InActive, False,

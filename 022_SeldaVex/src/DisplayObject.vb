@@ -344,7 +344,7 @@ Public Class DisplayObject
         'to prepopulate a generic set of values.
         table.Rows.Add("DisplayObject", "shouldhavethis", "needthistoo",
                        1, 1, 0, 100, 100, True, Windows.Forms.Control.DefaultBackColor.ToArgb,
-                       Windows.Forms.Control.DefaultForeColor.ToArgb, False, BorderStyle.Fixed3D)
+                       Windows.Forms.Control.DefaultForeColor.ToArgb, False, CInt(BorderStyle.Fixed3D))
 
         Return table
     End Function

@@ -228,7 +228,7 @@ Public Class ReadDisplayObject
         x.Columns.Add("borderstyle")
         x.Columns.Add("tags")
         ' The name and parent values are placeholders that Save overwrites.
-        x.Rows.Add("ReadDisplayObject", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, Control.DefaultBackColor.ToArgb, Control.DefaultForeColor.ToArgb, False, BorderStyle.Fixed3D, "")
+        x.Rows.Add("ReadDisplayObject", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, Control.DefaultBackColor.ToArgb, Control.DefaultForeColor.ToArgb, False, CInt(BorderStyle.Fixed3D), "")
         Return x
     End Function
 

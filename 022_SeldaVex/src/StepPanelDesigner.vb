@@ -206,11 +206,12 @@ Public Class StepPanelDesigner
         TableLayoutPanel1.Controls.Add(RowIndicator, 0, index)
         TableLayoutPanel1.Controls.Add(StepNumber, 1, index)
         TableLayoutPanel1.Controls.Add(StepName, 2, index)
-        TableLayoutPanel1.Controls.Add(PresetTagText, 3, index)
-        TableLayoutPanel1.Controls.Add(ActualTagText, 4, index)
+        ' In the order of the headers: Unit, Preset Tag, Preset Time Tag, Actual Tag, Actual Time Tag.
+        TableLayoutPanel1.Controls.Add(UnitTagText, 3, index)
+        TableLayoutPanel1.Controls.Add(PresetTagText, 4, index)
         TableLayoutPanel1.Controls.Add(PresetTimeTagText, 5, index)
-        TableLayoutPanel1.Controls.Add(ActualTimeTagText, 6, index)
-        TableLayoutPanel1.Controls.Add(UnitTagText, 7, index)
+        TableLayoutPanel1.Controls.Add(ActualTagText, 6, index)
+        TableLayoutPanel1.Controls.Add(ActualTimeTagText, 7, index)
 
         ' Set Handler for when the step becomes selected
         AddHandler RowIndicator.GotFocus, AddressOf StepElementGainedFocus
@@ -288,6 +289,37 @@ Public Class StepPanelDesigner
     End Sub
 
     Private Sub CreateStepsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateStepsButton.Click
+        ' One step panel for each named row, down the screen; it follows the step tags and is active while the step
+        ' tag holds its step number. A label in it shows the step's name, preset, actual and times.
+        Dim ch As ControlHandler = ControlHandler.GetInstance()
+        Dim y As Integer = 50
+        For row As Integer = 0 To TableLayoutPanel1.RowCount - 1
+            Dim cells = Enumerable.Range(0, 8).Select(Function(c) If(TableLayoutPanel1.GetControlFromPosition(c, row)?.Text, "")).ToArray()
+            If cells(2) = "" Then Continue For
+            Dim panelName As String = "BeltadorStepPanel_" & ch.NextNameNumber
+            Dim sp As DataTable = BeltadorStepPanel.CreationFields()
+            sp.Rows(0).ItemArray = {"BeltadorStepPanel", panelName, ch.MasterForm.Name, 50, y, 0, 400, 40}.Concat(sp.Rows(0).ItemArray.Skip(8)).ToArray()
+            sp.Rows(0).SetField("tagfor_StepTag", StepTagTB.Text)
+            sp.Rows(0).SetField("tagfor_ErrorTag", ErrorStepTagTB.Text)
+            sp.Rows(0).SetField("tagfor_StepNumber", "LITERAL::" & cells(1))
+            ch.Add(BeltadorStepPanel.Create(sp), False, True)
 
+            Dim text As String = cells(2)
+            Dim tags As String = ""
+            For Each c In {4, 6, 5, 7}
+                If cells(c) <> "" Then
+                    text &= If(c = 6 OrElse c = 7, " / ", "  ") & "%%" & cells(c) & "%%" & If(c = 6, " " & cells(3), "")
+                    tags &= cells(c) & ";"
+                End If
+            Next
+            Dim lbl As DataTable = BeltadorLabel.CreationFields()
+            lbl.Rows(0).ItemArray = {"BeltadorLabel", "StepLabel_" & ch.NextNameNumber, panelName, 5, 5, 0, 390, 30}.Concat(lbl.Rows(0).ItemArray.Skip(8)).ToArray()
+            lbl.Rows(0).SetField("takeparentcolors", True)
+            lbl.Rows(0).SetField("borderstyle", 0)
+            lbl.Rows(0).SetField("tags", tags)
+            lbl.Rows(0).SetField("basetextstring", text)
+            ch.Add(BeltadorLabel.Create(lbl), False, True)
+            y += 45
+        Next
     End Sub
 End Class

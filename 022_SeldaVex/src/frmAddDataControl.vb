@@ -67,6 +67,7 @@ Public Class frmAddDataControl
         lbAvaibleControls.Items.Add("BeltadorMessage")
         lbAvaibleControls.Items.Add("BeltadorMultistateButton")
         lbAvaibleControls.Items.Add("BeltadorMultistateLabel")
+        lbAvaibleControls.Items.Add("BeltadorMultiStateAnimatedImage")
         lbAvaibleControls.Items.Add("BeltadorMultiStatePanel")
         lbAvaibleControls.Items.Add("BeltadorOperatorBox")
         lbAvaibleControls.Items.Add("BeltadorProgressBar")

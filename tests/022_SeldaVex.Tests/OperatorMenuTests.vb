@@ -10,8 +10,6 @@ Public Class OperatorMenuTests
     ''' <summary>The HMI's remote security against the stand-in for the body; the local administrator after it.</summary>
     Private Shared Sub WithRemoteSecurity(body As Action(Of TormeMex.SecurityManager))
         MainScreen()
-        ' As Program.Main does under Mono: the security client's web requests need free pool threads.
-        Threading.ThreadPool.SetMinThreads(100, 100)
         Dim sm = TormeMex.SecurityManager.getInstance()
         sm.Mode = TormeMex.SecurityManager.Location_Mode.Remote
         sm.RemoteHost = "localhost"

@@ -15,8 +15,6 @@ Public Class ProcessScreenTests
     End Function
 
     Private Shared Function MainScreen() As SeldaVex.frmMainScreen
-        ' As Program.Main does under Mono: synchronous web requests need free pool threads.
-        Threading.ThreadPool.SetMinThreads(100, 100)
         Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
     End Function
 

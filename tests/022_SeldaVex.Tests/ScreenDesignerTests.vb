@@ -36,7 +36,7 @@ Public Class ScreenDesignerTests
         CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
     End Sub
 
-    Private Shared Function Shown(Of T As Form)() As T
+    Friend Shared Function Shown(Of T As Form)() As T
         Dim f As T = Nothing
         WaitFor(Function()
                     f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
@@ -45,11 +45,11 @@ Public Class ScreenDesignerTests
         Return f
     End Function
 
-    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
+    Friend Shared Function Find(Of T As Control)(f As Control, name As String) As T
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function
 
-    Private Shared Function Added(Of T As SeldaVex.DisplayObject)(before As IEnumerable(Of Control)) As T()
+    Friend Shared Function Added(Of T As SeldaVex.DisplayObject)(before As IEnumerable(Of Control)) As T()
         Return Handler.MasterForm.DisplayControls.OfType(Of T).Except(before.OfType(Of T)).ToArray()
     End Function
 

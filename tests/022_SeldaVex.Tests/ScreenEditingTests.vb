@@ -18,7 +18,7 @@ Public Class ScreenEditingTests
         Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
     End Function
 
-    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
+    Friend Shared ReadOnly Property Handler As SeldaVex.ControlHandler
         Get
             MainScreen()
             Return SeldaVex.ControlHandler.GetInstance()
@@ -69,7 +69,7 @@ Public Class ScreenEditingTests
         Return Enumerable.Range(0, bounds.Length).Select(Function(i) Handler.GetDisplayObject($"lblMade{i}_{key}")).ToArray()
     End Function
 
-    Private Shared Function EngineScreenFile() As String
+    Friend Shared Function EngineScreenFile() As String
         Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Shared_(Of Integer)("Port")}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
         Return File.ReadAllText(Path.Combine(XDocument.Parse(answer).Descendants("ObjectData").First().Value, "SCREEN.xml"))
     End Function

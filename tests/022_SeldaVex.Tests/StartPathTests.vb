@@ -188,14 +188,24 @@ Public Class StartPathTests
         Public Sub New(out As TextWriter)
             Me.out = out
         End Sub
+        ' The engine writes from its own threads while a test reads the text: both take the lock.
         Public Overrides Sub Write(value As Char)
-            MyBase.Write(value)
+            SyncLock Me
+                MyBase.Write(value)
+            End SyncLock
             out.Write(value)
         End Sub
         Public Overrides Sub Write(value As String)
-            MyBase.Write(value)
+            SyncLock Me
+                MyBase.Write(value)
+            End SyncLock
             out.Write(value)
         End Sub
+        Public Overrides Function ToString() As String
+            SyncLock Me
+                Return MyBase.ToString()
+            End SyncLock
+        End Function
     End Class
 
 End Class
