@@ -155,7 +155,7 @@ Public Class DSEConnectionHandler
 
     ''' <summary>
     ''' Reads an engine answer (a DataServ_Response of Response rows) and hands each object it carries on:
-    ''' tags, groups and tag lists to the TagHandler, files to the FileHandler. A failed response becomes
+    ''' tags, groups and tag lists to the TagHandler, files to the FileHandler, a leak prompt to its form. A failed response becomes
     ''' the HMI's system message.
     ''' </summary>
     Public Sub ProcessRecievedPacket(packet As String)
@@ -186,6 +186,8 @@ Public Class DSEConnectionHandler
                 FileHandler.getInstance.Process(CType(obj, BeltaDorFile))
             ElseIf TypeOf obj Is BeltadorFileCollection Then
                 FileHandler.getInstance.Process(CType(obj, BeltadorFileCollection))
+            ElseIf TypeOf obj Is LanvoVo.LeakPrompt Then
+                frmLeakLocations.ShowLeakPromptForm(Host, Port, CType(obj, LanvoVo.LeakPrompt))
             End If
         Next
         TagHandler.GetInstance.LastResponseProcessTime(start.Elapsed.TotalMilliseconds)

@@ -433,6 +433,15 @@ namespace EngineStandIn
                         }
                         return One($"Permission '{Arg("PERMISSION")}' Registered.");
                     }
+                case "VALIDATEOPERATORBYPLUGIN":
+                    {
+                        // The plugin's list is the file Plugins/<name>.txt: one operator a line, "id" or "id,id to use";
+                        // the answer is "valid,id to use" (empty: keep the ID given).
+                        string list = Resolve($"Plugins/{Arg("PLUGINNAME")}.txt");
+                        if (!File.Exists(list)) return Fail($"Plugin '{Arg("PLUGINNAME")}' not found.");
+                        string found = File.ReadAllLines(list).Select(l => l.Trim()).FirstOrDefault(l => l.Split(',')[0] == Arg("OPERATOR"));
+                        return One(found == null ? "False," : $"True,{(found.Contains(",") ? found.Split(',')[1] : "")}");
+                    }
                 case "WORKORDER":
                     {
                         string dir = Resolve("WorkOrders");
