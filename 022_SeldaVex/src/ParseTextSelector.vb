@@ -238,7 +238,7 @@ Public Class ParseTextSelector
             Dim parseVal = ""
 
             Try
-                parseVal = RegularExpression.ParseDisplayText(InputText.Text)
+                RegularExpression.ParseDisplayText(InputText.Text)
             Catch ex As Exception
                 parseVal = $"Parse Failure EX:{ex.Message}"
             End Try

@@ -39,7 +39,7 @@ Public Class ScreenEditingTests
     End Sub
 
     ''' <summary>Answers each input box or message with OK (with the text given, if any) while the test runs.</summary>
-    Friend Shared Function AnswerInputBoxes(Optional text As String = Nothing) As Timer
+    Private Shared Function AnswerInputBoxes(Optional text As String = Nothing) As Timer
         Dim tm As New Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
                                 Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.Visible AndAlso o.Modal)
@@ -53,7 +53,7 @@ Public Class ScreenEditingTests
     End Function
 
     ''' <summary>Puts labels on the main screen (x,y,width,height each), selected, the last one leading.</summary>
-    Friend Shared Function MadeLabels(ParamArray bounds As Rectangle()) As SeldaVex.DisplayObject()
+    Private Shared Function MadeLabels(ParamArray bounds As Rectangle()) As SeldaVex.DisplayObject()
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim table As DataTable = SeldaVex.BeltadorLabel.CreationFields()
         table.Rows.Clear()
