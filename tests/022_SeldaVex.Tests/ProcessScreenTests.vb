@@ -120,8 +120,12 @@ Public Class ProcessScreenTests
 
     Private Shared Function TopMenu(text As String) As ToolStripMenuItem
         Dim item As ToolStripMenuItem = Nothing
+        ' The HMI adds the customization items from its file refresh thread: a pass that meets a change is tried again.
         WaitFor(Function()
-                    item = MainScreen().Controls.OfType(Of MenuStrip).First().Items.OfType(Of ToolStripMenuItem).LastOrDefault(Function(i) i.Text = text)
+                    Try
+                        item = MainScreen().Controls.OfType(Of MenuStrip).First().Items.OfType(Of ToolStripMenuItem).LastOrDefault(Function(i) i.Text = text)
+                    Catch ex As InvalidOperationException
+                    End Try
                     Return item IsNot Nothing
                 End Function, 10)
         Return item

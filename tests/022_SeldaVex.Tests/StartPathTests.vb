@@ -54,6 +54,7 @@ Public Class StartPathTests
             Environment.CurrentDirectory = folder
             ' As Program.Main does under Mono: the UI thread's synchronous web requests need free pool threads.
             Threading.ThreadPool.SetMinThreads(100, 100)
+            Net.ServicePointManager.DefaultConnectionLimit = Integer.MaxValue
             ' A local security store (its default accounts) stands in for the engine's security service.
             Dim sm = TormeMex.SecurityManager.getInstance()
             sm.Mode = TormeMex.SecurityManager.Location_Mode.Local
