@@ -88,7 +88,8 @@ Public Class FileHandler
     Public LOG_FILE_PATH As String = ACTIVE_FILE_PATH & "\LOG\"
 
 
-    Private loadedfiles As New Dictionary(Of String, BeltaDorFile)
+    ' Each requested file is processed on its own download task: the cache takes concurrent adds.
+    Private loadedfiles As IDictionary(Of String, BeltaDorFile) = New Concurrent.ConcurrentDictionary(Of String, BeltaDorFile)
 
     Public LoadedFilesLock As Object = (New Object)
 

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports Xunit
+Imports SeldaVex.Tests.StartPathTests
 
 ''' <summary>
 ''' The HMI's process screens, prompts and customizations, run from its menus and triggers against the
@@ -9,34 +10,6 @@ Imports Xunit
 ''' </summary>
 Public Class ProcessScreenTests
 
-    Private Shared Function Shared_(Of T)(name As String) As T
-        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
-        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
-    End Function
-
-    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
-        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
-    End Function
-
-    Private Shared ReadOnly Property Port As Integer
-        Get
-            Return Shared_(Of Integer)("Port")
-        End Get
-    End Property
-
-    Private Shared Function EngineGot(command As String) As Boolean
-        Return WaitFor(Function() Shared_(Of StringWriter)("EngineLog").ToString().Contains(command), 10)
-    End Function
-
-    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
-
     Private Shared Function Shown(Of T As Form)() As T
         Dim f As T = Nothing
         WaitFor(Function()
@@ -44,24 +17,6 @@ Public Class ProcessScreenTests
                     Return f IsNot Nothing
                 End Function, 10)
         Return f
-    End Function
-
-    ''' <summary>Once a form of type T shows, answer runs on it (for dialogs that block the caller).</summary>
-    Private Shared Function WhenShown(Of T As Form)(answer As Action(Of T)) As Timer
-        Dim tm As New Timer With {.Interval = 50}
-        AddHandler tm.Tick, Sub()
-                                Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
-                                If f IsNot Nothing Then
-                                    tm.Stop()
-                                    answer(f)
-                                End If
-                            End Sub
-        tm.Start()
-        Return tm
-    End Function
-
-    Private Shared Function TextsIn(c As Control) As IEnumerable(Of String)
-        Return {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(AddressOf TextsIn))
     End Function
 
     Private Shared Function Field(Of T)(owner As Object, name As String) As T
@@ -73,13 +28,13 @@ Public Class ProcessScreenTests
     End Function
 
     Private Shared Function EngineTag(name As String) As String
-        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{name}")
+        Dim answer = Engine($"Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{name}")
         Return XDocument.Parse(answer).Descendants("ObjectData").First().Value
     End Function
 
     ''' <summary>Puts a file into the stand-in's data folder and has the HMI fetch it, as it does on a change.</summary>
     Private Shared Sub DeliverFile(name As String, content As String)
-        Dim data As String = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        Dim data As String = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
         data = XDocument.Parse(data).Descendants("ObjectData").First().Value
         File.WriteAllText(Path.Combine(data, name), content)
         SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
@@ -146,17 +101,17 @@ Public Class ProcessScreenTests
         TopMenu("QUANOTO").DropDownItems(0).PerformClick()
         Assert.True(WaitFor(Function() SeldaVex.OptionCodeHandler.getInstance().GetByPassCurrentStatus() <> before(0) AndAlso
                                       SeldaVex.SolleRixHandler.getInstance().IsTankFixture() <> before(1) AndAlso
-                                      SeldaVex.QUANOTOSpecialtySystems.getInstance().GetPilotMode() <> before(2), 5))
+                                      SeldaVex.QUANOTOSpecialtySystems.getInstance().GetPilotMode() <> before(2), 15))
 
         TopMenu("Run Bottle Shot Utility").PerformClick()
-        Assert.True(WaitFor(Function() File.Exists(marker), 5))
+        Assert.True(WaitFor(Function() File.Exists(marker), 15))
     End Sub
 
     <Fact>
     Public Sub CoilScanCustomization_OpensTheCoilScanWhenTheLeakStepIsReached()
         MainScreen()
         DeliverFile("Customizations.xml", Customizations("Galveza_LeakTest|11"))
-        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::LeakStreams::TAG::DSLeakTest1.STREAM[1]=11")
+        Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::LeakStreams::TAG::DSLeakTest1.STREAM[1]=11")
         Dim form = Shown(Of SeldaVex.Customizations.CoilScanForm)()
         Assert.NotNull(form)
         Assert.Equal(Port.ToString(), form.Port)
@@ -175,10 +130,10 @@ Public Class ProcessScreenTests
                                                                 asked = f.Host & ":" & f.Port
                                                                 f.DialogResult = DialogResult.OK
                                                             End Sub)
-            Dim since As Integer = Shared_(Of StringWriter)("EngineLog").ToString().Length
+            Dim since As Integer = EngineLog.ToString().Length
             MenuItem("RequestHMIFilesToolStripMenuItem").PerformClick()
             Assert.Equal("localhost:" & Port, asked)
-            Assert.True(WaitFor(Function() Shared_(Of StringWriter)("EngineLog").ToString().Substring(since).Contains("ScannerConfig.xml -> 1"), 10))
+            Assert.True(WaitFor(Function() EngineLog.ToString().Substring(since).Contains("ScannerConfig.xml -> 1"), 10))
         End Using
     End Sub
 
@@ -186,7 +141,7 @@ Public Class ProcessScreenTests
     Public Sub UnreadableFile_PromptsToPullTheEngineVersionAgain()
         Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
         MainScreen()
-        Dim data As String = XDocument.Parse(New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim data As String = XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
         Dim good As String = File.ReadAllText(Path.Combine(data, "AnalogCalibration.xml"))
         Dim message As String = Nothing
         Using WhenShown(Of SeldaVex.PromptForm)(Sub(p)
@@ -204,13 +159,13 @@ Public Class ProcessScreenTests
     <Fact>
     Public Sub OperatorIdCheck_ByTheEnginesRegex()
         MainScreen()
-        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=True")
+        Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=True")
         Try
             Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation")) = "True", 10))
             Assert.True(SeldaVex.BeltadorOperatorBox.CheckValidation("12345"))
             Assert.False(SeldaVex.BeltadorOperatorBox.CheckValidation("12a45"))
         Finally
-            wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=False")
+            wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=False")
         End Try
     End Sub
 

@@ -7,7 +7,7 @@ Imports Xunit
 Public Class ProcessScreenTests2
 
     Private Shared Sub WriteEngineTag(name As String, value As String)
-        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{StartPathTests.Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::{name}={Uri.EscapeDataString(value)}")
+        Dim wrote = StartPathTests.Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::{name}={Uri.EscapeDataString(value)}")
         Assert.True(StartPathTests.WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::" & name)) = value, 10))
     End Sub
 
@@ -16,7 +16,7 @@ Public Class ProcessScreenTests2
         StartPathTests.MainScreen()
         Const Parameter As String = "Beltador Environment Items::TAG::OPIDValidationParameter"
         Const Enabled As String = "Beltador Environment Items::TAG::EnableOPIDValidation"
-        Dim given As String = XDocument.Parse(New Net.WebClient().DownloadString($"http://127.0.0.1:{StartPathTests.Port}/Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{Parameter}")).Descendants("ObjectData").First().Value
+        Dim given As String = XDocument.Parse(StartPathTests.Engine($"Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{Parameter}")).Descendants("ObjectData").First().Value
         Try
             WriteEngineTag(Parameter, "PLUGIN:Badges")
             WriteEngineTag(Enabled, "True")

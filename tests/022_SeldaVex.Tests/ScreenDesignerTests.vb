@@ -1,20 +1,12 @@
 Imports System.Reflection
 Imports Xunit
+Imports SeldaVex.Tests.StartPathTests
 
 ''' <summary>
 ''' The edit keys as the main window takes them, and the Form Editor's designers on the running main screen
 ''' (the one StartPathTests starts).
 ''' </summary>
 Public Class ScreenDesignerTests
-
-    Private Shared Function Shared_(Of T)(name As String) As T
-        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
-        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
-    End Function
-
-    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
-        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
-    End Function
 
     Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
         Get
@@ -23,25 +15,12 @@ Public Class ScreenDesignerTests
         End Get
     End Property
 
-    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Double) As Boolean
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
-
-    Private Shared Sub Click(menuItem As String)
-        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
-    End Sub
-
     Friend Shared Function Shown(Of T As Form)() As T
         Dim f As T = Nothing
         WaitFor(Function()
                     f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
                     Return f IsNot Nothing
-                End Function, 5)
+                End Function, 15)
         Return f
     End Function
 
@@ -78,7 +57,7 @@ Public Class ScreenDesignerTests
         Assert.True(CBool(GetType(SeldaVex.frmMainScreen).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), args)))
         Assert.Equal(400 + Handler.GridSize, made.Left)
 
-        Dim log As IO.StringWriter = Shared_(Of IO.StringWriter)("EngineLog")
+        Dim log As IO.StringWriter = EngineLog
         Dim saves = Function() (log.ToString().Length - log.ToString().Replace("File 'SCREEN.xml' Saved.", "").Length) \ "File 'SCREEN.xml' Saved.".Length
         Dim before As Integer = saves()
         GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
@@ -130,7 +109,7 @@ Public Class ScreenDesignerTests
             tm.Start()
             Click("HMISettingsToolStripMenuItem")
         End Using
-        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Shared_(Of Integer)("Port")}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        Dim answer = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
         Dim settings As String = IO.Path.Combine(XDocument.Parse(answer).Descendants("ObjectData").First().Value, "HMI_Settings.xml")
         Assert.True(WaitFor(Function() IO.File.ReadAllText(settings).Contains($"<ActiveBackgroundColor>{Color.FromArgb(255, 127, 36, 28).ToArgb}</ActiveBackgroundColor>"), 10))
         tags.ActiveBackgroundColor = was

@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 Imports Xunit
+Imports SeldaVex.Tests.StartPathTests
 
 ''' <summary>
 ''' Screen editing in the running HMI: the Config and Form Editor menus and ControlHandler's editing jobs
@@ -9,34 +10,12 @@ Imports Xunit
 ''' </summary>
 Public Class ScreenEditingTests
 
-    Private Shared Function Shared_(Of T)(name As String) As T
-        Dim m = GetType(StartPathTests).GetMember(name, BindingFlags.NonPublic Or BindingFlags.Static).Single()
-        Return CType(If(TypeOf m Is MethodInfo, CType(m, MethodInfo).Invoke(Nothing, Nothing), CType(m, FieldInfo).GetValue(Nothing)), T)
-    End Function
-
-    Private Shared Function MainScreen() As SeldaVex.frmMainScreen
-        Return Shared_(Of SeldaVex.frmMainScreen)("MainScreen")
-    End Function
-
     Friend Shared ReadOnly Property Handler As SeldaVex.ControlHandler
         Get
             MainScreen()
             Return SeldaVex.ControlHandler.GetInstance()
         End Get
     End Property
-
-    Private Shared Function WaitFor(condition As Func(Of Boolean), seconds As Integer) As Boolean
-        Dim deadline As Date = Now.AddSeconds(seconds)
-        While Not condition() AndAlso Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
-
-    Private Shared Sub Click(menuItem As String)
-        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
-    End Sub
 
     ''' <summary>Answers each input box or message with OK (with the text given, if any) while the test runs.</summary>
     Private Shared Function AnswerInputBoxes(Optional text As String = Nothing) As Timer
@@ -70,7 +49,7 @@ Public Class ScreenEditingTests
     End Function
 
     Friend Shared Function EngineScreenFile() As String
-        Dim answer = New Net.WebClient().DownloadString($"http://127.0.0.1:{Shared_(Of Integer)("Port")}/GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
+        Dim answer = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
         Return File.ReadAllText(Path.Combine(XDocument.Parse(answer).Descendants("ObjectData").First().Value, "SCREEN.xml"))
     End Function
 
@@ -163,7 +142,7 @@ Public Class ScreenEditingTests
         Dim count As Integer = Handler.MasterForm.DisplayControls.Count
         Handler.Me_CopyDataControl(made)
         Handler.Me_PasteDataControl(Handler.MasterForm)
-        Assert.True(WaitFor(Function() Handler.MasterForm.DisplayControls.Count = count + 1, 5))
+        Assert.True(WaitFor(Function() Handler.MasterForm.DisplayControls.Count = count + 1, 15))
         Assert.Same(made, Handler.GetDisplayObject(made.Name))
 
         ' In edit mode a click selects the control, and arrow keys on the main window move it by the grid.

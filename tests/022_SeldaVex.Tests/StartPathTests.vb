@@ -48,6 +48,8 @@ Public Class StartPathTests
 
     ''' <summary>The main screen, started once as the program starts it, with an administrator logged in.</summary>
     Friend Shared Function MainScreen() As SeldaVex.frmMainScreen
+        ' The program's UI thread runs under WinForms' context: the HMI's async handlers come back to it.
+        If TypeOf Threading.SynchronizationContext.Current IsNot WindowsFormsSynchronizationContext Then Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         If main Is Nothing Then
             Dim folder As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(folder)
@@ -101,6 +103,16 @@ Public Class StartPathTests
         Return tm
     End Function
 
+    ''' <summary>
+    ''' The engine's answer to a command, asked off the UI thread while it keeps pumping: the HMI's refresh handlers wait
+    ''' on the UI thread, and a request made on it could find no pool thread left to complete it.
+    ''' </summary>
+    Friend Shared Function Engine(command As String) As String
+        Dim answer = Task.Run(Function() New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/{command}"))
+        WaitFor(Function() answer.IsCompleted, 30)
+        Return answer.Result
+    End Function
+
     Friend Shared Function EngineGot(command As String) As Boolean
         Return WaitFor(Function() EngineLog.ToString().Contains(command), 10)
     End Function
@@ -119,16 +131,16 @@ Public Class StartPathTests
     <Fact>
     Public Sub WrittenValue_ShowsOnTheMainScreen()
         Dim screen = MainScreen()
-        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=42")
+        Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=42")
         Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Counter: 42 (")), 20))
     End Sub
 
     <Fact>
     Public Sub ModeTag_SwitchesTheScreens_AndServiceModeMenuWritesTheServiceTag()
         Dim screen = MainScreen()
-        Dim wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")
+        Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")
         Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Service Screen")), 20))
-        wrote = New Net.WebClient().DownloadString($"http://127.0.0.1:{Port}/Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=1")
+        wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=1")
         Assert.True(WaitFor(Function() TextsIn(screen).Any(Function(t) t.StartsWith("Counter:")), 20))
 
         Click("ServiceModeToolStripMenuItem")
