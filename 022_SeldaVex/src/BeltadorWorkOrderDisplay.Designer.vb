@@ -22,6 +22,7 @@ Partial Class BeltadorWorkOrderDisplay
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
         WorkOrderWebView = New Microsoft.Web.WebView2.WinForms.WebView2()
         TableLayoutPanel1 = New TableLayoutPanel()
         NavForwardBtn = New Button()

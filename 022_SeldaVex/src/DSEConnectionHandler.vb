@@ -12,7 +12,7 @@ Imports AlveZa.Components.Tags
 ''' returns that instance whatever it passes. Write sends requests one at a time in order, each on its
 ''' own connection ("GET /cmd" and a blank line, answered with a DataServ_Response and a blank line),
 ''' and hands each answer to ProcessRecievedPacket, which passes the objects it carries to the tag and
-''' file handlers.
+''' file handlers, an operation the engine asks for to the manual operations.
 ''' </summary>
 Public Class DSEConnectionHandler
 
@@ -155,7 +155,8 @@ Public Class DSEConnectionHandler
 
     ''' <summary>
     ''' Reads an engine answer (a DataServ_Response of Response rows) and hands each object it carries on:
-    ''' tags, groups and tag lists to the TagHandler, files to the FileHandler, a leak prompt to its form. A failed response becomes
+    ''' tags, groups and tag lists to the TagHandler, files to the FileHandler, a leak prompt to its form, an operation
+    ''' asked for on the fly (such as the additional scan items) to the ManualOperationHandler. A failed response becomes
     ''' the HMI's system message.
     ''' </summary>
     Public Sub ProcessRecievedPacket(packet As String)
@@ -188,6 +189,8 @@ Public Class DSEConnectionHandler
                 FileHandler.getInstance.Process(CType(obj, BeltadorFileCollection))
             ElseIf TypeOf obj Is LanvoVo.LeakPrompt Then
                 frmLeakLocations.ShowLeakPromptForm(Host, Port, CType(obj, LanvoVo.LeakPrompt))
+            ElseIf TypeOf obj Is Operation Then
+                ManualOperationHandler.getInstance.ShowOnTheFlyOperation(CType(obj, Operation))
             End If
         Next
         TagHandler.GetInstance.LastResponseProcessTime(start.Elapsed.TotalMilliseconds)
