@@ -242,6 +242,9 @@ Public Class ManualOperationHandler
 
         SyncLock objSyncLockFileProcess
             frmMainScreen.getInstance.ClearManualOperationMenuItems()
+            RemoveHandler Me.TagHandler.TagValueUpdatedEvent, AddressOf UpdateValues
+            OperationControlList.Clear()
+            PromptList.Clear()
 
             For Each seq As Sequence In SeqCol
                 For Each op As Operation In seq.Operations

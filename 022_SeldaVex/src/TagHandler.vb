@@ -333,23 +333,16 @@ Public Class TagHandler
 
     ''' <summary>
     ''' Runs on each tick of ControlHandler's refresh timer: asks the engine for the taglist (while no
-    ''' request is waiting to be sent) and lets the displays refresh from the values held here. A tick
-    ''' that comes while the previous refresh still runs skips it, so slow handlers don't pile up.
+    ''' request is waiting to be sent) and lets the displays refresh from the values held here. Ticks
+    ''' overlap: a handler that waits (a triggered manual operation's prompt) doesn't stop the others.
     ''' </summary>
     Public Sub OnTagRefreshTimer(sender As Object, e As System.Timers.ElapsedEventArgs)
         Dim dseconn = DSEConnectionHandler.getInstance("localhost", 19336)
         If Not CBool(PauseTagUpdatesOverride) AndAlso dseconn.PendingRequests = 0 Then
             dseconn.Write("GET /Read?TagScope=Taglist")
         End If
-        If Interlocked.Exchange(refreshRunning, 1) = 1 Then Return
-        Try
-            ForceUpdateAllTags()
-        Finally
-            refreshRunning = 0
-        End Try
+        ForceUpdateAllTags()
     End Sub
-
-    Private refreshRunning As Integer = 0
 
     ' Update with a variant object
     Public Sub Update(updateobject As Object)

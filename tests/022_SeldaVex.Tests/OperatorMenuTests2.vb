@@ -59,6 +59,7 @@ Public Class OperatorMenuTests2
                 End Try
             End Using
         End Using
+        Assert.True(WaitFor(Function() Directory.Exists(saved) AndAlso Directory.GetFiles(saved, "*.xml_*").Length = 1, 10))
         Dim shot = Directory.GetFiles(saved, "*.xml_*").Single()
         Using image = Drawing.Image.FromFile(shot)
             Assert.Equal(screen.Bounds.Size, image.Size)
