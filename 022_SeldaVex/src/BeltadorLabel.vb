@@ -275,9 +275,9 @@ Public Class BeltadorLabel
     End Sub
 
     Private Sub mnuBaseTextToolStripMenuItem_Clicked(ByVal sender As Object, ByVal e As EventArgs) Handles mnuBaseTextToolStripmenuItem.Click
-        ' InputBox returns an empty string on Cancel, so Cancel keeps the current text.
-        Dim s As String = InputBox("Enter the text; %%tag%% shows a tag's value.", "Label Text", Me.BaseText)
-        If s <> "" Then Me.BaseText = s
+        ' The text and tag picker lists this label's tags; Cancel keeps the current text.
+        FormHandler.getInstance.TextTagPickerForm.DisplayText = Me.BaseText
+        If FormHandler.getInstance.TextTagPickerForm.DisplayDialog(Me) = DialogResult.OK Then Me.BaseText = FormHandler.getInstance.TextTagPickerForm.DisplayText
     End Sub
 
     Private Sub mnuFontToolStripMenuItem_Clicked(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFontToolStripMenuItem.Click

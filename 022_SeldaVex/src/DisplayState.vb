@@ -16,7 +16,7 @@ Public Class DisplayStateCollection
     ''' Returns Nothing for a null or unknown name. The setter only replaces an existing state and
     ''' never adds one, so assigning to an unknown name has no effect.
     ''' </summary>
-    Default Public Property Item(ByVal name As String) As DisplayState
+    Default Public Overloads Property Item(ByVal name As String) As DisplayState
         Get
             If name Is Nothing Then
                 Return Nothing

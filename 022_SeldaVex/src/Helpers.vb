@@ -5,12 +5,13 @@ Module Helpers
     <DllImport("user32.dll")>
     Public Function LockWindowUpdate(ByVal hWndLock As IntPtr) As Boolean : End Function
     Public Sub Suspend(control As System.Windows.Forms.Control)
-        LockWindowUpdate(control.Handle)
+        ' Mono has no LockWindowUpdate: there the recolouring just runs unlocked.
+        Try : LockWindowUpdate(control.Handle) : Catch ex As EntryPointNotFoundException : End Try
     End Sub
 
     Public Sub [Resume](control As System.Windows.Forms.Control)
         ' Passing zero unlocks the single window Windows allows to be locked at once.
-        LockWindowUpdate(IntPtr.Zero)
+        Try : LockWindowUpdate(IntPtr.Zero) : Catch ex As EntryPointNotFoundException : End Try
     End Sub
 
     ''' <summary>

@@ -101,6 +101,7 @@ Public Class ManualOperationHandler
     Private objSyncLockOnTheFly As New Object()
 
     Private objSyncLockFileProcess As New Object()
+    Private objSyncLockLoadFiles As New Object()
 
     Private builtinpromptlist_lock As New Object()
 
@@ -754,6 +755,9 @@ Public Class ManualOperationHandler
     ''' later steps undone.
     ''' </summary>
     Public Sub LoadFiles()
+        ' The engine's files arrive on several threads at once: one load at a time, so a load that
+        ' began before IdLookups.xml arrived cannot clear Ready after a later load has set it.
+        SyncLock objSyncLockLoadFiles
 
         ' Replaced before anything is read, so a failed load leaves an empty collection rather
         ' than the previous sequences.
@@ -940,6 +944,7 @@ Public Class ManualOperationHandler
                                          ProcessManualOperations()
                                      End Sub)
 
+        End SyncLock
     End Sub
 
     ''' <summary>

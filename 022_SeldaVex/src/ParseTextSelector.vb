@@ -238,7 +238,7 @@ Public Class ParseTextSelector
             Dim parseVal = ""
 
             Try
-                RegularExpression.ParseDisplayText(InputText.Text)
+                parseVal = RegularExpression.ParseDisplayText(InputText.Text)
             Catch ex As Exception
                 parseVal = $"Parse Failure EX:{ex.Message}"
             End Try

@@ -321,12 +321,14 @@ Public Class TagHandler
     End Sub
 
     ''' <summary>
-    ''' Clearing removes every group, the SeldaVex internal group included, before a full taglist read
-    ''' is requested from the engine.
+    ''' Clearing removes every group but the SeldaVex internal group (the engine does not send it) before a
+    ''' full taglist read is requested from the engine.
     ''' </summary>
     Public Sub HaltOverrideTagUpdates()
         PauseTagUpdatesOverride = False
+        Dim internal = Taglist.TagGroups("SeldaVex")
         Taglist.TagGroups.Clear()
+        Taglist.TagGroups.Add(internal)
         Dim dseconn = DSEConnectionHandler.getInstance("localhost", 19336)
         dseconn.Write("GET /Read?TagScope=Taglist")
     End Sub

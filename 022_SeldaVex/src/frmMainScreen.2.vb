@@ -216,6 +216,7 @@ Partial Public Class frmMainScreen
 
     'This exposes the instance Singleton
     Private formLock As New Object
+    Private tagUpdating As Integer
 
     'This checks to see whether or not the form has previously been instantiated
     Dim hasBeenOpen As Boolean = False
@@ -407,7 +408,12 @@ Partial Public Class frmMainScreen
 
             LoggedInUserChanged()
 
-            AddHandler ControlHandler.GetInstance.RefreshTimer.Elapsed, AddressOf ProcessTagUpdates
+            ' Under mono a tick that waits on the UI thread holds a pool thread, and the pool grows slowly: a tick that
+            ' comes while the last one still runs is skipped, so waiting ticks cannot starve the UI thread's web requests.
+            AddHandler ControlHandler.GetInstance.RefreshTimer.Elapsed, Sub()
+                                                                            If Threading.Interlocked.Exchange(tagUpdating, 1) = 1 Then Return
+                                                                            Try : ProcessTagUpdates() : Finally : tagUpdating = 0 : End Try
+                                                                        End Sub
             AddHandler ControlHandler.GetInstance.RefreshTimer.Elapsed, AddressOf ProcessLoginUserChanged
 
             ' Together with the styles below, this paints through an off-screen buffer to

@@ -543,6 +543,7 @@ Partial Public Class frmMainScreen
             Dim SScreen As AlveZa.BeltaDorFile = FileHandler.GetFile(screenpath)
 
             If SScreen Is Nothing Then
+                doMainScreen.Location = _currentscreenlocation
                 bScreenLoaded = False
                 _isLoadingScreen = False
                 Exit Sub
@@ -575,6 +576,7 @@ Partial Public Class frmMainScreen
             End If
 
             If ExitSub Then
+                doMainScreen.Location = _currentscreenlocation
                 bScreenLoaded = True
                 Exit Sub
             End If

@@ -316,8 +316,9 @@ Partial Public Class frmMainScreen
             ' so a Boolean True does not match.
             If snifferEnabled.Equals("-1") OrElse snifferEnabled.Equals("True") Then
                 CheckAndStartSnifferTest()
-                ' Once the menus are visible, nothing more is marshaled on later updates.
-                If SnifferHistoryToolStripMenuItem.Visible Then Exit Sub
+                ' Once the menus are shown, nothing more is marshaled on later updates. (Available: Visible
+                ' reads False while the File menu is closed.)
+                If SnifferHistoryToolStripMenuItem.Available Then Exit Sub
 
                 If getInstance().InvokeRequired Then
                     getInstance().Invoke(Sub()
@@ -336,7 +337,7 @@ Partial Public Class frmMainScreen
         End If
 
         ' If our value is not correct, check if visability is set, then disable it
-        If SnifferHistoryToolStripMenuItem.Visible Then
+        If SnifferHistoryToolStripMenuItem.Available Then
             If getInstance().InvokeRequired Then
                 getInstance().Invoke(Sub()
                                          SnifferHistoryToolStripMenuItem.Visible = False

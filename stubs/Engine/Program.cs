@@ -383,6 +383,12 @@ namespace EngineStandIn
                 case "IGNOREDSVERSIONUPDATE":
                     // The stand-in has no update timer: it only answers in the words the HMI reads.
                     return One("All".Equals(Arg("VERSION"), StringComparison.OrdinalIgnoreCase) ? "All Version Updates Ignored" : "Current Version Update Ignored");
+                case "SNIFFERTESTSGET":
+                    {
+                        // The sniffer tests as the editor saved them (PutFile of SnifferTests.xml); none saved: an empty list.
+                        string file = Resolve("SnifferTests.xml");
+                        return One(Convert.ToBase64String(File.Exists(file) ? File.ReadAllBytes(file) : Encoding.UTF8.GetBytes("<ArrayOfSnifferTest />")), "System.Byte[]");
+                    }
                 case "GETCACHEFAILURESTATUS":
                     // No re-transmission cache here: no frames waiting and no failures.
                     return One("FPS:0");

@@ -32,7 +32,7 @@ Public Class ScreenEditingTests
     End Function
 
     ''' <summary>Puts labels on the main screen (x,y,width,height each), selected, the last one leading.</summary>
-    Private Shared Function MadeLabels(ParamArray bounds As Rectangle()) As SeldaVex.DisplayObject()
+    Friend Shared Function MadeLabels(ParamArray bounds As Rectangle()) As SeldaVex.DisplayObject()
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim table As DataTable = SeldaVex.BeltadorLabel.CreationFields()
         table.Rows.Clear()

@@ -159,9 +159,9 @@ Public Class StyleManager
                 For Each item In s.Style.Declarations
                     ' A property repeated within one rule keeps its last value.
                     If style.Mapping.ContainsKey(item.Name) Then
-                        style.Mapping.Item(item.Name) = item.Value
+                        style.Mapping.Item(item.Name) = item.Original
                     Else
-                        style.Mapping.Add(item.Name, item.Value)
+                        style.Mapping.Add(item.Name, item.Original)
                     End If
                 Next
             Next
