@@ -21,13 +21,6 @@ Public Class ManualOperationTests
                "</SEQUENCE></SEQUENCEOFOPERATIONS>"
     End Function
 
-    Private Shared Sub DeliverFile(name As String, content As String)
-        Dim data As String = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
-        data = XDocument.Parse(data).Descendants("ObjectData").First().Value
-        File.WriteAllText(Path.Combine(data, name), content)
-        SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
-    End Sub
-
     Private Shared Function MenuItem(display As String) As ToolStripItem
         Dim menu = CType(GetType(SeldaVex.frmMainScreen).GetProperty("ManualOperationsToolStripMenuItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
         Dim item As ToolStripItem = Nothing
@@ -76,10 +69,10 @@ Public Class ManualOperationTests
     <Fact>
     Public Sub UserStartedOperation_OpensFromTheMenu_AsTheLatestFileDefinesIt()
         MainScreen()
-        DeliverFile("ManualOperation.xml", Operations("Inspect the part"))
+        ProcessScreenTests.DeliverFile("ManualOperation.xml", Operations("Inspect the part"))
         Assert.NotNull(MenuItem("Inspect the part"))
         ' The engine's file changes: the menu and the prompt it opens follow the new definition.
-        DeliverFile("ManualOperation.xml", Operations("Inspect the hose"))
+        ProcessScreenTests.DeliverFile("ManualOperation.xml", Operations("Inspect the hose"))
         Dim item = MenuItem("Inspect the hose")
         Dim shown As String = Nothing
         Using WhenPrompted("Inspect", Sub(manop)
@@ -97,7 +90,7 @@ Public Class ManualOperationTests
     <Fact>
     Public Sub TriggerTag_ShowsTheOperation_WhichStaysUntilAnsweredAndTheTagClears()
         MainScreen()
-        DeliverFile("ManualOperation.xml", Operations("Inspect the part"))
+        ProcessScreenTests.DeliverFile("ManualOperation.xml", Operations("Inspect the part"))
         Assert.NotNull(MenuItem("Inspect the part"))
         Dim refused As Boolean, stillShown As Boolean
         Dim message = WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m)

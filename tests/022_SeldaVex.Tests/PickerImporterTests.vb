@@ -10,15 +10,8 @@ Public Class PickerImporterTests
 
     ''' <summary>Each test leaves edit mode off, as the screen switches of the other tests need it.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Handler.EditMode = False
+        ScreenEditingTests.Handler.EditMode = False
     End Sub
-
-    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
-        Get
-            MainScreen()
-            Return SeldaVex.ControlHandler.GetInstance()
-        End Get
-    End Property
 
     Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
         Return ScreenDesignerTests.Find(Of T)(f, name)
@@ -27,7 +20,7 @@ Public Class PickerImporterTests
     ''' <summary>Clicks the item with that text on a display object's context menu.</summary>
     Private Shared Sub MenuOf(d As SeldaVex.DisplayObject, text As String)
         ' A right click in edit mode selects the control and opens its menu, set up on first use.
-        Handler.ProcessMouseDown(d.GetDisplayPanel, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        ScreenEditingTests.Handler.ProcessMouseDown(d.GetDisplayPanel, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
         d.mnuContext.Close()
         d.mnuContext.Items.OfType(Of ToolStripItem).First(Function(i) i.Text = text).PerformClick()
     End Sub
@@ -47,7 +40,7 @@ Public Class PickerImporterTests
 
     <Fact>
     Public Sub StateDialog_TakesTheTextSelectorsText_AndTheScreenDataHoldsIt()
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         Dim table As DataTable = SeldaVex.BeltadorMultistateLabel.CreationFields()
         Dim name As String = "msState_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         table.Rows(0)("name") = name
@@ -55,8 +48,8 @@ Public Class PickerImporterTests
         table.Rows(0)("controltype") = "BeltadorMultistateLabel"
         Dim ds As New DataSet
         ds.Tables.Add(table)
-        Handler.LoadScreenFromDataSet(ds, False, True, False)
-        Dim label = CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorMultistateLabel)
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, True, False)
+        Dim label = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorMultistateLabel)
         label.DisplayStates.Add(New SeldaVex.DisplayState("Off", "TAGGROUP::Demo::TAG::Mode", "0", "Stopped", "", "", Color.Gray.ToArgb.ToString, Color.Black.ToArgb.ToString, False))
         Dim text As String = "Mode " & name & " %%TAGGROUP::Demo::TAG::Mode%%"
 
@@ -76,12 +69,12 @@ Public Class PickerImporterTests
         Assert.Equal(text, label.DisplayStates(0).DisplayText)
 
         ' What Save Screen writes to SCREEN.xml holds the edited state.
-        Assert.Contains("Mode " & name, Handler.GenerateScreenDataSet(label).Result.GetXml())
+        Assert.Contains("Mode " & name, ScreenEditingTests.Handler.GenerateScreenDataSet(label).Result.GetXml())
     End Sub
 
     <Fact>
     Public Sub LabelMenus_TagPickerAddsATag_TextPickerInsertsIt_ExpressionDesignerEvaluates()
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         Dim label = CType(ScreenEditingTests.MadeLabels(New Rectangle(100, 500, 240, 40))(0), SeldaVex.BeltadorLabel)
         Using WhenShown(Of SeldaVex.frmTagPicker)(
             Sub(f)
@@ -118,10 +111,10 @@ Public Class PickerImporterTests
 
     <Fact>
     Public Sub ServiceModeGenerator_MakesAnIndicatorAndAForceButtonPerRow()
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         ' The importers list the tag groups of TagGroup.xml, which the HMI fetches from the engine as it starts.
         Assert.True(WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("TAGGROUP.XML") IsNot Nothing, 10))
-        Dim before = Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
+        Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
         Using closer = CloseMessages()
         Using WhenShown(Of SeldaVex.ServiceModeImporter)(
             Sub(f)
@@ -145,10 +138,10 @@ Public Class PickerImporterTests
 
     <Fact>
     Public Sub ProcessSwitchGenerator_MakesASwitchColumnPerBreak()
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         ' The importers list the tag groups of TagGroup.xml, which the HMI fetches from the engine as it starts.
         Assert.True(WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("TAGGROUP.XML") IsNot Nothing, 10))
-        Dim before = Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
+        Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
         Using closer = CloseMessages()
         Using WhenShown(Of SeldaVex.ProcessSwitchImporter)(
             Sub(f)
@@ -194,7 +187,7 @@ Public Class PickerImporterTests
         Click("CSSStyleNameToolStripMenuItem")
         Assert.Equal("Warn", made(0).StyleName)
         Dim style = CType(SeldaVex.Styling.StyleManager.GetStyle("Warn"), SeldaVex.Styling.Style)
-        made(0).ParentDisplayObject = Handler.MasterForm
+        made(0).ParentDisplayObject = ScreenEditingTests.Handler.MasterForm
         style.Apply(made(0))
         Assert.Equal(Color.Red.ToArgb, made(0).BackgroundColor.ToArgb)
         Assert.Equal(Color.White.ToArgb, made(0).ForegroundColor.ToArgb)
@@ -222,22 +215,22 @@ Public Class PickerImporterTests
 
     <Fact>
     Public Sub ExportThenImportControls_BringsTheControlBackAtTheTopLeft()
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         Dim made = CType(ScreenEditingTests.MadeLabels(New Rectangle(300, 400, 60, 30))(0), SeldaVex.BeltadorLabel)
         Dim name As String = made.Name
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), name & ".xml")
         ' A click on the control selects it alone: the export takes the selection.
-        Handler.ProcessMouseClick(made.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        ScreenEditingTests.Handler.ProcessMouseClick(made.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         Using AnswerFileDialogs(file)
             Click("ExportControlsToolStripMenuItem")
             Assert.True(IO.File.Exists(file))
             Assert.Equal(name, made.Name)
-            Dim before = Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
+            Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
             Click("ImportControlsToolStripMenuItem")
             Dim imported = ScreenDesignerTests.Added(Of SeldaVex.BeltadorLabel)(before).Single()
             Assert.Equal(made.BaseText, imported.BaseText)
             Assert.Equal(New Point(10, 10), imported.Location)
-            Handler.Me_DeleteControl(imported)
+            ScreenEditingTests.Handler.Me_DeleteControl(imported)
         End Using
     End Sub
 

@@ -33,7 +33,7 @@ Public Class ProcessScreenTests
     End Function
 
     ''' <summary>Puts a file into the stand-in's data folder and has the HMI fetch it, as it does on a change.</summary>
-    Private Shared Sub DeliverFile(name As String, content As String)
+    Friend Shared Sub DeliverFile(name As String, content As String)
         Dim data As String = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
         data = XDocument.Parse(data).Descendants("ObjectData").First().Value
         File.WriteAllText(Path.Combine(data, name), content)

@@ -8,13 +8,6 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class ScreenDesignerTests
 
-    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
-        Get
-            MainScreen()
-            Return SeldaVex.ControlHandler.GetInstance()
-        End Get
-    End Property
-
     Friend Shared Function Shown(Of T As Form)() As T
         Dim f As T = Nothing
         WaitFor(Function()
@@ -29,12 +22,12 @@ Public Class ScreenDesignerTests
     End Function
 
     Friend Shared Function Added(Of T As SeldaVex.DisplayObject)(before As IEnumerable(Of Control)) As T()
-        Return Handler.MasterForm.DisplayControls.OfType(Of T).Except(before.OfType(Of T)).ToArray()
+        Return ScreenEditingTests.Handler.MasterForm.DisplayControls.OfType(Of T).Except(before.OfType(Of T)).ToArray()
     End Function
 
     ''' <summary>A label of the main screen, selected, in edit mode.</summary>
     Private Shared Function SelectedLabel() As SeldaVex.DisplayObject
-        If Not Handler.EditMode Then Handler.EditMode = True
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
         Dim table As DataTable = SeldaVex.BeltadorLabel.CreationFields()
         Dim name As String = "lblKeys_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         table.Rows(0)("name") = name
@@ -43,9 +36,9 @@ Public Class ScreenDesignerTests
         table.Rows(0)("y") = 300
         Dim ds As New DataSet
         ds.Tables.Add(table)
-        Handler.ProcessMouseClick(Handler.MasterForm.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
-        Handler.LoadScreenFromDataSet(ds, False, True, False)
-        Return Handler.GetDisplayObject(name)
+        ScreenEditingTests.Handler.ProcessMouseClick(ScreenEditingTests.Handler.MasterForm.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, True, False)
+        Return ScreenEditingTests.Handler.GetDisplayObject(name)
     End Function
 
     <Fact>
@@ -55,7 +48,7 @@ Public Class ScreenDesignerTests
         Dim msg = Message.Create(MainScreen().Handle, &H100, New IntPtr(Keys.Right), IntPtr.Zero)
         Dim args As Object() = {msg, Keys.Right}
         Assert.True(CBool(GetType(SeldaVex.frmMainScreen).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), args)))
-        Assert.Equal(400 + Handler.GridSize, made.Left)
+        Assert.Equal(400 + ScreenEditingTests.Handler.GridSize, made.Left)
 
         Dim log As IO.StringWriter = EngineLog
         Dim saves = Function() (log.ToString().Length - log.ToString().Replace("File 'SCREEN.xml' Saved.", "").Length) \ "File 'SCREEN.xml' Saved.".Length
@@ -68,8 +61,8 @@ Public Class ScreenDesignerTests
 
     <Fact>
     Public Sub InputAndOutputDesigners_CreateMultistateControlsForTheTags()
-        If Not Handler.EditMode Then Handler.EditMode = True
-        Dim before = Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
+        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
+        Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
         Click("CreateInputControlsToolStripMenuItem")
         Dim input = Shown(Of SeldaVex.InputMultistateDesigner)()
         Find(Of NumericUpDown)(input, "InputLengthUD").Value = 1
