@@ -515,6 +515,11 @@ Partial Public Class ControlHandler
         If e.Button = Nothing Then
             Exit Sub
         End If
+        ' A drag started under Mono (below) is still going: the shadow follows the pointer.
+        If MouseDragging AndAlso pShadow IsNot Nothing AndAlso pShadow.Parent IsNot Nothing Then
+            pShadow.Location = ShadowHolder.PointToClient(DirectCast(sender, Control).PointToScreen(e.Location)) - New Size(shadowGrip)
+            Exit Sub
+        End If
 
         If My.Computer.Keyboard.ShiftKeyDown AndAlso (e.Button And MouseButtons.Left) <> 0 Then
             ' The band origin is fixed once per gesture, in the coordinates of the sender's
@@ -684,7 +689,12 @@ Partial Public Class ControlHandler
             ' pShadow as if its caption were being dragged. Only frmMainScreen and BeltadorPanel
             ' parents are handled; any other container throws.
             wMsg = Message.Create(pShadow.Handle, WM_NCLBUTTONDOWN, New IntPtr(2), Nothing)
-            If TypeOf frmMasterForm.Parent Is frmMainScreen Then
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                ' Mono's default window procedure has no such move loop: the shadow follows the next
+                ' mouse moves (above) and the mouse-up drops it.
+                shadowGrip = pShadow.PointToClient(DirectCast(sender, Control).PointToScreen(e.Location))
+                Exit Sub
+            ElseIf TypeOf frmMasterForm.Parent Is frmMainScreen Then
                 DirectCast(frmMasterForm.Parent, frmMainScreen).ProcessDefWndProc(wMsg)
             ElseIf TypeOf frmMasterForm.Parent Is BeltadorPanel Then
                 DirectCast(frmMasterForm.Parent, BeltadorPanel).ProcessDefWndProc(wMsg)

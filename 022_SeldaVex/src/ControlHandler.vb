@@ -68,6 +68,7 @@ Partial Public Class ControlHandler
     Private bSafteyMode As Boolean = False
 
     Private MouseDragging As Boolean = False
+    Private shadowGrip As Point
     Private keyMovementStarted As Boolean = False
     Private pStartMove As Point
     Private pEndMove As Point
