@@ -51,7 +51,8 @@ Public Class ScreenDesignerTests
         Assert.Equal(400 + ScreenEditingTests.Handler.GridSize, made.Left)
 
         Dim log As IO.StringWriter = EngineLog
-        Dim saves = Function() (log.ToString().Length - log.ToString().Replace("File 'SCREEN.xml' Saved.", "").Length) \ "File 'SCREEN.xml' Saved.".Length
+        ' The screen's name is as the engine listed it or as the HMI upper-cased it, whichever update loaded it.
+        Dim saves = Function() Text.RegularExpressions.Regex.Matches(log.ToString(), "File 'SCREEN\.xml' Saved\.", Text.RegularExpressions.RegexOptions.IgnoreCase).Count
         Dim before As Integer = saves()
         GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
         Assert.True(WaitFor(Function() saves() > before, 10))
