@@ -59,8 +59,10 @@ Public Class OperatorMenuTests2
                 End Try
             End Using
         End Using
-        Assert.True(WaitFor(Function() Directory.Exists(saved) AndAlso Directory.GetFiles(saved, "*.xml_*").Length = 1, 10))
-        Dim shot = Directory.GetFiles(saved, "*.xml_*").Single()
+        ' Named after the current screen, as the engine listed it or as the HMI upper-cased it.
+        Dim shots = Function() Directory.GetFiles(saved).Where(Function(f) Path.GetFileName(f).ToUpper().Contains(".XML_")).ToArray()
+        Assert.True(WaitFor(Function() Directory.Exists(saved) AndAlso shots().Length = 1, 10))
+        Dim shot = shots().Single()
         Using image = Drawing.Image.FromFile(shot)
             Assert.Equal(screen.Bounds.Size, image.Size)
         End Using
