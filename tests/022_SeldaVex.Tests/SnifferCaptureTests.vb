@@ -95,11 +95,11 @@ Public Class SnifferCaptureTests
         saved.Save()
         Dim editor = Member(Of ToolStripMenuItem)(screen, "mnuSnifferTestEditor")
         Dim history = Member(Of ToolStripMenuItem)(screen, "SnifferHistoryToolStripMenuItem")
-        Assert.True(WaitFor(Function() Not editor.Available AndAlso Not history.Available, 10))
+        Assert.True(WaitFor(Function() Not editor.Available AndAlso Not history.Available, 10), "The sniffer menus show while the switch is off.")
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::SnifferTestEnabled=True")
-        Assert.True(WaitFor(Function() editor.Available AndAlso history.Available, 10))
+        Assert.True(WaitFor(Function() editor.Available AndAlso history.Available, 10), "The sniffer menus stay hidden once the switch is on.")
         Dim repo = SeldaVex.DSEConnectionHandler.getInstance("localhost", Port).SnifferTestsRepo
-        Assert.True(WaitFor(Function() repo.ContainsKey(4), 10))
+        Assert.True(WaitFor(Function() repo.ContainsKey(4), 10), "The engine's sniffer tests were not loaded.")
         Assert.Equal("Door", repo(4).Name)
 
         ' The editor and the history are WPF windows, which Mono does not load: the history's handler stops there.
