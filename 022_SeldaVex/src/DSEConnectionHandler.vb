@@ -55,10 +55,8 @@ Public Class DSEConnectionHandler
 
     Public ReadOnly Property SnifferTestsRepo As MeldeNor.SnifferTests.SnifferTestHttpRepo
         Get
-            If _snifferTestsRepo Is Nothing Then
-                _snifferTestsRepo = New MeldeNor.SnifferTests.SnifferTestHttpRepo(sHost, CUShort(sPort))
-            End If
-            Return _snifferTestsRepo
+            ' Read from the refresh, UI and load threads at once: one repository for all of them.
+            Return Threading.LazyInitializer.EnsureInitialized(_snifferTestsRepo, Function() New MeldeNor.SnifferTests.SnifferTestHttpRepo(sHost, CUShort(sPort)))
         End Get
     End Property
 

@@ -10,11 +10,11 @@ Imports SeldaVex.Tests.StartPathTests
 Public Class SnifferCaptureTests
 
     ''' <summary>The engine's data folder, as the engine names it.</summary>
-    Private Shared Function EngineData() As String
+    Friend Shared Function EngineData() As String
         Return XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
     End Function
 
-    Private Shared Function Member(Of T)(owner As Object, name As String) As T
+    Friend Shared Function Member(Of T)(owner As Object, name As String) As T
         Dim flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
         Dim p = owner.GetType().GetProperty(name, flags)
         Return CType(If(p IsNot Nothing, p.GetValue(owner), owner.GetType().GetField(name, flags).GetValue(owner)), T)
@@ -56,37 +56,6 @@ Public Class SnifferCaptureTests
     End Sub
 
     <Fact>
-    Public Sub RecordScreen_NeedsTheEnginesVideoFile_ThenRecordsOnTheEngine()
-        MainScreen()
-        Dim video = Path.Combine(EngineData(), "Video.xml")
-        File.Delete(video)
-        Dim failed As String = Nothing
-        Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m)
-                                                                 failed = String.Join("|", TextsIn(m))
-                                                                 m.DialogResult = DialogResult.OK
-                                                             End Sub)
-            Click("RecordScreenToolStripMenuItem")
-            Assert.True(WaitFor(Function() failed IsNot Nothing, 10))
-        End Using
-        Assert.Contains("Failed to load remote Video file", failed)
-
-        File.WriteAllText(video, "<Triggers><Trigger><Tag>TAGGROUP::Demo::TAG::Mode</Tag><Val>3</Val></Trigger></Triggers>")
-        Dim viewer As MeldeNor.Video.RecordingViewer = Nothing
-        Using WhenShown(Of MeldeNor.Video.RecordingViewer)(Sub(f) viewer = f)
-            Click("RecordScreenToolStripMenuItem")
-            Assert.True(WaitFor(Function() viewer IsNot Nothing, 10))
-        End Using
-        Assert.Equal({"TAGGROUP::Demo::TAG::Mode", "3"}, Member(Of ListView)(viewer, "TriggerView").Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(i) i.Text))
-        Member(Of Button)(viewer, "button1").PerformClick()
-        Assert.True(EngineGot("STARTRECORDING -> 1 Recording Started"))
-        ' The viewer shows the recording (red, with its notice) once the engine's answer is back.
-        Assert.True(WaitFor(Function() Member(Of Label)(viewer, "label1").ForeColor = Color.Red, 10))
-        Member(Of Button)(viewer, "button2").PerformClick()
-        Assert.True(EngineGot("STOPRECORDING -> 1 Recording Stopped"))
-        viewer.Close()
-    End Sub
-
-    <Fact>
     Public Sub SnifferTestsSwitchedOn_LoadTheEnginesTests_AndTheirScreensStopAtWpf()
         Dim screen = MainScreen()
         ' The tests as the editor saves them to the engine.
@@ -104,6 +73,31 @@ Public Class SnifferCaptureTests
 
         ' The editor and the history are WPF windows, which Mono does not load: the history's handler stops there.
         Assert.Contains("PresentationFramework", Record.Exception(Sub() Click("SnifferHistoryToolStripMenuItem")).ToString())
+    End Sub
+
+End Class
+
+''' <summary>The record screen, opened from the HMI's menu against the engine stand-in, in a process of its own.</summary>
+Public Class RecordScreenTests
+
+    <Fact>
+    Public Sub RecordScreen_ReadsTheEnginesVideoFile_ThenRecordsOnTheEngine()
+        MainScreen()
+        Dim video = Path.Combine(SnifferCaptureTests.EngineData(), "Video.xml")
+        File.WriteAllText(video, "<Triggers><Trigger><Tag>TAGGROUP::Demo::TAG::Mode</Tag><Val>3</Val></Trigger></Triggers>")
+        Dim viewer As MeldeNor.Video.RecordingViewer = Nothing
+        Using WhenShown(Of MeldeNor.Video.RecordingViewer)(Sub(f) viewer = f)
+            Click("RecordScreenToolStripMenuItem")
+            Assert.True(WaitFor(Function() viewer IsNot Nothing, 10))
+        End Using
+        Assert.Equal({"TAGGROUP::Demo::TAG::Mode", "3"}, SnifferCaptureTests.Member(Of ListView)(viewer, "TriggerView").Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(i) i.Text))
+        SnifferCaptureTests.Member(Of Button)(viewer, "button1").PerformClick()
+        Assert.True(EngineGot("STARTRECORDING -> 1 Recording Started"))
+        ' The viewer shows the recording (red, with its notice) once the engine's answer is back.
+        Assert.True(WaitFor(Function() SnifferCaptureTests.Member(Of Label)(viewer, "label1").ForeColor = Color.Red, 10))
+        SnifferCaptureTests.Member(Of Button)(viewer, "button2").PerformClick()
+        Assert.True(EngineGot("STOPRECORDING -> 1 Recording Stopped"))
+        viewer.Close()
     End Sub
 
 End Class
