@@ -7,10 +7,11 @@ export MONO_IOMAP=all
 dotnet build Embedded.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 mkdir -p out && rm -f out/*.xml
-# One X server for the whole run (the WinForms tests need a display).
+# One X server for the whole run (the WinForms tests need a display); -noreset: it does not reset, refusing
+# connections for a moment, each time the last test process leaves it.
 if [ -z "${DISPLAY:-}" ]; then
   display=:$((90 + RANDOM % 400))
-  Xvfb $display -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+  Xvfb $display -screen 0 1280x1024x24 -nolisten tcp -noreset >/dev/null 2>&1 &
   xvfb=$!
   trap 'kill $xvfb 2>/dev/null' EXIT
   export DISPLAY=$display
