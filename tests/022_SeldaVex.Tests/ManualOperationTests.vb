@@ -22,7 +22,7 @@ Public Class ManualOperationTests
     End Function
 
     Private Shared Function MenuItem(display As String) As ToolStripItem
-        Dim menu = CType(GetType(SeldaVex.frmMainScreen).GetProperty("ManualOperationsToolStripMenuItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
+        Dim menu = Member(Of ToolStripMenuItem)(MainScreen(), "ManualOperationsToolStripMenuItem")
         Dim item As ToolStripItem = Nothing
         WaitFor(Function()
                     Try

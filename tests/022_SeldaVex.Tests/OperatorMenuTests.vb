@@ -28,7 +28,7 @@ Public Class OperatorMenuTests
         ' the test runner's domain has none, so the login itself is run in the program only (see the README).
         WithRemoteSecurity(Sub(sm)
                                sm.SetLoggedInUser(New TormeMex.BeltadorUser("operator", "", "", False, Nothing))
-                               Dim logout = CType(GetType(SeldaVex.frmMainScreen).GetProperty("LogoutToolStripMenuItem", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem)
+                               Dim logout = Member(Of ToolStripItem)(MainScreen(), "LogoutToolStripMenuItem")
                                Assert.True(WaitFor(Function() logout.Text = "Logout operator", 10))
                                Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.Yes)
                                    Click("LogoutToolStripMenuItem")
@@ -68,7 +68,7 @@ Public Class OperatorMenuTests
             Click("TagViewerToolStripMenuItem1")
             Assert.True(WaitFor(Function() viewer IsNot Nothing, 10))
         End Using
-        Dim list = CType(GetType(SeldaVex.frmTagViewer).GetField("_lvTagList", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(viewer), ListView)
+        Dim list = Member(Of ListView)(viewer, "_lvTagList")
         Assert.True(WaitFor(Function() list.Items.Cast(Of ListViewItem).Any(Function(i) CStr(i.Tag) = "TAGGROUP::Demo::TAG::Counter"), 10))
         list.Items.Cast(Of ListViewItem).First(Function(i) CStr(i.Tag) = "TAGGROUP::Demo::TAG::Counter").Selected = True
         Using WhenShown(Of CytaLio.WriteSingleTag)(Sub(w)

@@ -9,16 +9,6 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class OperatorMenuTests2
 
-    Private Shared Sub Raise(target As Control, onEvent As String, e As EventArgs)
-        GetType(Control).GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
-    End Sub
-
-    Private Shared Function Member(Of T)(owner As Object, name As String) As T
-        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-        Dim p = owner.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(owner), owner.GetType().GetField(name, flags).GetValue(owner)), T)
-    End Function
-
     <Fact>
     Public Sub StatusConsole_SendsOnlyAGetOrPostCommandToTheEngine()
         Dim screen = MainScreen()

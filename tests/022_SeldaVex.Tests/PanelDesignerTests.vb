@@ -14,10 +14,6 @@ Public Class PanelDesignerTests
         End Get
     End Property
 
-    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
-        Return ScreenDesignerTests.Find(Of T)(f, name)
-    End Function
-
     Private Shared Function Before() As List(Of Control)
         If Not Handler.EditMode Then Handler.EditMode = True
         Return Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
@@ -44,7 +40,7 @@ Public Class PanelDesignerTests
     End Sub
 
     Private Shared Sub DoubleClick(c As Control)
-        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Raise(c, "OnDoubleClick", EventArgs.Empty)
     End Sub
 
     ''' <summary>Puts a control of type T on the main screen as a screen file would (its template's values).</summary>
@@ -64,7 +60,7 @@ Public Class PanelDesignerTests
     Public Sub StepPanels_AreMadeForTheNamedSteps_AndSaved()
         Dim was = Before()
         Click("CreateStepPanelsToolStripMenuItem")
-        Dim f = ScreenDesignerTests.Shown(Of SeldaVex.StepPanelDesigner)()
+        Dim f = Shown(Of SeldaVex.StepPanelDesigner)()
         Find(Of TextBox)(f, "StepTagTB").Text = "TAGGROUP::Demo::TAG::Mode"
         Dim rows = Find(Of TableLayoutPanel)(f, "TableLayoutPanel1")
         CType(rows.GetControlFromPosition(1, 0), NumericUpDown).Value = 3
@@ -77,7 +73,7 @@ Public Class PanelDesignerTests
         Dim panel = ScreenDesignerTests.Added(Of SeldaVex.BeltadorStepPanel)(was).Single()
         Assert.Equal({"TAGGROUP::Demo::TAG::Mode", "LITERAL::3"}, {panel.StepTag, panel.StepNumber})
         Assert.Equal("Fill  %%TAGGROUP::Demo::TAG::Counter%%", panel.DisplayControls.OfType(Of SeldaVex.BeltadorLabel).Single().BaseText)
-        GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Raise(MainScreen(), "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.S))
         Assert.True(WaitFor(Function() ScreenEditingTests.EngineScreenFile().Contains("<name>" & panel.Name & "</name>"), 10))
     End Sub
 
@@ -85,7 +81,7 @@ Public Class PanelDesignerTests
     Public Sub WireTest_PutsAStateForEachCheckedWire()
         Dim was = Before()
         Click("CreateWireTestToolStripMenuItem")
-        Dim f = ScreenDesignerTests.Shown(Of SeldaVex.WireTestDesigner)()
+        Dim f = Shown(Of SeldaVex.WireTestDesigner)()
         Find(Of NumericUpDown)(f, "XWiresUD").Value = 1
         Find(Of NumericUpDown)(f, "YWiresUD").Value = 1
         ' On the Preset Tags and Result Tags tabs, the first tag of the list.

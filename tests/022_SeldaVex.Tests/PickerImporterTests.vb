@@ -13,10 +13,6 @@ Public Class PickerImporterTests
         ScreenEditingTests.Handler.EditMode = False
     End Sub
 
-    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
-        Return ScreenDesignerTests.Find(Of T)(f, name)
-    End Function
-
     ''' <summary>Clicks the item with that text on a display object's context menu.</summary>
     Private Shared Sub MenuOf(d As SeldaVex.DisplayObject, text As String)
         ' A right click in edit mode selects the control and opens its menu, set up on first use.
@@ -109,27 +105,36 @@ Public Class PickerImporterTests
         Assert.Equal("Count %%TAGGROUP::Demo::TAG::Counter%%", label.BaseText)
     End Sub
 
-    <Fact>
-    Public Sub ServiceModeGenerator_MakesAnIndicatorAndAForceButtonPerRow()
+    ''' <summary>
+    ''' Runs an importer from its Form Editor menu on pasted rows, as the user fills and generates it, and returns the
+    ''' panel it put on the screen. The importers list the tag groups of TagGroup.xml, which the HMI fetches as it starts.
+    ''' </summary>
+    Private Shared Function Imported(Of T As Form)(menuItem As String, width As Integer, height As Integer, rows As String, Optional more As Action(Of T) = Nothing) As SeldaVex.DisplayObject
         If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
-        ' The importers list the tag groups of TagGroup.xml, which the HMI fetches from the engine as it starts.
         Assert.True(WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("TAGGROUP.XML") IsNot Nothing, 10))
         Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
         Using closer = CloseMessages()
-        Using WhenShown(Of SeldaVex.ServiceModeImporter)(
-            Sub(f)
-                Find(Of CheckBox)(f, "TabBox").Checked = False
-                Find(Of TextBox)(f, "WidthBox").Text = "400"
-                Find(Of TextBox)(f, "HeightBox").Text = "300"
-                Find(Of RichTextBox)(f, "PasteBox").Text = "Grouping,Service Mode Description,Local Tag in PLC,Beltador Force Tag,Dangerous?" & vbLf &
-                                                          "Pumps,Pump Running,Counter,N/A,No" & vbLf & "Pumps,Pump Force,Mode,Message,Yes"
-                Find(Of Button)(f, "Button1").PerformClick()
-                f.Close()
-            End Sub)
-            Click("ServiceModeGeneratorToolStripMenuItem")
+            Using WhenShown(Of T)(
+                Sub(f)
+                    more?.Invoke(f)
+                    Find(Of TextBox)(f, "WidthBox").Text = CStr(width)
+                    Find(Of TextBox)(f, "HeightBox").Text = CStr(height)
+                    Find(Of RichTextBox)(f, "PasteBox").Text = rows
+                    Find(Of Button)(f, "Button1").PerformClick()
+                    f.Close()
+                End Sub)
+                Click(menuItem)
+            End Using
         End Using
-        End Using
-        Dim panel = ScreenDesignerTests.Added(Of SeldaVex.DisplayObject)(before).Single(Function(d) d.Name.StartsWith("BeltadorPanel"))
+        Return ScreenDesignerTests.Added(Of SeldaVex.DisplayObject)(before).Single(Function(d) d.Name.StartsWith("BeltadorPanel"))
+    End Function
+
+    <Fact>
+    Public Sub ServiceModeGenerator_MakesAnIndicatorAndAForceButtonPerRow()
+        Dim panel = Imported(Of SeldaVex.ServiceModeImporter)("ServiceModeGeneratorToolStripMenuItem", 400, 300,
+            "Grouping,Service Mode Description,Local Tag in PLC,Beltador Force Tag,Dangerous?" & vbLf &
+            "Pumps,Pump Running,Counter,N/A,No" & vbLf & "Pumps,Pump Force,Mode,Message,Yes",
+            Sub(f) Find(Of CheckBox)(f, "TabBox").Checked = False)
         Dim indicator = panel.DisplayControls.OfType(Of SeldaVex.BeltadorMultistateLabel).Single()
         Dim force = panel.DisplayControls.OfType(Of SeldaVex.BeltadorMultistateButton).Single()
         Assert.Equal({"Pump Running=TAGGROUP::Demo::TAG::Counter"}, indicator.DisplayStates.Cast(Of SeldaVex.DisplayState).Select(Function(s) s.DisplayText & "=" & s.WatchTag).Distinct())
@@ -138,23 +143,9 @@ Public Class PickerImporterTests
 
     <Fact>
     Public Sub ProcessSwitchGenerator_MakesASwitchColumnPerBreak()
-        If Not ScreenEditingTests.Handler.EditMode Then ScreenEditingTests.Handler.EditMode = True
-        ' The importers list the tag groups of TagGroup.xml, which the HMI fetches from the engine as it starts.
-        Assert.True(WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("TAGGROUP.XML") IsNot Nothing, 10))
-        Dim before = ScreenEditingTests.Handler.MasterForm.DisplayControls.Cast(Of Control).ToList()
-        Using closer = CloseMessages()
-        Using WhenShown(Of SeldaVex.ProcessSwitchImporter)(
-            Sub(f)
-                Find(Of TextBox)(f, "WidthBox").Text = "200"
-                Find(Of TextBox)(f, "HeightBox").Text = "300"
-                Find(Of RichTextBox)(f, "PasteBox").Text = "ON TEXT,OFF TEXT,TAG" & vbLf & "Pump On,Pump Off,Counter" & vbLf & "COLUMN BREAK" & vbLf & "Fan On,Fan Off,Mode"
-                Find(Of Button)(f, "Button1").PerformClick()
-                f.Close()
-            End Sub)
-            Click("ProcessSwitchGeneratorToolStripMenuItem")
-        End Using
-        End Using
-        Dim columns = ScreenDesignerTests.Added(Of SeldaVex.DisplayObject)(before).Single(Function(d) d.Name.StartsWith("BeltadorPanel")).DisplayControls.OfType(Of SeldaVex.DisplayObject).OrderBy(Function(p) p.Left).ToArray()
+        Dim panel = Imported(Of SeldaVex.ProcessSwitchImporter)("ProcessSwitchGeneratorToolStripMenuItem", 200, 300,
+            "ON TEXT,OFF TEXT,TAG" & vbLf & "Pump On,Pump Off,Counter" & vbLf & "COLUMN BREAK" & vbLf & "Fan On,Fan Off,Mode")
+        Dim columns = panel.DisplayControls.OfType(Of SeldaVex.DisplayObject).OrderBy(Function(p) p.Left).ToArray()
         Assert.Equal(220, columns(1).Left)
         Dim fan = columns(1).DisplayControls.OfType(Of SeldaVex.BeltadorMultistateButton).Single()
         Assert.Equal({"Fan Off=TAGGROUP::Demo::TAG::Mode", "Fan On=TAGGROUP::Demo::TAG::Mode"}, fan.DisplayStates.Cast(Of SeldaVex.DisplayState).Select(Function(s) s.DisplayText & "=" & s.WriteTag))

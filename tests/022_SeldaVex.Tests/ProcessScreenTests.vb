@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports Xunit
 Imports SeldaVex.Tests.StartPathTests
 
@@ -10,21 +9,8 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class ProcessScreenTests
 
-    Private Shared Function Shown(Of T As Form)() As T
-        Dim f As T = Nothing
-        WaitFor(Function()
-                    f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
-                    Return f IsNot Nothing
-                End Function, 10)
-        Return f
-    End Function
-
-    Private Shared Function Field(Of T)(owner As Object, name As String) As T
-        Return CType(owner.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner), T)
-    End Function
-
     Private Shared Function MenuItem(name As String) As ToolStripMenuItem
-        Return CType(GetType(SeldaVex.frmMainScreen).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
+        Return Member(Of ToolStripMenuItem)(MainScreen(), name)
     End Function
 
     Private Shared Function EngineTag(name As String) As String
@@ -51,15 +37,15 @@ Public Class ProcessScreenTests
                             End Function, 10))
         Assert.True(menu.Available)
         item.PerformClick()
-        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)()
+        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
         Try
-            Assert.True(WaitFor(Function() Field(Of Label)(form, "_RawValueLabel").Text = "512" AndAlso Field(Of Label)(form, "_ScaledValueLabel").Text = "50", 10))
-            Field(Of TextBox)(form, "_RawMinTB").Text = "100"
-            Field(Of TextBox)(form, "_RawMaxTB").Text = "900"
-            Field(Of TextBox)(form, "_ScaledMinTB").Text = "0"
-            Field(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
-            Field(Of TextBox)(form, "_CommentNameTB").Text = "op7"
-            Field(Of Button)(form, "_btnCalibrate").PerformClick()
+            Assert.True(WaitFor(Function() Member(Of Label)(form, "_RawValueLabel").Text = "512" AndAlso Member(Of Label)(form, "_ScaledValueLabel").Text = "50", 10))
+            Member(Of TextBox)(form, "_RawMinTB").Text = "100"
+            Member(Of TextBox)(form, "_RawMaxTB").Text = "900"
+            Member(Of TextBox)(form, "_ScaledMinTB").Text = "0"
+            Member(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
+            Member(Of TextBox)(form, "_CommentNameTB").Text = "op7"
+            Member(Of Button)(form, "_btnCalibrate").PerformClick()
             Assert.True(EngineGot("KEYPAIR&TAGGROUP::Analog::TAG::Number=3&TAGGROUP::Analog::TAG::RawMin=100&TAGGROUP::Analog::TAG::RawMax... -> 1 Wrote 5 Tag(s)."))
             Assert.Equal({"900", "150"}, {EngineTag("Analog::TAG::RawMax"), EngineTag("Analog::TAG::ScaledMax")})
             ' The record of the calibration is kept once the PLC has had its time (5 s).
@@ -112,7 +98,7 @@ Public Class ProcessScreenTests
         MainScreen()
         DeliverFile("Customizations.xml", Customizations("Galveza_LeakTest|11"))
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::LeakStreams::TAG::DSLeakTest1.STREAM[1]=11")
-        Dim form = Shown(Of SeldaVex.Customizations.CoilScanForm)()
+        Dim form = Shown(Of SeldaVex.Customizations.CoilScanForm)(10)
         Assert.NotNull(form)
         Assert.Equal(Port.ToString(), form.Port)
         form.Close()

@@ -52,7 +52,7 @@ Public Class ProcessScreenTests3
                 Dim boxes = TextBoxesIn(f).ToArray()
                 asked = TextsIn(f).ToArray()
                 boxes(0).Text = "h7"
-                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boxes(0), {New KeyEventArgs(Keys.Return)})
+                Raise(boxes(0), "OnKeyDown", New KeyEventArgs(Keys.Return))
             End Sub)
             FromTheEngine(op)
             Assert.True(EngineGot($"AdditionalScans?Heater=H7&Result=1&GUID={op.CommandGUID}"))

@@ -8,19 +8,6 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class ScreenDesignerTests
 
-    Friend Shared Function Shown(Of T As Form)() As T
-        Dim f As T = Nothing
-        WaitFor(Function()
-                    f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
-                    Return f IsNot Nothing
-                End Function, 15)
-        Return f
-    End Function
-
-    Friend Shared Function Find(Of T As Control)(f As Control, name As String) As T
-        Return CType(f.Controls.Find(name, True).Single(), T)
-    End Function
-
     Friend Shared Function Added(Of T As SeldaVex.DisplayObject)(before As IEnumerable(Of Control)) As T()
         Return ScreenEditingTests.Handler.MasterForm.DisplayControls.OfType(Of T).Except(before.OfType(Of T)).ToArray()
     End Function
@@ -54,7 +41,7 @@ Public Class ScreenDesignerTests
         ' The screen's name is as the engine listed it or as the HMI upper-cased it, whichever update loaded it.
         Dim saves = Function() Text.RegularExpressions.Regex.Matches(log.ToString(), "File 'SCREEN\.xml' Saved\.", Text.RegularExpressions.RegexOptions.IgnoreCase).Count
         Dim before As Integer = saves()
-        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Raise(MainScreen(), "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.S))
         Assert.True(WaitFor(Function() saves() > before, 10))
         WaitFor(Function() False, 1)
         Assert.Equal(before + 1, saves())

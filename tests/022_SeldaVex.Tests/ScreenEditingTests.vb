@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports Xunit
 Imports SeldaVex.Tests.StartPathTests
 
@@ -61,7 +60,7 @@ Public Class ScreenEditingTests
         Dim name As String = made.Name
         made.Location = New Point(530, 310)
 
-        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Raise(MainScreen(), "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.S))
         Assert.True(WaitFor(Function() EngineScreenFile().Contains(name), 10), "SCREEN.xml in the engine's folder lacks the new label.")
         Assert.False(Handler.EditMode)
 
@@ -79,7 +78,7 @@ Public Class ScreenEditingTests
         Assert.True(WaitFor(Function() Handler.GetDisplayObject(name).Height = 20, 10))
         Assert.Equal(40, Handler.GetDisplayObject(name).Width)
 
-        Dim undo = CType(GetType(SeldaVex.frmMainScreen).GetProperty("UndoToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(MainScreen()), ToolStripMenuItem)
+        Dim undo = Member(Of ToolStripMenuItem)(MainScreen(), "UndoToolStripMenuItem")
         undo.ShowDropDown()
         Dim before = undo.DropDownItems.Cast(Of ToolStripItem).Last(Function(i) i.Text = "FitControlsToGrid")
         before.PerformClick()
@@ -148,7 +147,7 @@ Public Class ScreenEditingTests
         ' In edit mode a click selects the control, and arrow keys on the main window move it by the grid.
         If Not Handler.EditMode Then Handler.EditMode = True
         Handler.ProcessMouseClick(made.GetDisplayPanel, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Right)})
+        Raise(MainScreen(), "OnKeyDown", New KeyEventArgs(Keys.Right))
         Handler.EditMode = False
         Assert.Equal(300 + Handler.GridSize, made.Left)
 

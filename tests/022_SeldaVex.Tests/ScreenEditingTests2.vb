@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Xunit
 Imports SeldaVex.Tests.StartPathTests
 
@@ -7,13 +6,6 @@ Imports SeldaVex.Tests.StartPathTests
 ''' test puts on the main screen that StartPathTests starts (one per process).
 ''' </summary>
 Public Class ScreenEditingTests2
-
-    Private Shared ReadOnly Property Handler As SeldaVex.ControlHandler
-        Get
-            MainScreen()
-            Return SeldaVex.ControlHandler.GetInstance()
-        End Get
-    End Property
 
     ''' <summary>Loads controls of the given templates (name, parent, x, y each) onto the screen as a screen file would.</summary>
     Private Shared Sub Load(table As DataTable, ParamArray rows As Object()())
@@ -25,12 +17,12 @@ Public Class ScreenEditingTests2
         Next
         Dim ds As New DataSet
         ds.Tables.Add(table)
-        Handler.LoadScreenFromDataSet(ds, False, False, False)
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
     End Sub
 
     ''' <summary>Raises a mouse event on the control as Windows would, the pointer at the given point of the screen.</summary>
     Private Shared Sub Mouse(c As Control, [event] As String, button As MouseButtons, screen As Point)
-        GetType(Control).GetMethod("On" & [event], BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {New MouseEventArgs(button, 1, c.PointToClient(screen).X, c.PointToClient(screen).Y, 0)})
+        Raise(c, "On" & [event], New MouseEventArgs(button, 1, c.PointToClient(screen).X, c.PointToClient(screen).Y, 0))
     End Sub
 
     ''' <summary>A left click on the control, with Ctrl held down on the X server when asked.</summary>
@@ -47,35 +39,35 @@ Public Class ScreenEditingTests2
 
     <Fact>
     Public Sub CrossContainerSelection_LetsControlsOfTwoContainersBeSizedTogether()
-        If Not Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
         Load(SeldaVex.DisplayObject.CreationFields(), {"pnl_" & key, "doMainScreen", 600, 500})
-        Dim panel = Handler.GetDisplayObject("pnl_" & key)
+        Dim panel = ScreenEditingTests.Handler.GetDisplayObject("pnl_" & key)
         panel.Size = New Size(300, 200)
         Load(SeldaVex.BeltadorLabel.CreationFields(), {"lblIn_" & key, "pnl_" & key, 10, 10})
         Dim onMain = ScreenEditingTests.MadeLabels(New Rectangle(100, 500, 120, 60))(0)
-        Dim inPanel = Handler.GetDisplayObject("lblIn_" & key)
+        Dim inPanel = ScreenEditingTests.Handler.GetDisplayObject("lblIn_" & key)
         Assert.Same(panel.DisplayPanel, inPanel.Parent)
 
-        If Handler.CrossSelectionEnabled Then Click("CrossContainerSelectionToolStripMenuItem")
+        If ScreenEditingTests.Handler.CrossSelectionEnabled Then Click("CrossContainerSelectionToolStripMenuItem")
         ClickOn(inPanel)
         ClickOn(onMain, ctrl:=True)
         Assert.Equal(SeldaVex.DisplayObject.SelectedType.NotSelected, onMain.Selected)
 
         Click("CrossContainerSelectionToolStripMenuItem")
-        Assert.True(Handler.CrossSelectionEnabled)
+        Assert.True(ScreenEditingTests.Handler.CrossSelectionEnabled)
         ClickOn(onMain, ctrl:=True)
         Assert.Equal(SeldaVex.DisplayObject.SelectedType.SelectedLeader, onMain.Selected)
         Click("BothToolStripMenuItem1")
         Assert.Equal(New Size(120, 60), inPanel.Size)
         Click("CrossContainerSelectionToolStripMenuItem")
-        Handler.EditMode = False
+        ScreenEditingTests.Handler.EditMode = False
     End Sub
 
     <Fact>
     Public Sub ScaleToCurrentResolution_ScalesTheScreenByTheWindowOverItsExtent()
-        For Each d In Handler.MasterForm.DisplayControls.OfType(Of SeldaVex.DisplayObject).ToArray()
-            Handler.Remove(d)
+        For Each d In ScreenEditingTests.Handler.MasterForm.DisplayControls.OfType(Of SeldaVex.DisplayObject).ToArray()
+            ScreenEditingTests.Handler.Remove(d)
         Next
         ' The screen as made for a 300x200 display; the window's client area is larger.
         Dim made = ScreenEditingTests.MadeLabels(New Rectangle(100, 100, 100, 40), New Rectangle(300, 260, 100, 40))
@@ -84,23 +76,23 @@ Public Class ScreenEditingTests2
         Dim factor As Double = Math.Min(main.ClientSize.Width / 300, (main.ClientSize.Height - main.Controls.OfType(Of SeldaVex.BeltadorStatusBar).Single().Bottom - main.Controls.OfType(Of MenuStrip).Single().Height) / 200)
         Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
             Click("ToCurrentResolutionToolStripMenuItem")
-            Assert.True(WaitFor(Function() Handler.GetDisplayObject(names(1))?.Left > 300, 10), "The screen was not scaled.")
+            Assert.True(WaitFor(Function() ScreenEditingTests.Handler.GetDisplayObject(names(1))?.Left > 300, 10), "The screen was not scaled.")
         End Using
-        Dim grid As Integer = Handler.GridSize
-        Dim scaled = Handler.GetDisplayObject(names(1))
+        Dim grid As Integer = ScreenEditingTests.Handler.GridSize
+        Dim scaled = ScreenEditingTests.Handler.GetDisplayObject(names(1))
         Assert.InRange(scaled.Left, 100 + 200 * factor - grid, 100 + 200 * factor + grid)
         Assert.InRange(scaled.Top, 100 + 160 * factor - grid, 100 + 160 * factor + grid)
         Assert.InRange(scaled.Width, 100 * factor - grid, 100 * factor + grid)
-        Assert.Equal(New Point(100, 100), Handler.GetDisplayObject(names(0)).Location)
+        Assert.Equal(New Point(100, 100), ScreenEditingTests.Handler.GetDisplayObject(names(0)).Location)
     End Sub
 
     <Fact>
     Public Sub MouseClickSelects_AndADragMovesTheSelection()
-        If Not Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
         Dim made = ScreenEditingTests.MadeLabels(New Rectangle(400, 400, 100, 40), New Rectangle(200, 400, 100, 40))
         Dim panel = made(0).GetDisplayPanel
         Dim at = panel.PointToScreen(New Point(20, 20))
-        Mouse(Handler.MasterForm.GetDisplayPanel, "MouseClick", MouseButtons.Left, New Point(0, 0))
+        Mouse(ScreenEditingTests.Handler.MasterForm.GetDisplayPanel, "MouseClick", MouseButtons.Left, New Point(0, 0))
         Mouse(panel, "MouseClick", MouseButtons.Left, at)
         Assert.Equal(SeldaVex.DisplayObject.SelectedType.SelectedLeader, made(0).Selected)
         Assert.Equal(SeldaVex.DisplayObject.SelectedType.NotSelected, made(1).Selected)
@@ -109,26 +101,26 @@ Public Class ScreenEditingTests2
         Mouse(panel, "MouseMove", MouseButtons.Left, at + New Size(2, 2))
         Mouse(panel, "MouseMove", MouseButtons.Left, at + New Size(100, 60))
         Mouse(panel, "MouseUp", MouseButtons.Left, at + New Size(100, 60))
-        Handler.EditMode = False
+        ScreenEditingTests.Handler.EditMode = False
         Assert.Equal(New Point(500, 460), made(0).Location)
         Assert.Equal(New Point(200, 400), made(1).Location)
     End Sub
 
     <Fact>
     Public Sub ColourAndShapeMenus_LandOnTheControls_AndSurviveSaveAndReload()
-        If Not Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
         Load(SeldaVex.BeltadorShapedStateDisplay.CreationFields(), {"shp_" & key, "doMainScreen", 300, 300})
-        Dim shape = CType(Handler.GetDisplayObject("shp_" & key), SeldaVex.BeltadorShapedStateDisplay)
+        Dim shape = CType(ScreenEditingTests.Handler.GetDisplayObject("shp_" & key), SeldaVex.BeltadorShapedStateDisplay)
         Dim label = ScreenEditingTests.MadeLabels(New Rectangle(100, 300, 100, 40))(0)
         Dim name As String = label.Name
         Dim chosen As Color
         Mouse(label.GetDisplayPanel, "MouseDown", MouseButtons.Right, label.GetDisplayPanel.PointToScreen(New Point(5, 5)))
         Using WhenShown(Of MeldeNor.HMI.ColorSelector)(Sub(f)
-                                                          Dim tile = ScreenDesignerTests.Find(Of FlowLayoutPanel)(f, "flowPanel").Controls(3)
-                                                          GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tile, {EventArgs.Empty})
+                                                          Dim tile = Find(Of FlowLayoutPanel)(f, "flowPanel").Controls(3)
+                                                          Raise(tile, "OnClick", EventArgs.Empty)
                                                           chosen = tile.BackColor
-                                                          ScreenDesignerTests.Find(Of Button)(f, "button1").PerformClick()
+                                                          Find(Of Button)(f, "button1").PerformClick()
                                                       End Sub)
             label.BackgroundColorToolStripMenuItem1.PerformClick()
         End Using
@@ -142,14 +134,14 @@ Public Class ScreenEditingTests2
         shape.mnuContext.Close()
         Assert.Equal(SeldaVex.BeltadorShapedStateDisplay.ShapeStyles.HorizonalLine, shape.DisplayShape)
 
-        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(MainScreen(), {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Raise(MainScreen(), "OnKeyDown", New KeyEventArgs(Keys.Control Or Keys.S))
         Assert.True(WaitFor(Function() ScreenEditingTests.EngineScreenFile().Contains("shp_" & key), 10), "SCREEN.xml lacks the shape.")
-        Handler.Remove(label)
-        Handler.Remove(shape)
+        ScreenEditingTests.Handler.Remove(label)
+        ScreenEditingTests.Handler.Remove(shape)
         Click("LoadMainScreenToolStripMenuItem")
-        Assert.True(WaitFor(Function() Handler.GetDisplayObject(name) IsNot Nothing AndAlso Handler.GetDisplayObject("shp_" & key) IsNot Nothing, 10))
-        Assert.Equal(chosen.ToArgb, Handler.GetDisplayObject(name).BackgroundColor.ToArgb)
-        Assert.Equal(SeldaVex.BeltadorShapedStateDisplay.ShapeStyles.HorizonalLine, CType(Handler.GetDisplayObject("shp_" & key), SeldaVex.BeltadorShapedStateDisplay).DisplayShape)
+        Assert.True(WaitFor(Function() ScreenEditingTests.Handler.GetDisplayObject(name) IsNot Nothing AndAlso ScreenEditingTests.Handler.GetDisplayObject("shp_" & key) IsNot Nothing, 10))
+        Assert.Equal(chosen.ToArgb, ScreenEditingTests.Handler.GetDisplayObject(name).BackgroundColor.ToArgb)
+        Assert.Equal(SeldaVex.BeltadorShapedStateDisplay.ShapeStyles.HorizonalLine, CType(ScreenEditingTests.Handler.GetDisplayObject("shp_" & key), SeldaVex.BeltadorShapedStateDisplay).DisplayShape)
     End Sub
 
 End Class

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports Xunit
 Imports SeldaVex.Tests.StartPathTests
 
@@ -12,12 +11,6 @@ Public Class SnifferCaptureTests
     ''' <summary>The engine's data folder, as the engine names it.</summary>
     Friend Shared Function EngineData() As String
         Return XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
-    End Function
-
-    Friend Shared Function Member(Of T)(owner As Object, name As String) As T
-        Dim flags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-        Dim p = owner.GetType().GetProperty(name, flags)
-        Return CType(If(p IsNot Nothing, p.GetValue(owner), owner.GetType().GetField(name, flags).GetValue(owner)), T)
     End Function
 
     <Fact>
@@ -90,12 +83,12 @@ Public Class RecordScreenTests
             Click("RecordScreenToolStripMenuItem")
             Assert.True(WaitFor(Function() viewer IsNot Nothing, 10))
         End Using
-        Assert.Equal({"TAGGROUP::Demo::TAG::Mode", "3"}, SnifferCaptureTests.Member(Of ListView)(viewer, "TriggerView").Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(i) i.Text))
-        SnifferCaptureTests.Member(Of Button)(viewer, "button1").PerformClick()
+        Assert.Equal({"TAGGROUP::Demo::TAG::Mode", "3"}, Member(Of ListView)(viewer, "TriggerView").Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(i) i.Text))
+        Member(Of Button)(viewer, "button1").PerformClick()
         Assert.True(EngineGot("STARTRECORDING -> 1 Recording Started"))
         ' The viewer shows the recording (red, with its notice) once the engine's answer is back.
-        Assert.True(WaitFor(Function() SnifferCaptureTests.Member(Of Label)(viewer, "label1").ForeColor = Color.Red, 10))
-        SnifferCaptureTests.Member(Of Button)(viewer, "button2").PerformClick()
+        Assert.True(WaitFor(Function() Member(Of Label)(viewer, "label1").ForeColor = Color.Red, 10))
+        Member(Of Button)(viewer, "button2").PerformClick()
         Assert.True(EngineGot("STOPRECORDING -> 1 Recording Stopped"))
         viewer.Close()
     End Sub

@@ -86,7 +86,7 @@ Public Class StartPathTests
     End Function
 
     Friend Shared Sub Click(menuItem As String)
-        CType(GetType(SeldaVex.frmMainScreen).GetProperty(menuItem, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(MainScreen()), ToolStripItem).PerformClick()
+        Member(Of ToolStripItem)(MainScreen(), menuItem).PerformClick()
     End Sub
 
     ''' <summary>Once a form of type T shows, answer runs on it.</summary>
@@ -112,6 +112,32 @@ Public Class StartPathTests
         WaitFor(Function() answer.IsCompleted, 30)
         Return answer.Result
     End Function
+
+    ''' <summary>The visible form of type T, once it shows (Nothing if it doesn't within the seconds).</summary>
+    Friend Shared Function Shown(Of T As Form)(Optional seconds As Integer = 15) As T
+        Dim f As T = Nothing
+        WaitFor(Function()
+                    f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(o) o.Visible)
+                    Return f IsNot Nothing
+                End Function, seconds)
+        Return f
+    End Function
+
+    Friend Shared Function Find(Of T As Control)(f As Control, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>A property or field of the object by name, public or not.</summary>
+    Friend Shared Function Member(Of T)(owner As Object, name As String) As T
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim p = owner.GetType().GetProperty(name, flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(owner), owner.GetType().GetField(name, flags).GetValue(owner)), T)
+    End Function
+
+    ''' <summary>Raises a control's event through its protected On... method, as a window message would.</summary>
+    Friend Shared Sub Raise(target As Control, onEvent As String, e As EventArgs)
+        GetType(Control).GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, {e})
+    End Sub
 
     Friend Shared Function EngineGot(command As String) As Boolean
         Return WaitFor(Function() EngineLog.ToString().Contains(command), 10)
