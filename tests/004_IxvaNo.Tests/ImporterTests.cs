@@ -128,7 +128,9 @@ public class ImporterTests
     public void JsonReader_EndsOnARecordWithoutSiblings()
     {
         var file = Path.Combine(Path.GetTempPath(), "ixvano-single.json");
-        File.WriteAllText(file, "{\"id\": \"1\"}");
-        Assert.True(new JsonDataSource().Read(file).Wait(5000));
+        File.WriteAllText(file, "[{\"sku\": \"A7\", \"qty\": \"3\"}]");
+        var read = new JsonDataSource().Read(file);
+        Assert.True(read.Wait(5000));
+        Assert.Equal(new[] { "A7,3" }, read.Result.GetRows().Select(r => string.Join(",", r.Elements.Select(e => e.Value))));
     }
 }

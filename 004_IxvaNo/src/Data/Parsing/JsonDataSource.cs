@@ -24,9 +24,9 @@ namespace IxvaNo.Data.Parsing
             using (var file = new StreamReader(filePath))
                 root = await JToken.LoadAsync(new JsonTextReader(file));
             var tokens = root.Children().ToArray();
-            // Goes down one level at a time while a single token stands at a depth (none ends it),
-            // and treats those tokens as the records.
-            while (tokens.Length == 1)
+            // Goes down one level at a time while a single token other than a record stands at a
+            // depth (none ends it), and treats those tokens as the records.
+            while (tokens.Length == 1 && tokens[0].Type != JTokenType.Object)
             {
                 tokens = tokens.Children().ToArray();
             }
