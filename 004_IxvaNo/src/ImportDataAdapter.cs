@@ -10,13 +10,13 @@ namespace IxvaNo
         /// </summary>
         /// <param name="data">ImportData object that contains all necessary information to import and export data.</param>
         /// <returns>A task that can be waited on or discarded to process data.</returns>
-        public static async Task<Data.Model.DataModel> ProcessData(ImportData data, string inputtype = "")
+        public static async Task<Data.Model.DataModel> ProcessData(ImportData data, string inputtype = "", string outputtype = "")
         {
             Data.Model.DataModel cachedModel = null;
             try
             {
-                // The reader is chosen from the source string, and the same string is then passed
-                // to Read.
+                // The reader is chosen from the source type (or else the source string), and the
+                // same string is then passed to Read.
                 cachedModel = await Data.Util.GetSourceFromString(data.SourceString, data.HasHeaders,
                     data.SourceTableName, inputtype).Read(data.SourceString);
 
@@ -36,7 +36,7 @@ namespace IxvaNo
                     var update = data.UpdateExisting;
                     // The destination is read with the source's HasHeaders flag. When no reader
                     // matches the destination string, the merge is skipped.
-                    var destinationSource = Data.Util.GetSourceFromString(destination, data.HasHeaders, data.DestinationTableName, "");
+                    var destinationSource = Data.Util.GetSourceFromString(destination, data.HasHeaders, data.DestinationTableName, outputtype);
                     if (destinationSource != null)
                     {
                         var originalModel = await destinationSource.Read(destination);
@@ -50,7 +50,7 @@ namespace IxvaNo
                     await translator.Sort(cachedModel, data.SortColumn, data.SortIsNumeric);
                 }
 
-                Data.Util.GetWriterFromString(data.DestinationString, data.DestinationTableName).Write(cachedModel);
+                Data.Util.GetWriterFromString(data.DestinationString, data.DestinationTableName, outputtype).Write(cachedModel);
             }
             catch (Exception)
             {

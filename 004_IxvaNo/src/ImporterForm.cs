@@ -155,7 +155,7 @@ namespace IxvaNo
 
             btnImport.Enabled = false;
             lblStatus.Text = "Importing...";
-            var model = await ImportDataAdapter.ProcessData(data, (string)cboSourceType.SelectedItem);
+            var model = await ImportDataAdapter.ProcessData(data, (string)cboSourceType.SelectedItem, (string)cboDestinationType.SelectedItem);
             lblStatus.Text = model == null ? "Import failed." : $"Imported {model.GetRows().Count} rows into {data.DestinationString}";
             btnImport.Enabled = true;
         }

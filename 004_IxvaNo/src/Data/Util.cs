@@ -7,6 +7,9 @@ namespace IxvaNo.Data
 {
     public static class Util
     {
+        // The type names of the form's boxes, in the index order of GetSourceFromInt and GetWriterFromInt.
+        private static readonly string[] TypeNames = { "csv", "xml", "json", "mssql", "oracle", "excel" };
+
         /// <summary>
         /// Get the correct data source to read from based on a given index.
         /// </summary>
@@ -46,9 +49,15 @@ namespace IxvaNo.Data
         /// <returns>A source that can read from the given text</returns>
         public static AbstractDataSource GetSourceFromString(string text, bool headers = false, string outputTable = "", string type = "")
         {
-            // The checks run in order and are case-insensitive: a "database" prefix means a SQL
-            // Server connection string, a "data source" prefix means Oracle, and any other text is
-            // treated as a file path matched by its extension.
+            // A type named in TypeNames picks the reader. Without one, the checks run in order and
+            // are case-insensitive: a "database" prefix means a SQL Server connection string, a
+            // "data source" prefix means Oracle, and any other text is treated as a file path
+            // matched by its extension.
+            if (Array.IndexOf(TypeNames, type) >= 0)
+            {
+                return GetSourceFromInt(Array.IndexOf(TypeNames, type), headers, outputTable);
+            }
+
             if (text.ToLower().StartsWith("database"))
             {
                 return new SqlServerDataSource(outputTable);
@@ -59,7 +68,7 @@ namespace IxvaNo.Data
                 return new OracleDataSource(outputTable);
             }
 
-            if (text.ToLower().EndsWith("csv") || type.Equals("csv"))
+            if (text.ToLower().EndsWith("csv"))
             {
                 return new CharacterSeparatedDataSource(",", headers);
             }
@@ -106,10 +115,16 @@ namespace IxvaNo.Data
         /// </summary>
         /// <param name="text">The text to parse</param>
         /// <param name="outputTable">Table name which may or may not be relevant</param>
+        /// <param name="type">What data type the destination uses</param>
         /// <returns>Instance of a writer corresponding to the text</returns>
-        public static AbstractDataWriter GetWriterFromString(string text, string outputTable = "")
+        public static AbstractDataWriter GetWriterFromString(string text, string outputTable = "", string type = "")
         {
-            // Uses the same prefix order as GetSourceFromString; any text that is not a connection
+            if (Array.IndexOf(TypeNames, type) >= 0)
+            {
+                return GetWriterFromInt(Array.IndexOf(TypeNames, type), text, outputTable);
+            }
+
+            // Without a type, uses the same prefix order as GetSourceFromString; any text that is not a connection
             // string and does not end in csv or xml gets a JSON writer.
             if (text.ToLower().StartsWith("database"))
             {
