@@ -54,6 +54,8 @@ namespace IxvaNo
             }
             catch (Exception)
             {
+                // A failed import returns no model, which the form reports.
+                cachedModel = null;
             }
 
             return cachedModel;
