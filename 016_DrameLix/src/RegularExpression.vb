@@ -140,6 +140,10 @@ Public Class RegularExpression
         Dim parseVal As Object = Nothing
         Dim a As Object = Parse(sArgs(0))
         Dim b As Object = Parse(sArgs(1))
+        'A data source not read yet gives no number: the rule waits for the read
+        If (TypeOf a Is String AndAlso a = "CouldNotProcessValue") OrElse (TypeOf b Is String AndAlso b = "CouldNotProcessValue") Then
+            Return "CouldNotProcessValue"
+        End If
         Try
             a = CType(a, Decimal)
             b = CType(b, Decimal)

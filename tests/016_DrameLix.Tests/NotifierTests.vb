@@ -20,9 +20,15 @@ Public Class NotifierTests
 
             DataSourceManager.LoadRemote("127.0.0.1", CStr(port))
             Dim manager As DataSourceManager = DataSourceManager.getInstance()
-            manager.DataSources.Add(New DataSourceDSE3 With {.Name = "Line", .DSEHost = "127.0.0.1", .DSEPort = port})
+            Dim line As New DataSourceDSE3 With {.Name = "Line", .DSEHost = "127.0.0.1", .DSEPort = port, .Enabled = False}
+            manager.DataSources.Add(line)
             manager.AddRule(New DrameLixRule("Counter high", "DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter>5", True,
                                              "Counter is %%DS::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter%%", "ops@localhost", True))
+            manager.AddRule(New DrameLixRule("Counter tripled", "MULTI(DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter,3)>=21", True,
+                                             "Tripled", "ops@localhost", True))
+            ' The rules are evaluated before the source's first read.
+            Thread.Sleep(1000)
+            line.Enabled = True
             PumpUntil(Function() manager.DataSources("Line").Connected)
             Thread.Sleep(1000)
             Assert.Empty(smtp.Messages)
@@ -32,8 +38,9 @@ Public Class NotifierTests
             PumpUntil(Function() smtp.Messages.Count > 0)
             Thread.Sleep(4000)
 
-            Assert.Equal(1, smtp.Messages.Count)
-            Dim mail As String = smtp.Messages.First()
+            Assert.Equal(2, smtp.Messages.Count)
+            Assert.Contains(smtp.Messages, Function(m) m.Contains("Counter tripled"))
+            Dim mail As String = smtp.Messages.First(Function(m) m.Contains("Counter high"))
             Assert.Contains("Counter high", mail)
             Assert.Contains("Counter is 7", mail)
             Assert.Contains("ops@localhost", mail)
