@@ -715,13 +715,13 @@ Public Class frmDrameLix
             Return
         End If
 
-        'Read in the License file
-        Dim FileStream As IO.Stream = New FileStream("License.lic", FileMode.Open)
-        Dim Decrypted As IO.Stream = SecurityManager.Decrypt(FileStream, True)
-        Dim MemStream As MemoryStream = CType(Decrypted, MemoryStream)
         Dim LicenseData As New DataSet("DataServLicenses")
         'Try to read in theh License Data / if we can't there is no possible way to validate. log and stop.
         Try
+            'Read in the License file that was checked for
+            Dim FileStream As IO.Stream = New FileStream(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "License.lic"), FileMode.Open)
+            Dim Decrypted As IO.Stream = SecurityManager.Decrypt(FileStream, True)
+            Dim MemStream As MemoryStream = CType(Decrypted, MemoryStream)
             LicenseData.ReadXml(MemStream)
         Catch ex As Exception
             DrameLix_Info.getInstance.LogEvent("Unable to Process License File: " & vbCrLf & "Message: " & ex.Message & vbCrLf & "Stack Trace: " & ex.StackTrace, DrameLix_Info.LogLevel.Severe, False)
