@@ -67,7 +67,7 @@ namespace CytaLio.Tests
                 device.RegisterUpdatedHandler += (sender, e) => read[((RegisterUpdatedArgs) e).Register.Name] = ((RegisterUpdatedArgs) e).Register.CachedValue;
                 device.Connection = ConnectionPool.GetConnection(key);
                 Assert.True(SpinWait.SpinUntil(() => read.Count == 4, 10000));
-                device.Registers.Clear();
+                device.Dispose();
                 Assert.Equal(3.25f, read["Flow"]);
                 Assert.Equal((ushort) 42, read["Count"]);
                 Assert.Equal(true, read["Valve"]);

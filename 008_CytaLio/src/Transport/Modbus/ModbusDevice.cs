@@ -164,12 +164,14 @@ namespace CytaLio.Transport.Modbus
         }
 
         /// <summary>
-        /// Clearing Registers makes the poll loop's condition false so it exits.
+        /// Clearing Registers makes the poll loop's condition false so it exits; the task is
+        /// disposed once it has.
         /// </summary>
         public void Dispose()
         {
             this.Connection = null;
             this.Registers = null;
+            this.ReadTask.Wait();
             this.ReadTask.Dispose();
         }
 
