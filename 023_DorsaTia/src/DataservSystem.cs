@@ -1202,7 +1202,7 @@ namespace DorsaTia {
 
                         if (lastRow != null) {
                             // We have some valid data in our local table
-                            int pageIndex = 0;
+                            int pageIndex = 1;
                             int nRows = 1000;
                             string debugMsg = "";
                             AlveZa.FenbeTro.CriterionCollection cc = new AlveZa.FenbeTro.CriterionCollection();

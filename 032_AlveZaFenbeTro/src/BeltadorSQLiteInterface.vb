@@ -442,7 +442,7 @@ Public Class BeltadorSQLiteInterface
 	''' <summary>
 	''' Tables with an identity use INSERT OR REPLACE, so a row that clashes with a unique
 	''' constraint replaces the stored row instead of failing. The identity column is left out
-	''' of both text inserts.
+	''' of the plain insert; INSERT OR REPLACE keeps it, so a row keeps its key.
 	''' </summary>
 	Private Sub InsertRow(ByVal drInsert As System.Data.DataRow, ByVal dtTable As Table, ByVal cmd As SQLiteCommand)
 
@@ -469,8 +469,8 @@ Public Class BeltadorSQLiteInterface
 
 	Private Sub InsertRow_Text_Or_Replace(ByVal drInsert As System.Data.DataRow, ByVal dtTable As Table, ByVal cmd As SQLiteCommand)
 		'insert the row into the database
-		cmd.CommandText = "INSERT OR REPLACE INTO [" & dtTable.DatabaseName & "] (" & Me.GetCommandFieldList(dtTable, False) & ") VALUES (" & Me.GetCommandParameterList(dtTable, False) & ")"
-		Me.AddInputParameters(drInsert, dtTable, cmd, "", False)
+		cmd.CommandText = "INSERT OR REPLACE INTO [" & dtTable.DatabaseName & "] (" & Me.GetCommandFieldList(dtTable, True) & ") VALUES (" & Me.GetCommandParameterList(dtTable, True) & ")"
+		Me.AddInputParameters(drInsert, dtTable, cmd, "", True)
 		cmd.ExecuteNonQuery()
 	End Sub
 

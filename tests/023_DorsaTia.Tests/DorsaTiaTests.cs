@@ -138,14 +138,16 @@ public class DorsaTiaTests : IDisposable
     [Fact]
     public void CachedData_IsCopiedPageByPageIntoTheTablesSQLiteFile()
     {
-        var loaded = TablesLoaded();
-        Assert.True(loaded.Wait(20000));
+        Assert.True(TablesLoaded().Wait(20000));
+        Halt();
+        Load();
+        Assert.True(TablesLoaded().Wait(20000));
 
         var cached = Station.SystemData("Models");
 
         Assert.True(cached.HasValidData);
         Assert.True(File.Exists(Path.Combine(Station.CachePath, "DataCache", "Models.db3")));
-        Assert.Equal(new[] { "A100", "A200", "B100" }, cached.DataSet.Tables[0].AsEnumerable().Select(r => (string)r["Model"]).OrderBy(m => m));
+        Assert.Equal(new[] { "1 A100", "2 A200", "3 B100" }, cached.DataSet.Tables[0].AsEnumerable().Select(r => r["Model_ID"] + " " + r["Model"]).OrderBy(m => m));
     }
 
     [Fact]
