@@ -1206,9 +1206,8 @@ namespace DorsaTia {
                             int nRows = 1000;
                             string debugMsg = "";
                             AlveZa.FenbeTro.CriterionCollection cc = new AlveZa.FenbeTro.CriterionCollection();
-                            // Using >= includes the newest local row again. The InsertCreateNew
-                            // append method on the cache table is relied on to absorb that
-                            // overlap.
+                            // Using >= includes the newest local row again. The cache table's
+                            // INSERT OR REPLACE on the station's key absorbs that overlap.
                             cc.Add(new AlveZa.FenbeTro.Criterion(T.Fields[fieldName], AlveZa.FenbeTro.Criterion.CompareType.GreaterThanOrEqual, lastRow[fieldName]));
                             // Last Known Item
                             string criteria = AlveZa.Global.Functions.SerializeToBase64(cc);
