@@ -265,7 +265,9 @@ Public Class frmReprints
     End Sub
 
     Private Function GetLayoutByName(ByVal name As String) As BeltadorPrintLayout
-        Return New BeltadorPrintLayout(dsPrintLayouts.Tables("LAYOUT").Select("Name='" & name.Replace("'", "''") & "'")(0))
+        Dim drLayout() As DataRow = dsPrintLayouts.Tables("LAYOUT").Select("Name='" & name.Replace("'", "''") & "'")
+        If drLayout.Length = 0 Then Return Nothing
+        Return New BeltadorPrintLayout(drLayout(0))
     End Function
 
     Private Sub FillTableView()
