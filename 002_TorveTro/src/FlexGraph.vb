@@ -684,7 +684,8 @@ Public Class FlexGraph
         Dim szLegend As Size = CheckStringSize(ser.YAxisLegend, ser.YAxisLegendFont)
         ' The legend is laid out flat and rotated later. Its width is therefore the length of the
         ' vertical strip (iHeight + iLegendHeight), and the text is centred along it.
-        Dim bmpLegend As New Bitmap(iHeight + iLegendHeight, szLegend.Height)
+        ' An empty legend measures 0 high; the band is kept 1 px wide, as a Bitmap needs a height.
+        Dim bmpLegend As New Bitmap(iHeight + iLegendHeight, Math.Max(szLegend.Height, 1))
         Dim grLegend As Graphics
         grLegend = Graphics.FromImage(bmpLegend)
         grLegend.Clear(Color.White)
