@@ -444,7 +444,7 @@ Public Class OptionCodeDesignerForm
         AddHandler ctrl.RemoveEffectEvent, AddressOf RemoveEffect
     End Sub
 
-    Private Sub Me_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.Closing
+    Private Sub Me_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If Not CheckForSave() Then
             ' Cancelling keeps the form open when the user picks Cancel at the prompt or a save
             ' throws.

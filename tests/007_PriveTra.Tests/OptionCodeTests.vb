@@ -156,6 +156,10 @@ Public Class OptionCodeTests
             list.Items(0).Selected = True
             Find(Of Button)(frm, "RemoveCodeButton").PerformClick()
             Assert.Equal({"XL"}, XElement.Load(Path.Combine(work, "OptionCodes.xml")).Descendants("OPTION").Select(Function(x) x.Attribute("code").Value))
+
+            ' Closed as the user closes it: all saved, so no prompt, and the form goes.
+            frm.Close()
+            Assert.True(frm.IsDisposed)
         End Using
     End Sub
 
