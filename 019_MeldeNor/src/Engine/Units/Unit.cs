@@ -100,8 +100,7 @@ namespace MeldeNor.Engine.Units
 
         public static Unit FindUnit(string input)
         {
-            // Input must not be null. Variants are compared case-sensitively after this, so a
-            // variant containing capitals never matches exactly.
+            // Input must not be null. Both it and the variants are compared in lower case.
             input = input.ToLower();
 
             //grab all possible unit
@@ -125,7 +124,7 @@ namespace MeldeNor.Engine.Units
                 {
                     // "flow rate (gpm)" leaves "gpm)" as the last token. Its distances to "(gpm)",
                     // "(gpm.)" and "gpm." are 1, 2 and 1, so that unit scores 1.
-                    var curDist = LevenshteinDistance(trimmedInput, variant);
+                    var curDist = LevenshteinDistance(trimmedInput, variant.ToLower());
 
                     //small distances first
                     if (closest.ContainsKey(u))
