@@ -31,7 +31,6 @@ namespace MeldeNor.Capture.Model
         private FileStream FileStream { get; set; } = null;
         private CaptureFrame CurrentFrame { get; set; } = new CaptureFrame();
         private int Interval { get; set; } = 500; // Default interval in milliseconds
-        private DateTime _lastWriteTime = DateTime.UtcNow; // Time of the last write operation
         private uint FrameCount { get; set; } = 0;
         private CancellationTokenSource Token { get; set; }
 
@@ -102,19 +101,13 @@ namespace MeldeNor.Capture.Model
             {
                 while (!cancellationToken.IsCancellationRequested)
                 {
-                    // Time since the previous write. With a 500 ms interval and 120 ms elapsed,
-                    // the wait after this write is 380 ms. If the value is zero or negative, the
-                    // next write follows without a delay.
-                    var delta = (int)(DateTime.UtcNow - _lastWriteTime).TotalMilliseconds;
-                    var remaining = intervalMs - delta;
                     // Writing clears the frame's values, so the next frame holds only tags changed
                     // after this point.
                     CurrentFrame.WriteFrame(this);
-                    _lastWriteTime = DateTime.UtcNow;
                     // FrameNumber is set after the write, so the first frame is written as 0 and
                     // the second also as 0; later frames carry the count before increment.
                     CurrentFrame.FrameNumber = FrameCount++;
-                    if (remaining > 0) await Task.Delay(remaining, cancellationToken);
+                    await Task.Delay(intervalMs, cancellationToken);
                 }
             }
             catch (TaskCanceledException)
