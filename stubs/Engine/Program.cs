@@ -63,11 +63,13 @@ namespace EngineStandIn
         private readonly object sync = new object();
         private TagList tags = new TagList();
         private bool capturing, recording;
+        private string address = "";
+        private const string EnvironmentItems = "Beltador Environment Items";
         // Security sessions: key -> user name ("" for a session that names no user).
         private readonly Dictionary<string, string> sessions = new Dictionary<string, string>();
         private static readonly HashSet<string> Acknowledged = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
         { "RunThisModel", "StartCycle", "ResetAllCycles", "Restart", "TOGGLEVISIBILITY",
-          "CancelDSUpdateTimer", "ApplyDSVersionUpdate", "RequestTableAnnotationRun", "UpdatePendingScanItem" };
+          "CancelDSUpdateTimer", "ApplyDSVersionUpdate", "RequestTableAnnotationRun", "UpdatePendingScanItem", "AdditionalScans" };
 
         public Engine(string dataPath)
         {
@@ -80,6 +82,7 @@ namespace EngineStandIn
         {
             var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
+            address = listener.LocalEndpoint.ToString();
             new Thread(() => { while (true) { var c = listener.AcceptTcpClient(); ThreadPool.QueueUserWorkItem(_ => Serve(c)); } }) { IsBackground = true }.Start();
             return ((IPEndPoint)listener.LocalEndpoint).Port;
         }
@@ -105,23 +108,32 @@ namespace EngineStandIn
                     }
                     string head = Encoding.UTF8.GetString(request.ToArray(), 0, end < 0 ? (int)request.Length : end);
                     string[] lines = head.Split(new[] { "\r\n" }, StringSplitOptions.None);
+                    // A POST carries its form fields in a body of Content-Length bytes after the blank line.
+                    int length = lines.Select(l => Regex.Match(l, @"^Content-Length:\s*(\d+)", RegexOptions.IgnoreCase)).Where(m => m.Success).Select(m => int.Parse(m.Groups[1].Value)).FirstOrDefault();
+                    while (end >= 0 && request.Length < end + 4 + length)
+                    {
+                        int n = stream.Read(buffer, 0, buffer.Length);
+                        if (n <= 0) break;
+                        request.Write(buffer, 0, n);
+                    }
+                    string body = end < 0 ? "" : Encoding.UTF8.GetString(request.ToArray(), end + 4, (int)request.Length - end - 4);
                     string target = lines[0].Substring(lines[0].IndexOf(' ') + 1);
                     bool http = Regex.IsMatch(target, @"\sHTTP/\d\.\d$") || lines.Length > 1;
                     target = Regex.Replace(target, @"\sHTTP/\d\.\d$", "").Trim();
 
                     string contentType = "text/xml; charset=utf-8";
                     int code = 200;
-                    byte[] body = Handle(target, http, ref contentType, ref code);
+                    byte[] answer = Handle(target, body, http, ref contentType, ref code);
                     if (http)
                     {
-                        string status = $"HTTP/1.1 {code} {(code == 200 ? "OK" : "Not Found")}\r\nContent-Type: {contentType}\r\nContent-Length: {body.Length}\r\nConnection: close\r\n\r\n";
-                        body = Encoding.ASCII.GetBytes(status).Concat(body).ToArray();
+                        string status = $"HTTP/1.1 {code} {(code == 200 ? "OK" : "Not Found")}\r\nContent-Type: {contentType}\r\nContent-Length: {answer.Length}\r\nConnection: close\r\n\r\n";
+                        answer = Encoding.ASCII.GetBytes(status).Concat(answer).ToArray();
                     }
                     else
                     {
-                        body = body.Concat(new byte[] { 13, 10, 13, 10 }).ToArray();
+                        answer = answer.Concat(new byte[] { 13, 10, 13, 10 }).ToArray();
                     }
-                    stream.Write(body, 0, body.Length);
+                    stream.Write(answer, 0, answer.Length);
                     client.Client.Shutdown(SocketShutdown.Send);
                     stream.ReadTimeout = 2000;
                     try { while (stream.Read(buffer, 0, buffer.Length) > 0) { } } catch (IOException) { }
@@ -141,7 +153,7 @@ namespace EngineStandIn
             return -1;
         }
 
-        private byte[] Handle(string target, bool http, ref string contentType, ref int code)
+        private byte[] Handle(string target, string body, bool http, ref string contentType, ref int code)
         {
             if (target.StartsWith("/")) target = target.Substring(1);
             // Several clients hand "GET /cmd" to ReadBeltadorEngineXML, which puts "GET /" before it once more.
@@ -156,6 +168,11 @@ namespace EngineStandIn
                 if (part.Length == 0) continue;
                 int e = part.IndexOf('=');
                 args.Add(new KeyValuePair<string, string>(Uri.UnescapeDataString(e < 0 ? part : part.Substring(0, e)), e < 0 ? "" : Uri.UnescapeDataString(part.Substring(e + 1))));
+            }
+            foreach (string part in body.Split('&'))
+            {
+                int e = part.IndexOf('=');
+                if (e > 0) args.Add(new KeyValuePair<string, string>(WebUtility.UrlDecode(part.Substring(0, e)), WebUtility.UrlDecode(part.Substring(e + 1))));
             }
             string Arg(string name) => args.FirstOrDefault(a => a.Key.Equals(name, StringComparison.OrdinalIgnoreCase)).Value;
 
@@ -180,7 +197,12 @@ namespace EngineStandIn
                 }
                 else
                 {
-                    lock (sync) answers = Run(cmd, args, Arg);
+                    lock (sync)
+                    {
+                        answers = Run(cmd, args, Arg);
+                        // The engine hands its prompts to the HMI with the answer to the HMI's tag-list read (the raw form).
+                        if (!http && cmd.Equals("READ", StringComparison.OrdinalIgnoreCase) && "TAGLIST".Equals(Arg("TAGSCOPE"), StringComparison.OrdinalIgnoreCase)) answers.AddRange(Prompts());
+                    }
                 }
             }
             catch (Exception ex)
@@ -277,6 +299,7 @@ namespace EngineStandIn
                             Tag tag = tags.Tag(pair.Key);
                             if (tag == null) return Fail($"Tag '{pair.Key}' not found.");
                             tag.Value = pair.Value;
+                            if (tag.GroupName == EnvironmentItems) UpdateEnvironmentItem(tag.Name, pair.Value);
                         }
                         return One($"Wrote {pairs.Count} Tag(s).");
                     }
@@ -356,12 +379,52 @@ namespace EngineStandIn
                     }
                 case "UPDATEENVIRONMENTITEM":
                     {
-                        var environment = ReadDataSet("Environment.xml");
-                        DataRow item = environment.Tables["ENVIRONMENTITEM"].AsEnumerable().FirstOrDefault(r => r["Name"].ToString() == Arg("ITEMNAME"));
-                        if (item == null) return Fail($"Environment item '{Arg("ITEMNAME")}' not found.");
-                        item["Value"] = Arg("ITEMVALUE");
-                        environment.WriteXml(Resolve("Environment.xml"));
+                        if (!UpdateEnvironmentItem(Arg("ITEMNAME"), Arg("ITEMVALUE"))) return Fail($"Environment item '{Arg("ITEMNAME")}' not found.");
+                        Tag tag = tags.Tag(EnvironmentItems, Arg("ITEMNAME"));
+                        if (tag != null) tag.Value = Arg("ITEMVALUE");
                         return One("Environment Updated Successfully");
+                    }
+                case "NETWORKSTATUS":
+                    {
+                        // What a phone needs to reach this station (the diagnostics window shows it as a QR): the engine's
+                        // address and the PLCs of PLC.xml.
+                        var plcs = File.Exists(Resolve("PLC.xml")) ? ReadDataSet("PLC.xml").Tables["PLC"].AsEnumerable().Select(p => new Dictionary<string, object> { { "Name", Field(p, "PLCName") }, { "IP", Field(p, "IP") } }).ToList() : new List<Dictionary<string, object>>();
+                        return One(new JavaScriptSerializer().Serialize(new Dictionary<string, object> { { "Engine", address }, { "PLCs", plcs } }));
+                    }
+                case "BITWRITE":
+                    {
+                        // One bit (BitPos, 0 when not given) of the tag's value set to Value (1 or 0).
+                        Tag tag = tags.Tag(Arg("TAG") ?? "");
+                        if (tag == null) return Fail($"Tag '{Arg("TAG")}' not found.");
+                        int bit = int.TryParse(Arg("BITPOS"), out int b) ? b : 0;
+                        long value = Convert.ToInt64(tag.Value, CultureInfo.InvariantCulture);
+                        tag.Value = Arg("VALUE") == "1" ? value | (1L << bit) : value & ~(1L << bit);
+                        return One($"Wrote Bit {bit} of Tag '{Arg("TAG")}'.");
+                    }
+                case "GETHMIPLUGINMENUITEMS":
+                    {
+                        // The HMI's plug-in menu: the plug-ins of the folder Plugins/ by name, separated by '|'.
+                        string dir = Resolve("Plugins");
+                        return One(string.Join("|", Directory.Exists(dir) ? Directory.GetFiles(dir).Select(Path.GetFileNameWithoutExtension).Distinct().OrderBy(n => n) : Enumerable.Empty<string>()));
+                    }
+                case "RUNHMIPLUGIN":
+                    {
+                        // A plug-in chosen from the HMI's menu (a form post) runs for the screen shown there: here it is logged.
+                        string dir = Resolve("Plugins");
+                        if (!Directory.Exists(dir) || !Directory.GetFiles(dir).Any(f => Path.GetFileNameWithoutExtension(f).Equals(Arg("pluginToRun"), StringComparison.OrdinalIgnoreCase)))
+                            return Fail($"Plugin '{Arg("pluginToRun")}' not found.");
+                        Console.WriteLine($"  plugin {Arg("pluginToRun")} run for screen {Arg("screenName")}");
+                        return One($"Plugin '{Arg("pluginToRun")}' Run.");
+                    }
+                case "RESPONDSCREENREQUEST":
+                    {
+                        // The HMI's picture for a screen request, kept under ScreenRequests/<the request> (a circuit's end of
+                        // cycle screens, which the output view lists).
+                        var file = (BeltaDorFile)FromBase64(Arg("FILE"));
+                        string path = Resolve($"ScreenRequests/{Arg("ORIGINALREQUEST")}/{file.Name}");
+                        Directory.CreateDirectory(Path.GetDirectoryName(path));
+                        file.Save(path);
+                        return One($"Screen Request '{Arg("ORIGINALREQUEST")}' Saved.");
                     }
                 case "TOGGLEDATACAPTURE":
                     capturing = !capturing;
@@ -502,6 +565,48 @@ namespace EngineStandIn
                 current = next;
             }
             return current;
+        }
+
+        // An environment item's value in Environment.xml; false when the file names no such item.
+        private bool UpdateEnvironmentItem(string name, string value)
+        {
+            var environment = ReadDataSet("Environment.xml");
+            DataRow item = environment.Tables["ENVIRONMENTITEM"].AsEnumerable().FirstOrDefault(r => r["Name"].ToString() == name);
+            if (item == null) return false;
+            item["Value"] = value;
+            environment.WriteXml(Resolve("Environment.xml"));
+            return true;
+        }
+
+        // The prompts a user puts into the folder Prompts/, each file sent once to the HMI and then removed: <name>.xml
+        // holds leak prompts (LEAKPROMPT.XML's rows, each with the CircuitID of its unit), <name>.txt the scan items of
+        // ScannerConfig.xml to ask for, one a line (the additional scan-item operation).
+        private List<Answer> Prompts()
+        {
+            var answers = new List<Answer>();
+            string dir = Resolve("Prompts");
+            foreach (string file in Directory.Exists(dir) ? Directory.GetFiles(dir).OrderBy(f => f).ToArray() : new string[0])
+            {
+                if (file.EndsWith(".xml", StringComparison.OrdinalIgnoreCase))
+                {
+                    var ds = new DataSet();
+                    ds.ReadXmlSchema(new StringReader(Files.GetSchema(Files.LEAKPROMPT)));
+                    ds.Tables["LEAKPROMPT"].Columns.Add("CircuitID");
+                    ds.ReadXml(file);
+                    foreach (DataRow row in ds.Tables["LEAKPROMPT"].Rows)
+                        answers.Add(new Answer(ToBase64(new LanvoVo.LeakPrompt(row) { CircuitID = row["CircuitID"].ToString() }), typeof(LanvoVo.LeakPrompt).FullName));
+                }
+                else
+                {
+                    var op = new Operation("AdditionalScans", Operation.OperationType.Prompt_OK, "Enter Additional Scan Items", Operation.TriggerTypes.ParentOperation, "", null, "", Prompt.PromptTypes.Operation) { OnTheFly = true };
+                    foreach (string item in File.ReadAllLines(file).Select(l => l.Trim()).Where(l => l != ""))
+                        op.OperationFields.Add(new OperationField("COMMAND::" + item, "", OperationField.OperationFieldDirection.Set, "", item, true, item, typeof(string)));
+                    answers.Add(new Answer(ToBase64(op), typeof(Operation).FullName));
+                }
+                File.Delete(file);
+                Console.WriteLine($"  prompt {Path.GetFileName(file)} sent");
+            }
+            return answers;
         }
 
         private DataSet ReadDataSet(string name)
