@@ -154,7 +154,8 @@ Public Class DSEConnectionHandler
     ''' <summary>
     ''' Reads an engine answer (a DataServ_Response of Response rows) and hands each object it carries on:
     ''' tags, groups and tag lists to the TagHandler, files to the FileHandler, a leak prompt to its form, an operation
-    ''' asked for on the fly (such as the additional scan items) to the ManualOperationHandler. A failed response becomes
+    ''' asked for on the fly (such as the additional scan items) to the ManualOperationHandler, a screen request to the
+    ''' main screen, which sends the engine its picture. A failed response becomes
     ''' the HMI's system message.
     ''' </summary>
     Public Sub ProcessRecievedPacket(packet As String)
@@ -168,6 +169,11 @@ Public Class DSEConnectionHandler
             If status <> "1" Then
                 TagHandler.GetInstance.SystemMessage(data)
                 TagHandler.GetInstance.SystemMessageType(BeltadorStatusBar.MessageTypes.ErrorMessage)
+                Continue For
+            End If
+            ' The engine's screen request carries its request text (a circuit's ID) for the answer to name.
+            If objectClass = "ScreenRequest" Then
+                frmMainScreen.getInstance.ResponseToScreenShotRequest(data)
                 Continue For
             End If
             If String.IsNullOrEmpty(objectClass) OrElse objectClass = "System.String" Then Continue For
