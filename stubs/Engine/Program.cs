@@ -587,24 +587,25 @@ namespace EngineStandIn
             string dir = Resolve("Prompts");
             foreach (string file in Directory.Exists(dir) ? Directory.GetFiles(dir).OrderBy(f => f).ToArray() : new string[0])
             {
+                string text = File.ReadAllText(file);
+                File.Delete(file);
+                Console.WriteLine($"  prompt {Path.GetFileName(file)} sent");
                 if (file.EndsWith(".xml", StringComparison.OrdinalIgnoreCase))
                 {
                     var ds = new DataSet();
                     ds.ReadXmlSchema(new StringReader(Files.GetSchema(Files.LEAKPROMPT)));
                     ds.Tables["LEAKPROMPT"].Columns.Add("CircuitID");
-                    ds.ReadXml(file);
+                    ds.ReadXml(new StringReader(text));
                     foreach (DataRow row in ds.Tables["LEAKPROMPT"].Rows)
                         answers.Add(new Answer(ToBase64(new LanvoVo.LeakPrompt(row) { CircuitID = row["CircuitID"].ToString() }), typeof(LanvoVo.LeakPrompt).FullName));
                 }
                 else
                 {
                     var op = new Operation("AdditionalScans", Operation.OperationType.Prompt_OK, "Enter Additional Scan Items", Operation.TriggerTypes.ParentOperation, "", null, "", Prompt.PromptTypes.Operation) { OnTheFly = true };
-                    foreach (string item in File.ReadAllLines(file).Select(l => l.Trim()).Where(l => l != ""))
+                    foreach (string item in text.Split('\n').Select(l => l.Trim()).Where(l => l != ""))
                         op.OperationFields.Add(new OperationField("COMMAND::" + item, "", OperationField.OperationFieldDirection.Set, "", item, true, item, typeof(string)));
                     answers.Add(new Answer(ToBase64(op), typeof(Operation).FullName));
                 }
-                File.Delete(file);
-                Console.WriteLine($"  prompt {Path.GetFileName(file)} sent");
             }
             return answers;
         }
