@@ -516,7 +516,7 @@ namespace CytaLio
                     case Tag.Tag_Type.SInt:
                         Tg[i].DataType = Melvirex.DevCom.Data.DataType.SByte;
                         break;
-                    case Tag.Tag_Type.STRING:
+                    case Tag.Tag_Type.STR:
                         Tg[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
                         break;
                     case Tag.Tag_Type.LInt:
@@ -1030,7 +1030,7 @@ namespace CytaLio
                             case Tag.Tag_Type.SInt:
                                 dc_Tag.DataType = Melvirex.DevCom.Data.DataType.SByte;
                                 break;
-                            case Tag.Tag_Type.STRING:
+                            case Tag.Tag_Type.STR:
                                 dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
                                 break;
                             case Tag.Tag_Type.LInt:
@@ -1058,7 +1058,7 @@ namespace CytaLio
                             case Tag.Tag_Type.SInt:
                                 Tmp.DataType = Logix.Tag.ATOMIC.SINT;
                                 break;
-                            case Tag.Tag_Type.STRING:
+                            case Tag.Tag_Type.STR:
                                 Tmp.DataType = Logix.Tag.ATOMIC.STRING;
                                 break;
                             case Tag.Tag_Type.Int:
@@ -1090,7 +1090,7 @@ namespace CytaLio
                         S7Link.Tag Tmp = new S7Link.Tag(dr.Source);
                         switch (dr.Type)
                         {
-                            case Tag.Tag_Type.STRING:
+                            case Tag.Tag_Type.STR:
                                 // Strings use a fixed length of 64. Types other than STRING, DINT
                                 // and REAL keep the driver's default DataType.
                                 Tmp.DataType = S7Link.Tag.ATOMIC.S5STRING; Tmp.Length = 64;

@@ -89,7 +89,7 @@ namespace ZenraNex
                 string tagFullName = $"TAGGROUP::DATASERVTAGS::TAG::{"PluginImagePrompt"}";
                 // Create a Trigger Tag.  This will trigger the Trigger thru a tag change
                 AlveZa.Components.Tags.Tag tagTrigger = new AlveZa.Components.Tags.Tag("PluginImagePrompt", "DATASERVTAGS", "",
-                    Tag.Tag_Type.INTEGER, -1, "", 0);
+                    Tag.Tag_Type.DInt, -1, "", 0);
                 // AddOrUpdateIfNew lets repeated calls reuse the same trigger tag instead of
                 // adding a duplicate.
                 Context.BeltadorTaglist.AddOrUpdateIfNew(tagTrigger);
@@ -189,9 +189,9 @@ namespace ZenraNex
             var tagFullName = $"TAGGROUP::DATASERVTAGS::TAG::{"PluginPrompt"}";
             var tagResultName = $"TAGGROUP::DATASERVTAGS::TAG::{"PluginPromptResult"}";
             // Create a Trigger Tag.  This will trigger the Trigger thru a tag change
-            Tag tagTrigger = new Tag("PluginPrompt", "DATASERVTAGS", "", Tag.Tag_Type.INTEGER, -1, "", 0);
+            Tag tagTrigger = new Tag("PluginPrompt", "DATASERVTAGS", "", Tag.Tag_Type.DInt, -1, "", 0);
             // Create a Result Tag for the User Input operation to write the response to
-            Tag tagResult = new Tag("PluginPromptResult", "DATASERVTAGS", "", Tag.Tag_Type.STRING, -1,
+            Tag tagResult = new Tag("PluginPromptResult", "DATASERVTAGS", "", Tag.Tag_Type.STR, -1,
                 "", "-1");
             // The trigger starts at 0 and the result at the string "-1". The string "-1" is the
             // "no answer yet" sentinel that the wait loop below looks for.
@@ -300,14 +300,14 @@ namespace ZenraNex
             }
 
             // Create a Trigger Tag.  This will trigger the Trigger thru a tag change
-            Tag tagTrigger = new Tag("PluginPromptMany", "DATASERVTAGS", "", Tag.Tag_Type.INTEGER, -1, "", 0);
+            Tag tagTrigger = new Tag("PluginPromptMany", "DATASERVTAGS", "", Tag.Tag_Type.DInt, -1, "", 0);
             Context.BeltadorTaglist.AddOrUpdateIfNew(tagTrigger);
             
             // Create a Result Tag for each field to hold the operator's response
             for (int i = 0; i < fieldNames.Length; i++)
             {
                 // Every result tag starts at the "-1" sentinel, which means "no answer".
-                Tag tagResult = new Tag(resultTagNames[i], "DATASERVTAGS", "", Tag.Tag_Type.STRING, -1, "", "-1");
+                Tag tagResult = new Tag(resultTagNames[i], "DATASERVTAGS", "", Tag.Tag_Type.STR, -1, "", "-1");
                 Context.BeltadorTaglist.AddOrUpdateIfNew(tagResult);
             }
 
@@ -954,8 +954,8 @@ namespace ZenraNex
 
                 // Any value that is neither a string nor a bool is given the INTEGER type,
                 // including doubles and objects; the type is only set when the tag is created.
-                Tag.Tag_Type type = value is string ? Tag.Tag_Type.STRING : 
-                    (value is bool ? Tag.Tag_Type.BOOLEAN : Tag.Tag_Type.INTEGER);
+                Tag.Tag_Type type = value is string ? Tag.Tag_Type.STR : 
+                    (value is bool ? Tag.Tag_Type.Bool : Tag.Tag_Type.DInt);
                 if (group.Tags[name] == null)
                 {
                     group.Tags.Add(new AlveZa.Components.Tags.Tag(name, path, string.Empty, type,-1, string.Empty, value));

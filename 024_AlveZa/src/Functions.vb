@@ -965,7 +965,7 @@ Public Class Functions
         drNew("Name") = "SPECIAL::CONFIGURATIONDATAPATH"
         drNew("GroupName") = "SpecialTags"
         drNew("Source") = ""
-        drNew("TagType") = DataType.STRING
+        drNew("TagType") = DataType.STR
         drNew("BitPos") = 0
         ReDim Preserve drTags(drTags.Length)
         drTags(drTags.Length - 1) = drNew
@@ -974,7 +974,7 @@ Public Class Functions
         drNew("Name") = "SPECIAL::NOW.TICKS"
         drNew("GroupName") = "SpecialTags"
         drNew("Source") = ""
-        drNew("TagType") = DataType.STRING
+        drNew("TagType") = DataType.STR
         drNew("BitPos") = 0
         ReDim Preserve drTags(drTags.Length)
         drTags(drTags.Length - 1) = drNew
@@ -983,7 +983,7 @@ Public Class Functions
         drNew("Name") = "SPECIAL::NOW.SHORT"
         drNew("GroupName") = "SpecialTags"
         drNew("Source") = ""
-        drNew("TagType") = DataType.STRING
+        drNew("TagType") = DataType.STR
         drNew("BitPos") = 0
         ReDim Preserve drTags(drTags.Length)
         drTags(drTags.Length - 1) = drNew
@@ -992,7 +992,7 @@ Public Class Functions
         drNew("Name") = "SPECIAL::NOW"
         drNew("GroupName") = "SpecialTags"
         drNew("Source") = ""
-        drNew("TagType") = DataType.STRING
+        drNew("TagType") = DataType.STR
         drNew("BitPos") = 0
         ReDim Preserve drTags(drTags.Length)
         drTags(drTags.Length - 1) = drNew
@@ -1001,7 +1001,7 @@ Public Class Functions
         drNew("Name") = "SPECIAL::COMPUTERNAME"
         drNew("GroupName") = "SpecialTags"
         drNew("Source") = ""
-        drNew("TagType") = DataType.STRING
+        drNew("TagType") = DataType.STR
         drNew("BitPos") = 0
         ReDim Preserve drTags(drTags.Length)
         drTags(drTags.Length - 1) = drNew
@@ -1054,7 +1054,7 @@ Public Class Functions
             drNew("Name") = "STREAMSAMPLING::" & drStreamSampling("Name") & "::SAMPLEITEM::SampleIndex"
             drNew("GroupName") = "SpecialTags"
             drNew("Source") = ""
-            drNew("TagType") = DataType.STRING
+            drNew("TagType") = DataType.STR
             drNew("BitPos") = 0
             ReDim Preserve drTags(drTags.Length)
             drTags(drTags.Length - 1) = drNew
@@ -1063,7 +1063,7 @@ Public Class Functions
             drNew("Name") = "STREAMSAMPLING::" & drStreamSampling("Name") & "::SAMPLEITEM::SampleTime"
             drNew("GroupName") = "SpecialTags"
             drNew("Source") = ""
-            drNew("TagType") = DataType.STRING
+            drNew("TagType") = DataType.STR
             drNew("BitPos") = 0
             ReDim Preserve drTags(drTags.Length)
             drTags(drTags.Length - 1) = drNew
@@ -1201,7 +1201,7 @@ Public Class Functions
             drNew("Name") = "RUNNINGCIRCUIT::" & drCircuit("Name") & "::SPECIAL::CircuitStartTime"
             drNew("GroupName") = "SpecialTags"
             drNew("Source") = ""
-            drNew("TagType") = DataType.STRING
+            drNew("TagType") = DataType.STR
             drNew("BitPos") = 0
             ReDim Preserve drTags(drTags.Length)
             drTags(drTags.Length - 1) = drNew
@@ -1210,7 +1210,7 @@ Public Class Functions
             drNew("Name") = "RUNNINGCIRCUIT::" & drCircuit("Name") & "::SPECIAL::CIRCUITID"
             drNew("GroupName") = "SpecialTags"
             drNew("Source") = ""
-            drNew("TagType") = DataType.STRING
+            drNew("TagType") = DataType.STR
             drNew("BitPos") = 0
             ReDim Preserve drTags(drTags.Length)
             drTags(drTags.Length - 1) = drNew
@@ -1223,7 +1223,7 @@ Public Class Functions
                     drNew("Name") = "RUNNINGCIRCUIT::" & drCircuit("Name") & "::ACTIVERECIPE::" & drRecipeFields(iRecipeFieldsIter)("Source")
                     drNew("GroupName") = "SpecialTags"
                     drNew("Source") = ""
-                    drNew("TagType") = DataType.STRING
+                    drNew("TagType") = DataType.STR
                     drNew("BitPos") = 0
                     ReDim Preserve drTags(drTags.Length)
                     drTags(drTags.Length - 1) = drNew
@@ -1334,7 +1334,7 @@ Public Class Functions
                 drNew("Name") = "RunningCycle." & dsCycle.Tables("Cycle").Rows(iCycleIter)("Name") & ".SCANITEM." & drOutgoingScanItems(iOutGoingIter)("Name")
                 drNew("GroupName") = "SpecialStreams"
                 drNew("Source") = ""
-                drNew("TagType") = DataType.STRING
+                drNew("TagType") = DataType.STR
                 drNew("BitPos") = 0
                 ReDim Preserve drTags(drTags.Length)
                 drTags(drTags.Length - 1) = drNew

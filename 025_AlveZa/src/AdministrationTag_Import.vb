@@ -241,11 +241,11 @@ Public Class AdministrationTag_Import
                         dr("Source") = ""
                         Select Case sSplit(LOGIX_CSV_COLUMNS.DataType).ToUpper
                             Case "REAL" : dr("TagType") = Tags.Tag.Tag_Type.Real
-                            Case "BOOL" : dr("TagType") = Tags.Tag.Tag_Type.Boolean
+                            Case "BOOL" : dr("TagType") = Tags.Tag.Tag_Type.Bool
                             Case "INT" : dr("TagType") = Tags.Tag.Tag_Type.Int
                             Case "DINT" : dr("TagType") = Tags.Tag.Tag_Type.DInt
                             Case "LINT" : dr("TagType") = Tags.Tag.Tag_Type.LInt
-                            Case "STRING" : dr("TagType") = Tags.Tag.Tag_Type.String
+                            Case "STRING" : dr("TagType") = Tags.Tag.Tag_Type.STR
                             ' Unrecognised data types are kept with TagType Raw rather than
                             ' rejected.
                             Case Else : dr("TagType") = Tags.Tag.Tag_Type.Raw
@@ -308,7 +308,7 @@ Public Class AdministrationTag_Import
                         dr("TagType") = Tags.Tag.Tag_Type.Real
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("B") Then
                         'SLC Bit file
-                        dr("TagType") = Tags.Tag.Tag_Type.Boolean
+                        dr("TagType") = Tags.Tag.Tag_Type.Bool
                         If Not sAddress.Contains(":") Then
                             ' B3/0.2 is how CAT would write an SLC tag
                             ' We need B3:0/2 format
@@ -325,7 +325,7 @@ Public Class AdministrationTag_Import
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("L") Then ' either Integer or integer
                         dr("TagType") = Tags.Tag.Tag_Type.DInt
                     ElseIf lvItem.Item2(3).ToUpper.StartsWith("ST") Then ' either string or String
-                        dr("TagType") = Tags.Tag.Tag_Type.String
+                        dr("TagType") = Tags.Tag.Tag_Type.STR
                     Else
                         dr("TagType") = Tags.Tag.Tag_Type.Raw
                     End If
@@ -387,7 +387,7 @@ Public Class AdministrationTag_Import
                     ' and INT "6" becomes "DB12.DBW6". REAL and DINT both use DBD.
                     Select Case sSplit(1).ToUpper
                         Case "BOOL"
-                            dr("TagType") = Tags.Tag.Tag_Type.Boolean
+                            dr("TagType") = Tags.Tag.Tag_Type.Bool
                             If Not sDBBit.Contains(".") Then sDBBit &= ".0"
                             sAddress = sDatablockNumber & DataBlockBit & sDBBit
                         Case "INT"
@@ -400,7 +400,7 @@ Public Class AdministrationTag_Import
                             dr("TagType") = Tags.Tag.Tag_Type.DInt
                             sAddress = sDatablockNumber & DatablockDouble & sDBBit
                         Case "STRING"
-                            dr("TagType") = Tags.Tag.Tag_Type.String
+                            dr("TagType") = Tags.Tag.Tag_Type.STR
                             sAddress = sDatablockNumber & DatablockString & sDBBit
                         ' The row is still saved, with TagType left at its earlier or default
                         ' value and Source set to the bare prefix, such as "DB12.". The message

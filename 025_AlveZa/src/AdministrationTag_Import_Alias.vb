@@ -1247,7 +1247,7 @@ Public Class AdministrationTag_Import_Alias
                                                 Case "LINT"
                                                     tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.LInt
                                                 Case "STRING"
-                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
+                                                    tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.STR
                                                 Case Else
                                                     tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                             End Select
@@ -1287,7 +1287,7 @@ Public Class AdministrationTag_Import_Alias
                                             Case "LINT"
                                                 tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.LInt
                                             Case "STRING"
-                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
+                                                tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.STR
                                             Case Else
                                                 tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                         End Select
@@ -1502,7 +1502,7 @@ Public Class AdministrationTag_Import_Alias
                                         Case "LINT"
                                             tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.LInt
                                         Case "STRING"
-                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
+                                            tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.STR
                                         Case Else
                                             tagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                     End Select
@@ -1559,7 +1559,7 @@ Public Class AdministrationTag_Import_Alias
                                                 Case "LINT"
                                                     bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.LInt
                                                 Case "STRING"
-                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.String
+                                                    bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.STR
                                                 Case Else
                                                     bitTagItem("TagType") = AlveZa.Components.Tags.Tag.Tag_Type.Raw
                                             End Select

@@ -124,9 +124,9 @@ namespace TelraNix.GaldeRix
                 {
                     if (tags.Tags.Get($"NORDEVEX_ERR_CODE_{i}") == null)
                     {
-                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_CODE_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Variable, 0, null, null));
-                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_COMMAND_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Variable, 0, null, null));
-                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_TIME_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Variable, 0, null, null));
+                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_CODE_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Raw, 0, null, null));
+                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_COMMAND_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Raw, 0, null, null));
+                        tags.Tags.Add(new Tag($"NORDEVEX_ERR_TIME_{i}", "BELTADORTAGS", "", Tag.Tag_Type.Raw, 0, null, null));
                     }
                 }
 

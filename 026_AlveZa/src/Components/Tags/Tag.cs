@@ -24,8 +24,7 @@ namespace AlveZa.Components.Tags
             BitPos = 9,     // INT bit pos as Bool
             Composite = 10, // for prepping a readback
             SubString = 11,
-            Special = 12,
-            INTEGER = DInt, STRING = STR, BOOLEAN = Bool, Variable = Raw // other names for the same types
+            Special = 12
         }
 
         private string sName;
