@@ -51,7 +51,7 @@ namespace MibeNix.Instructions.String
                 case StringOperationType.IndexOf:
                     return new ValueNode()
                     {
-                        Value = $"{Parameters[0].GetResult().Value.Replace("(", "").IndexOf(Parameters[1].GetResult().Value.Replace("(", ""))}"
+                        Value = $"LITERAL::{Parameters[0].GetResult().Value.Replace("LITERAL::", "").Replace("(", "").IndexOf(Parameters[1].GetResult().Value.Replace("LITERAL::", "").Replace("(", ""))}"
                     };
             }
 
