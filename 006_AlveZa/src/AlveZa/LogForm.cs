@@ -483,8 +483,8 @@ namespace AlveZa
         private void LoadSpecificInstance(object sender, EventArgs e)
         {
             DateTime dtmToLoad = (DateTime)((ToolStripMenuItem)sender).Tag;
-            string fileDate = Log.BaseFileNameFromDateAndComponent(dtmToLoad, localLog.Component);
-            string filter = fileDate + "*.xml";
+            string fileDate = Log.BaseFileNameFromDate(dtmToLoad);
+            string filter = "*" + fileDate + "*.xml";
             if (address != null)
             {
                 try
