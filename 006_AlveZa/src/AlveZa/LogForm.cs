@@ -633,8 +633,11 @@ namespace AlveZa
                 {
                     var selectedItem = (LogItem)lvLog.SelectedItems[0].Tag;
                     string EmailBody = "Auto-Generated Message, SIQ Serial Number: " + SerialNumber + "\r\nMessage: " + ((LogItem)lvLog.SelectedItems[0].Tag).Message + "\r\nError Message: " + ((LogItem)lvLog.SelectedItems[0].Tag).ErrorMessage + "\r\nStack Trace: " + ((LogItem)lvLog.SelectedItems[0].Tag).StackTrace;
-                    // No COM: the class whose ProgId fits (Outlook.Application) is created by name.
-                    Type outlookAppType = Type.GetType("Outlook.Application, Outlook");
+                    Type outlookAppType = Type.GetTypeFromCLSID(new Guid("0006F03A-0000-0000-C000-000000000046"));
+                    // Mono has no COM: there the lookup yields no class, only a placeholder whose creation ends the process, so the
+                    // class whose ProgId fits (Outlook.Application) is created by name.
+                    if (Type.GetType("Mono.Runtime") != null)
+                        outlookAppType = Type.GetType("Outlook.Application, Outlook");
                     Microsoft.Office.Interop.Outlook.Application oApp = (Microsoft.Office.Interop.Outlook.Application)Activator.CreateInstance(outlookAppType);
                     Microsoft.Office.Interop.Outlook._MailItem oMsg = (Microsoft.Office.Interop.Outlook._MailItem)oApp.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem);
                     oMsg.Subject = "BrideVia - " + SerialNumber;
