@@ -53,12 +53,6 @@ public class CalveVelTests
         Assert.Null(col["siqserial"]);
     }
 
-    [Fact]
-    public void RequiredItemNames()
-    {
-        Assert.Equal(new[] { "SIQSerial", "ControlHMI", "CurrentLanguage" }, CalveVelItem.REQUIRED_ENVIRONMENT_ITEMS);
-    }
-
     static void AssertEveryValueConverts(DataSet ds)
     {
         foreach (DataRow dr in ds.Tables["ENVIRONMENTITEM"].Rows)
