@@ -101,6 +101,8 @@ Public Class OptionCodeTests
         Directory.CreateDirectory(Path.GetDirectoryName(kept))
         For Each f In {oldFile, kept}
             File.WriteAllText(f, "<UNITS />")
+            File.SetCreationTime(f, Now.AddDays(-40))
+            ' Under Mono on Linux SetCreationTime does nothing and CreationTime reads the earlier of the change and write times.
             File.SetLastWriteTime(f, Now.AddDays(-40))
         Next
 
