@@ -347,6 +347,8 @@ Partial Public Class ControlHandler
 
     Public Sub ProcessMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
         Dim disobj As DisplayObject = GetParentDisplayObject(DirectCast(sender, Control))
+        ' The press on the screen: a drag under Mono (ProcessMouseMove) takes its grip here.
+        If e.Button = MouseButtons.Left Then shadowGrip = DirectCast(sender, Control).PointToScreen(e.Location)
 
         If (e.Button And MouseButtons.Right) <> 0 Then
             ' Kept for Me_AddDataControl as the new control's location. It is relative to the
@@ -690,9 +692,14 @@ Partial Public Class ControlHandler
             ' parents are handled; any other container throws.
             wMsg = Message.Create(pShadow.Handle, WM_NCLBUTTONDOWN, New IntPtr(2), Nothing)
             If Type.GetType("Mono.Runtime") IsNot Nothing Then
-                ' Mono's default window procedure has no such move loop: the shadow follows the next
-                ' mouse moves (above) and the mouse-up drops it.
-                shadowGrip = pShadow.PointToClient(DirectCast(sender, Control).PointToScreen(e.Location))
+                ' Mono's default window procedure has no such move loop: the shadow, held where it was
+                ' pressed, follows the mouse moves (above) and the mouse-up drops it; both come to the
+                ' pressed control, which takes the capture back from the shadow (it still counts itself
+                ' captured, so it lets go first).
+                shadowGrip = pShadow.PointToClient(shadowGrip)
+                DirectCast(sender, Control).Capture = False
+                DirectCast(sender, Control).Capture = True
+                ProcessMouseMove(sender, e)
                 Exit Sub
             ElseIf TypeOf frmMasterForm.Parent Is frmMainScreen Then
                 DirectCast(frmMasterForm.Parent, frmMainScreen).ProcessDefWndProc(wMsg)

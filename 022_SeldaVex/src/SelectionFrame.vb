@@ -6,10 +6,6 @@ Public Class SelectionFrame : Inherits System.Windows.Forms.Panel
         Light = 1
     End Enum
 
-    ''' <summary>
-    ''' Returns the system double-click interval in milliseconds.
-    ''' </summary>
-    Declare Function GetDoubleClickTime Lib "user32.dll" () As Integer
     Public Property LastClick As Date = Date.MinValue
 
     'Our Contructor to setup double buffering
@@ -204,6 +200,25 @@ Public Class SelectionFrame : Inherits System.Windows.Forms.Panel
         End If
     End Sub
 
+    ''' <summary>
+    ''' Under Mono the region shapes only the painting, not where the mouse lands: a mouse message
+    ''' outside the region, with no resize held, goes on to the control under it, as on Windows.
+    ''' </summary>
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg >= &H200 AndAlso m.Msg <= &H209 AndAlso Not Capture AndAlso Region IsNot Nothing AndAlso TypeOf Parent Is DisplayObject _
+                AndAlso Not Region.IsVisible(m.LParam.ToInt32 And &HFFFF, m.LParam.ToInt32 >> 16) Then
+            Dim at As Point = PointToScreen(New Point(m.LParam.ToInt32 And &HFFFF, m.LParam.ToInt32 >> 16))
+            Dim below As Control = DirectCast(Parent, DisplayObject).GetDisplayPanel
+            Do While below.GetChildAtPoint(below.PointToClient(at), GetChildAtPointSkip.Invisible) IsNot Nothing
+                below = below.GetChildAtPoint(below.PointToClient(at), GetChildAtPointSkip.Invisible)
+            Loop
+            at = below.PointToClient(at)
+            GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(below, {Message.Create(below.Handle, m.Msg, m.WParam, New IntPtr((at.Y << 16) Or (at.X And &HFFFF)))})
+            Exit Sub
+        End If
+        MyBase.WndProc(m)
+    End Sub
+
 #Region "Resize Control"
     Private Sub HandleMouseMove(sender As Object, e As MouseEventArgs)
         ' Parents that are not DisplayObject are always treated as sizable.
@@ -328,7 +343,7 @@ Public Class SelectionFrame : Inherits System.Windows.Forms.Panel
         ' LastClick starts at Date.MinValue, so the first click never counts. Each click restarts
         ' the interval, so a third quick click is reported as another double click. Position is
         ' not compared.
-        If (Date.Now - LastClick).TotalMilliseconds <= GetDoubleClickTime Then
+        If (Date.Now - LastClick).TotalMilliseconds <= SystemInformation.DoubleClickTime Then
             If TypeOf Parent Is DisplayObject Then
                 DirectCast(Parent, DisplayObject).RaiseMouseDoubleClickEvent(e)
             End If

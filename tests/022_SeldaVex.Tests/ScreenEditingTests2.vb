@@ -25,6 +25,12 @@ Public Class ScreenEditingTests2
         Raise(c, "On" & [event], New MouseEventArgs(button, 1, c.PointToClient(screen).X, c.PointToClient(screen).Y, 0))
     End Sub
 
+    ''' <summary>Moves and presses the X server's pointer with xdotool, as a user does, while the HMI takes its events.</summary>
+    Private Shared Sub Pointer(commands As String)
+        Dim xdotool = Process.Start("xdotool", commands)
+        WaitFor(Function() xdotool.HasExited, 10)
+    End Sub
+
     ''' <summary>A left click on the control, with Ctrl held down on the X server when asked.</summary>
     Private Shared Sub ClickOn(d As SeldaVex.DisplayObject, Optional ctrl As Boolean = False)
         If ctrl Then Process.Start("xdotool", "keydown ctrl").WaitForExit()
@@ -89,21 +95,22 @@ Public Class ScreenEditingTests2
     <Fact>
     Public Sub MouseClickSelects_AndADragMovesTheSelection()
         If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
-        Dim made = ScreenEditingTests.MadeLabels(New Rectangle(400, 400, 100, 40), New Rectangle(200, 400, 100, 40))
-        Dim panel = made(0).GetDisplayPanel
-        Dim at = panel.PointToScreen(New Point(20, 20))
-        Mouse(ScreenEditingTests.Handler.MasterForm.GetDisplayPanel, "MouseClick", MouseButtons.Left, New Point(0, 0))
-        Mouse(panel, "MouseClick", MouseButtons.Left, at)
-        Assert.Equal(SeldaVex.DisplayObject.SelectedType.SelectedLeader, made(0).Selected)
+        Dim made = ScreenEditingTests.MadeLabels(New Rectangle(300, 200, 100, 40), New Rectangle(100, 200, 100, 40))
+        Dim at = made(0).GetDisplayPanel.PointToScreen(New Point(20, 20))
+        Dim background = ScreenEditingTests.Handler.MasterForm.GetDisplayPanel.PointToScreen(New Point(600, 120))
+        ' As a user waits for the screen's loading overlay to go, clicks the background, then the label.
+        WaitFor(Function() Member(Of Form)(MainScreen(), "loadpanel") Is Nothing, 15)
+        Pointer($"mousemove {background.X} {background.Y} click 1 mousemove {at.X} {at.Y} click 1")
+        Assert.True(WaitFor(Function() made(0).Selected = SeldaVex.DisplayObject.SelectedType.SelectedLeader, 5), "The click did not select the label.")
         Assert.Equal(SeldaVex.DisplayObject.SelectedType.NotSelected, made(1).Selected)
 
-        Mouse(panel, "MouseDown", MouseButtons.Left, at)
-        Mouse(panel, "MouseMove", MouseButtons.Left, at + New Size(2, 2))
-        Mouse(panel, "MouseMove", MouseButtons.Left, at + New Size(100, 60))
-        Mouse(panel, "MouseUp", MouseButtons.Left, at + New Size(100, 60))
+        ' Pressed a double-click time later, where the selection frame now lies.
+        Pointer($"sleep 1 mousedown 1 mousemove {at.X + 2} {at.Y + 2} mousemove {at.X + 100} {at.Y + 60} mouseup 1")
+        WaitFor(Function() made(0).Location = New Point(400, 260), 5)
         ScreenEditingTests.Handler.EditMode = False
-        Assert.Equal(New Point(500, 460), made(0).Location)
-        Assert.Equal(New Point(200, 400), made(1).Location)
+        Assert.Equal(New Point(400, 260), made(0).Location)
+        Assert.Same(ScreenEditingTests.Handler.MasterForm.GetDisplayPanel, made(0).Parent)
+        Assert.Equal(New Point(100, 200), made(1).Location)
     End Sub
 
     <Fact>
