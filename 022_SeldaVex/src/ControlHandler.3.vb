@@ -497,6 +497,8 @@ Partial Public Class ControlHandler
                     End If
 
                     ShadowHolder.Visible = True
+                    ' As a click does (ProcessMouseClick), the drop gives the keys back to this screen.
+                    If Not frmMasterForm.ContainsFocus Then frmMasterForm.Focus()
                 End If
 
             End If
