@@ -521,18 +521,24 @@ Partial Public Class frmMainScreen
         GenerateCustomizationMainFormMenuItems()
     End Sub
 
+    Private customizationMenuItems As New List(Of ToolStripItem)
+
     ''' <summary>
     ''' Each enabled customization key appends one top-level item to the end of the menu strip. The
-    ''' key strings must match the customization names exactly.
+    ''' key strings must match the customization names exactly. The items made by an earlier call
+    ''' (at start, then on each Customizations.xml update) are taken off first.
     ''' </summary>
     Private Sub GenerateCustomizationMainFormMenuItems()
-
+        For Each made In customizationMenuItems
+            MainMenuStrip.Items.Remove(made)
+        Next
+        customizationMenuItems.Clear()
 
         If CustomizationHandler.IsEnabled("BrineNex_RunBottleUtility_MenuItem") Then
             Dim fakeMenuItem As New ToolStripMenuItem
             fakeMenuItem.Text = "Run Bottle Shot Utility"
             AddHandler fakeMenuItem.Click, AddressOf BrineNex_RunBottleUtility_MenuItem_Click
-            MainMenuStrip.Items.Add(fakeMenuItem)
+            customizationMenuItems.Add(fakeMenuItem)
         End If
 
         If CustomizationHandler.IsEnabled("OptionCodes") Then
@@ -540,7 +546,7 @@ Partial Public Class frmMainScreen
             OptionCodeByPass_MenuItem = fakeMenuItem
             fakeMenuItem.Text = "Manual Option Code Entry"
             AddHandler fakeMenuItem.Click, AddressOf OptionCodeByPass_MenuItem_MenuItem_Click
-            MainMenuStrip.Items.Add(fakeMenuItem)
+            customizationMenuItems.Add(fakeMenuItem)
         End If
 
         If CustomizationHandler.IsEnabled("GalneLia") Then
@@ -548,7 +554,7 @@ Partial Public Class frmMainScreen
             SolleRix_MenuItem = fakeMenuItem
             fakeMenuItem.Text = "Northwind Fixture Creator"
             AddHandler fakeMenuItem.Click, AddressOf SolleRix_MenuItem_MenuItem_Click
-            MainMenuStrip.Items.Add(fakeMenuItem)
+            customizationMenuItems.Add(fakeMenuItem)
         End If
 
         ' This customization gets a top-level menu with Pilot Run nested under it, instead of a
@@ -561,8 +567,9 @@ Partial Public Class frmMainScreen
             fakeMenuItem.Text = "Pilot Run"
             AddHandler fakeMenuItem.Click, AddressOf QUANOTO_PilotMode_MenuItem_MenuItem_Click
             fakeTopLevelMenuItem.DropDownItems.Add(fakeMenuItem)
-            MainMenuStrip.Items.Add(fakeTopLevelMenuItem)
+            customizationMenuItems.Add(fakeTopLevelMenuItem)
         End If
+        MainMenuStrip.Items.AddRange(customizationMenuItems.ToArray())
     End Sub
 
     Private Sub BrineNex_RunBottleUtility_MenuItem_Click(sender As System.Object, e As System.EventArgs)
