@@ -72,14 +72,12 @@ Partial Public Class ControlHandler
             frmMasterForm.SuspendLayout()
             frmMasterForm.DisplayPanel.SuspendLayout()
             ' A file load replaces the screen. Otherwise rows are added to the current screen, and
-            ' an undo snapshot is cached on a background thread.
+            ' an undo snapshot of the screen before them is cached first.
             If fileload Then
                 Clear(CreateUndoState)
             Else
                 If CreateUndoState Then
-                    Task.Run(Sub()
-                                 CacheScreenData("Load Changes")
-                             End Sub)
+                    CacheScreenData("Load Changes")
                 End If
             End If
             If assembly Is Nothing Then assembly = Assembly.Load("SeldaVex")

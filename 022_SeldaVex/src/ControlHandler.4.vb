@@ -8,6 +8,8 @@ Partial Public Class ControlHandler
         Dim ds As New DataSet
         Dim htParentList As New Dictionary(Of String, String)
         If CopyTable.Rows.Count = 0 Then Exit Sub
+        ' The paste is an undo step of its own, taken before a cut's sources are removed.
+        CacheScreenData("Paste")
 
         'get minimum origins
         Dim MinX As Integer = Integer.MaxValue
