@@ -383,7 +383,7 @@ Public Class FileHandler
         ' The engine's copy gets this time through File.SetLastWriteTime (BeltaDorFile.Save), which
         ' under Mono keeps whole microseconds only: the local copy's time is set the same way, so a
         ' restart finds both equal.
-        File.SetLastWriteTime(activePath, File.GetLastWriteTime(activePath))
+        File.SetLastWriteTimeUtc(activePath, File.GetLastWriteTimeUtc(activePath))
         'Reload 
         If Not loadedfiles.Keys.Contains(filename.ToUpper) Then
             loadedfiles.Add(filename.ToUpper, New BeltaDorFile(activePath))
@@ -409,7 +409,7 @@ Public Class FileHandler
         End If
         'Write New Content
         File.WriteAllBytes(activePath, content)
-        File.SetLastWriteTime(activePath, File.GetLastWriteTime(activePath))
+        File.SetLastWriteTimeUtc(activePath, File.GetLastWriteTimeUtc(activePath))
         'Reload 
         If Not loadedfiles.Keys.Contains(filename.ToUpper) Then
             loadedfiles.Add(filename.ToUpper, New BeltaDorFile(activePath))
