@@ -267,6 +267,7 @@ Partial Class AdministrationCircuit
         Me.Label10.Text = "Output Mappings"
         'lvOutput
         Me.lvOutput.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1})
+        Me.lvOutput.ContextMenuStrip = Me.mnuOutputMapping
         Me.lvOutput.Enabled = False
         Me.lvOutput.FullRowSelect = True
         Me.lvOutput.HideSelection = False
@@ -336,6 +337,7 @@ Partial Class AdministrationCircuit
         Me.Label12.Text = "Spawned Circuits"
         'lvSpawn
         Me.lvSpawn.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader2, Me.ColumnHeader4})
+        Me.lvSpawn.ContextMenuStrip = Me.mnuSpawnedCircuits
         Me.lvSpawn.Enabled = False
         Me.lvSpawn.FullRowSelect = True
         Me.lvSpawn.HideSelection = False
