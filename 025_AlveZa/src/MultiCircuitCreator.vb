@@ -1,7 +1,8 @@
 Public Class MultiCircuitCreator
     Dim InitialData As DataRow
     Dim admin As AdministrationCircuit
-    Dim circuits As DataSet = Files.ReadLocalDataSet(Files.CIRCUIT)
+    ' The editor's own circuits, so the source's rename through admin.SetName is kept.
+    Dim circuits As DataSet
     Dim outputs As DataSet = Files.ReadLocalDataSet(Files.OUTPUTMAPPING)
     Dim recipes As DataSet = Files.ReadLocalDataSet(Files.RECIPE)
 
@@ -11,6 +12,7 @@ Public Class MultiCircuitCreator
         InitializeComponent()
         InitialData = dr
         admin = a
+        circuits = a.CircuitDataset
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub
@@ -18,6 +20,7 @@ Public Class MultiCircuitCreator
 
         ' This call is required by the designer.
         InitializeComponent()
+        circuits = a.CircuitDataset
         InitialData = circuits.Tables("CIRCUIT").Rows(0)
         admin = a
         ' Add any initialization after the InitializeComponent() call.
@@ -233,7 +236,7 @@ Public Class MultiCircuitCreator
         For Each item In printlinks
             Dim p As DataRow = circuits.Tables("PRINTLINK").NewRow
             For Each col As DataColumn In p.Table.Columns
-                p(col.ColumnName) = item(col.ColumnName)
+                If Not col.AutoIncrement Then p(col.ColumnName) = item(col.ColumnName)
             Next
             p.Item("CIRCUIT_Id") = cpyId
             circuits.Tables("PRINTLINK").Rows.Add(p)
