@@ -76,19 +76,22 @@ Public Class EditorHost
         For Each ev As EventInfo In tEditor.GetEvents()
             If Not ev.Name.EndsWith("_Dataset_Accepted") Then Continue For
             Dim args = ev.EventHandlerType.GetMethod("Invoke").GetParameters.Select(Function(pi) Expression.Parameter(pi.ParameterType)).ToArray
-            Dim body = Expression.Call(Expression.Constant(Me), GetType(EditorHost).GetMethod(NameOf(WriteBack)))
+            Dim body = Expression.Call(Expression.Constant(Me), GetType(EditorHost).GetMethod(NameOf(WriteBack)), Expression.NewArrayInit(GetType(DataSet), args.Where(Function(a) a.Type Is GetType(DataSet))))
             ev.AddEventHandler(Editor, Expression.Lambda(ev.EventHandlerType, body, args).Compile())
         Next
     End Sub
 
     ''' <summary>
-    ''' Writes the editor's datasets to their files in a local data folder. On the engine's URL the
-    ''' editor has already put the file to the engine itself.
+    ''' Writes the datasets the event hands over (else the editor's own of that kind) to their files
+    ''' in a local data folder. On the engine's URL the editor has already put the file to the
+    ''' engine itself.
     ''' </summary>
-    Public Sub WriteBack()
+    Public Sub WriteBack(ByVal accepted As DataSet())
         If DataPath.StartsWith("HTTP", StringComparison.OrdinalIgnoreCase) Then Exit Sub
         For Each kv In datasets
-            CType(kv.Key.GetValue(Editor), DataSet).WriteXml(DataPath & kv.Value)
+            Dim ds As DataSet = CType(kv.Key.GetValue(Editor), DataSet)
+            ds = If(accepted.FirstOrDefault(Function(a) a.DataSetName = ds.DataSetName), ds)
+            ds.WriteXml(DataPath & kv.Value)
             Console.WriteLine("Accepted: wrote " & DataPath & kv.Value)
         Next
     End Sub
