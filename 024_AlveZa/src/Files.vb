@@ -42,13 +42,18 @@ Public NotInheritable Class Files
     End Function
 
     ''' <summary>
-    ''' Reads sPath &amp; sFile (a folder or an engine URL) over the schema given. A local file
-    ''' that does not exist gives the schema's empty tables.
+    ''' Reads sPath &amp; sFile (a folder or an engine URL) over the schema given. A file that
+    ''' does not exist (locally, or that the engine answers 404 for) gives the schema's empty tables.
     ''' </summary>
     Public Shared Function ReadDataSet(ByVal sFile As String, ByVal sSchema As String, ByVal sPath As String) As DataSet
         Dim ds As New DataSet
         If Not String.IsNullOrEmpty(sSchema) Then ds.ReadXmlSchema(New StringReader(sSchema))
-        If sPath.StartsWith("HTTP", StringComparison.OrdinalIgnoreCase) OrElse File.Exists(sPath & sFile) Then
+        If sPath.StartsWith("HTTP", StringComparison.OrdinalIgnoreCase) Then
+            Try
+                ds.ReadXml(sPath & sFile)
+            Catch ex As Net.WebException When TryCast(ex.Response, Net.HttpWebResponse)?.StatusCode = Net.HttpStatusCode.NotFound
+            End Try
+        ElseIf File.Exists(sPath & sFile) Then
             ds.ReadXml(sPath & sFile)
         End If
         Return ds

@@ -507,7 +507,7 @@ Partial Public Class AdministrationCircuit
             "             </xs:schema>"))
         ' With no file, the FileTemplate table exists from the schema but is empty. The loop below
         ' then adds nothing, and the combo is disabled.
-        If System.IO.File.Exists(sDataPath & "FileTemplate.xml") Then
+        If System.IO.File.Exists(sDataPath & "FileTemplate.xml") OrElse sDataPath.ToUpper.StartsWith("HTTP") Then
             dsFileTemplate.ReadXml(sDataPath & "FileTemplate.xml")
         End If
         For x As Integer = 0 To dsFileTemplate.Tables("FileTemplate").Rows.Count - 1

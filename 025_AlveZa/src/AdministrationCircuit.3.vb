@@ -65,7 +65,7 @@ Partial Public Class AdministrationCircuit
         ' even when no file is found. In that case the loop below simply does nothing.
         dsPrintLink.ReadXmlSchema(New StringReader(sXmlSchema))
 
-        If File.Exists(sDataPath & "PrintLink.xml") Then
+        If File.Exists(sDataPath & "PrintLink.xml") OrElse sDataPath.ToUpper.StartsWith("HTTP") Then
             dsPrintLink.ReadXml(sDataPath & "PrintLink.xml")
         End If
 
