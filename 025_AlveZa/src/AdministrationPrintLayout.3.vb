@@ -233,10 +233,17 @@ Partial Public Class AdministrationPrintLayout
     End Sub
 
     Private Sub FillLayouts()
+        ' The selected layout is reselected by name once the list is filled again.
+        Dim sSelected As String = ""
+        If lvLayouts.SelectedItems.Count > 0 Then sSelected = lvLayouts.SelectedItems(0).SubItems(0).Text
         lvLayouts.Items.Clear()
+        ' No layout is in edit once the list is emptied (Mono raises no SelectedIndexChanged here),
+        ' so the reselection draws each item once.
+        bEditingLayout = False
 
         For iCount As Integer = 0 To dsPrintLayout.Tables("LAYOUT").Rows.Count - 1
             AddLayoutItem(dsPrintLayout.Tables("LAYOUT").Rows(iCount))
+            If lvLayouts.Items(iCount).Text = sSelected Then lvLayouts.Items(iCount).Selected = True
         Next
 
     End Sub
