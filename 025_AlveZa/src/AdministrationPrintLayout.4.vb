@@ -170,8 +170,6 @@ Partial Public Class AdministrationPrintLayout
         SetShapes(iLayoutID, drVariables)
 
         Try
-            ' Parallel.ForEach wraps worker failures in an AggregateException, so the message
-            ' shown is that wrapper's.
             SetTexts(iLayoutID, drVariables)
         Catch ex As Exception
             MsgBox(ex.Message & ex.StackTrace)
@@ -181,11 +179,11 @@ Partial Public Class AdministrationPrintLayout
     Private Sub SetTexts(ByVal iLayoutID As Integer, ByVal drVariables() As DataRow)
 
         Dim drTexts() As DataRow = dsPrintLayout.Tables("TEXT").Select("LAYOUT_Id=" & iLayoutID.ToString)
-        Dim po As New ParallelOptions()
-        ' Renders at most eight text rows at once. Each row's panel insertion is still marshalled
-        ' through BeginInvoke in SetPrintItem.
-        po.MaxDegreeOfParallelism = 8
-        Parallel.ForEach(drTexts, po, Sub(drText As DataRow) SetPrintItem(drText, drVariables))
+
+        ' One at a time: GDI+ (text measuring) is not safe across threads under Mono.
+        For i As Integer = 0 To drTexts.Length - 1
+            SetPrintItem(drTexts(i), drVariables)
+        Next
 
     End Sub
 
@@ -321,9 +319,8 @@ Partial Public Class AdministrationPrintLayout
         myObject.Editing = True
         myObject.Sizable = False
         myObject.Refresh()
-        ' Position and panel insertion are queued to the UI thread. This is what lets SetTexts
-        ' call this method from worker threads. Existing controls are only moved, never added
-        ' twice.
+        ' Position and panel insertion are queued to the UI thread. Existing controls are only
+        ' moved, never added twice.
         Me.BeginInvoke(Sub()
                            myObject.Location = New Point(CInt(dr("x")), CInt(dr("y")))
                            If bCreated Then
