@@ -435,7 +435,7 @@ Partial Public Class AdministrationTable
                 Exit Sub
             End If
             If e.Item.Checked Then
-                txtIdentity.Text = e.Item.Text
+                txtIdentity.Text = CType(e.Item.Tag, DataRow).Item("Name")
                 drRow.Item("IdentityColumn") = CType(e.Item.Tag, DataRow).Item("Name")
                 For Each lvi As ListViewItem In lvFields.Items
                     If Not lvi Is e.Item Then
