@@ -402,11 +402,11 @@ Public Class AdministrationTag_Import
                         Case "STRING"
                             dr("TagType") = Tags.Tag.Tag_Type.String
                             sAddress = sDatablockNumber & DatablockString & sDBBit
-                        ' The row is still saved, with TagType left at its earlier or default
-                        ' value and Source set to the bare prefix, such as "DB12.". The message
-                        ' appears once per line per checked group.
+                        ' The line is left out (for every checked group) and the import goes on
+                        ' with the next line.
                         Case Else
                             MsgBox("Type: " & sSplit(1).ToUpper & " is currently not supported for Import")
+                            Exit For
                     End Select
                     dr("BitPos") = 0
                     dr("Source") = sAddress
