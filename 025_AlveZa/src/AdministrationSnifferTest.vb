@@ -27,7 +27,7 @@ Public Class AdministrationSnifferTest
         SetMargin(CInt(NumericUpDown1.Value))
 
         Global.AlveZa.Global.Functions.WriteDatasetWithBackup(Me.dataPath, "Environment.xml", dsEnvironment, dsEnvironment_Original)
-        Global.AlveZa.Global.Functions.WriteDatasetWithBackup(Me.dataPath, "Table.xml", dsTableDataset, dsEnvironment_Original)
+        Global.AlveZa.Global.Functions.WriteDatasetWithBackup(Me.dataPath, "Table.xml", dsTableDataset, dsTableDataset_Original)
         Global.AlveZa.Global.Functions.WriteDatasetWithBackup(Me.dataPath, "TableRelation.xml", relationsDs, relationDs_Original)
     End Sub
 
