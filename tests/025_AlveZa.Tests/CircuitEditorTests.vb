@@ -59,7 +59,7 @@ Public Class CircuitEditorTests
     Public Sub OutputMappingIsDeletedAndAdded()
         Open("Press1")
         Control(Of ListView)(editor, "lvOutput").Items(0).Selected = True
-        Control(Of Button)(editor, "cmdDeleteMapping").PerformClick()
+        Control(Of ListView)(editor, "lvOutput").ContextMenuStrip.Items("mnuDeleteMapping").PerformClick()
         Choose("cboOutputMappings", "Leaks")
         Control(Of Button)(editor, "cmdAddMapping").PerformClick()
         Assert.Equal({"Leaks"}, SaveAndRead("Press1", "CIRCUIT_OUTPUTMAPPING", "Name"))
@@ -87,12 +87,17 @@ Public Class CircuitEditorTests
     End Sub
 
     ''' <summary>
-    ''' Add Many on Press2 makes Press3, without new mappings or recipes (the dialog is answered from a timer while it is shown);
-    ''' Copy on Press1 makes Press1_Copy with Press1's output mapping.
+    ''' Add Many on Press2, renamed Mixer and given a print link, makes Mixer1 (the source) and
+    ''' Mixer2 with the print link, without new mappings or recipes (the dialog is answered from a
+    ''' timer while it is shown), and the folder's Circuit.xml has both at once; Copy on Press1
+    ''' makes Press1_Copy with Press1's output mapping.
     ''' </summary>
     <Fact>
     Public Sub AddManyAndCopyMakeNewCircuits()
         Open("Press2")
+        Control(Of TextBox)(editor, "txtName").Text = "Mixer"
+        Choose("cboPrintLinks", "PartLabel")
+        Control(Of Button)(editor, "cmdAddPrintLink").PerformClick()
         Dim answer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler answer.Tick, Sub()
                                     Dim dlg As Form = Application.OpenForms.OfType(Of AlveZa.MultiCircuitCreator).FirstOrDefault
@@ -105,13 +110,36 @@ Public Class CircuitEditorTests
                                 End Sub
         answer.Start()
         Control(Of Button)(editor, "Button1").PerformClick()
+        Dim ds As New DataSet
+        ds.ReadXml(Path.Combine(folder, "Circuit.xml"))
+        Dim mixer2 As DataRow = ds.Tables("CIRCUIT").Select("Name='Mixer2'").Single
+        Assert.Equal({"Mixer1", "Mixer2"}, ds.Tables("CIRCUIT").Select("Name LIKE 'Mixer*'").Select(Function(r) r("Name").ToString))
+        Assert.Equal("PartLabel", mixer2.GetChildRows(ds.Tables("CIRCUIT").ChildRelations("CIRCUIT_PRINTLINK")).Single()("name"))
 
         Dim lv As ListView = Control(Of ListView)(editor, "lvCircuit")
         lv.SelectedItems.Clear()
         lv.Items.Cast(Of ListViewItem).First(Function(li) li.Text = "Press1").Selected = True
         lv.ContextMenuStrip.Items("mnuCopyCircuit").PerformClick()
-        Dim names As String() = editor.CircuitDataset.Tables("CIRCUIT").Rows.Cast(Of DataRow).Select(Function(r) r("Name").ToString).ToArray
-        Assert.Contains("Press3", names)
         Assert.Equal({"Results"}, SaveAndRead("Press1_Copy", "CIRCUIT_OUTPUTMAPPING", "Name"))
+    End Sub
+
+    ''' <summary>
+    ''' On the engine's URL (the stand-in serving a copy of Data/Circuits, which has no modbus.xml
+    ''' or Recipe.xml) the editor offers the print links and file templates it reads there.
+    ''' </summary>
+    <Fact>
+    Public Sub OnTheEngineUrlPrintLinksAndTemplatesAreOffered()
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Circuits"))
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)))
+        Next
+        Dim port As Integer = New EngineStandIn.Engine(folder).Listen(0)
+        editor = CType(New AdministrationExample.EditorHost("AdministrationCircuit", $"http://127.0.0.1:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%").Editor, AlveZa.AdministrationCircuit)
+        editor.Show()
+        Control(Of ListView)(editor, "lvCircuit").Items(1).Selected = True
+        Choose("cboPrintLinks", "PartLabel")
+        Choose("cboFileTemplates", "Unit Report")
+        editor.Dispose()
+        Directory.Delete(folder, True)
     End Sub
 End Class

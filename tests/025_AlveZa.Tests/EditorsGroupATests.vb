@@ -207,4 +207,19 @@ Public Class EditorsGroupATests
         Dim types = Item(Of ToolStripMenuItem)(layout, "TypeToolStripMenuItem").DropDownItems.Cast(Of ToolStripMenuItem)
         Assert.Equal({"Serial"}, types.Where(Function(t) t.Checked).Select(Function(t) t.Text))
     End Sub
+
+    ''' <summary>
+    ''' A cycle renamed on the sample Config renames it in the screen file too.
+    ''' </summary>
+    <Fact>
+    Public Sub CycleRenameReachesTheScreenFile()
+        Dim editor As Form = Open("AdministrationCycle")
+        Item(Of ListView)(editor, "lvCycle").Items(0).Selected = True
+        Dim txt As TextBox = Item(Of TextBox)(editor, "txtName")
+        txt.Focus()
+        txt.Text = "Leak Check"
+        Item(Of ListView)(editor, "lvCycle").Focus()
+
+        Assert.Contains(".Leak Check.", File.ReadAllText(Path.Combine(folder, AlveZa.Files.SCREEN)))
+    End Sub
 End Class

@@ -55,7 +55,7 @@ Public Class EditorsGroupBTests
     End Sub
 
     ''' <summary>Presses the button captioned sButton on the next message box (or form sForm).</summary>
-    Private Shared Sub AnswerMessage(ByVal sButton As String, Optional ByVal sForm As String = "MessageBoxForm")
+    Friend Shared Sub AnswerMessage(ByVal sButton As String, Optional ByVal sForm As String = "MessageBoxForm")
         WhenShown(sForm, Sub(f) Press(f, sButton))
     End Sub
 
@@ -82,12 +82,13 @@ Public Class EditorsGroupBTests
 
     ''' <summary>
     ''' Import reads a controller's CSV export into the checked group, each controller family in
-    ''' its own layout (the S7 one asks for its data block); Save writes the new tag to Tag.xml.
+    ''' its own layout (the S7 one asks for its data block and goes on past a type it does not
+    ''' support); Save writes the new tag to Tag.xml.
     ''' </summary>
     <Theory>
     <InlineData("Line1 Tags", "TAG,,Pump_Run,,BOOL,", "Pump_Run", "")>
     <InlineData("Cell2 Integers", "N7:4,,,pump,speed,,,", "Pump Speed", "N7:4")>
-    <InlineData("Press Block", "Force,REAL,12", "Force", "DB5.DBD12")>
+    <InlineData("Press Block", "Valve,UDT,4" & vbCrLf & "Force,REAL,12", "Force", "DB5.DBD12")>
     Public Sub ImportFromCsvAddsTagsSavedToTagXml(sGroup As String, sLine As String, sName As String, sSource As String)
         Open("AdministrationTag")
         Dim sCsv As String = Path.Combine(folder, "export.csv")
@@ -95,7 +96,7 @@ Public Class EditorsGroupBTests
         WhenShown("AdministrationTag_Import", Sub(dlg)
                                                    Part(Of TextBox)(dlg, "txtFile").Text = sCsv
                                                    Part(Of ListView)(dlg, "lvGroups").Items.Cast(Of ListViewItem).First(Function(i) i.Text = sGroup).Checked = True
-                                                   If sGroup = "Press Block" Then AnswerInput("Siemens Datablock Number", "DB5")
+                                                   If sGroup = "Press Block" Then AnswerInput("Siemens Datablock Number", "DB5") : AnswerMessage("OK")
                                                    Part(Of Button)(dlg, "cmdImport").PerformClick()
                                                    dlg.Close()
                                                End Sub)
@@ -209,6 +210,15 @@ Public Class EditorsGroupBTests
         editor.Close()
         Return Saved("ScheduledTask.xml")
     End Function
+
+    ''' <summary>A new task can be selected: its fields show what New Task stored.</summary>
+    <Fact>
+    Public Sub NewTaskCanBeSelected()
+        Open("AdministrationTask")
+        Part(Of Button)(editor, "Button1").PerformClick()
+        Part(Of ListView)(editor, "ListView1").Items.Cast(Of ListViewItem).Last.Selected = True
+        Assert.Equal("Weekly", Part(Of ComboBox)(editor, "mode").Text)
+    End Sub
 
     ''' <summary>A PLC write task's panel writes the value source typed for its tag.</summary>
     <Fact>

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports Xunit
 
 Public Class OtherEditorsTests
@@ -17,28 +16,27 @@ Public Class OtherEditorsTests
         Return folder
     End Function
 
-    Private Shared Function GetDataset(ByVal editor As Form, ByVal sMember As String) As DataSet
-        Dim p As PropertyInfo = editor.GetType.GetProperty(sMember)
-        Return CType(If(p IsNot Nothing, p.GetValue(editor), editor.GetType.GetField(sMember).GetValue(editor)), DataSet)
-    End Function
-
     ''' <summary>
-    ''' Each editor opened by the example's host on the data folder: a value changed in its
-    ''' dataset and saved the editor's way (its Save button, or the save its close prompt runs)
-    ''' reaches its file.
+    ''' Each editor opened by the example's host on the data folder: a value typed over in its form
+    ''' (the first environment item's value cell, the first task's display box) and saved the
+    ''' editor's way (its Save button, or Yes to its close prompt) reaches its file.
     ''' </summary>
     <Theory>
-    <InlineData("AdministrationEnvironment", "EnvironmentDataSet", "Environment.xml", "ENVIRONMENTITEM", "Value", "cmdSave")>
-    <InlineData("AdministrationTask", "TaskDataSet", "ScheduledTask.xml", "Task", "Display", "SaveData")>
-    Public Sub EditSavedInTheEditorReachesItsFile(sEditor As String, sDataset As String, sFile As String, sTable As String, sColumn As String, sSave As String)
+    <InlineData("AdministrationEnvironment", "Environment.xml", "ENVIRONMENTITEM", "Value")>
+    <InlineData("AdministrationTask", "ScheduledTask.xml", "Task", "Display")>
+    Public Sub EditSavedInTheEditorReachesItsFile(sEditor As String, sFile As String, sTable As String, sColumn As String)
         Dim folder As String = NewFolder()
         Dim editor As Form = New AdministrationExample.EditorHost(sEditor, folder).Editor
         editor.Show()
-        GetDataset(editor, sDataset).Tables(sTable).Rows(0)(sColumn) = "7"
-        Select Case sSave
-            Case "SaveData" : editor.GetType.GetMethod("SaveData", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(editor, Nothing)
-            Case Else : CType(editor.Controls.Find(sSave, True)(0), Button).PerformClick()
-        End Select
+        If sEditor = "AdministrationTask" Then
+            CType(editor.Controls.Find("ListView1", True)(0), ListView).Items(0).Selected = True
+            editor.Controls.Find("display", True)(0).Text = "7"
+            EditorsGroupBTests.AnswerMessage("Yes")
+            editor.Close()
+        Else
+            CType(editor.Controls.Find("sivData", True)(0), AlveZa.FenbeTro.FenbeTroControls.Serv_I_View).Items(0).SubItems(1).Text = "7"
+            CType(editor.Controls.Find("cmdSave", True)(0), Button).PerformClick()
+        End If
         editor.Dispose()
 
         Dim ds As New DataSet
@@ -68,7 +66,7 @@ Public Class OtherEditorsTests
 
     ''' <summary>
     ''' The sniffer test's Enabled box sets SnifferTestEnabled, which its Save writes to
-    ''' Environment.xml.
+    ''' Environment.xml; the backup its Save makes of Table.xml holds the tables.
     ''' </summary>
     <Fact>
     Public Sub SnifferTestEnabledBoxIsSavedToEnvironment()
@@ -82,6 +80,9 @@ Public Class OtherEditorsTests
         Dim ds As New DataSet
         ds.ReadXml(Path.Combine(folder, "Environment.xml"))
         Assert.Equal("True", ds.Tables("ENVIRONMENTITEM").Select("Name='SnifferTestEnabled'")(0)("Value").ToString)
+        Dim dsBackup As New DataSet
+        dsBackup.ReadXml(Directory.GetFiles(Path.Combine(folder, "Backup"), "Table.*").Single)
+        Assert.NotNull(dsBackup.Tables("Table"))
         Directory.Delete(folder, True)
     End Sub
 End Class

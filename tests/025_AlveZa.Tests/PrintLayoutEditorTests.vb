@@ -94,4 +94,23 @@ Public Class PrintLayoutEditorTests
         Assert.Equal(editor.DataPath, frm.DataPath)
         frm.Close()
     End Sub
+
+    ''' <summary>
+    ''' After a Save of a change the layout stays selected: the next revision typed is saved too,
+    ''' and the canvas holds each item once.
+    ''' </summary>
+    <Fact>
+    Public Sub EditAfterSaveIsSavedAndItemsAreDrawnOnce()
+        Dim canvas As Control.ControlCollection = Item(Of SeldaVex.DisplayObject)("doLayout").GetDisplayPanel.Controls
+        Application.DoEvents()
+        Dim iItems As Integer = canvas.Count
+        Item(Of TextBox)("txtRevision").Text = "C2"
+        Saved()
+        Item(Of TextBox)("txtRevision").Text = "C3"
+        Application.DoEvents()
+
+        Assert.Equal("C3", Saved().Tables("LAYOUT").Rows(0)("revision"))
+        Application.DoEvents()
+        Assert.Equal(iItems, canvas.Count)
+    End Sub
 End Class

@@ -209,4 +209,18 @@ Public Class TableDesignerTests
         Dim types = saved.Tables("Field").Rows.Cast(Of DataRow).ToDictionary(Function(r) r("Name").ToString, Function(r) r("DataType").ToString)
         Assert.Equal({"System.Int32", "System.Boolean", "System.String"}, {types("Counter"), types("InServiceMode"), types("Message")})
     End Sub
+
+    ''' <summary>
+    ''' On an SQLite store the field checked as identity is saved as IdentityColumn by its name,
+    ''' also when the table is edited after.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckedIdentityIsSavedByTheFieldsName()
+        OpenEditor()
+        Dim cbo As ComboBox = Part(Of ComboBox)("cboStorageType")
+        cbo.SelectedIndex = cbo.FindStringExact("SQLite")
+        Part(Of ListView)("lvFields").Items.Cast(Of ListViewItem).Single(Function(i) i.SubItems(2).Text = "FillVolume").Checked = True
+        Part(Of TextBox)("txtDisplay").Text = "Model List"
+        Assert.Equal("FillVolume", SaveAndRead().Tables("Table").Rows(0)("IdentityColumn"))
+    End Sub
 End Class
