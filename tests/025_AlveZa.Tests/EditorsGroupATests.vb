@@ -218,6 +218,7 @@ Public Class EditorsGroupATests
         Dim txt As TextBox = Item(Of TextBox)(editor, "txtName")
         txt.Focus()
         txt.Text = "Leak Check"
+        EditorsGroupBTests.AnswerMessage("OK")
         Item(Of ListView)(editor, "lvCycle").Focus()
 
         Assert.Contains(".Leak Check.", File.ReadAllText(Path.Combine(folder, AlveZa.Files.SCREEN)))
