@@ -54,9 +54,11 @@ Public Class StartPathTests
             Dim folder As String = Path.Combine(Path.GetTempPath(), "SeldaVexTests_" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(folder)
             Environment.CurrentDirectory = folder
-            ' As Program.Main does under Mono: the UI thread's synchronous web requests need free pool threads.
+            ' As Program.Main does under Mono: the UI thread's synchronous web requests need free pool threads, and
+            ' only the UI thread takes WinForms' context.
             Threading.ThreadPool.SetMinThreads(100, 100)
             Net.ServicePointManager.DefaultConnectionLimit = Integer.MaxValue
+            WindowsFormsSynchronizationContext.AutoInstall = False
             ' A local security store (its default accounts) stands in for the engine's security service.
             Dim sm = TormeMex.SecurityManager.getInstance()
             sm.Mode = TormeMex.SecurityManager.Location_Mode.Local

@@ -17,6 +17,12 @@ Module Program
         If Type.GetType("Mono.Runtime") IsNot Nothing Then
             Threading.ThreadPool.SetMinThreads(100, 100)
             Net.ServicePointManager.DefaultConnectionLimit = Integer.MaxValue
+            ' A control made on a pool thread (the refresh timer's handlers make some) installs WinForms' context on
+            ' that thread, and Mono's pool keeps it there for later work. A synchronous web request (DataSet.ReadXml of
+            ' a URL) that Mono starts on such a thread posts its answer to the UI thread it blocks, and waits for its
+            ' 100 s timeout. The UI thread gets its context here, and no other thread installs one.
+            Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+            WindowsFormsSynchronizationContext.AutoInstall = False
         End If
 
         Dim appversion = Path.GetFileName(System.Windows.Forms.Application.ExecutablePath)
