@@ -500,7 +500,7 @@ Partial Public Class frmMainScreen
 #Region "Quick access Menu Items"
 
     Public Async Sub ReprocessRunThisModel_QuickAccess()
-
+        LoadQuickAccessItems()
     End Sub
 
     Private Async Sub ProcessQuickAccessRunThisModel_Click(sender As ToolStripMenuItem, e As EventArgs)

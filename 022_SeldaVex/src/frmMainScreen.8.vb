@@ -122,6 +122,8 @@ Partial Public Class frmMainScreen
     Private Sub frmMainScreen_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Menu images are scaled to 24x24 pixels.
         MainMenuStrip.ImageScalingSize = New Size(24, 24)
+        ' The first pass loads the Run This Model quick-access entries.
+        RunFirstPassUpdateTimer()
     End Sub
 
     Private Sub PropogateAllOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PropogateAllOptionsToolStripMenuItem.Click

@@ -869,7 +869,7 @@ Public Class frmRunThisModelNative
 
     Public Shared Async Function LoadQuickAccessItems(Host As String, Port As Integer) As Task(Of DataSet)
 
-        Dim sPath As String = "http://" & Host & ":" & Port & "/GetFile?Path=%%SPECIAL::CONFIGURATIONDATAPATH%%"
+        Dim sPath As String = "http://" & Host & ":" & Port & "/%%SPECIAL::CONFIGURATIONDATAPATH%%"
         Dim sQAFile As String = sPath & "RunThisModel_QuickAccess.xml"
 
         Dim bCheckFiles As Boolean = True
