@@ -124,6 +124,8 @@ Partial Public Class frmMainScreen
         MainMenuStrip.ImageScalingSize = New Size(24, 24)
         ' The first pass loads the Run This Model quick-access entries.
         RunFirstPassUpdateTimer()
+        ' The update source is read off the UI thread, as it may not answer at once.
+        Task.Run(AddressOf CheckForUpdate)
     End Sub
 
     Private Sub PropogateAllOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PropogateAllOptionsToolStripMenuItem.Click
@@ -463,6 +465,19 @@ Partial Public Class frmMainScreen
             Return remoteVersion.Trim()
         End Using
     End Function
+
+    ''' <summary>
+    ''' Shows the update menu when the update source names a newer version than the one running. A source
+    ''' that can't be read leaves it hidden.
+    ''' </summary>
+    Private Sub CheckForUpdate()
+        Try
+            If New Version(GetRemoteVersion()) > My.Application.Info.Version Then
+                Me.BeginInvoke(Sub() mnuUpdateAvailable.Visible = True)
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Asks the engine to apply the latest version now. Returns the engine's answer, or "Error" when

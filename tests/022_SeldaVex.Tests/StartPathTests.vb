@@ -216,6 +216,9 @@ Public Class StartPathTests
         File.WriteAllText(Path.Combine(source, "version.txt"), "3.0.7" & vbCrLf)
         Dim settings = CType(GetType(SeldaVex.frmMainScreen).Assembly.GetType("SeldaVex.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
         settings("UpdateSource") = New Uri(source & "/").AbsoluteUri
+        ' As the program does at start: the update menu shows once the source names a newer version.
+        GetType(SeldaVex.frmMainScreen).GetMethod("CheckForUpdate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MainScreen(), Nothing)
+        Assert.True(WaitFor(Function() Member(Of ToolStripItem)(MainScreen(), "mnuUpdateAvailable").Visible, 10))
         Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
             Click("mnuIgnoreCurrentUpdate")
             Assert.True(EngineGot("IgnoreDSVersionUpdate?Version=3.0.7 -> 1 Current Version Update Ignored"))
