@@ -7,7 +7,6 @@ using System.Drawing.Drawing2D;
 using System.Linq;
 using System.Windows.Forms;
 using LiveCharts.Wpf;
-using Media = System.Windows.Media;
 
 namespace LiveCharts.WinForms
 {
@@ -19,7 +18,7 @@ namespace LiveCharts.WinForms
             SetStyle(ControlStyles.ResizeRedraw | ControlStyles.SupportsTransparentBackColor, true);
         }
 
-        public Media.Brush Background { get; set; }
+        public Brush Background { get; set; }
         public bool DisableAnimations { get; set; }
         public DefaultLegend DefaultLegend { get; set; } = new DefaultLegend();
         public LegendLocation LegendLocation { get; set; } = LegendLocation.None;
@@ -29,11 +28,10 @@ namespace LiveCharts.WinForms
         private SeriesCollection series = new SeriesCollection();
         public SeriesCollection Series { get => series; set { series = value ?? new SeriesCollection(); Invalidate(); } }
 
-        private static Color ToColor(Media.Brush brush, Color fallback) =>
-            brush is Media.SolidColorBrush s ? Color.FromArgb(s.Color.A, s.Color.R, s.Color.G, s.Color.B) : fallback;
+        private static Color ToColor(Brush brush, Color fallback) => brush is SolidBrush s ? s.Color : fallback;
 
         private Font AxisFont(Axis axis, FontStyle style = FontStyle.Regular) =>
-            new Font(axis.FontFamily?.Source ?? Font.FontFamily.Name, (float)axis.FontSize, style, GraphicsUnit.Pixel);
+            new Font(axis.FontFamily?.Name ?? Font.FontFamily.Name, (float)axis.FontSize, style, GraphicsUnit.Pixel);
 
         protected override void OnPaint(PaintEventArgs e)
         {
@@ -74,7 +72,7 @@ namespace LiveCharts.WinForms
                 using (var sepPen = new Pen(ToColor(y.Separator?.Stroke, Color.LightGray), (float)(y.Separator?.StrokeThickness ?? 1)))
                 using (var yBrush = new SolidBrush(ToColor(y.Foreground, Color.Gray)))
                 {
-                    if (y.Separator?.StrokeDashArray != null && y.Separator.StrokeDashArray.Count > 0)
+                    if (y.Separator?.StrokeDashArray != null && y.Separator.StrokeDashArray.Length > 0)
                         sepPen.DashPattern = y.Separator.StrokeDashArray.Select(d => (float)Math.Max(d, 0.1)).ToArray();
                     for (int i = 0; i <= 5; i++)
                     {

@@ -1,4 +1,5 @@
-// A stand-in for classic LiveCharts (not served here): the value, series and axis collections.
+// A stand-in for classic LiveCharts (not served here): the value, series and axis collections. Their settings are GDI+
+// types (brushes, font family and style, dash pattern, marker path) in place of WPF's, which Mono does not have.
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 
@@ -18,8 +19,8 @@ namespace LiveCharts
 namespace LiveCharts.Wpf
 {
     using System;
-    using System.Windows;
-    using System.Windows.Media;
+    using System.Drawing;
+    using System.Drawing.Drawing2D;
 
     public class DefaultLegend
     {
@@ -31,7 +32,7 @@ namespace LiveCharts.Wpf
     {
         public double Step { get; set; } = double.NaN;
         public double StrokeThickness { get; set; } = 1;
-        public DoubleCollection StrokeDashArray { get; set; }
+        public float[] StrokeDashArray { get; set; }
         public Brush Stroke { get; set; } = Brushes.LightGray;
     }
 
@@ -41,7 +42,7 @@ namespace LiveCharts.Wpf
         public Brush Foreground { get; set; } = Brushes.Gray;
         public double FontSize { get; set; } = 11;
         public FontFamily FontFamily { get; set; }
-        public FontWeight FontWeight { get; set; } = FontWeights.Normal;
+        public FontStyle FontWeight { get; set; } = FontStyle.Regular;
         public bool ShowLabels { get; set; } = true;
         public Separator Separator { get; set; } = new Separator();
         public IList<string> Labels { get; set; }
@@ -58,7 +59,7 @@ namespace LiveCharts.Wpf
         public double StrokeThickness { get; set; } = 2;
         public double FontSize { get; set; } = 11;
         public FontFamily FontFamily { get; set; }
-        public FontWeight FontWeight { get; set; } = FontWeights.Normal;
+        public FontStyle FontWeight { get; set; } = FontStyle.Regular;
     }
 
     public class LineSeries : Series
@@ -66,11 +67,18 @@ namespace LiveCharts.Wpf
         public double LineSmoothness { get; set; } = 0.7;
         public double PointGeometrySize { get; set; } = 8;
         /// <summary>Null draws the line without point markers.</summary>
-        public Geometry PointGeometry { get; set; } = DefaultGeometries.Circle;
+        public GraphicsPath PointGeometry { get; set; } = DefaultGeometries.Circle;
     }
 
     public static class DefaultGeometries
     {
-        public static readonly Geometry Circle = new EllipseGeometry(new Point(0, 0), 1, 1);
+        public static readonly GraphicsPath Circle = Ellipse();
+
+        private static GraphicsPath Ellipse()
+        {
+            var path = new GraphicsPath();
+            path.AddEllipse(-1, -1, 2, 2);
+            return path;
+        }
     }
 }

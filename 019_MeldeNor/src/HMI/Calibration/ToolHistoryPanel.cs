@@ -7,13 +7,9 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using System.Windows.Media;
 using AxisSeparator = LiveCharts.Wpf.Separator;
 using DatesSeparator = LiveCharts.Wpf.Separator;
-using Brushes = System.Windows.Media.Brushes;
 using Color = System.Drawing.Color;
-using FontFamily = System.Windows.Media.FontFamily;
-using FontWeights = System.Windows.FontWeights;
 
 using SaveFileDialog = System.Windows.Forms.SaveFileDialog;
 using DialogResult = System.Windows.Forms.DialogResult;
@@ -99,7 +95,7 @@ namespace MeldeNor.HMI.Calibration
                 Foreground = Brushes.RoyalBlue,
                 FontSize = 14,
                 FontFamily = new FontFamily("Segoe UI"),
-                FontWeight = FontWeights.Medium,
+                FontWeight = FontStyle.Regular,
                 ShowLabels = true,
                 Separator = new DatesSeparator
                 {
@@ -115,11 +111,11 @@ namespace MeldeNor.HMI.Calibration
                 Foreground = Brushes.Black,
                 FontSize = 12,
                 FontFamily = new FontFamily("Segoe UI"),
-                FontWeight = FontWeights.Medium,
+                FontWeight = FontStyle.Regular,
                 Separator = new AxisSeparator
                 {
                     StrokeThickness = 1,
-                    StrokeDashArray = new DoubleCollection { 8 },
+                    StrokeDashArray = new float[] { 8 },
                     Stroke = Brushes.RoyalBlue
                 }
             };
@@ -157,7 +153,7 @@ namespace MeldeNor.HMI.Calibration
                 StrokeThickness = 6,
                 FontSize = 18,
                 FontFamily = new FontFamily("Segoe UI"),
-                FontWeight = FontWeights.Bold,
+                FontWeight = FontStyle.Bold,
                 Stroke = Brushes.RoyalBlue,
                 Fill = Brushes.Transparent,
                 PointGeometrySize = 10,   //size of each point on the graph
