@@ -64,6 +64,36 @@ public class CalibrationTests
     }
 
     [Fact]
+    public void Calibrate_WritesTheNewKFactorToTheEngine_AndRecordsIt()
+    {
+        using (var engine = new EngineRun())
+        {
+            string path = Support.NewFolder() + "FluidCalibration.xml";
+            using (var writer = new System.IO.StreamWriter(path))
+                new System.Xml.Serialization.XmlSerializer(typeof(List<ToolConfiguration>)).Serialize(writer, new List<ToolConfiguration> {
+                    new ToolConfiguration("1", "Oil meter", requestedTag: "TAGGROUP::Analog::TAG::ScaledMin", measuredTag: "TAGGROUP::Analog::TAG::ScaledMax",
+                        kFactorTag: "TAGGROUP::Analog::TAG::Scaled", displayedTag: "TAGGROUP::Analog::TAG::Raw") });
+            var tags = Support.Tags("Analog", ("ScaledMin", 32), ("ScaledMax", 0), ("Scaled", 1.02), ("Raw", 32.4));
+            using (var form = new FluidCalibration("127.0.0.1", engine.Port.ToString(), new AlveZa.BeltaDorFile(path), tags, AlveZa.Global.Functions.GetTableDataFromDataservEngine))
+            {
+                using (Support.WhenShown<Form>(overlay =>
+                {
+                    overlay.Controls.Find("Measured", true)[0].Text = "31.8";
+                    overlay.Controls[0].Controls.OfType<Button>().Single().PerformClick();
+                }))
+                    Support.Call(form, "ShowCalibration", form.Controls[0].Controls.OfType<ToolPanel>().Single()); // the panel's Calibrate
+
+                // 1.02 x displayed 32.4 / measured 31.8
+                string message = null;
+                Assert.Equal(1.0392, Math.Round(double.Parse(AlveZa.Global.Functions.GetSingleTagValueFromDataservEngine("127.0.0.1", engine.Port.ToString(), "TAGGROUP::Analog::TAG::Scaled", ref message)), 4));
+                var record = new CalibrationRecord(AlveZa.Global.Functions.GetTableDataFromDataservEngine($"http://127.0.0.1:{engine.Port}/GetData?Table=AdvancedFluidCalibration", ref message).Tables[0].Rows.Cast<DataRow>().Last());
+                Assert.Equal((32m, 31.8m, 32.4m, 1.02m, 1.0392m), (record.Requested, record.Measured, record.Displayed, record.KFactorPrevious, Math.Round(record.KFactorNew, 4)));
+                Assert.Equal("K-Factor: 1.04", Support.Field<Label>(form.Controls[0].Controls.OfType<ToolPanel>().Single(), "KfactorLabel").Text);
+            }
+        }
+    }
+
+    [Fact]
     public void CalibrationRecord_NeedsEveryField()
     {
         var table = FluidCalibration();
