@@ -76,8 +76,10 @@ public class CalibrationTests
             var tags = Support.Tags("Analog", ("ScaledMin", 32), ("ScaledMax", 0), ("Scaled", 1.02), ("Raw", 32.4));
             using (var form = new FluidCalibration("127.0.0.1", engine.Port.ToString(), new AlveZa.BeltaDorFile(path), tags, AlveZa.Global.Functions.GetTableDataFromDataservEngine))
             {
-                using (Support.WhenShown<Form>(overlay =>
+                using (Support.WhenShown<Form>(_ =>
                 {
+                    // An earlier test's toast may still be showing: the overlay is the form named after the tool.
+                    var overlay = Application.OpenForms.Cast<Form>().Single(f => f.Text == "Oil meter Calibration");
                     overlay.Controls.Find("Measured", true)[0].Text = "31.8";
                     overlay.Controls[0].Controls.OfType<Button>().Single().PerformClick();
                 }))
