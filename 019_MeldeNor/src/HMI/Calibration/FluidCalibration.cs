@@ -131,9 +131,8 @@ namespace MeldeNor.HMI.Calibration
         private void EngineCommand(string command)
         {
             var response = new DataSet();
-            response.ReadXmlSchema(new StringReader("<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"DataServ_Response\">    <xs:complexType>      <xs:sequence>        <xs:element name=\"Response\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"OriginalRequest\" type=\"xs:string\" />              <xs:element name=\"RequestGUID\" type=\"xs:string\" />              <xs:element name=\"ResponseStatus\" type=\"xs:int\" />              <xs:element name=\"ObjectClass\" type=\"xs:string\" nillable=\"true\" />              <xs:element name=\"ObjectVersion\" type=\"xs:decimal\" nillable=\"true\" />              <xs:element name=\"ObjectData\" type=\"xs:string\" />              <xs:element name=\"ObjectCompressed\" type=\"xs:boolean\" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
             response.ReadXml($"http://{Host}:{Port}/{command}");
-            if ((int)response.Tables["Response"].Rows[0]["ResponseStatus"] != 1)
+            if (response.Tables["Response"].Rows[0]["ResponseStatus"].ToString() != "1")
                 throw new InvalidOperationException(response.Tables["Response"].Rows[0]["ObjectData"].ToString());
         }
     }
