@@ -233,6 +233,12 @@ Public Class RegularExpression
             Return False
         End If
 
+        ' Two numbers compare by value, not as text ("9" is less than "36").
+        If t1 Then
+            a = CDbl(a)
+            b = CDbl(b)
+        End If
+
 
         Select Case Op
             Case "="

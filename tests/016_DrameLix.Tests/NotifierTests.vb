@@ -24,9 +24,9 @@ Public Class NotifierTests
             manager.DataSources.Add(line)
             manager.AddRule(New DrameLixRule("Counter high", "DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter>5", True,
                                              "Counter is %%DS::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter%%", "ops@localhost", True))
-            manager.AddRule(New DrameLixRule("Counter tripled", "MULTI(DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter,3)>=21", True,
+            manager.AddRule(New DrameLixRule("Counter tripled", "MULTI(DATASOURCE::Line::VALUENAME::TAGGROUP::Demo::TAG::Counter,3)>=9", True,
                                              "Tripled", "ops@localhost", True))
-            ' The rules are evaluated before the source's first read.
+            ' 21 >= 9 holds only by value ("21" < "9" as text). The rules are evaluated before the source's first read.
             Thread.Sleep(1000)
             line.Enabled = True
             PumpUntil(Function() manager.DataSources("Line").Connected)
@@ -46,5 +46,12 @@ Public Class NotifierTests
             Assert.Contains("ops@localhost", mail)
             server.Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ParseExp_ComparesNumbersByValueAndTextAsText()
+        Dim re As New RegularExpression
+        Assert.Equal(True, re.parseExp("LITERAL::12>5"))
+        Assert.Equal(True, re.parseExp("LITERAL::b>LITERAL::abc"))
     End Sub
 End Class
