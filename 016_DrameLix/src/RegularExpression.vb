@@ -233,7 +233,7 @@ Public Class RegularExpression
             Return False
         End If
 
-        ' Two numbers compare by value, not as text ("9" is less than "36").
+        ' Two numbers compare by value; as text "9" would come after "36".
         If t1 Then
             a = CDbl(a)
             b = CDbl(b)
