@@ -125,6 +125,14 @@ public class ImporterTests
     }
 
     [Fact]
+    public void CsvWriter_SeparatesHeaderAndRecordsWithTheSeparatorSet()
+    {
+        var file = Path.Combine(Path.GetTempPath(), "ixvano-semicolon.csv");
+        Assert.True(new CharacterSeparatedDataWriter(file) { Separator = ";" }.Write(Model("a,10", "b,9")));
+        Assert.Equal(new[] { "id;qty", "a;10", "b;9" }, File.ReadAllLines(file));
+    }
+
+    [Fact]
     public void JsonReader_EndsOnARecordWithoutSiblings()
     {
         var file = Path.Combine(Path.GetTempPath(), "ixvano-single.json");

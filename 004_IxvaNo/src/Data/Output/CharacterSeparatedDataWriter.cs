@@ -32,9 +32,10 @@ namespace IxvaNo.Data.Output
             {
                 using (CsvWriter csv = new CsvWriter(new StreamWriter(this.Destination)))
                 {
+                    csv.Configuration.Delimiter = this.Separator;
                     // The header goes straight to the underlying text writer, ahead of any record,
                     // so it appears once as the first line.
-                    csv.Context.Writer.WriteLine(string.Join(",", from c in model.GetColumns() select c.ColumnName));
+                    csv.Context.Writer.WriteLine(string.Join(this.Separator, from c in model.GetColumns() select c.ColumnName));
                     model.GetRows().ForEach(row =>
                     {
                         row.Elements.ForEach(element =>
