@@ -56,6 +56,7 @@ namespace Oracle.ManagedDataAccess.Client
         }
 
         public override string CommandText { get; set; }
+        public bool BindByName { get; set; }
         public override int CommandTimeout { get; set; }
         public override CommandType CommandType { get; set; } = CommandType.Text;
         public override bool DesignTimeVisible { get; set; }

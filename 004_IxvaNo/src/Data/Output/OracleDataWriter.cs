@@ -29,6 +29,8 @@ namespace IxvaNo.Data.Output
         {
             string con = $"{this.Destination}";
             OracleConnection conn = new OracleConnection(con);
+            try
+            {
             conn.Open();
             // DBMS_ASSERT checks the names on the server; the table may be schema-qualified, but
             // the columns must be simple names.
@@ -53,12 +55,14 @@ namespace IxvaNo.Data.Output
                 {
                     MessageBox.Show("Either use a different or new table, rows will not be inserted into existing data as conflicts will arise.");
                     Application.Exit();
+                    return false;
                 }
             }
+            bool ok = true;
             var rowData = model.GetRows();
             int transactionSize = 500;
             // Each pass builds one statement of at most transactionSize rows.
-            for (int i = 0; i < (rowData.Count / transactionSize) + 1; i++)
+            for (int i = 0; i < (rowData.Count + transactionSize - 1) / transactionSize; i++)
             {
                 var sqlString = "INSERT ALL ";
                 for (int row = 0; row < GetTransactionCount(rowData.Count, i, transactionSize); row++)
@@ -81,9 +85,15 @@ namespace IxvaNo.Data.Output
                     // A failed batch is logged and the loop moves on, so later batches are still
                     // tried.
                     Console.WriteLine(ex.Message);
+                    ok = false;
                 }
             }
-            return false;
+            return ok;
+            }
+            finally
+            {
+                conn.Dispose();
+            }
         }
 
         private static string SqlName(OracleConnection conn, string name, bool qualified)
@@ -118,7 +128,8 @@ namespace IxvaNo.Data.Output
         }
 
         /// <summary>
-        /// Looks up the name exactly as passed against ALL_TABLES and returns false on any error.
+        /// Looks up the name as passed or uppercased, plain or owner-qualified, against ALL_TABLES
+        /// and returns false on any error.
         /// </summary>
         public static bool TableExists(string connection, string name)
         {
@@ -127,7 +138,8 @@ namespace IxvaNo.Data.Output
                 using (OracleConnection conn = new OracleConnection(connection))
                 {
                     conn.Open();
-                    OracleCommand command = new OracleCommand("SELECT table_name FROM ALL_TABLES WHERE table_name = :name", conn);
+                    OracleCommand command = new OracleCommand("SELECT table_name FROM ALL_TABLES WHERE :name IN (table_name, owner || '.' || table_name) OR UPPER(:name) IN (table_name, owner || '.' || table_name)", conn);
+                    command.BindByName = true;
                     command.Parameters.Add(new OracleParameter("name", name));
                     return command.ExecuteScalar() != null;
                 }
