@@ -27,13 +27,16 @@ namespace IxvaNo.Data.Output
         public override bool Write(DataModel model)
         {
             string con = $"{this.Destination}";
-            SqlConnection conn = new SqlConnection(con);
+            using (SqlConnection conn = new SqlConnection(con))
+            {
             conn.Open();
             // Each dot-separated part is quoted on its own, so schema.table becomes
             // [schema].[table].
             string table = string.Join(".", this.TableName.Split('.').Select(QuoteName));
             var columnNames = (from c in model.GetColumns() select QuoteName(c.ColumnName)).ToList();
-            if (!TableExists(this.Destination, this.TableName))
+            var existsCommand = new SqlCommand("SELECT OBJECT_ID(@table, 'U')", conn);
+            existsCommand.Parameters.AddWithValue("@table", table);
+            if (existsCommand.ExecuteScalar() == DBNull.Value)
             {
                 SqlCommand command = new SqlCommand("CREATE TABLE " + table + "(" + string.Join(" char(50),", columnNames) + " char(50))", conn);
                 command.ExecuteNonQuery();
@@ -50,6 +53,7 @@ namespace IxvaNo.Data.Output
                 {
                     MessageBox.Show("Either use a different or new table, rows will not be inserted into existing data as conflicts will arise.");
                     Application.Exit();
+                    return false;
                 }
             }
             var rowData = model.GetRows();
@@ -70,7 +74,8 @@ namespace IxvaNo.Data.Output
                 var transactCommand = new SqlCommand(sqlString + ";", conn);
                 transactCommand.ExecuteNonQuery();
             }
-            return false;
+            return true;
+            }
         }
 
         /// <summary>
