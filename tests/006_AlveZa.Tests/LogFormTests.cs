@@ -108,6 +108,16 @@ public class LogFormTests
     }
 
     [Fact]
+    public void Search_WithASeverityChosen_ShowsOnlyMatchesOfThatSeverity()
+    {
+        var form = Open(SampleLog());
+        Ui.Get<ListView>(form, "listView1").Items[4].Selected = true;
+        Ui.Get<TextBox>(form, "SearchText").Text = "TIMEOUT";
+        Ui.Get<Button>(form, "button1").PerformClick();
+        Assert.Equal(new[] { "Write failed" }, Ui.Rows(form));
+    }
+
+    [Fact]
     public void Refresh_AsksBeforeLeavingLoadedFiles()
     {
         var log = SampleLog();
@@ -151,6 +161,22 @@ public class LogFormTests
         {
             Ui.Get<DateTimePicker>(d, "dtStart").Value = new DateTime(2019, 12, 31);
             Ui.Get<DateTimePicker>(d, "dtStop").Value = new DateTime(2020, 12, 31);
+            Ui.Get<Button>(d, "cmdLoad").PerformClick();
+        });
+
+        Ui.Click(form, "mnuDateRange");
+
+        Assert.Equal(4, Ui.Rows(form).Length);
+    }
+
+    [Fact]
+    public void DateRange_WithoutRuns_KeepsTheShownLog()
+    {
+        var form = Open(SampleLog());
+        Ui.OnNextDialog(d =>
+        {
+            Ui.Get<DateTimePicker>(d, "dtStart").Value = new DateTime(2000, 1, 1);
+            Ui.Get<DateTimePicker>(d, "dtStop").Value = new DateTime(2000, 12, 31);
             Ui.Get<Button>(d, "cmdLoad").PerformClick();
         });
 

@@ -128,7 +128,7 @@ namespace AlveZa
             {
                 int selectedIndex = listView1.SelectedIndices[0];
                 LogLevel chosenLogLevel = _severities[selectedIndex];
-                list = localLog.LogItems.FindAll(item => chosenLogLevel == LogLevel.None || item.Severity == chosenLogLevel);
+                list = list.FindAll(item => chosenLogLevel == LogLevel.None || item.Severity == chosenLogLevel);
             }
             lvLog.SuspendLayout();
             lvLog.Items.Clear();
@@ -434,11 +434,6 @@ namespace AlveZa
 
         private void mnuClearAllMarks_Click(object sender, EventArgs e)
         {
-            Log.GetInstance().AddLogItem("TEST FATAL", LogItem.BeltadorEvents.AllClientsNotified, "Whoa message", "Whoa trace", LogLevel.Fatal);
-            Log.GetInstance().AddLogItem("TEST ERROR", LogItem.BeltadorEvents.AllClientsNotified, "Whoa message", "Whoa trace", LogLevel.Error);
-            Log.GetInstance().AddLogItem("TEST INFO", LogItem.BeltadorEvents.AllClientsNotified, "Whoa message", "Whoa trace", LogLevel.Info);
-            Log.GetInstance().AddLogItem("TEST DEBUG", LogItem.BeltadorEvents.AllClientsNotified, "Whoa message", "Whoa trace", LogLevel.Debug);
-            Log.GetInstance().AddLogItem("TEST TRACE", LogItem.BeltadorEvents.AllClientsNotified, "Whoa message", "Whoa trace", LogLevel.Trace);
             lstMarkedItems.Clear();
             lstMarkedTypes.Clear();
             ShowLog(localLog.LogItems);
@@ -608,6 +603,8 @@ namespace AlveZa
                     filesOnThisDate.CopyTo(fileList, intInsert);
                 }
             }
+            if (fileList == null)
+                return;
             LoadLogFiles(null, fileList);
         }
 
