@@ -23,8 +23,8 @@ namespace AlveZa.Redirect
 
         public DirectedError(string general, Exception e)
         {
-            this.ErrorMessage = general;
-            this.GeneralMessage = e.Message;
+            this.GeneralMessage = general;
+            this.ErrorMessage = e.Message;
             this.StackTrace = e.StackTrace;
         }
 
