@@ -26,12 +26,12 @@ namespace CytaLio
             // Returns whatever SP.Read gives, which can be fewer than count bytes.
             return SP.Read(buffer,offset,count);        
         }
-        public int ReadTimeout { get; set; }
+        public int ReadTimeout { get { return SP.ReadTimeout; } set { SP.ReadTimeout = value; } }
         public void Write(byte[] buffer, int offset, int count)
         {
             SP.Write(buffer,offset,count);
         }
-        public int WriteTimeout { get; set; }
+        public int WriteTimeout { get { return SP.WriteTimeout; } set { SP.WriteTimeout = value; } }
         #region IDisposable Support
         private bool disposedValue = false;
 
