@@ -287,8 +287,8 @@ namespace CytaLio.Device.GenericSerial
 
         /// <summary>
         /// Polls every 5 seconds until a port numbered at or above minPort appears. It returns the
-        /// empty string if cancelled first. A port name that is not "COM" plus a number throws
-        /// FormatException.
+        /// empty string if cancelled first. A port name that is not "COM" plus a number is
+        /// skipped.
         /// </summary>
         private async Task<string> FindApplicablePortName(CancellationToken cancel, int minPort = 1)
         {
@@ -303,7 +303,7 @@ namespace CytaLio.Device.GenericSerial
                 {
                     foreach (string port in ports)
                     {
-                        if (Convert.ToInt32(port.Replace("COM", "").Trim()) >= minPort)
+                        if (int.TryParse(port.Replace("COM", "").Trim(), out int portNumber) && portNumber >= minPort)
                         {
                             returnPort = port;
                             ReportLog($"GenericSerialDevice '{Name}' found COM Port : '{returnPort}'.");
