@@ -26,7 +26,7 @@ namespace CytaLio.Device
             // made on the instrument appear within about half a second.
             Fields.Add(new GbipDeviceField("InficonAudio", "*Config:AUDIO?", "*Config:AUDIO %%", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonBrightness", "*Config:BRIGHT?", "*Config:BRIGHT %%", 500, GbipDeviceField.DeviceReadConditions.Always));
-            Fields.Add(new GbipDeviceField("InficonSnifferButton", "*Config:BUTSNIFFER?", "*Config:BUTSNIFFER", 500, GbipDeviceField.DeviceReadConditions.Always));
+            Fields.Add(new GbipDeviceField("InficonSnifferButton", "*Config:BUTSNIFFER?", "*Config:BUTSNIFFER %%", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonGas", "*Config:GAS?", "*Config:GAS %%", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonTrigger1", "*Config:TRIGGER1?", "*Config:TRIGGER1 %%", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonTrigger2", "*Config:TRIGGER2?", "*Config:TRIGGER2 %%", 500, GbipDeviceField.DeviceReadConditions.Always));
@@ -40,7 +40,7 @@ namespace CytaLio.Device
             Fields.Add(new GbipDeviceField("InficonAccel", "*MEASURE:ACCEL?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonAcTrigger1", "*MEASURE:ACTTRIGger1?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonAcTrigger2", "*MEASURE:ACTTRIGger2?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
-            Fields.Add(new GbipDeviceField("InficonAnalogIn", "*MEASURE:ANALOGIN", "", 500, GbipDeviceField.DeviceReadConditions.Always));
+            Fields.Add(new GbipDeviceField("InficonAnalogIn", "*MEASURE:ANALOGIN?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonAnalog1", "*MEASURE:ANALOGOUT1?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonAnalog2", "*MEASURE:ANALOGOUT2?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
             Fields.Add(new GbipDeviceField("InficonDigitalIn", "*MEASURE:DIGITALIN?", "", 500, GbipDeviceField.DeviceReadConditions.Always));
@@ -53,8 +53,8 @@ namespace CytaLio.Device
             // The live reading and status are polled every 200 ms, more often than the rest of
             // this table.
             Fields.Add(new GbipDeviceField("InficonLiveReading", "*READ?", "", 200, GbipDeviceField.DeviceReadConditions.Always));
-            Fields.Add(new GbipDeviceField("InficonStart", "", "*START", 200, GbipDeviceField.DeviceReadConditions.Always));
-            Fields.Add(new GbipDeviceField("InficonStop", "", "*STOP", 200, GbipDeviceField.DeviceReadConditions.Always));
+            Fields.Add(new GbipDeviceField("InficonStart", "", "*START", 200, GbipDeviceField.DeviceReadConditions.Never));
+            Fields.Add(new GbipDeviceField("InficonStop", "", "*STOP", 200, GbipDeviceField.DeviceReadConditions.Never));
             Fields.Add(new GbipDeviceField("InficonStatus", "*STATUS?", "", 200, GbipDeviceField.DeviceReadConditions.Always));
         }
     }
