@@ -49,6 +49,10 @@ namespace CytaLio.Transport
         private List<ModbusSerialMaster> mModbusMasters;
         private System.Timers.Timer tmrPollFlowmeters;
         /// <summary>
+        /// Held for the whole of each poll so ShutdownAll can wait for a running poll to end.
+        /// </summary>
+        private object objPollLock = new object();
+        /// <summary>
         /// Raised during shutdown so an in-flight poll skips its coil and input reads and does not
         /// restart the timer.
         /// </summary>
@@ -72,8 +76,8 @@ namespace CytaLio.Transport
                 tmrPollFlowmeters = null;
             }
 
-            //give the read function a chance to exit
-            System.Threading.Thread.Sleep(5000);
+            //wait for the read function to exit
+            lock (objPollLock) { }
             // Cleared before the next StartReadTimer, otherwise later polls would never restart
             // the timer.
             bAbortingRead = false;
@@ -256,6 +260,8 @@ namespace CytaLio.Transport
         /// </summary>
         private void ReadAllFlowmeters(object sender, ElapsedEventArgs e)
         {
+            lock (objPollLock)
+            {
             // One failure anywhere clears this flag for the rest of the poll: later meters still
             // read their registers but skip coils and inputs, and FlowmetersUpdated does not fire.
             bool bAllFlowmetersReadSuccessfully = true;
@@ -379,6 +385,7 @@ namespace CytaLio.Transport
             // The timer is restarted only when no shutdown is in progress; ShutdownAll also sets
             // the timer to null.
             if (!bAbortingRead && tmrPollFlowmeters != null) tmrPollFlowmeters.Start();
+            }
         }
         
     }
