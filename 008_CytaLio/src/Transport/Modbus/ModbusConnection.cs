@@ -20,7 +20,10 @@ namespace CytaLio.Transport.Modbus
     public static ModbusConnection GetConnection(string key)
     {
       // Returns null when no connection was created for the key.
-      return Pool.ContainsKey(key) ? Pool[key] : null; 
+      lock (Pool)
+      {
+        return Pool.ContainsKey(key) ? Pool[key] : null;
+      }
     }
 
     /// <summary>
@@ -62,7 +65,7 @@ namespace CytaLio.Transport.Modbus
         this.Master = rtu ? ModbusSerialMaster.CreateRtu((port as SerialPort)) : ModbusSerialMaster.CreateAscii((port as SerialPort));
         // Dictionary.Add throws if the port name is already pooled, so a second connection on the
         // same port fails here.
-        ConnectionPool.Pool.Add((port as SerialPort).PortName, this);
+        lock (ConnectionPool.Pool) ConnectionPool.Pool.Add((port as SerialPort).PortName, this);
       }
       else
       {
@@ -70,27 +73,27 @@ namespace CytaLio.Transport.Modbus
         if (port.GetType() != typeof(OpenNETCF.IO.Ports.SerialPort))
           return;
         this.Master = rtu ? ModbusSerialMaster.CreateRtu((IStreamResource)new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort)) : ModbusSerialMaster.CreateAscii((IStreamResource)new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort));
-        ConnectionPool.Pool.Add((port as OpenNETCF.IO.Ports.SerialPort).PortName, this);
+        lock (ConnectionPool.Pool) ConnectionPool.Pool.Add((port as OpenNETCF.IO.Ports.SerialPort).PortName, this);
       }
     }
 
     public ModbusConnection(int slaveId, SerialPort port, bool rtu = true)
     {
       this.Master = rtu ? ModbusSerialMaster.CreateRtu(port) : ModbusSerialMaster.CreateAscii(port);
-      ConnectionPool.Pool.Add(port.PortName, this);
+      lock (ConnectionPool.Pool) ConnectionPool.Pool.Add(port.PortName, this);
     }
 
     public ModbusConnection(int slaveId, OpenNETCF.IO.Ports.SerialPort port, bool rtu = true)
     {
       this.Master = rtu ? ModbusSerialMaster.CreateRtu((IStreamResource)new Beltador_OpenNETCF_StreamResource(port)) : ModbusSerialMaster.CreateAscii((IStreamResource)new Beltador_OpenNETCF_StreamResource(port));
-      ConnectionPool.Pool.Add(port.PortName, this);
+      lock (ConnectionPool.Pool) ConnectionPool.Pool.Add(port.PortName, this);
     }
 
     public ModbusConnection(int slaveId, string host, int port, bool rtu = true)
     {
       this.Master = rtu ? ModbusSerialMaster.CreateRtu(new TcpClient(host, port)) : ModbusSerialMaster.CreateAscii(new TcpClient(host, port));
       // The key joins host and port with no separator.
-      ConnectionPool.Pool.Add(host + port.ToString(), this);
+      lock (ConnectionPool.Pool) ConnectionPool.Pool.Add(host + port.ToString(), this);
     }
   }
 }
