@@ -76,6 +76,25 @@ namespace CytaLio.Tests
         }
 
         [Fact]
+        public void DeviceReadsARegisterOncePerReadInterval()
+        {
+            using (var slave = new ModbusSlave())
+            {
+                var key = "127.0.0.1" + slave.Port;
+                new ModbusConnection(1, "127.0.0.1", slave.Port);
+                var device = new ModbusDevice("Dev", "DEV_", key);
+                device.Registers.Add(new ModbusRegister("Count", 30005, typeof(ushort)) {ReadInterval = 1000});
+                var reads = 0;
+                device.RegisterUpdatedHandler += (sender, e) => Interlocked.Increment(ref reads);
+                device.Connection = ConnectionPool.GetConnection(key);
+                Assert.True(SpinWait.SpinUntil(() => reads > 0, 10000));
+                Thread.Sleep(500);
+                device.Dispose();
+                Assert.Equal(1, reads);
+            }
+        }
+
+        [Fact]
         public void RegisterWritesConvertValuesToRegistersAndCoils()
         {
             using (var slave = new ModbusSlave())

@@ -10,8 +10,8 @@ using AlveZa;
 namespace CytaLio.Transport.Modbus
 {
     /// <summary>
-    /// Polls its registers on a background task that starts the first time Connection is assigned
-    /// while the task is not running.
+    /// Polls its registers on a background task that starts the first time a connection is
+    /// assigned.
     /// </summary>
     public class ModbusDevice
     {
@@ -32,7 +32,7 @@ namespace CytaLio.Transport.Modbus
         private Task ReadTask;
 
         /// <summary>
-        /// Assigning a connection starts the poll task if it is not running, so the first
+        /// Assigning a connection starts the poll task if it has not been started yet, so the first
         /// assignment launches polling.
         /// </summary>
         public ModbusConnection Connection 
@@ -40,7 +40,7 @@ namespace CytaLio.Transport.Modbus
             get { return _connection; }
             set { 
                 _connection = value;
-                if (ReadTask != null && ReadTask.Status != TaskStatus.Running) 
+                if (value != null && ReadTask != null && ReadTask.Status == TaskStatus.Created) 
                 {
                     ReadTask.Start();
                 }
@@ -108,11 +108,11 @@ namespace CytaLio.Transport.Modbus
                                 if (register.ReadInterval > 0) 
                                 {
                                     double intervalSinceLastRead = DateTime.Now.Subtract(register.LastRead).TotalMilliseconds;
-                                    // The minimum elapsed time is carried across registers, so one
-                                    // recently read register affects the skip test for later ones.
+                                    // The minimum elapsed time is carried across registers to size
+                                    // the sleep below.
                                     shortestInterval = intervalSinceLastRead < shortestInterval ? intervalSinceLastRead : shortestInterval;
 
-                                    if (shortestInterval > register.ReadInterval) continue;
+                                    if (intervalSinceLastRead < register.ReadInterval) continue;
 
                                     try
                                     {
@@ -171,8 +171,8 @@ namespace CytaLio.Transport.Modbus
         {
             this.Connection = null;
             this.Registers = null;
-            this.ReadTask.Wait();
-            this.ReadTask.Dispose();
+            if (this.ReadTask.Status != TaskStatus.Created) this.ReadTask.Wait();
+            if (this.ReadTask.IsCompleted) this.ReadTask.Dispose();
         }
 
         /// <summary>
