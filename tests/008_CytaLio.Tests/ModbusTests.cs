@@ -107,5 +107,24 @@ namespace CytaLio.Tests
                 Assert.True(slave.Coils[7]);
             }
         }
+
+        [Fact]
+        public void ByteIntAndStringRegistersWriteAndReadBack()
+        {
+            using (var slave = new ModbusSlave())
+            {
+                var connection = new ModbusConnection(1, "127.0.0.1", slave.Port);
+                var level = new ModbusRegister("Level", 40031, typeof(byte));
+                level.Write(connection, (byte) 200);
+                Assert.Equal(200, slave.Holding[31]);
+                Assert.Equal((byte) 200, level.Read(connection));
+                var count = new ModbusRegister("Count", 40041, typeof(int));
+                count.Write(connection, -70000);
+                Assert.Equal(-70000, count.Read(connection));
+                var code = new ModbusRegister("Code", 40051, typeof(string));
+                code.Write(connection, "OK");
+                Assert.Equal("OK", code.Read(connection));
+            }
+        }
     }
 }

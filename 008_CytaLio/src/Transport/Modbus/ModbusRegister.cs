@@ -154,8 +154,9 @@ namespace CytaLio.Transport.Modbus
         return (object)BitConverter.ToSingle(byteArray, 0);
       if (this.DataType == typeof(uint))
         return (object)BitConverter.ToUInt32(byteArray, 0);
-      // Types without a branch here, such as int, read back as null even though their length was
-      // derived.
+      if (this.DataType == typeof(int))
+        return (object)BitConverter.ToInt32(byteArray, 0);
+      // Types without a branch here read back as null.
       return this.DataType == typeof(string) ? (object)Encoding.ASCII.GetString(byteArray) : (object)null;
     }
 
@@ -178,14 +179,14 @@ namespace CytaLio.Transport.Modbus
       }
       if (this.DataType == typeof (byte))
       {
-        // Byte values are sent as a single coil write of the converted number.
-        connection.Master.WriteSingleCoil(this.SlaveAddress, this.Address, (uint) 0 + Convert.ToUInt16((dynamic) value));
+        // Byte values are sent as a single register write of the converted number.
+        connection.Master.WriteSingleRegister(this.SlaveAddress, this.Address, Convert.ToUInt16(value));
       }
       else
       {
-        // The value is split with BitConverter in machine byte order and sent as registers
-        // starting at the wire address.
-        this.WriteRawBytes(connection, BitConverter.GetBytes((dynamic) value));
+        // Text for a string register is encoded as ASCII; other values are split with BitConverter
+        // in machine byte order. The bytes are sent as registers starting at the wire address.
+        this.WriteRawBytes(connection, value is string && this.DataType == typeof(string) ? Encoding.ASCII.GetBytes((string) value) : (byte[]) BitConverter.GetBytes((dynamic) value));
       }
     }
 
