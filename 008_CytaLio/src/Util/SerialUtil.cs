@@ -220,7 +220,7 @@ namespace CytaLio.Util
                 }
                 else
                 {
-                    string sReply = System.Text.Encoding.UTF8.GetString(bArray);
+                    string sReply = System.Text.Encoding.GetEncoding(28591).GetString(bArray);
                     sReply = sReply.Replace("\r", Environment.NewLine);
                     sReply = sReply.Replace('\u00C0'.ToString(), "ACK");
                     sReply = sReply.Replace('\u00D0'.ToString(), "NAK");
@@ -384,6 +384,14 @@ namespace CytaLio.Util
                 if (disposing && components != null)
                 {
                     components.Dispose();
+                }
+                if (disposing && ReadTimer != null)
+                {
+                    ReadTimer.Dispose();
+                }
+                if (disposing && HypotPort != null)
+                {
+                    HypotPort.Dispose();
                 }
             }
             finally
