@@ -38,6 +38,7 @@ namespace ZenraNex
         public static EngineContext Context { get; set; }
         public static List<AbstractPlugin> Plugins { get; set; }
         public static CancellationTokenSource PluginCancelationSource { get; }
+        private static readonly HashSet<Assembly> CompiledAssemblies = new HashSet<Assembly>();
 
         /// <summary>
         /// Runs once per AppDomain. Loading these assemblies here puts them in GetAssemblies, so
@@ -56,9 +57,9 @@ namespace ZenraNex
         }
 
         /// <summary>
-        /// Clears the plugin list, then starts every AbstractPlugin subclass already loaded, then
-        /// compiles each *.cs directly in the directory. A failure marks the result false but
-        /// loading continues. Only an exception stops it.
+        /// Stops and clears the plugin list, then starts every AbstractPlugin subclass already loaded
+        /// but not compiled from a script, then compiles each *.cs directly in the directory. A
+        /// failure marks the result false but loading continues. Only an exception stops it.
         /// </summary>
         public static bool LoadPlugins(string directory)
         {
@@ -70,13 +71,24 @@ namespace ZenraNex
                     new MessageDisplay("FATAL ERROR, CANNOT LOAD ENGINE CONTEXT!", Theme.Themes.Caution);
                 }
 
+                foreach (AbstractPlugin oldPlugin in Plugins)
+                {
+                    oldPlugin.TaskCancelled = true;
+                }
                 Plugins.Clear();
                 bool success = true;
 
-                // Assemblies compiled by an earlier call stay loaded in the domain, so a later
-                // call finds their plugin types again in this loop.
+                // Assemblies compiled by an earlier call stay loaded in the domain, so they are
+                // skipped here and their source files are compiled again below.
                 foreach (Assembly assembly in AppDomain.CurrentDomain.GetAssemblies())
                 {
+                    lock (CompiledAssemblies)
+                    {
+                        if (CompiledAssemblies.Contains(assembly))
+                        {
+                            continue;
+                        }
+                    }
                     // Types that cannot load (under Mono, those built on WPF) are passed over and
                     // the rest of the assembly is still scanned.
                     foreach (Type type in LoadableTypes(assembly))
@@ -334,6 +346,10 @@ namespace ZenraNex
                         dllStream.Seek(0, SeekOrigin.Begin);
                         pdbStream.Seek(0, SeekOrigin.Begin);
                         assembly = Assembly.Load(dllStream.ToArray(), pdbStream.ToArray());
+                        lock (CompiledAssemblies)
+                        {
+                            CompiledAssemblies.Add(assembly);
+                        }
 
                         // Forces every type to load now, so type-load errors surface inside
                         // Compile.

@@ -91,6 +91,20 @@ public class PluginHostTests : IDisposable
     }
 
     [Fact]
+    public void LoadPlugins_Again_StopsTheOldLoopsAndRunsEachScriptOnce()
+    {
+        File.WriteAllText(Path.Combine(dir, "Ticker.cs"), "using ZenraNex;\n[PluginData(Name = \"Ticker\", Author = \"Tests\", Description = \"Loops until stopped\")]\n" +
+            "public class Ticker : AbstractPlugin { public override int LoopTask() => 10; }");
+        Assert.True(PluginManager.LoadPlugins(dir));
+        var first = PluginManager.Plugins.Single(p => p.GetType().Name == "Ticker");
+        Assert.True(PluginManager.LoadPlugins(dir));
+        var second = PluginManager.Plugins.Single(p => p.GetType().Name == "Ticker");
+        Assert.True(first.TrackedTask.Wait(10000));
+        Assert.False(second.TrackedTask.Wait(200));
+        second.TaskCancelled = true;
+    }
+
+    [Fact]
     public void LoadPlugin_RejectsATokenNotIssuedForThisMachine()
     {
         string file = Path.Combine(dir, "Locked.cs");
