@@ -193,7 +193,7 @@ namespace BradaLio
 			translationtable.Sort();
 
 			//write to file the CSV finally
-			if (!Directory.Exists(Path.GetDirectoryName(resultpath)))
+			if (!string.IsNullOrEmpty(Path.GetDirectoryName(resultpath)) && !Directory.Exists(Path.GetDirectoryName(resultpath)))
 			{
 				Directory.CreateDirectory(Path.GetDirectoryName(resultpath));
 			}

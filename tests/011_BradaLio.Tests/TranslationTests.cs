@@ -29,6 +29,24 @@ public class TranslationTests
     }
 
     [Fact]
+    public void GenerateTranslationCSV_WritesABareFileNameToTheWorkingDirectory()
+    {
+        string dir = NewTempDir();
+        string before = Environment.CurrentDirectory;
+        Environment.CurrentDirectory = dir;
+        try
+        {
+            Functions.GenerateTranslationCSV(Data("Screens.xml"), resultpath: "translation.csv");
+        }
+        finally
+        {
+            Environment.CurrentDirectory = before;
+        }
+
+        Assert.Equal("Original,EN,ES", File.ReadAllLines(Path.Combine(dir, "translation.csv"))[0]);
+    }
+
+    [Fact]
     public void Populate_BeltadorEngine_AddsCurrentLanguageOnce()
     {
         string dir = NewTempDir();
