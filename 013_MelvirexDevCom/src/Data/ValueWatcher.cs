@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Collections.Specialized;
@@ -23,6 +24,8 @@ namespace Melvirex.DevCom.Data
 
     public bool AutoWrite { get; set; }
 
+    private List<Tag> HookedTags { get; } = new List<Tag>();
+
     public ValueWatcher(TagController controller)
     {
       this.Controller = controller;
@@ -40,11 +43,19 @@ namespace Melvirex.DevCom.Data
       {
         case NotifyCollectionChangedAction.Add:
           foreach (object newItem in e.NewItems)
+          {
             ((TagPool) newItem).CollectionChanged += new NotifyCollectionChangedEventHandler(this.TagsOnCollectionChanged);
+            foreach (object tag in (IEnumerable) newItem)
+              this.Hook((Tag) tag);
+          }
           break;
         case NotifyCollectionChangedAction.Remove:
           foreach (object oldItem in e.OldItems)
+          {
             ((TagPool) oldItem).CollectionChanged -= new NotifyCollectionChangedEventHandler(this.TagsOnCollectionChanged);
+            foreach (object tag in (IEnumerable) oldItem)
+              this.Unhook((Tag) tag);
+          }
           break;
       }
     }
@@ -55,13 +66,36 @@ namespace Melvirex.DevCom.Data
       {
         case NotifyCollectionChangedAction.Add:
           foreach (object newItem in e.NewItems)
-            ((Tag) newItem).ValueUpdatedExternally += new Tag.ValueUpdatedExternallyHandler(this.TagOnValueChanged);
+            this.Hook((Tag) newItem);
           break;
         case NotifyCollectionChangedAction.Remove:
           foreach (object oldItem in e.OldItems)
-            ((Tag) oldItem).ValueUpdatedExternally -= new Tag.ValueUpdatedExternallyHandler(this.TagOnValueChanged);
+            this.Unhook((Tag) oldItem);
+          break;
+        case NotifyCollectionChangedAction.Reset:
+          foreach (Tag tag in this.HookedTags.ToArray())
+            this.Unhook(tag);
+          foreach (Tag tag in this.Tags)
+            this.Hook(tag);
+          foreach (TagPool tagPool in this.TagPools)
+          {
+            foreach (object tag in (IEnumerable) tagPool)
+              this.Hook((Tag) tag);
+          }
           break;
       }
+    }
+
+    private void Hook(Tag tag)
+    {
+      tag.ValueUpdatedExternally += new Tag.ValueUpdatedExternallyHandler(this.TagOnValueChanged);
+      this.HookedTags.Add(tag);
+    }
+
+    private void Unhook(Tag tag)
+    {
+      tag.ValueUpdatedExternally -= new Tag.ValueUpdatedExternallyHandler(this.TagOnValueChanged);
+      this.HookedTags.Remove(tag);
     }
 
     private async void TagOnValueChanged(Tag tag, object oldValue, object newValue)
@@ -72,6 +106,8 @@ namespace Melvirex.DevCom.Data
 
     public void Start()
     {
+      if (this.CancellationToken.IsCancellationRequested)
+        this.CancellationToken = new CancellationTokenSource();
       CancellationToken token = this.CancellationToken.Token;
       this.ScanTasks = new List<Task>();
       this.ScanTasks.Add(this.PeriodicTask((Action) (() => this.Controller.ReadTags((IList<Tag>) this.Tags)), this.Interval, token));
@@ -88,20 +124,14 @@ namespace Melvirex.DevCom.Data
 
     private Task PeriodicTask(Action action, TimeSpan interval, CancellationToken cancellationToken)
     {
-      return new Task((Action) (async () =>
+      return new Task((Action) (() =>
       {
         while (!cancellationToken.IsCancellationRequested)
         {
           action();
-          try
-          {
-            await Task.Delay(interval, cancellationToken);
-          }
-          catch (TaskCanceledException)
-          {
-          }
+          cancellationToken.WaitHandle.WaitOne(interval);
         }
-      }));
+      }), TaskCreationOptions.LongRunning);
     }
   }
 }
