@@ -32,7 +32,7 @@ namespace Melvirex.DevCom.Packet.Message
             Status = (StatusCode) stream.Byte();
             // The count is in words, so 2 words consume 4 bytes.
             var extended = stream.Bytes(stream.Byte() * 2);
-            Data = stream.Bytes(Length - 3 + extended.Count());
+            Data = stream.Bytes(Length - 4 - extended.Count());
         }
 
         internal override void Write(BinaryStream stream)
