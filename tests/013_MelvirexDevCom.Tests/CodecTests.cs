@@ -11,6 +11,7 @@ using Melvirex.DevCom.Network;
 using Melvirex.DevCom.Packet;
 using Melvirex.DevCom.Packet.Constant;
 using Melvirex.DevCom.Packet.Instance;
+using Melvirex.DevCom.Packet.Message.Segment;
 using Xunit;
 
 namespace MelvirexDevCom.Tests
@@ -133,6 +134,18 @@ namespace MelvirexDevCom.Tests
             tag.Value = 2;
             Assert.Equal(2, updates);
             Assert.Equal(1, external);
+        }
+
+        [Fact]
+        public void SimpleDataSegmentReadsBackItsWords()
+        {
+            var bytes = new DataSegment {Type = DataSegment.TypeSymbolic, SubType = SubType.Simple, Value = Bytes("01020304")}.Write().ToArray();
+            Assert.Equal("800201020304", Hex(bytes));
+            var stream = new BinaryStream(new MemoryStream(bytes.Concat(Bytes("FF")).ToArray()));
+            var segment = new DataSegment(stream.Byte());
+            segment.Read(stream);
+            Assert.Equal("01020304", Hex(segment.Value));
+            Assert.Equal(0xFF, stream.Byte());
         }
     }
 }

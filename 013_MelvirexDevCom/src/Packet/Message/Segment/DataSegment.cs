@@ -59,7 +59,7 @@ namespace Melvirex.DevCom.Packet.Message.Segment
             {
                 case SubType.Simple:
                     Size = stream.Byte();
-                    Value = stream.Bytes(Size);
+                    Value = stream.Bytes(Size * 2);
                     break;
                 case SubType.AnsiExtended:
                     Size = stream.Byte();
