@@ -147,5 +147,18 @@ namespace MelvirexDevCom.Tests
             Assert.Equal("01020304", Hex(segment.Value));
             Assert.Equal(0xFF, stream.Byte());
         }
+
+        [Fact]
+        public void PortSegmentWithAnIpAddressRoundTrips()
+        {
+            // Port 2 to 10.0.0.10: the address length, then nine characters and a pad byte.
+            var bytes = new PortSegment {ExtendedAddress = true, PortIdentifier = 2, LinkAddress = Bytes("31302E302E302E3130")}.Write().ToArray();
+            Assert.Equal("1209" + "31302E302E302E3130" + "00", Hex(bytes));
+            var stream = new BinaryStream(new MemoryStream(bytes.Skip(1).Concat(Bytes("FF")).ToArray()));
+            var segment = new PortSegment {ExtendedAddress = true, PortIdentifier = 2};
+            segment.Read(stream);
+            Assert.Equal("31302E302E302E3130", Hex(segment.LinkAddress));
+            Assert.Equal(0xFF, stream.Byte());
+        }
     }
 }

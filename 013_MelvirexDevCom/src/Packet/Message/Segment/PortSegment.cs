@@ -45,15 +45,17 @@ namespace Melvirex.DevCom.Packet.Message.Segment
 
             // Without the extended flag, the link address is always one byte.
             LinkAddress = ExtendedAddress ? stream.Bytes(LinkAddressLength) : new[] {stream.Byte()};
+            // An odd-length extended address is followed by a pad byte for word alignment.
+            if (ExtendedAddress && LinkAddressLength % 2 == 1) stream.Byte();
         }
 
         internal override void Write(BinaryStream stream)
         {
             stream.Byte(TypeFormat);
             var extended = ExtendedAddress;
-            // LinkAddressLength is never set from LinkAddress, so it must agree with the bytes
+            // LinkAddressLength is set from LinkAddress, so it agrees with the bytes
             // written.
-            if (extended) stream.Byte(LinkAddressLength);
+            if (extended) stream.Byte(LinkAddressLength = (byte) (LinkAddress?.Count() ?? 0));
             if (PortIdentifier == 0b1111) stream.UShort(ExtendedPortIdentifier);
 
             stream.Bytes(LinkAddress?.ToArray());
