@@ -160,5 +160,14 @@ namespace MelvirexDevCom.Tests
             Assert.Equal("31302E302E302E3130", Hex(segment.LinkAddress));
             Assert.Equal(0xFF, stream.Byte());
         }
+
+        [Fact]
+        public void SegmentReadAfterItsTypeByteKeepsTheFormat()
+        {
+            var bytes = LogicalSegment.Instance((ushort) 0x1234).Write().ToArray();
+            var segment = new LogicalSegment(bytes[0]);
+            segment.Read(new BinaryStream(new MemoryStream(bytes.Skip(1).ToArray())));
+            Assert.Equal("253412", Hex(segment.Write()));
+        }
     }
 }

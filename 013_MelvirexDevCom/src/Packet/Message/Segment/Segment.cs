@@ -9,10 +9,9 @@ namespace Melvirex.DevCom.Packet.Message.Segment
     {
         protected Segment() { }
         /// <summary>
-        /// Here the constructor argument is stored as the type, so it ends up shifted into bits
-        /// 5-7.
+        /// Here the constructor argument is stored as the full type/format byte.
         /// </summary>
-        protected Segment(byte typeFormat) => Type = typeFormat;
+        protected Segment(byte typeFormat) => TypeFormat = typeFormat;
 
         internal bool Padded { get; set; }
 
