@@ -36,9 +36,9 @@ namespace Melvirex.DevCom
                 };
             }
 
-            // An async lambda passed to new Task becomes an async void delegate, so dm finishes at
-            // the first await and its exceptions are not observed.
-            Task dm = new Task(async () =>
+            // The async lambda returns the polling task as dm's result, so a failed read faults
+            // that inner task, which Main waits on, rather than a void delegate.
+            Task<Task> dm = new Task<Task>(async () =>
             {
                 TagController controller;
                 DeviceConnection conn = new DeviceConnection() { Address = ConfigurationManager.AppSettings["ControllerAddress"] };
@@ -65,6 +65,7 @@ namespace Melvirex.DevCom
                 Console.Out.WriteLine("NOT Connected!");
             });
             dm.Start();
+            dm.Result.GetAwaiter().GetResult();
 
             while (true) ;
         }
