@@ -42,6 +42,22 @@ public class CaptureTests
     }
 
     [Fact]
+    public void ACapture_OverALongerEarlierFile_LeavesNoTrailingBytes()
+    {
+        string file = Support.NewFolder() + "run.dscap";
+        File.WriteAllBytes(file, new byte[100000]);
+        WriteCapture(file, Support.Tags("Demo", ("Pressure", 1.0)));
+
+        using (var reader = new BinaryReader(File.OpenRead(file)))
+        {
+            HeaderData header = CaptureHeader.ReadHeader(reader);
+            for (uint i = 0; i < header.FrameCount; i++)
+                Assert.NotNull(CaptureFrame.ReadFrame(reader));
+            Assert.Equal(reader.BaseStream.Length, reader.BaseStream.Position);
+        }
+    }
+
+    [Fact]
     public void CaptureForm_ListsTheEngineCaptures_TogglesCapturing_AndDeletesThem()
     {
         using (var engine = new EngineRun())

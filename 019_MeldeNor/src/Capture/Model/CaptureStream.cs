@@ -33,6 +33,8 @@ namespace MeldeNor.Capture.Model
         private int Interval { get; set; } = 500; // Default interval in milliseconds
         private uint FrameCount { get; set; } = 0;
         private CancellationTokenSource Token { get; set; }
+        private Task CaptureTask { get; set; }
+        private readonly object _frameLock = new object();
 
 
         /// <summary>
@@ -50,14 +52,14 @@ namespace MeldeNor.Capture.Model
                 .Select(tag => new CaptureValue(tag.FullName, tag.Value.ToString(), CurrentFrame));
             CurrentFrame.Values = new List<CaptureValue>(tags);
             Token = new CancellationTokenSource();
-            // OpenOrCreate does not truncate, so a longer earlier file at this path keeps its
-            // trailing bytes after a shorter capture.
-            FileStream = new FileStream(OutputPath, System.IO.FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite);
+            // Create truncates any earlier file at this path, so no trailing bytes remain
+            // after a shorter capture.
+            FileStream = new FileStream(OutputPath, System.IO.FileMode.Create, FileAccess.ReadWrite, FileShare.ReadWrite);
             Writer = new BinaryWriter(FileStream, Encoding.Default, true);
             // Both header fields are uint.MaxValue until EndCapture rewrites the header with the
             // real frame count and duration.
             CaptureHeader.WriteHeader(Writer, uint.MaxValue, uint.MaxValue);
-            Task.Run(async () => await CaptureDataAsync(Interval, Token.Token), Token.Token);
+            CaptureTask = Task.Run(async () => await CaptureDataAsync(Interval, Token.Token), Token.Token);
         }
 
         /// <summary>
@@ -70,6 +72,7 @@ namespace MeldeNor.Capture.Model
                 // Unsubscribe, cancel the Task, and write the final capture header...
                 AlveZa.Components.Tags.Tag.ValueChanged -= OnTagChanged;
                 Token?.Cancel();
+                try { CaptureTask?.Wait(); } catch (AggregateException) { }
                 Token?.Dispose();
                 // Duration is frame count times interval, e.g. 20 frames at 500 ms gives 10000.
                 // The long multiply avoids int overflow before the cast to uint.
@@ -103,7 +106,7 @@ namespace MeldeNor.Capture.Model
                 {
                     // Writing clears the frame's values, so the next frame holds only tags changed
                     // after this point.
-                    CurrentFrame.WriteFrame(this);
+                    lock (_frameLock) CurrentFrame.WriteFrame(this);
                     // FrameNumber is set after the write, so the first frame is written as 0 and
                     // the second also as 0; later frames carry the count before increment.
                     CurrentFrame.FrameNumber = FrameCount++;
@@ -130,7 +133,7 @@ namespace MeldeNor.Capture.Model
                 // snapshot still includes them.
                 if (tagEventArgs.Tag.GroupName != "SeldaVex" && tagEventArgs.Tag.GroupName != "SpecialStreams")
                 {
-                    CurrentFrame.Values.Add(new CaptureValue(tagEventArgs.Tag.FullName, tagEventArgs.Tag.Value.ToString(), CurrentFrame));
+                    lock (_frameLock) CurrentFrame.Values.Add(new CaptureValue(tagEventArgs.Tag.FullName, tagEventArgs.Tag.Value.ToString(), CurrentFrame));
                 }
             }
             else 
