@@ -72,4 +72,36 @@ public class OperationsTests
         Assert.Equal("TAGGROUP::Demo::TAG::Counter", spawn.WriteTags.Single().Name);
         Assert.Equal("TAGGROUP::Demo::TAG::Setpoint", spawn.OperationFields.Single().Destination);
     }
+
+    [Fact]
+    public void AfterSaving_AnOperationCanStillBeRemoved()
+    {
+        string folder = Copy();
+        using (var form = new OperationsForm(folder))
+        {
+            form.Show();
+            var tree = Support.Field<TreeView>(form, "operationTree");
+            Support.Field<Button>(form, "button1").PerformClick();
+
+            tree.SelectedNode = tree.Nodes[0].Nodes[1];
+            Support.Field<ToolStripMenuItem>(form, "removeToolStripMenuItem").PerformClick();
+            Support.Field<Button>(form, "button1").PerformClick();
+        }
+        Assert.Equal("Start", Saved(folder).Sequences.Single().Operations.Single().Name);
+    }
+
+    [Fact]
+    public void TwoOperationsThatSpawnEachOther_Load()
+    {
+        string folder = Support.NewFolder();
+        File.WriteAllText(folder + "ManualOperation.xml", "<SEQUENCEOFOPERATIONS><SEQUENCE><Name>Loop</Name><EntryPoint>A</EntryPoint>" +
+            "<OPERATION><Name>A</Name><SpawnOperation><Name>B</Name></SpawnOperation></OPERATION>" +
+            "<OPERATION><Name>B</Name><SpawnOperation><Name>A</Name></SpawnOperation></OPERATION></SEQUENCE></SEQUENCEOFOPERATIONS>");
+        using (var form = new OperationsForm(folder))
+        {
+            TreeNode sequence = Support.Field<TreeView>(form, "operationTree").Nodes.Cast<TreeNode>().Single();
+            Assert.Equal(new[] { "A", "B" }, sequence.Nodes.Cast<TreeNode>().Select(n => n.Name));
+            Assert.Equal("Spawn: B", sequence.Nodes[0].Nodes[0].Text);
+        }
+    }
 }

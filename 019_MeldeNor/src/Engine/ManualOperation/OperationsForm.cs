@@ -121,7 +121,12 @@ namespace MeldeNor.Engine.ManualOperation
             parent.Nodes.Add(node);
 
             // Spawn chains are followed only inside the same sequence. A chain ends when a name
-            // has no spawn, or when no operation in the sequence has that name.
+            // has no spawn, when no operation in the sequence has that name, or when the name
+            // already appears higher in the chain.
+            for (var p = parent; p != null; p = p.Parent)
+                if (p.Tag is string seen && seen == name)
+                    return;
+
             var next = root.Operations.Find(o => o.Name == name);
 
             AddSpawnOperations(root, node, next?.SpawnOperation?.Name);
@@ -248,9 +253,11 @@ namespace MeldeNor.Engine.ManualOperation
 
         private void Fields_SelectedIndexChanged(object sender, EventArgs e)
         {
-            // The field is matched by its Display text against the list's selected text. With
-            // duplicates, the first match is used.
-            var field = (groupBox1.Tag as UIOperation)?.OperationFields.Find(f => f.Display == Fields.Text);
+            // Fields.Items and OperationFields are parallel lists, so the field is taken at the
+            // selected index.
+            var operation = groupBox1.Tag as UIOperation;
+            var index = Fields.SelectedIndex;
+            var field = operation != null && index >= 0 && index < operation.OperationFields.Count ? operation.OperationFields[index] : null;
             if (field == null)
                 return;
 
@@ -261,8 +268,8 @@ namespace MeldeNor.Engine.ManualOperation
             FieldSource.Text = field.Source;
             FieldDestination.Text = field.Destination;
             FieldLookup.Text = field.LookupList;
-            // Only the exact text "1" counts as required.
-            checkBox1.Checked = field.Required == "1";
+            // The file's xs:boolean holds "true" or "1"; "True" from earlier saves counts too.
+            checkBox1.Checked = field.Required == "1" || string.Equals(field.Required, "true", StringComparison.OrdinalIgnoreCase);
         }
 
         private void sequenceToolStripMenuItem_Click(object sender, EventArgs e)
@@ -315,9 +322,11 @@ namespace MeldeNor.Engine.ManualOperation
             switch (tag)
             {
                 case string spawn:
-                    // This acts on the operation last shown in the operation panel, not on a
-                    // lookup of the spawn's owner.
-                    var op = groupBox1.Tag as UIOperation;
+                    // The owner is the operation node above the spawn, or for a chained spawn the
+                    // operation named by the spawn node above it.
+                    var op = node.Parent?.Tag as UIOperation;
+                    if (op == null && node.Parent?.Tag is string ownerName)
+                        op = result.Sequences.SelectMany(s => s.Operations).FirstOrDefault(o => o.Name == ownerName && o.SpawnOperation?.Name == spawn);
                     if (op != null)
                     {
                         op.SpawnOperation = null;
@@ -329,7 +338,7 @@ namespace MeldeNor.Engine.ManualOperation
                     break;
 
                 case UISequence seq:
-                    for (int i = 0; i < seq.Operations.Count; i++)
+                    for (int i = seq.Operations.Count - 1; i >= 0; i--)
                     {
                         RemoveOperation(seq.Operations[i]);
                     }
@@ -520,6 +529,7 @@ namespace MeldeNor.Engine.ManualOperation
                 return;
 
             seq.Name = SeqNameBox.Text;
+            node.Name = seq.Name;
             node.Text = seq.Name + " -> " + seq.EntryPoint;
 
         }
@@ -648,6 +658,8 @@ namespace MeldeNor.Engine.ManualOperation
             
 
             node.Text = "Spawn: " + SpawnNameBox.Text;
+            node.Tag = SpawnNameBox.Text;
+            node.Name = SpawnNameBox.Text;
         }
 
         private void OperationField_TextChanged(object sender, EventArgs e)
@@ -655,7 +667,9 @@ namespace MeldeNor.Engine.ManualOperation
             if (!((Control)sender).ContainsFocus)
                 return;
 
-            var field = (groupBox1.Tag as UIOperation)?.OperationFields.Find(f => f.Display == Fields.Text);
+            var operation = groupBox1.Tag as UIOperation;
+            var index = Fields.SelectedIndex;
+            var field = operation != null && index >= 0 && index < operation.OperationFields.Count ? operation.OperationFields[index] : null;
 
             if (field == null) 
                 return;
@@ -667,7 +681,7 @@ namespace MeldeNor.Engine.ManualOperation
             field.Destination = FieldDestination.Text;
             field.Source = FieldSource.Text;
             field.LookupList = FieldLookup.Text;
-            field.Required = checkBox1.Checked.ToString();
+            field.Required = checkBox1.Checked ? "true" : "false";
         }
 
         private void button1_Click(object sender, EventArgs e)
@@ -702,6 +716,11 @@ namespace MeldeNor.Engine.ManualOperation
             catch (Exception ex)
             {
                 MessageBox.Show(@"Unable to save file.. " + ex.Message);
+            }
+            finally
+            {
+                // Parent links are restored after writing so removal and sequence edits keep working.
+                result.Sequences.ForEach(s => s.Operations.ForEach(o => o.Parent = s));
             }
         }
 
@@ -748,6 +767,7 @@ namespace MeldeNor.Engine.ManualOperation
         /// </summary>
         private void FillCombo(ComboBox box, Type t, int initialIndex =0)
         {
+            box.Items.Clear();
             var values = Enum.GetValues(t);
 
             foreach (var val in values)
