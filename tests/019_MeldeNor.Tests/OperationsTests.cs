@@ -104,4 +104,18 @@ public class OperationsTests
             Assert.Equal("Spawn: B", sequence.Nodes[0].Nodes[0].Text);
         }
     }
+
+    [Fact]
+    public void QuickPrompt_IsTheEntryPointOfItsSequence()
+    {
+        UISequence quick;
+        using (var dialog = new QuickCreate())
+        using (Support.WhenShown<QuickCreate>(q =>
+        {
+            Support.Field<CheckBox>(q, "checkBox1").Checked = true;
+            Support.Field<Button>(q, "button1").PerformClick();
+        }))
+            quick = dialog.GetSequence();
+        Assert.Equal(quick.Operations[0].Name, quick.EntryPoint);
+    }
 }

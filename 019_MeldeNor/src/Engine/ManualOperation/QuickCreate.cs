@@ -60,7 +60,7 @@ namespace MeldeNor.Engine.ManualOperation
 
                     Source = textBox4.Text,
                     DataType = "System.Int32",
-                    Required = "True"
+                    Required = "true"
                 };
 
                 // The value box (textBox4) serves both as the field's Source and as the write tag
@@ -77,6 +77,7 @@ namespace MeldeNor.Engine.ManualOperation
 
                 //This is our prompt
                 sequence.Operations.Add(prompt);
+                sequence.EntryPoint = prompt.Name;
 
                 //This is the spawn..
                 sequence.Operations.Add(spawn);
@@ -102,7 +103,7 @@ namespace MeldeNor.Engine.ManualOperation
                     Direction = ((int) OperationFieldDirection.Output).ToString(),
                     Source = textBox4.Text,
                     DataType = "System.Int32",
-                    Required = "True"
+                    Required = "true"
                 };
 
                 pathOp.WriteTags.Add(new UIWriteTag {
