@@ -64,6 +64,7 @@ namespace MeldeNor.HMI.Calibration
         {
             // Removes the previous chart so each rebuild leaves exactly one chart docked in the
             // panel.
+            CartesianChart?.Dispose();
             GraphPanel.Controls.Clear();
 
             // Takes the first dataSize records in the order supplied, then sorts only those by
