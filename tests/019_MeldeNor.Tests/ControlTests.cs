@@ -1,4 +1,8 @@
+using System;
 using System.Drawing;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
 using MeldeNor.HMI;
 using Xunit;
 
@@ -30,5 +34,39 @@ public class ControlTests
     {
         using (var selector = new ColorSelector(Color.FromArgb(12, 34, 56)))
             Assert.Equal(Color.FromArgb(12, 34, 56).ToArgb(), selector.Color.ToArgb());
+    }
+
+    [Fact]
+    public void ColorSelector_TakesASixDigitHexTypedOneDigitAtATime()
+    {
+        using (var selector = new ColorSelector(Color.Black))
+        {
+            var hex = Support.Field<TextBox>(selector, "hexBox");
+            hex.Text = "";
+            foreach (char c in "1ABC9C")
+                hex.AppendText(c.ToString());
+            Assert.Equal(Color.FromArgb(26, 188, 156).ToArgb(), selector.Color.ToArgb());
+        }
+    }
+
+    [Fact]
+    public void ColorSelector_LoadsACustomColourWhoseNameHasAComma()
+    {
+        string file = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, @"Config\Colors.csv");
+        Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config"));
+        File.WriteAllText(file, "Sky, light,#87CEEB" + Environment.NewLine + Environment.NewLine);
+        try
+        {
+            using (var selector = new ColorSelector())
+            {
+                var custom = (System.Collections.Generic.List<Tuple<string, Color>>)typeof(ColorSelector)
+                    .GetProperty("CustomColors", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(selector);
+                Assert.Equal(Tuple.Create("Sky, light", ColorTranslator.FromHtml("#87CEEB")), Assert.Single(custom));
+            }
+        }
+        finally
+        {
+            File.Delete(file);
+        }
     }
 }

@@ -256,8 +256,16 @@ namespace MeldeNor.HMI
             string[] cs = File.ReadAllLines(FilePath);
             foreach (string line in cs)
             {
-                var data = line.Split(',');
-                CustomColors.Add(new Tuple<string, Color>(data[0], ColorTranslator.FromHtml(data[1])));
+                int comma = line.LastIndexOf(',');
+                if (comma < 0)
+                    continue;
+                try
+                {
+                    CustomColors.Add(new Tuple<string, Color>(line.Substring(0, comma), ColorTranslator.FromHtml(line.Substring(comma + 1))));
+                }
+                catch
+                {
+                }
             }
         }
 
@@ -362,7 +370,8 @@ namespace MeldeNor.HMI
             if (_formBusy)
                 return;
 
-            string hex = hexBox.Text;
+            string typed = hexBox.Text;
+            string hex = typed;
             // Accepts hex typed with or without a leading '#'.
             if (!hex.StartsWith("#"))
                 hex = "#" + hex;
@@ -380,7 +389,15 @@ namespace MeldeNor.HMI
             }
 
             if(!c.Equals(Color.Empty))
+            {
                 Color = c;
+                // Keeps the text as typed so that a longer value can still be entered.
+                _formBusy = true;
+                hexBox.Text = typed;
+                hexBox.SelectionStart = hexBox.Text.Length;
+                hexBox.SelectionLength = 0;
+                _formBusy = false;
+            }
         }
 
         private void button2_Click(object sender, EventArgs e)
