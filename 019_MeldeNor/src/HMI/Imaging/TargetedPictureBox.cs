@@ -47,7 +47,7 @@ namespace MeldeNor.HMI.Imaging {
 
         private void QueueAnimator() {
             frameDimensions = new FrameDimension(Image.FrameDimensionsList[0]);
-            timer = new System.Windows.Forms.Timer { Interval = delay };
+            timer = new System.Windows.Forms.Timer { Interval = System.Math.Max(delay, 1) };
             timer.Tick += (a, b) => OnFrameChanged();
             timer.Start();
         }
@@ -58,6 +58,9 @@ namespace MeldeNor.HMI.Imaging {
                 timer?.Stop();
                 gif = value;
                 base.Image = gif;
+                if (value is null) {
+                    return;
+                }
                 // A disabled PictureBox does not run its own GIF animation, so frames change only
                 // through the timer.
                 Enabled = false;
