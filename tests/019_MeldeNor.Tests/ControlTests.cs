@@ -69,4 +69,22 @@ public class ControlTests
             File.Delete(file);
         }
     }
+
+    [Fact]
+    public void MatteTile_DownMovesToTheTileBelowInARowLayout()
+    {
+        using (var panel = new FlowLayoutPanel { FlowDirection = FlowDirection.LeftToRight, Size = new Size(330, 500) })
+        {
+            MatteTile clicked = null;
+            var tiles = new MatteTile[9];
+            for (int i = 0; i < tiles.Length; i++)
+            {
+                tiles[i] = new MatteTile { Size = new Size(100, 100) };
+                tiles[i].Click += (s, e) => clicked = (MatteTile)s;
+                panel.Controls.Add(tiles[i]);
+            }
+            Support.Call(tiles[0], "OnKeyDown", new KeyEventArgs(Keys.Down));
+            Assert.Same(tiles[3], clicked);
+        }
+    }
 }

@@ -119,11 +119,11 @@ namespace MeldeNor.HMI
                     else if (colOffset != 0)
                     {
                         // Skip to item N places away (horizontally) in the vertical layout
-                        var itemsPerRow = Math.Max(1, flowPanel.Width / (Width + flowPanel.Margin.Left + flowPanel.Margin.Right));
-                        // Math.Max(1) keeps the jump at least 1 when a tile is wider than the
+                        var itemsPerColumn = Math.Max(1, flowPanel.Height / (Height + flowPanel.Margin.Top + flowPanel.Margin.Bottom));
+                        // Math.Max(1) keeps the jump at least 1 when a tile is taller than the
                         // panel. The result is clamped, so at either end it stays on the first or
                         // last child instead of wrapping.
-                        newIndex = Math.Max(0, Math.Min(totalControls - 1, currentIndex + (colOffset * itemsPerRow)));
+                        newIndex = Math.Max(0, Math.Min(totalControls - 1, currentIndex + (colOffset * itemsPerColumn)));
                     }
                 }
                 else
@@ -136,8 +136,8 @@ namespace MeldeNor.HMI
                     else if (rowOffset != 0)
                     {
                         // Skip to item N places away (vertically) in the horizontal layout
-                        var itemsPerColumn = Math.Max(1, flowPanel.Height / (Height + flowPanel.Margin.Top + flowPanel.Margin.Bottom));
-                        newIndex = Math.Max(0, Math.Min(totalControls - 1, currentIndex + (rowOffset * itemsPerColumn)));
+                        var itemsPerRow = Math.Max(1, flowPanel.Width / (Width + flowPanel.Margin.Left + flowPanel.Margin.Right));
+                        newIndex = Math.Max(0, Math.Min(totalControls - 1, currentIndex + (rowOffset * itemsPerRow)));
                     }
                 }
 
@@ -184,7 +184,8 @@ namespace MeldeNor.HMI
 
             if (Hovered)
             {
-                e.Graphics.FillRectangle(new SolidBrush(ControlPaint.Light(BackColor)), 0, 0, Width, Height);
+                using (var hoverBrush = new SolidBrush(ControlPaint.Light(BackColor)))
+                    e.Graphics.FillRectangle(hoverBrush, 0, 0, Width, Height);
             }
 
             // The bitmap has the control's own size, so the centring offset below works out to 0.
@@ -193,24 +194,33 @@ namespace MeldeNor.HMI
             var gB = e.Graphics;
             gI.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias;
             // The starting size scales with width. A 200 px wide tile starts at about 46 pt.
-            var fontI = VisualTools.FindFont(gB, InnerText, Size,
-                new Font("Roboto", Width / 4.35f, FontStyle.Bold, GraphicsUnit.Point));
-            gI.DrawString(InnerText, fontI, new SolidBrush(ForeColor), new RectangleF(0, 0, Width, Height),
-                format);
+            var startI = new Font("Roboto", Width / 4.35f, FontStyle.Bold, GraphicsUnit.Point);
+            var fontI = VisualTools.FindFont(gB, InnerText, Size, startI);
+            using (var brushI = new SolidBrush(ForeColor))
+                gI.DrawString(InnerText, fontI, brushI, new RectangleF(0, 0, Width, Height),
+                    format);
             gB.DrawImageUnscaled(inner, Width / 2 - inner.Width / 2, Height / 2 - inner.Height / 2);
+            gI.Dispose();
+            inner.Dispose();
+            fontI.Dispose();
+            startI.Dispose();
 
             // Text is confined to the bottom band. A 200 px tall tile gives a band from y 140 to
             // 200.
-            var fontT = VisualTools.FindFont(gB, Text, new Size(Width, (int)(Height * 0.3f)),
-                new Font("Roboto", Width / 12f, FontStyle.Regular, GraphicsUnit.Point));
-            gB.DrawString(Text, fontT, new SolidBrush(ForeColor), new RectangleF(0, Height * 0.7f, Width, Height * 0.3f),
-                format);
+            var startT = new Font("Roboto", Width / 12f, FontStyle.Regular, GraphicsUnit.Point);
+            var fontT = VisualTools.FindFont(gB, Text, new Size(Width, (int)(Height * 0.3f)), startT);
+            using (var brushT = new SolidBrush(ForeColor))
+                gB.DrawString(Text, fontT, brushT, new RectangleF(0, Height * 0.7f, Width, Height * 0.3f),
+                    format);
+            fontT.Dispose();
+            startT.Dispose();
 
             // The pen is 1/50 of the width and is inset by half its size so the stroke stays
             // inside the control. At 200 px wide, a 4 px pen is drawn from 2 to 198.
             var borderSize = Width / 50f;
-            e.Graphics.DrawRectangle(new Pen(OutlineColor, borderSize), borderSize / 2, borderSize / 2, Width - borderSize,
-                Height - borderSize);
+            using (var pen = new Pen(OutlineColor, borderSize))
+                e.Graphics.DrawRectangle(pen, borderSize / 2, borderSize / 2, Width - borderSize,
+                    Height - borderSize);
 
             if (Focused)
             {
