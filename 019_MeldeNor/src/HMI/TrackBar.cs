@@ -150,19 +150,22 @@ namespace MeldeNor.HMI
         /// </summary>
         public Bitmap GetRender()
         {
+            Bitmap bitmap = null;
+            Graphics g = null;
             try
             {
-                var bitmap = new Bitmap(Width, Height);
+                bitmap = new Bitmap(Width, Height);
 
                 var currentTime = DateTime.Now;
                 var ts = currentTime.Subtract(LastRender);
                 if (ts.TotalMilliseconds < 250)
                 {
+                    bitmap.Dispose();
                     return null;
                 }
 
                 bitmap.MakeTransparent();
-                var g = Graphics.FromImage(bitmap);
+                g = Graphics.FromImage(bitmap);
 
                 // All strokes, text and offsets scale with this. The default 35 px bar width gives
                 // 1.
@@ -276,7 +279,12 @@ namespace MeldeNor.HMI
             }
             catch (Exception)
             {
+                bitmap?.Dispose();
                 return null;
+            }
+            finally
+            {
+                g?.Dispose();
             }
         }
 
