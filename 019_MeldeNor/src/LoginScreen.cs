@@ -232,7 +232,7 @@ namespace MeldeNor
                   if (boundsU[i].Contains(e.Location) && !SelectedRange.Contains(boundsU[i]))
                   {
                      SelectedRange.Add(boundsU[i]);
-                     Selected = user.text.ToCharArray()[i] + Selected;
+                     Selected = new string(user.text.Where((c, j) => SelectedRange.Contains(boundsU[j])).ToArray());
                   }
                }
             }
@@ -252,7 +252,7 @@ namespace MeldeNor
                   if (boundsP[i].Contains(e.Location) && !SelectedRange.Contains(boundsP[i]))
                   {
                      SelectedRange.Add(boundsP[i]);
-                     Selected = Password.ToCharArray()[i] + Selected;
+                     Selected = new string(Password.Where((c, j) => SelectedRange.Contains(boundsP[j])).ToArray());
                   }
                }
             }
@@ -564,7 +564,8 @@ namespace MeldeNor
          //--WARNING--
          if (WarningOpacity > 0)
          {
-            g.DrawImageUnscaled(ChangeOpacity(Warning, WarningOpacity), WarningX, WarningY);
+            using (Bitmap fadedWarning = ChangeOpacity(Warning, WarningOpacity))
+               g.DrawImageUnscaled(fadedWarning, WarningX, WarningY);
             WarningOpacity += Fade ? 0.03f : -0.03f;
             WarningOpacity = Math.Max(0, Math.Min(WarningOpacity, 1));
             Font warningFont = new Font("Arial", 14*resolutionFactor, FontStyle.Regular);
