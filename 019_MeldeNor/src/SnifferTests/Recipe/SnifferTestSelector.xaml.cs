@@ -127,13 +127,20 @@ namespace MeldeNor.SnifferTests.Recipe
         public void SetSnifferTestRepo(SnifferTestRepoBase repoBase)
         {
             TestRepo = repoBase;
-            // Load runs on a worker thread; TestRepo is announced again afterwards so the ListBox
-            // re-reads the loaded items.
-            System.Threading.Tasks.Task.Run(() =>
+            // Load is queued on the UI thread; TestRepo is announced again afterwards so the ListBox
+            // re-reads the loaded items. A failed load is only written to the console.
+            Dispatcher.BeginInvoke(new Action(() =>
             {
-                repoBase.Load();
-                NotifyOfChange("TestRepo");
-            });
+                try
+                {
+                    repoBase.Load();
+                    NotifyOfChange("TestRepo");
+                }
+                catch (Exception e)
+                {
+                    Console.WriteLine(e);
+                }
+            }));
         }
 
         #region Property Stuff
