@@ -125,8 +125,19 @@ namespace MeldeNor.SnifferTests.Ui.Contexts
             TestPointDropTarget = new TestPointDropTarget(TestsRepo);
             GlobalRateEnabled = globalRateEnabled;
 
-            // fire and forget to allow resuming while this is in progress
-            _ = System.Threading.Tasks.Task.Run((() => { TestsRepo.Load(); }));
+            // fire and forget on the UI thread, where the bound list takes the repo's changes;
+            // a failed load is only written to the console
+            System.Windows.Threading.Dispatcher.CurrentDispatcher.BeginInvoke(new Action(() =>
+            {
+                try
+                {
+                    TestsRepo.Load();
+                }
+                catch (Exception e)
+                {
+                    Console.WriteLine(e);
+                }
+            }));
 
             // Each command below except Add, Paste and TestClicked requires a selected test,
             // because its handler dereferences SelectedTest.
@@ -262,19 +273,31 @@ namespace MeldeNor.SnifferTests.Ui.Contexts
 
         public async void HandleDeleteTest()
         {
-            TestsRepo.Remove(SelectedTest.Id);
-            await TestsRepoSave();
+            var deleted = SelectedTest;
+            TestsRepo.Remove(deleted.Id);
+            SelectedTest = null;
+            try
+            {
+                await TestsRepoSave();
+            }
+            catch (Exception e)
+            {
+                MessageBox.Show(e.Message,
+                    "Failed to save", MessageBoxButton.OK,
+                    MessageBoxImage.Error);
+                TestsRepo.Add(deleted);
+                SelectedTest = deleted;
+            }
         }
 
-        public async void HandleCutTest()
+        public void HandleCutTest()
         {
             Clipboard.Clear();
             // The XML is copied before the test is removed, so the clipboard keeps it even if the
             // save then fails.
             Clipboard.SetText(SelectedTest.ToXml());
 
-            TestsRepo.Remove(SelectedTest.Id);
-            await TestsRepoSave();
+            HandleDeleteTest();
         }
 
         public void HandleCopyTest()
@@ -286,9 +309,9 @@ namespace MeldeNor.SnifferTests.Ui.Contexts
         public async void HandlePasteTest()
         {
             var test = SnifferTest.FromXml(Clipboard.GetText());
-            // The name comes from the selected test, not the pasted one: selecting "Probe " gives
+            // The name comes from the selected test, or the pasted one when none is selected: selecting "Probe " gives
             // "Probe Copy 1", or the next free number.
-            var namePrefix = SelectedTest.Name.TrimEnd() + " Copy ";
+            var namePrefix = (SelectedTest ?? test).Name.TrimEnd() + " Copy ";
             int nameOffset = 1;
             while (TestsRepo.Any((x) => x.Value.Name.Equals($"{namePrefix}{nameOffset}", StringComparison.InvariantCultureIgnoreCase)))
             {
