@@ -133,13 +133,16 @@ namespace MeldeNor.SnifferTests.Ui
 
 
             // Both rates must be zero or more, and Max must be strictly greater than Min, so equal
-            // rates are rejected. On failure the dialog stays open for correction.
-            if (PointEdited.MinRate < 0 || PointEdited.MaxRate < 0)
+            // rates are rejected. This holds for the edited point and for every other point whose
+            // rates a "To all points" click changed. On failure the dialog stays open for correction.
+            var changedPoints = TestEdited.Points.Where((p, i) => p == PointEdited ||
+                p.MinRate != Test.Points[i].MinRate || p.MaxRate != Test.Points[i].MaxRate).ToList();
+            if (changedPoints.Any(p => p.MinRate < 0 || p.MaxRate < 0))
             {
                 MessageBox.Show("Point Min and Max Rate must be greater than or equal to zero!");
                 return;
             }
-            if (PointEdited.MaxRate <= PointEdited.MinRate)
+            if (changedPoints.Any(p => p.MaxRate <= p.MinRate))
             {
                 MessageBox.Show("Point Max Rate must be greater than Min Rate.");
                 return;
