@@ -625,6 +625,10 @@ namespace MeldeNor.SnifferTests.Ui
 
         public async void HandleCutPoint(SnifferPoint point)
         {
+            if (point == null)
+            {
+                return;
+            }
             Clipboard.Clear();
             Clipboard.SetText(point.ToXml());
             Test.Points.Remove(point);
@@ -632,6 +636,10 @@ namespace MeldeNor.SnifferTests.Ui
 
         public void HandleCopyPoint(SnifferPoint point)
         {
+            if (point == null)
+            {
+                return;
+            }
             Clipboard.Clear();
             Clipboard.SetText(point.ToXml());
         }
@@ -731,6 +739,10 @@ namespace MeldeNor.SnifferTests.Ui
         private async Task TestsRepoSave()
         {
             var testsRepo = TestsRepo;
+            if (testsRepo == null)
+            {
+                return;
+            }
             await Task.Run(() => testsRepo.Save());
         }
 
