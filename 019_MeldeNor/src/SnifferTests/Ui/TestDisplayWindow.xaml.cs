@@ -23,9 +23,9 @@ namespace MeldeNor.SnifferTests.Ui
             var width = screen.Bounds.Width;
             var height = screen.Bounds.Height;
 
-            Top = TopMargin;
+            Top = screen.Bounds.Top + TopMargin;
             // Left, right and bottom margins are a fixed 50; the top margin is TopMargin.
-            Left = 50;
+            Left = screen.Bounds.Left + 50;
             Width = width - 50 - 50;
             Height = height - TopMargin - 50;
         }
