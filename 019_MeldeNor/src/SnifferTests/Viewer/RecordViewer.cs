@@ -221,7 +221,7 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
         {
             if (LoadedRecords != null && SelectedRecord != null)
             {
-                return SelectedGlobalLeakRate <= SelectedRecord?.PresetGlobalLeakRate;
+                return SelectedRecord.PresetGlobalLeakRate <= -1f || SelectedGlobalLeakRate <= SelectedRecord.PresetGlobalLeakRate;
             }
 
             return false;
@@ -430,6 +430,7 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
         catch (Exception e)
         {
             Console.WriteLine(e);
+            LoadedRecords = new HashSet<SnifferDataRecord>();
         }
     }
 
