@@ -17,11 +17,14 @@ namespace DorsaTia
 
         public virtual void Remove(T value)
         {
-            if (!List.Contains(value)) return;
-            // Handlers hear of a removal while the item is still in the list; an item not in the
-            // list raises no notice.
-            OnCollectionChanged(this, new CollectionChangedEventArgs(CollectionChangedEventArgs.ChangeEvent.Remove, value));
-            List.Remove(value);
+            lock (ObjSyncLock)
+            {
+                if (!List.Contains(value)) return;
+                // Handlers hear of a removal while the item is still in the list; an item not in the
+                // list raises no notice.
+                OnCollectionChanged(this, new CollectionChangedEventArgs(CollectionChangedEventArgs.ChangeEvent.Remove, value));
+                List.Remove(value);
+            }
         }
 
         public virtual int Add(T value)
@@ -38,8 +41,11 @@ namespace DorsaTia
 
         public virtual void RemoveAt(int i)
         {
-            OnCollectionChanged(this, new CollectionChangedEventArgs(CollectionChangedEventArgs.ChangeEvent.Remove, List[i] as T));
-            List.RemoveAt(i);
+            lock (ObjSyncLock)
+            {
+                OnCollectionChanged(this, new CollectionChangedEventArgs(CollectionChangedEventArgs.ChangeEvent.Remove, List[i] as T));
+                List.RemoveAt(i);
+            }
         }
 
         public virtual T this[int index]
