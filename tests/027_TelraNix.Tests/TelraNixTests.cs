@@ -85,6 +85,13 @@ public class TelraNixTests
     }
 
     [Fact]
+    public void Sniffer_SettingsAreReadWhileTheFileIsOpenForReadingElsewhere()
+    {
+        using (File.OpenRead(TestData("Sniffer.xml")))
+            Assert.Equal("ST7", SnifferSettings.GetSettings(TestData("Sniffer.xml")).StationCode);
+    }
+
+    [Fact]
     public void Sniffer_SettingsModelsAndGuides_AreReadFromXml()
     {
         SnifferSettings settings = SnifferSettings.GetSettings(TestData("Sniffer.xml"));

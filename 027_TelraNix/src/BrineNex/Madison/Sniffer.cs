@@ -34,7 +34,7 @@ namespace TelraNix.BrineNex.Madison
         {
 
             DataSet config = new DataSet();
-            using (FileStream stream = new FileStream(location, FileMode.Open))
+            using (FileStream stream = new FileStream(location, FileMode.Open, FileAccess.Read, FileShare.Read))
             {
                 config.ReadXml(stream);
             }
