@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using AlveZa.Components.Tags;
 using TelraNix;
 using TelraNix.BrineNex;
 using TelraNix.BrineNex.Madison;
@@ -55,6 +56,16 @@ public class TelraNixTests
         Assert.Equal(0x10, Tools.LastCommand);
         Assert.False(Tools.SendMessage(3, new byte[] { 2, 0x3E }));
         Assert.Equal(3, Tools.ByteIndexeOf(sent, new byte[] { 0x0B, 0xFA }));
+    }
+
+    [Fact]
+    public void AbsBridge_KeepsTheLastThreeErrorsNewestFirst()
+    {
+        AbsBridge.Tags = new TagList();
+        AbsBridge.Tags.TagGroups.Add(new TagGroup("BELTADORTAGS", "", 0, ""));
+        foreach (int reason in new[] { 1, 2, 3, 4 }) AbsBridge.ErrorReceived(reason);
+        TagGroup tags = AbsBridge.Tags.TagGroups["BELTADORTAGS"];
+        Assert.Equal(new object[] { 4, 3, 2 }, Enumerable.Range(0, 3).Select(i => tags.Tags.Get($"NORDEVEX_ERR_CODE_{i}").Value));
     }
 
     /// <summary>A stepper on the port's stream: answers each request with an acknowledge carrying ReplyData.</summary>

@@ -132,7 +132,7 @@ namespace TelraNix.GaldeRix
 
                 // Shifts 1 to 2 first, then 0 to 1, so no entry is overwritten before it is
                 // copied; the oldest entry drops off.
-                for (int k = 0; k < 2; k++)
+                for (int k = 1; k >= 0; k--)
                 {
                     tags.Tags.Get($"NORDEVEX_ERR_CODE_{k + 1}").Value = tags.Tags.Get($"NORDEVEX_ERR_CODE_{k}").Value;
                     tags.Tags.Get($"NORDEVEX_ERR_COMMAND_{k + 1}").Value = tags.Tags.Get($"NORDEVEX_ERR_COMMAND_{k}").Value;
@@ -154,6 +154,7 @@ namespace TelraNix.GaldeRix
         {
 
             Log("Entered the Read Task");
+            bool restart = false;
             try
             {
                 // Returns before taking the lock if another reader is marked active.
@@ -184,14 +185,14 @@ namespace TelraNix.GaldeRix
                                 {
 
                                     short i = Tools.pRP1210_ReadMessage.Invoke(CachedUID, bytes, (short)bytes.Length, 0);
-                                    // Zero means no frame is waiting, so polling stops for this
-                                    // pass.
-                                    if (i == 0)
+                                    // Zero means no frame is waiting and a negative value is an
+                                    // error; either stops polling for this pass.
+                                    if (i <= 0)
                                     {
                                         break;
                                     }
                                     else
-                                        OnMessageReceived?.Invoke(null, new AbsResponseArgs(bytes));
+                                        OnMessageReceived?.Invoke(null, new AbsResponseArgs(bytes.ToArray()));
                                 }
                             }
 
@@ -232,10 +233,9 @@ namespace TelraNix.GaldeRix
                                 {
                                     Log($"Attempting to restart from failed heartbeat");
                                     ExitDiagnosticMode();
-                                    // Reconnecting starts a new read task while this one still
-                                    // holds the lock and has Reading set; the finally block then
-                                    // clears both flags.
-                                    OpenConnection();
+                                    // Reconnecting happens in the finally block, after this task
+                                    // has left the lock and cleared both flags.
+                                    restart = true;
                                 }
                                 catch { }
                             }
@@ -253,6 +253,8 @@ namespace TelraNix.GaldeRix
                 // Always clears both flags so a later OpenConnection can start reading again.
                 Reading = false;
                 Open = false;
+                if (restart)
+                    OpenConnection();
             }
         }
 
@@ -334,8 +336,11 @@ namespace TelraNix.GaldeRix
 
                 // Clearing the UID happens before FreeLibraryAndFunctions, so the disconnect there
                 // is called with 0.
-                CachedUID = 0;
-                Tools.FreeLibraryAndFunctions();
+                lock (openLock)
+                {
+                    CachedUID = 0;
+                    Tools.FreeLibraryAndFunctions();
+                }
             }
             catch (Exception e)
             {
