@@ -90,15 +90,16 @@ public class Cycle
     {
         var dsWatchdogRules = new DataSet();
         dsWatchdogRules.ReadXmlSchema(new StringReader(WatchdogSchema));
-        // If Watchdog.xml cannot be read, an empty file is written with the schema's structure,
-        // and the cycle gets no rules. Any exception is treated the same way.
+        // If Watchdog.xml cannot be read, the cycle gets no rules, and where none exists an empty
+        // file is written with the schema's structure. An existing file is left as it is.
         try
         {
             dsWatchdogRules.ReadXml(Global.Configuration.ConfigurationDataPath + "Watchdog.xml");
         }
         catch
         {
-            dsWatchdogRules.WriteXml(Global.Configuration.ConfigurationDataPath + "Watchdog.xml");
+            if (!File.Exists(Global.Configuration.ConfigurationDataPath + "Watchdog.xml"))
+                dsWatchdogRules.WriteXml(Global.Configuration.ConfigurationDataPath + "Watchdog.xml");
         }
 
         foreach (DataRow dr in dsWatchdogRules.Tables["RULE"].Rows)

@@ -66,13 +66,13 @@ public class LanvoVoTests
     }
 
     [Fact]
-    public void Cycle_WithAnUnreadableWatchdogFile_WritesAnEmptyOneAndHasNoRules()
+    public void Cycle_WithAnUnreadableWatchdogFile_KeepsItAndHasNoRules()
     {
         string dir = UseConfigurationFolder();
         File.WriteAllText(dir + Files.WATCHDOG, "not xml");
         var cycle = new Cycle(CycleRow(dir), Tables(dir));
         Assert.Empty(cycle.WatchdogRules);
-        Assert.EndsWith("<WATCHDOG />", File.ReadAllText(dir + Files.WATCHDOG).Trim());
+        Assert.Equal("not xml", File.ReadAllText(dir + Files.WATCHDOG));
     }
 
     [Fact]
