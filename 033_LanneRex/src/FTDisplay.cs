@@ -68,11 +68,11 @@ namespace LanneRex {
 
 		/// <summary>
 		/// Parses every row's text back into a value: "true" or "false" becomes bool, a float row's
-		/// text float, anything else ushort. Every row is rewritten, not only the edited one.
+		/// text float, anything else ushort. Every row with a value is rewritten, not only the edited one.
 		/// </summary>
 		private void WriteAll() {
 			foreach(ListViewItem lvi in DataView.Items) {
-				if (lvi.Tag is FlowDataItem fdi) { 
+				if (lvi.Tag is FlowDataItem fdi && !lvi.SubItems[1].Text.Equals("")) { 
 					string s = lvi.SubItems[1].Text.ToLower();
 					object value;
 					if (s.Equals("true") || s.Equals("false")) {
@@ -120,6 +120,9 @@ namespace LanneRex {
 		}
 
 		private void setAsDefaultToolStripMenuItem_Click(object sender, EventArgs e) {
+			if (DataView.SelectedItems.Count == 0) {
+				return;
+			}
 			ListViewItem.ListViewSubItem lsi = DataView.SelectedItems[0].SubItems[1];
 			if (DataView.SelectedItems[0].Tag is FlowDataItem fdi) { 
 				fdi.WriteDefault();
@@ -133,9 +136,10 @@ namespace LanneRex {
 
 			string txt = TxtEdit.Text.Trim();
 			if(_selectedLsi != null && !txt.Equals(string.Empty)) { 	// Validate Input
-				// Accepts only the ASCII digits 0 to 9. Signs and decimal points are rejected, and
-				// the cell keeps its old text.
-				if (txt.Select(c => (int) c).All(iN => iN <= 57 && iN >= 48)) {
+				// Accepts only the ASCII digits 0 to 9, up to 65535 outside a float row. Signs and
+				// decimal points are rejected, and the cell keeps its old text.
+				if (txt.Select(c => (int) c).All(iN => iN <= 57 && iN >= 48) && (ushort.TryParse(txt, out _) ||
+					DataView.Items.Cast<ListViewItem>().Any(i => i.SubItems.Contains(_selectedLsi) && ((FlowDataItem) i.Tag).DefaultValue is float))) {
 					_selectedLsi.Text = TxtEdit.Text;
 				}
 			}
@@ -167,7 +171,7 @@ namespace LanneRex {
 			}
 
 			// Bool cells toggle in place and are written at once, without opening the editor.
-			if (((FlowDataItem) DataView.SelectedItems[0].Tag).DefaultValue is bool) {
+			if (!ReferenceEquals(info.SubItem, info.Item.SubItems[0]) && ((FlowDataItem) DataView.SelectedItems[0].Tag).DefaultValue is bool) {
 				info.SubItem.Text = (!bool.Parse(info.SubItem.Text)).ToString();
 				WriteAll();
 				return;

@@ -115,6 +115,37 @@ public class LanneRexTests
     }
 
     [Fact]
+    public void InlineEditKeepsAWholeNumberAbove65535OutOfAWholeNumberRowOnly()
+    {
+        using (var form = new FTDisplay())
+        {
+            form.Show();
+            DoubleClick(form, "Update Rate");
+            Get<TextBox>(form, "TxtEdit").Text = "70000";
+            Call(form, "TxtEdit_KeyUp", null, new KeyEventArgs(Keys.Return));
+            Assert.Equal(("100", 100), (Row(form, "Update Rate").SubItems[1].Text, (int) _meter.Holding[365]));
+            DoubleClick(form, "Pulses/Unit");
+            Get<TextBox>(form, "TxtEdit").Text = "70000";
+            Call(form, "TxtEdit_KeyUp", null, new KeyEventArgs(Keys.Return));
+            Assert.Equal(new ushort[] {0xB800, 0x4788}, _meter.Holding.Skip(1100).Take(2));
+            form.Close();
+        }
+    }
+
+    [Fact]
+    public void SetToDefaultWithNoRowSelectedDoesNothing()
+    {
+        using (var form = new FTDisplay())
+        {
+            form.Show();
+            Get<ListView>(form, "DataView").SelectedItems.Clear();
+            Call(form, "setAsDefaultToolStripMenuItem_Click", null, EventArgs.Empty);
+            Assert.Equal(75, _meter.Holding[38]);
+            form.Close();
+        }
+    }
+
+    [Fact]
     public void SetToDefaultWritesTheDefaultAndShowsIt()
     {
         using (var form = new FTDisplay())
