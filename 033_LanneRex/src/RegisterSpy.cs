@@ -12,6 +12,7 @@ namespace LanneRex {
 				// Opens and closes the port around each read at 9600 baud. Any exception,
 				// including bad address text, is shown in a message box.
 				FlowmeterTools.Open(9600);
+				try {
 				ushort address = Convert.ToUInt16(Address.Text);
 				if (Coil.Checked) {
 				
@@ -24,7 +25,7 @@ namespace LanneRex {
 				} else { 
 					RegisterValue.Text = address + ": " + string.Join(",", FlowmeterTools.ReadElement(address));
 				}
-				FlowmeterTools.Close();
+				} finally { FlowmeterTools.Close(); }
 			} catch (Exception ex) { MessageBox.Show(ex.Message + " " + ex.StackTrace);}
 		}
 	}
