@@ -23,16 +23,18 @@ namespace LocalUpdate
 
 			var createdNew = false;
 			Mutex instanceMutex = null;
-			var context = new ProgramContext();
 
 			try
 			{
 				instanceMutex = new Mutex(true, @"3F2C689F-B4A0-47A2-A016-59179913587C", out createdNew);
 
 				if (createdNew)
+				{
+					var context = new ProgramContext();
 					Application.Run(context);
+				}
 				else
-					context.Icon.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", "Local Update is already running.", ToolTipIcon.Error);
+					new NotifyIcon { Icon = Resources.Icon, Visible = true }.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", "Local Update is already running.", ToolTipIcon.Error);
 			}
 			finally
 			{
