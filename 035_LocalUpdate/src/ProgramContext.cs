@@ -24,7 +24,7 @@ namespace LocalUpdate
 			_cancellationToken = new CancellationTokenSource();
 			Application.ApplicationExit += (sender, args) => _cancellationToken.Cancel();
 
-			Run(_cancellationToken.Token);
+			Run(_cancellationToken.Token).ContinueWith(t => _icon.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", string.Format("Local Update failed to start. {0}", t.Exception.GetBaseException().Message), ToolTipIcon.Error), TaskContinuationOptions.OnlyOnFaulted | TaskContinuationOptions.ExecuteSynchronously);
 		}
 
 		private async Task Run(CancellationToken token)
