@@ -13,7 +13,7 @@ namespace LanvoVo
     public class RestrictedCollection<T> : CollectionBase
     {
         /// <summary>
-        /// The lock is per instance and covers Add and the index accessors only; Remove and the
+        /// The lock is per instance and covers Add, Remove and the index accessors only; the
         /// derived name lookups run without it.
         /// </summary>
         private object ObjSyncLock = new object();
@@ -28,11 +28,14 @@ namespace LanvoVo
 
         public virtual void Remove(T value)
         {
-            // Removal requires the same instance, not an equal one, so a copy with matching data
-            // is never removed.
-            if (List.Cast<T>().Any(c => ReferenceEquals(c, value)))
+            lock (ObjSyncLock)
             {
-                List.Remove(value);
+                // Removal requires the same instance, not an equal one, so a copy with matching data
+                // is never removed.
+                if (List.Cast<T>().Any(c => ReferenceEquals(c, value)))
+                {
+                    List.Remove(value);
+                }
             }
         }
 
