@@ -1,0 +1,55 @@
+Partial Class AdministrationTable
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtSchema As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents cboSchema As System.Windows.Forms.ComboBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents chkShowInOutput As System.Windows.Forms.CheckBox
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents mnuCodeField As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XxxToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents txtCodeField As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txtSerialField As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txtModelField As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents XxxToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSetSerialField As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSetModelField As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XxxToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents txtDateField As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents mnuSetDateField As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MultiReplaceEraseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AsdfdToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuMoveToEnvironment As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AsddfToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents DescriptionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NameToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddGenericToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuGenericOutputFields As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuGenericRecipeFields As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents IdItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuTable As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateCalibrationRoutineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuDeleteTable As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCheckExists As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuTableRelations As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCreateTable As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents XxxToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuAddToKey As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TruncateRowsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuConnectionString As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ReplaceAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RenameTableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txtTemplateFile As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+End Class
