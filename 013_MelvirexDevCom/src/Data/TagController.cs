@@ -30,19 +30,19 @@ namespace Melvirex.DevCom.Data
 
     public StatusCode ReadTags(IList<Tag> tags)
     {
-      if (!tags.Any<Tag>())
+      if (!tags.Any())
         return StatusCode.Success;
-      List<Tag> list = tags.Where<Tag>((Func<Tag, bool>) (tag => tag.TagPath.ArrayValue != null)).ToList<Tag>();
-      StatusCode statusCode1 = StatusCode.Success;
-      if (list.Count > 0)
-        statusCode1 = this.ReadArrayTags((IList<Tag>) list);
-      StatusCode statusCode2 = StatusCode.Success;
-      List<Tag> tags1 = tags.Except<Tag>((IEnumerable<Tag>) list).ToList<Tag>();
-      if (tags1.Count > 0)
-        statusCode2 = this.SendMultiServiceMessages((IEnumerable<Tag>) tags1, MultiServiceBuilder.BuildMultiReadTagServices((IList<Tag>) tags1));
-      if (statusCode1 != StatusCode.Success)
-        return statusCode1;
-      return statusCode2 != StatusCode.Success ? statusCode2 : StatusCode.Success;
+      List<Tag> arrayTags = tags.Where(tag => tag.TagPath.ArrayValue != null).ToList();
+      StatusCode arrayStatus = StatusCode.Success;
+      if (arrayTags.Count > 0)
+        arrayStatus = this.ReadArrayTags(arrayTags);
+      StatusCode plainStatus = StatusCode.Success;
+      List<Tag> plainTags = tags.Except(arrayTags).ToList();
+      if (plainTags.Count > 0)
+        plainStatus = this.SendMultiServiceMessages(plainTags, MultiServiceBuilder.BuildMultiReadTagServices(plainTags));
+      if (arrayStatus != StatusCode.Success)
+        return arrayStatus;
+      return plainStatus != StatusCode.Success ? plainStatus : StatusCode.Success;
     }
 
     public StatusCode ReadArrayTags(IList<Tag> tags)
@@ -50,21 +50,21 @@ namespace Melvirex.DevCom.Data
       StatusCode result = StatusCode.Success;
       try
       {
-        foreach (IGrouping<string, Tag> source in tags.GroupBy<Tag, string>((Func<Tag, string>) (tag => tag.TagPath.ArrayPrefix)))
+        foreach (IGrouping<string, Tag> arrayGroup in tags.GroupBy(tag => tag.TagPath.ArrayPrefix))
         {
-          List<Tag> list = source.OrderBy<Tag, object>((Func<Tag, object>) (t => t.TagPath.ArrayValue.Value)).ToList<Tag>();
-          Tag tag1 = list.FirstOrDefault<Tag>();
-          Tag tag2 = list.LastOrDefault<Tag>();
+          List<Tag> elements = arrayGroup.OrderBy<Tag, object>(t => t.TagPath.ArrayValue.Value).ToList();
+          Tag firstElement = elements.FirstOrDefault();
+          Tag lastElement = elements.LastOrDefault();
           DataType dataType = DataType.Unknown;
-          if (tag1 != null && tag2 != null)
+          if (firstElement != null && lastElement != null)
           {
-            int num1 = (int) tag1.TagPath.ArrayValue.Value;
-            int num2 = (int) tag2.TagPath.ArrayValue.Value - num1 + 1;
-            StatusCode service = StatusCode.FragmentedResponse;
+            int firstIndex = firstElement.TagPath.ArrayValue.Value;
+            int elementCount = lastElement.TagPath.ArrayValue.Value - firstIndex + 1;
+            StatusCode status = StatusCode.FragmentedResponse;
             List<byte> byteList = new List<byte>();
-            while (service == StatusCode.FragmentedResponse)
+            while (status == StatusCode.FragmentedResponse)
             {
-              SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(MessageBuilder.BuildReadFragmentedTag(tag1, Convert.ToUInt16(num2), Convert.ToUInt16(byteList.Count)), 1000);
+              SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(MessageBuilder.BuildReadFragmentedTag(firstElement, Convert.ToUInt16(elementCount), Convert.ToUInt16(byteList.Count)), 1000);
               SendData sendData = new SendData();
               Encapsulation encapsulation = this.Connection.ExchangePacket(packet);
               if (encapsulation == null)
@@ -72,13 +72,13 @@ namespace Melvirex.DevCom.Data
               sendData.Read(encapsulation);
               MessageRouter fromResponse = MessageBuilder.BuildFromResponse(sendData);
               if (dataType == DataType.Unknown)
-                dataType = (DataType) BitConverter.ToUInt16(((IEnumerable<byte>) fromResponse.Data).Take<byte>(2).ToArray<byte>(), 0);
-              byteList.AddRange(((IEnumerable<byte>) fromResponse.Data).Skip<byte>(2));
-              service = fromResponse.Status;
+                dataType = (DataType) BitConverter.ToUInt16(fromResponse.Data.Take(2).ToArray(), 0);
+              byteList.AddRange(fromResponse.Data.Skip(2));
+              status = fromResponse.Status;
             }
-            this.ReadTagsFromData(new Queue<Tag>((IEnumerable<Tag>) list), byteList.ToArray());
-            if (service != StatusCode.Success)
-              result = service;
+            this.ReadTagsFromData(new Queue<Tag>(elements), byteList.ToArray());
+            if (status != StatusCode.Success)
+              result = status;
           }
         }
       }
@@ -91,21 +91,21 @@ namespace Melvirex.DevCom.Data
 
     public StatusCode WriteTags(IList<Tag> tags)
     {
-      Tag[] array1 = ((IEnumerable<Tag>) tags).Where<Tag>((Func<Tag, bool>) (tag => tag.BitIndex < byte.MaxValue)).ToArray<Tag>();
-      foreach (Tag tag in array1)
+      Tag[] bitTags = tags.Where(tag => tag.BitIndex < byte.MaxValue).ToArray();
+      foreach (Tag tag in bitTags)
         this.WriteTag(tag);
-      Tag[] array2 = ((IEnumerable<Tag>) tags).Except<Tag>((IEnumerable<Tag>) array1).ToArray<Tag>();
-      MessageRouter[] array3 = MultiServiceBuilder.BuildMultiWriteTagServices((IEnumerable<Tag>) array2).ToArray<MessageRouter>();
-      return this.SendMultiServiceMessages((IEnumerable<Tag>) array2, (IEnumerable<MessageRouter>) array3);
+      Tag[] wordTags = tags.Except(bitTags).ToArray();
+      MessageRouter[] routers = MultiServiceBuilder.BuildMultiWriteTagServices(wordTags).ToArray();
+      return this.SendMultiServiceMessages(wordTags, routers);
     }
 
     private StatusCode SendMultiServiceMessages(
       IEnumerable<Tag> tags,
       IEnumerable<MessageRouter> routers)
     {
-      Queue<Tag> tags1 = new Queue<Tag>(tags);
+      Queue<Tag> pendingTags = new Queue<Tag>(tags);
       StatusCode statusCode = StatusCode.Success;
-      foreach (MessageRouter router in (IEnumerable<MessageRouter>) (routers as MessageRouter[] ?? routers.ToArray<MessageRouter>()))
+      foreach (MessageRouter router in (IEnumerable<MessageRouter>) (routers as MessageRouter[] ?? routers.ToArray()))
       {
         SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(router, 1000);
         SendData sendData = new SendData();
@@ -118,39 +118,39 @@ namespace Melvirex.DevCom.Data
         {
           if (fromResponse.Status == StatusCode.Success || fromResponse.Status == StatusCode.EmbeddedServiceError)
           {
-            byte[] array = ((IEnumerable<byte>) fromResponse.Data).ToArray<byte>();
-            if (array.Length < 2)
+            byte[] reply = fromResponse.Data.ToArray();
+            if (reply.Length < 2)
               return StatusCode.IncorrectData;
-            BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(array));
-            ushort num1 = binaryStream.UShort();
-            int headerLength = 2 + 2 * (int) num1;
-            if (array.Length < headerLength)
+            BinaryStream binaryStream = new BinaryStream(new MemoryStream(reply));
+            ushort serviceCount = binaryStream.UShort();
+            int headerLength = 2 + 2 * serviceCount;
+            if (reply.Length < headerLength)
               return StatusCode.IncorrectData;
-            ushort[] numArray = new ushort[(int) num1];
-            for (int index = 0; index < (int) num1; ++index)
-              numArray[index] = binaryStream.UShort();
-            for (int index = 0; index < numArray.Length; ++index)
+            ushort[] offsets = new ushort[serviceCount];
+            for (int index = 0; index < serviceCount; ++index)
+              offsets[index] = binaryStream.UShort();
+            for (int index = 0; index < offsets.Length; ++index)
             {
-              int start = (int) numArray[index];
-              int end = index == numArray.Length - 1 ? array.Length : (int) numArray[index + 1];
-              if (start < headerLength || end < start || end > array.Length)
+              int start = offsets[index];
+              int end = index == offsets.Length - 1 ? reply.Length : offsets[index + 1];
+              if (start < headerLength || end < start || end > reply.Length)
                 return StatusCode.IncorrectData;
-              int num2 = end - start;
-              MessageRouter packet1 = new MessageRouter((ushort) num2, binaryStream.Bytes(num2));
-              if (!tags1.Any<Tag>())
+              int serviceLength = end - start;
+              MessageRouter serviceReply = new MessageRouter((ushort) serviceLength, binaryStream.Bytes(serviceLength));
+              if (!pendingTags.Any())
               {
                 Console.Out.WriteLine("Error: No tags left to read!");
                 return StatusCode.IncorrectData;
               }
-              if (packet1.Status == StatusCode.Success)
+              if (serviceReply.Status == StatusCode.Success)
               {
-                Tag tag = tags1.Dequeue();
-                StatusCode status = this.ReadTagFromData(tag, packet1);
+                Tag tag = pendingTags.Dequeue();
+                StatusCode status = this.ReadTagFromData(tag, serviceReply);
                 if (status != StatusCode.Success)
                   statusCode = status;
               }
               else
-                Console.Out.WriteLine(string.Format("{0} reported status: {1} - {2}", (object) packet1.Path, (object) packet1.Status.ToString(), (object) tags1.Dequeue()));
+                Console.Out.WriteLine(string.Format("{0} reported status: {1} - {2}", serviceReply.Path, serviceReply.Status.ToString(), pendingTags.Dequeue()));
             }
           }
           else
@@ -178,35 +178,35 @@ namespace Melvirex.DevCom.Data
         if (fromResponse.Status == StatusCode.Success)
           return this.ReadTagFromData(tag, fromResponse);
         if (fromResponse.Status == StatusCode.FragmentedResponse)
-          return this.ReadFragmentedTag(tag, (ushort) 500);
+          return this.ReadFragmentedTag(tag, 500);
       }
       return fromResponse.Status;
     }
 
-    private StatusCode ReadTagFromData(Tag tag, MessageRouter router) => this.ReadTagsFromData(new Queue<Tag>((IEnumerable<Tag>) new Tag[1]
+    private StatusCode ReadTagFromData(Tag tag, MessageRouter router) => this.ReadTagsFromData(new Queue<Tag>(new Tag[1]
     {
       tag
-    }), ((IEnumerable<byte>) router.Data).ToArray<byte>());
+    }), router.Data.ToArray());
 
     private StatusCode ReadTagsFromData(Queue<Tag> tags, byte[] data)
     {
-      BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(data));
-      while (tags.Any<Tag>())
+      BinaryStream binaryStream = new BinaryStream(new MemoryStream(data));
+      while (tags.Any())
       {
         Tag tag = tags.Dequeue();
-        if ((int) tag.DataType == 0)
+        if (tag.DataType == DataType.Unknown)
           return StatusCode.Success;
-        ushort bytes = tag.DataType.Size();
+        ushort size = tag.DataType.Size();
         byte bitIndex = tag.BitIndex;
         if (bitIndex == byte.MaxValue)
         {
-          object obj = TagUtilities.Convert(tag.DataType, binaryStream.Bytes((int) bytes));
-          tag.SetValue(obj, false);
+          object value = TagUtilities.Convert(tag.DataType, binaryStream.Bytes(size));
+          tag.SetValue(value, false);
         }
         else
         {
-          long int64 = Convert.ToInt64(TagUtilities.Convert(tag.DataType, binaryStream.Bytes((int) bytes)));
-          tag.SetValue((object) ((int64 & (long) (1 << (int) bitIndex)) != 0L), false);
+          long word = Convert.ToInt64(TagUtilities.Convert(tag.DataType, binaryStream.Bytes(size)));
+          tag.SetValue((word & (1 << bitIndex)) != 0L, false);
         }
       }
       return StatusCode.Success;
@@ -215,8 +215,8 @@ namespace Melvirex.DevCom.Data
     private StatusCode ReadFragmentedTag(Tag tag, ushort size)
     {
       List<byte> byteList = new List<byte>();
-      StatusCode status1 = StatusCode.FragmentedResponse;
-      while ((uint) status1 > 0U)
+      StatusCode status = StatusCode.FragmentedResponse;
+      while (status != StatusCode.Success)
       {
         SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(MessageBuilder.BuildReadFragmentedTag(tag, size, (uint) byteList.Count), 1000);
         SendData sendData = new SendData();
@@ -227,20 +227,20 @@ namespace Melvirex.DevCom.Data
         MessageRouter fromResponse = MessageBuilder.BuildFromResponse(sendData);
         if (fromResponse.Service == MessageService.CipReadDataFragmentedReply)
         {
-          byteList.AddRange((IEnumerable<byte>) ((IEnumerable<byte>) fromResponse.Data).ToArray<byte>());
-          status1 = fromResponse.Status;
+          byteList.AddRange(fromResponse.Data.ToArray());
+          status = fromResponse.Status;
         }
       }
-      BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(byteList.ToArray()));
-      ushort size1 = tag.DataType.Size();
-      object status2 = TagUtilities.Convert(tag.DataType, (IEnumerable<byte>) binaryStream.Bytes((int) size1));
-      tag.SetValue(status2, false);
-      return status1;
+      BinaryStream binaryStream = new BinaryStream(new MemoryStream(byteList.ToArray()));
+      ushort valueSize = tag.DataType.Size();
+      object value = TagUtilities.Convert(tag.DataType, binaryStream.Bytes(valueSize));
+      tag.SetValue(value, false);
+      return status;
     }
 
     public StatusCode WriteTag(Tag tag)
     {
-      if ((int) tag.BitIndex != (int) byte.MaxValue)
+      if (tag.BitIndex != byte.MaxValue)
         return this.WriteBitTag(tag);
       MessageRouter router = MessageBuilder.BuildWriteTag(tag);
       SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(router, 1000);
@@ -259,24 +259,24 @@ namespace Melvirex.DevCom.Data
     {
       if (tag.DataType != DataType.Bool || !(tag.Value is bool) || !tag.Name.Contains("."))
         return StatusCode.IncorrectData;
-      bool flag = (bool) tag.Value;
-      Tag tag1 = new Tag(tag.Name.Split('.')[0], tag.DataType);
-      StatusCode status = this.ReadTag(tag1);
+      bool bitValue = (bool) tag.Value;
+      Tag wordTag = new Tag(tag.Name.Split('.')[0], tag.DataType);
+      StatusCode status = this.ReadTag(wordTag);
       if (status != StatusCode.Success)
         return status;
-      int num = flag ? Convert.ToInt32(tag1.Value) | 1 << (int) tag.BitIndex : Convert.ToInt32(tag1.Value) & ~(1 << (int) tag.BitIndex);
-      tag1.Value = (object) num;
-      return this.WriteTag(tag1);
+      int word = bitValue ? Convert.ToInt32(wordTag.Value) | 1 << tag.BitIndex : Convert.ToInt32(wordTag.Value) & ~(1 << tag.BitIndex);
+      wordTag.Value = word;
+      return this.WriteTag(wordTag);
     }
 
     public List<TagInstanceData> ReadTagInstanceData(string program = null)
     {
       List<TagInstanceData> tagInstanceDataList = new List<TagInstanceData>();
       StatusCode status = StatusCode.FragmentedResponse;
-      ushort num1 = 0;
-      while ((uint) status > 0U)
+      ushort lastInstanceId = 0;
+      while (status != StatusCode.Success)
       {
-        SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(InstanceBuilder.BuildGetInstance((ushort) (num1 != (ushort) 0 ? (int) num1++ : 0), program), 1000);
+        SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(InstanceBuilder.BuildGetInstance((ushort) (lastInstanceId != 0 ? (int) lastInstanceId++ : 0), program), 1000);
         SendData sendData = new SendData();
         Encapsulation encapsulation = this.Connection.ExchangePacket(packet);
         if (encapsulation != null)
@@ -286,13 +286,13 @@ namespace Melvirex.DevCom.Data
           if (fromResponse.Service == MessageService.GetInstanceAttributeListReply)
           {
             status = fromResponse.Status;
-            BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(((IEnumerable<byte>) fromResponse.Data).ToArray<byte>()));
+            BinaryStream binaryStream = new BinaryStream(new MemoryStream(fromResponse.Data.ToArray()));
             while (binaryStream.Available() > 0L)
             {
               TagInstanceData tagInstanceData = new TagInstanceData();
               tagInstanceData.Read(binaryStream);
               tagInstanceDataList.Add(tagInstanceData);
-              num1 = (ushort) tagInstanceData.InstanceId;
+              lastInstanceId = (ushort) tagInstanceData.InstanceId;
             }
           }
         }
@@ -306,17 +306,17 @@ namespace Melvirex.DevCom.Data
       SendData sendData = new SendData();
       Encapsulation encapsulation = this.Connection.ExchangePacket(packet);
       if (encapsulation == null)
-        return (TagInstanceAttributes) null;
+        return null;
       sendData.Read(encapsulation);
       MessageRouter fromResponse = MessageBuilder.BuildFromResponse(sendData);
       if (fromResponse.Service == MessageService.GetAttributesListReply && fromResponse.Status == StatusCode.Success)
       {
-        BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(((IEnumerable<byte>) fromResponse.Data).ToArray<byte>()));
+        BinaryStream binaryStream = new BinaryStream(new MemoryStream(fromResponse.Data.ToArray()));
         TagInstanceAttributes instanceAttributes = new TagInstanceAttributes();
         instanceAttributes.Read(binaryStream);
         return instanceAttributes;
       }
-      return (TagInstanceAttributes) null;
+      return null;
     }
 
     public TagTemplateData ReadTemplateData(
@@ -324,27 +324,27 @@ namespace Melvirex.DevCom.Data
       ushort size,
       ushort memberCount)
     {
-      StatusCode status1 = StatusCode.FragmentedResponse;
+      StatusCode status = StatusCode.FragmentedResponse;
       uint offset = 0;
       List<byte> byteList = new List<byte>();
-      while ((uint) status1 > 0U)
+      while (status != StatusCode.Success)
       {
         SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(InstanceBuilder.BuildGetTemplate(instance, size, offset), 1000);
         SendData sendData = new SendData();
         Encapsulation encapsulation = this.Connection.ExchangePacket(packet);
         if (encapsulation == null)
-          return (TagTemplateData) null;
+          return null;
         sendData.Read(encapsulation);
         MessageRouter fromResponse = MessageBuilder.BuildFromResponse(sendData);
         if (fromResponse.Service == MessageService.CipReadDataReply)
         {
-          status1 = fromResponse.Status;
-          byte[] array = ((IEnumerable<byte>) fromResponse.Data).ToArray<byte>();
-          offset += (uint) (array.Length + 1);
-          byteList.AddRange((IEnumerable<byte>) array);
+          status = fromResponse.Status;
+          byte[] chunk = fromResponse.Data.ToArray();
+          offset += (uint) (chunk.Length + 1);
+          byteList.AddRange(chunk);
         }
       }
-      BinaryStream binaryStream = new BinaryStream((Stream) new MemoryStream(byteList.ToArray()));
+      BinaryStream binaryStream = new BinaryStream(new MemoryStream(byteList.ToArray()));
       TagTemplateData tagTemplateData = new TagTemplateData(memberCount);
       tagTemplateData.Read(binaryStream);
       return tagTemplateData;
