@@ -30,8 +30,8 @@ namespace Melvirex.DevCom.Packet.Message.Segment
         private ExtendedFormat ExtendedFormat
         {
             // The shift binds before &, so this masks bits 5-7 of ExtendedInfo.
-            get => SymbolSize == 0 ? (ExtendedFormat) (ExtendedInfo & (byte) 0b111 << 5) : 0;
-            set => ExtendedInfo |= (byte) ((byte) value & (byte) 0b111 << 5);
+            get => SymbolSize == 0 ? (ExtendedFormat) (ExtendedInfo & 0b111 << 5) : 0;
+            set => ExtendedInfo |= (byte) ((byte) value & 0b111 << 5);
         }
 
         internal string Characters { get; set; }
