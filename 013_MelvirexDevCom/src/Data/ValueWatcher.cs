@@ -110,11 +110,11 @@ namespace Melvirex.DevCom.Data
         this.CancellationToken = new CancellationTokenSource();
       CancellationToken token = this.CancellationToken.Token;
       this.ScanTasks = new List<Task>();
-      this.ScanTasks.Add(this.PeriodicTask((Action) (() => this.Controller.ReadTags((IList<Tag>) this.Tags)), this.Interval, token));
-      foreach (TagPool tagPool in (Collection<TagPool>) this.TagPools)
+      this.ScanTasks.Add(this.PeriodicTask(() => this.Controller.ReadTags(this.Tags), this.Interval, token));
+      foreach (TagPool tagPool in this.TagPools)
       {
         TagPool tags = tagPool;
-        this.ScanTasks.Add(this.PeriodicTask((Action) (() => tags.Read(this.Controller)), tags.Interval, token));
+        this.ScanTasks.Add(this.PeriodicTask(() => tags.Read(this.Controller), tags.Interval, token));
       }
       foreach (Task scanTask in this.ScanTasks)
         scanTask.Start();
@@ -124,14 +124,14 @@ namespace Melvirex.DevCom.Data
 
     private Task PeriodicTask(Action action, TimeSpan interval, CancellationToken cancellationToken)
     {
-      return new Task((Action) (() =>
+      return new Task(() =>
       {
         while (!cancellationToken.IsCancellationRequested)
         {
           action();
           cancellationToken.WaitHandle.WaitOne(interval);
         }
-      }), TaskCreationOptions.LongRunning);
+      }, TaskCreationOptions.LongRunning);
     }
   }
 }
