@@ -30,19 +30,19 @@ namespace Melvirex.DevCom.Packet.Instance
             // Each program-scoped entry is queried for its own tags, which are keyed as program
             // name, a dot, then tag name.
             var structInstances = result.CachedTagData
-                .Where(instance => (instance.Name).StartsWith("Program:", System.StringComparison.Ordinal))
+                .Where(instance => instance.Name.StartsWith("Program:", System.StringComparison.Ordinal))
                 .GroupBy(p => p, p => controller.ReadTagInstanceData(p.Name));
-            foreach (var tagpair in structInstances)
+            foreach (var programGroup in structInstances)
             {
-                var item = tagpair.Key;
-                foreach (var s in tagpair)
+                var program = programGroup.Key;
+                foreach (var programTags in programGroup)
                 {
-                    foreach (var type in s)
+                    foreach (var programTag in programTags)
                     {
-                        result.InstanceMap[item.Name + "." + type.Name] = (ushort)type.InstanceId;
+                        result.InstanceMap[program.Name + "." + programTag.Name] = (ushort)programTag.InstanceId;
                         // Adding to CachedTagData is safe here because the query enumerates a
                         // separate filtered view.
-                        result.CachedTagData.Add(type);
+                        result.CachedTagData.Add(programTag);
                     }
                 }
             }
