@@ -30,15 +30,15 @@ namespace Melvirex.DevCom
                 var tag = new Tag($"Program:MainProgram.DSBrake.STREAM[{i}]");
                 tags.Add(tag);
                 // Fires once per changed value, with the tag, the old value and the new value.
-                tag.ValueUpdated += (taggg, old, newv) =>
+                tag.ValueUpdated += (changedTag, oldValue, newValue) =>
                 {
-                    Console.Out.WriteLine($"{taggg} -> {old} >> {newv}");
+                    Console.Out.WriteLine($"{changedTag} -> {oldValue} >> {newValue}");
                 };
             }
 
-            // The async lambda returns the polling task as dm's result, so a failed read faults
+            // The async lambda returns the polling task as poll's result, so a failed read faults
             // that inner task, which Main waits on, rather than a void delegate.
-            Task<Task> dm = new Task<Task>(async () =>
+            Task<Task> poll = new Task<Task>(async () =>
             {
                 TagController controller;
                 DeviceConnection conn = new DeviceConnection() { Address = ConfigurationManager.AppSettings["ControllerAddress"] };
@@ -64,8 +64,8 @@ namespace Melvirex.DevCom
                 }
                 Console.Out.WriteLine("NOT Connected!");
             });
-            dm.Start();
-            dm.Result.GetAwaiter().GetResult();
+            poll.Start();
+            poll.Result.GetAwaiter().GetResult();
 
             while (true) ;
         }
