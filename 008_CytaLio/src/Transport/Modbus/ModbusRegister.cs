@@ -53,7 +53,7 @@ namespace CytaLio.Transport.Modbus
         // Every assignment raises ValueUpdated, even when the new value equals the old one.
         this._value = value;
         if (ValueUpdated != null)
-          ValueUpdated((object)this, new EventArgs());
+          ValueUpdated(this, new EventArgs());
       }
     }
 
@@ -68,9 +68,9 @@ namespace CytaLio.Transport.Modbus
     public ModbusRegister(ushort address, ushort length, Type dataType)
     {
       // Zero is rejected because the ushort check can only fail at zero.
-      if (address <= (ushort)0)
+      if (address <= 0)
         throw new ArgumentOutOfRangeException(nameof(address));
-      if (length <= (ushort)0)
+      if (length <= 0)
         throw new ArgumentOutOfRangeException(nameof(length));
       this.Address = address;
       this.Length = length;
@@ -79,9 +79,9 @@ namespace CytaLio.Transport.Modbus
 
     public ModbusRegister(string name, ushort address, ushort length, Type dataType)
     {
-      if (address <= (ushort)0)
+      if (address <= 0)
         throw new ArgumentOutOfRangeException(nameof(address));
-      if (length <= (ushort)0)
+      if (length <= 0)
         throw new ArgumentOutOfRangeException(nameof(length));
       this.Name = name;
       this.Address = address;
@@ -91,7 +91,7 @@ namespace CytaLio.Transport.Modbus
 
     public ModbusRegister(ushort address, Type dataType)
     {
-      if (address <= (ushort)0)
+      if (address <= 0)
         throw new ArgumentOutOfRangeException(nameof(address));
       this.Address = address;
       this.Length = this.GetLength(dataType);
@@ -100,7 +100,7 @@ namespace CytaLio.Transport.Modbus
 
     public ModbusRegister(string name, ushort address, Type dataType)
     {
-      if (address <= (ushort)0)
+      if (address <= 0)
         throw new ArgumentOutOfRangeException(nameof(address));
       this.Name = name;
       this.Address = address;
@@ -120,14 +120,14 @@ namespace CytaLio.Transport.Modbus
       // Bool registers read a single bit: full addresses above 10000 are discrete inputs, the rest
       // are coils.
       if (this.DataType == typeof(bool))
-        return this._address > (ushort)10000 ? BitConverter.GetBytes(connection.Master.ReadInputs(this.SlaveAddress, this.Address, (ushort)1)[0]) : BitConverter.GetBytes(connection.Master.ReadCoils(this.SlaveAddress, this.Address, (ushort)1)[0]);
+        return this._address > 10000 ? BitConverter.GetBytes(connection.Master.ReadInputs(this.SlaveAddress, this.Address, 1)[0]) : BitConverter.GetBytes(connection.Master.ReadCoils(this.SlaveAddress, this.Address, 1)[0]);
       // Full addresses above 40000 read holding registers, the rest read input registers; Length
       // is a count of 16-bit registers, not bytes.
-      ushort[] source = this._address > (ushort)40000 ? connection.Master.ReadHoldingRegisters(this.SlaveAddress, this.Address, this.Length) : connection.Master.ReadInputRegisters(this.SlaveAddress, this.Address, this.Length);
-      // Each register yields two bytes, so a four-byte type (Length 2) gives an eight... no, a
-      // four-byte array: 2 registers * 2 = 4 bytes.
-      byte[] destination = new byte[checked ((int)source.Length * 2)];
-      Buffer.BlockCopy((Array)source, 0, (Array)destination, 0, checked (source.Length * 2));
+      ushort[] source = this._address > 40000 ? connection.Master.ReadHoldingRegisters(this.SlaveAddress, this.Address, this.Length) : connection.Master.ReadInputRegisters(this.SlaveAddress, this.Address, this.Length);
+      // Each register yields two bytes, so a four-byte type (Length 2) gives a four-byte array:
+      // 2 registers * 2 = 4 bytes.
+      byte[] destination = new byte[checked (source.Length * 2)];
+      Buffer.BlockCopy(source, 0, destination, 0, checked (source.Length * 2));
       return destination;
     }
 
@@ -135,29 +135,29 @@ namespace CytaLio.Transport.Modbus
     {
       // An odd byte count loses its last byte, since the register array is sized by integer
       // division.
-      ushort[] destination = new ushort[checked ((int)source.Length / 2)];
-      Buffer.BlockCopy((Array)source, 0, (Array)destination, 0, source.Length);
+      ushort[] destination = new ushort[checked (source.Length / 2)];
+      Buffer.BlockCopy(source, 0, destination, 0, source.Length);
       connection.Master.WriteMultipleRegisters(this.SlaveAddress, this.Address, destination);
       return destination.Length;
     }
 
     public object Read(ModbusConnection connection)
     {
-      byte[] byteArray = this.ReadRawBytes(connection);
+      byte[] bytes = this.ReadRawBytes(connection);
       if (this.DataType == typeof(bool))
-        return (object)BitConverter.ToBoolean(byteArray, 0);
+        return BitConverter.ToBoolean(bytes, 0);
       if (this.DataType == typeof(byte))
-        return (object)byteArray[0];
+        return bytes[0];
       if (this.DataType == typeof(ushort))
-        return (object)BitConverter.ToUInt16(byteArray, 0);
+        return BitConverter.ToUInt16(bytes, 0);
       if (this.DataType == typeof(float))
-        return (object)BitConverter.ToSingle(byteArray, 0);
+        return BitConverter.ToSingle(bytes, 0);
       if (this.DataType == typeof(uint))
-        return (object)BitConverter.ToUInt32(byteArray, 0);
+        return BitConverter.ToUInt32(bytes, 0);
       if (this.DataType == typeof(int))
-        return (object)BitConverter.ToInt32(byteArray, 0);
+        return BitConverter.ToInt32(bytes, 0);
       // Types without a branch here read back as null.
-      return this.DataType == typeof(string) ? (object)Encoding.ASCII.GetString(byteArray) : (object)null;
+      return this.DataType == typeof(string) ? Encoding.ASCII.GetString(bytes) : null;
     }
 
     public void Write(ModbusConnection connection, object value)
@@ -198,12 +198,12 @@ namespace CytaLio.Transport.Modbus
       ModbusRegister modbusRegister = (ModbusRegister) other;
       // Equality uses the full address, so 40001 and 30001 differ even though they share a wire
       // address.
-      return (int) this._address == (int) modbusRegister._address && this.DataType == modbusRegister.DataType && (int) this.Length == (int) modbusRegister.Length;
+      return this._address == modbusRegister._address && this.DataType == modbusRegister.DataType && this.Length == modbusRegister.Length;
     }
 
     public override int GetHashCode()
     {
-      return ((int) this._address.GetHashCode() * 397 ^ (this.DataType != (Type) null ? this.DataType.GetHashCode() : 0)) * 397 ^ this.Length.GetHashCode();
+      return (this._address.GetHashCode() * 397 ^ (this.DataType != null ? this.DataType.GetHashCode() : 0)) * 397 ^ this.Length.GetHashCode();
     }
   }
 }
