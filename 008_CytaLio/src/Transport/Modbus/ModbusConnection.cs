@@ -32,37 +32,37 @@ namespace CytaLio.Transport.Modbus
     /// </summary>
     public static object GetLock(string key)
     {
-      object address = null;
+      object keyLock = null;
       // LocksLock guards the dictionary itself so two first requests cannot create two locks for
       // one key.
       lock (LocksLock)
       {
         if (Locks.ContainsKey(key))
         {
-          address = Locks[key];
+          keyLock = Locks[key];
         } 
         else
         {
           Locks.Add(key, new object());
-          address = Locks[key];
+          keyLock = Locks[key];
         }
       }
-      return address;
+      return keyLock;
     }
 
   }
   public class ModbusConnection
   {
     private IModbusMaster _master;
-    public IModbusMaster Master { get { lock (obj) { return this._master; } } private set { _master = value; } }
-    private Object obj = new object();
+    public IModbusMaster Master { get { lock (masterLock) { return this._master; } } private set { _master = value; } }
+    private Object masterLock = new object();
 
     public ModbusConnection(int slaveId, object port, bool rtu = true)
     {
       // Only exact types match; subclasses of either serial port type fall through.
       if (port.GetType() == typeof(SerialPort))
       {
-        this.Master = rtu ? ModbusSerialMaster.CreateRtu((port as SerialPort)) : ModbusSerialMaster.CreateAscii((port as SerialPort));
+        this.Master = rtu ? ModbusSerialMaster.CreateRtu(port as SerialPort) : ModbusSerialMaster.CreateAscii(port as SerialPort);
         // Dictionary.Add throws if the port name is already pooled, so a second connection on the
         // same port fails here.
         lock (ConnectionPool.Pool) ConnectionPool.Pool.Add((port as SerialPort).PortName, this);
@@ -72,7 +72,7 @@ namespace CytaLio.Transport.Modbus
         // Any other port type leaves Master null and the connection is not pooled.
         if (port.GetType() != typeof(OpenNETCF.IO.Ports.SerialPort))
           return;
-        this.Master = rtu ? ModbusSerialMaster.CreateRtu((IStreamResource)new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort)) : ModbusSerialMaster.CreateAscii((IStreamResource)new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort));
+        this.Master = rtu ? ModbusSerialMaster.CreateRtu(new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort)) : ModbusSerialMaster.CreateAscii(new Beltador_OpenNETCF_StreamResource(port as OpenNETCF.IO.Ports.SerialPort));
         lock (ConnectionPool.Pool) ConnectionPool.Pool.Add((port as OpenNETCF.IO.Ports.SerialPort).PortName, this);
       }
     }
@@ -85,7 +85,7 @@ namespace CytaLio.Transport.Modbus
 
     public ModbusConnection(int slaveId, OpenNETCF.IO.Ports.SerialPort port, bool rtu = true)
     {
-      this.Master = rtu ? ModbusSerialMaster.CreateRtu((IStreamResource)new Beltador_OpenNETCF_StreamResource(port)) : ModbusSerialMaster.CreateAscii((IStreamResource)new Beltador_OpenNETCF_StreamResource(port));
+      this.Master = rtu ? ModbusSerialMaster.CreateRtu(new Beltador_OpenNETCF_StreamResource(port)) : ModbusSerialMaster.CreateAscii(new Beltador_OpenNETCF_StreamResource(port));
       lock (ConnectionPool.Pool) ConnectionPool.Pool.Add(port.PortName, this);
     }
 
