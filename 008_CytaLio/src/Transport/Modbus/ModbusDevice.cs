@@ -97,7 +97,7 @@ namespace CytaLio.Transport.Modbus
 
                         // Starts at the refresh period, so with no due register the sleep below is
                         // one full period.
-                        double shortestInterval = 90;
+                        double shortestInterval = REFRESH;
 
                         // The per-port lock keeps devices sharing a link from interleaving
                         // requests on it.
