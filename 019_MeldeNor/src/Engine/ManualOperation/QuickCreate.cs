@@ -23,11 +23,11 @@ namespace MeldeNor.Engine.ManualOperation
             // Suffix shared by every name made in this call, so the names within one sequence
             // match each other. It is the first four characters of the hash text, and a negative
             // hash keeps its minus sign as one of them.
-            var num = DateTime.Now.GetHashCode().ToString().Substring(0, 4);
+            var suffix = DateTime.Now.GetHashCode().ToString().Substring(0, 4);
 
             var sequence = new UISequence {
-                Name = "QuickSequence"+num,
-                EntryPoint = "QuickOperation"+num,
+                Name = "QuickSequence"+suffix,
+                EntryPoint = "QuickOperation"+suffix,
                 Operations = new List<UIOperation>()
             };
 
@@ -35,8 +35,8 @@ namespace MeldeNor.Engine.ManualOperation
             if (checkBox1.Checked) {
                 // First we create a prompt:
                 var prompt = new UIOperation {
-                    Name = "QuickPrompt"+num,
-                    Display = "QuickPrompt"+num,
+                    Name = "QuickPrompt"+suffix,
+                    Display = "QuickPrompt"+suffix,
                     Type = ((int) OperationType.Prompt).ToString(),
                     TriggerType = ((int) TriggerTypes.UserInitiated).ToString()
                 };
@@ -44,16 +44,16 @@ namespace MeldeNor.Engine.ManualOperation
                 // The prompt finds this spawn only by name, through prompt.SpawnOperation below,
                 // so both must carry the same suffix.
                 var spawn = new UIOperation {
-                    Name = "QuickSpawn"+num,
-                    Display = "QuickSpawn"+num,
+                    Name = "QuickSpawn"+suffix,
+                    Display = "QuickSpawn"+suffix,
                     Type = ((int) OperationType.PLCWrite).ToString(),
                     TriggerType = ((int) TriggerTypes.ParentOperation).ToString(),
                     OperationFields = new List<UIOperationField>(), WriteTags = new List<UIWriteTag>()
                 };
 
                 var writeOp = new UIOperationField {
-                    Name = "QuickWriteOperation"+num,
-                    Display = "QuickWriteOperation"+num,
+                    Name = "QuickWriteOperation"+suffix,
+                    Display = "QuickWriteOperation"+suffix,
                     Destination = textBox3.Text,
                     Parent = prompt,
                     Direction = ((int) OperationFieldDirection.Input).ToString(),
@@ -85,8 +85,8 @@ namespace MeldeNor.Engine.ManualOperation
             else {
                 // Write Times The Tag Equals The Value
                 var pathOp = new UIOperation {
-                    Name = "QuickOperation"+num,
-                    Display = "QuickOperation"+num,
+                    Name = "QuickOperation"+suffix,
+                    Display = "QuickOperation"+suffix,
                     Type = ((int) OperationType.PLCWrite).ToString(),
                     Trigger = textBox1.Text,
                     TriggerType = ((int) TriggerTypes.PLCValue).ToString(), //Tag Event
@@ -96,8 +96,8 @@ namespace MeldeNor.Engine.ManualOperation
                 };
 
                 var writeOp = new UIOperationField {
-                    Name = "QuickWriteOperation"+num,
-                    Display = "QuickWriteOperation"+num,
+                    Name = "QuickWriteOperation"+suffix,
+                    Display = "QuickWriteOperation"+suffix,
                     Destination = textBox3.Text,
                     Parent = pathOp,
                     Direction = ((int) OperationFieldDirection.Output).ToString(),
