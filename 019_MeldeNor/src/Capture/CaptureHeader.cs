@@ -17,35 +17,35 @@ namespace MeldeNor.Capture
         /// </summary>
         public static void WriteHeader(BinaryWriter writer, uint frameCount = uint.MaxValue, uint elapsedTime = uint.MaxValue)
         {
-            var b = writer.BaseStream.Position;
+            var startPosition = writer.BaseStream.Position;
             writer.BaseStream.Seek(0, SeekOrigin.Begin);
             writer.Write(Magic);
             writer.Write(frameCount);
             writer.Write(elapsedTime);
             // A caller starting at position 0 is left just after the header, at 12, not returned
             // to 0.
-            if (b != 0)
+            if (startPosition != 0)
             {
-                writer.BaseStream.Seek(b, SeekOrigin.Begin);
+                writer.BaseStream.Seek(startPosition, SeekOrigin.Begin);
             }
         }
 
         public static HeaderData ReadHeader(BinaryReader reader)
         {
-            var b = reader.BaseStream.Position;
+            var startPosition = reader.BaseStream.Position;
             reader.BaseStream.Seek(0, SeekOrigin.Begin);
-            var num = reader.ReadUInt32();
-            if (num != Magic)
+            var readMagic = reader.ReadUInt32();
+            if (readMagic != Magic)
             {
-                throw new ArgumentException(string.Format("Read header failed, got {0}, expected {1}", num, Magic));
+                throw new ArgumentException(string.Format("Read header failed, got {0}, expected {1}", readMagic, Magic));
             }
 
             uint frameCount = reader.ReadUInt32();
             uint elapsedTime = reader.ReadUInt32();
             // As in WriteHeader, a reader starting at 0 is left at 12.
-            if (b != 0)
+            if (startPosition != 0)
             {
-                reader.BaseStream.Seek(b, SeekOrigin.Begin);
+                reader.BaseStream.Seek(startPosition, SeekOrigin.Begin);
             }
 
             // This is checked after the position is restored, so this error leaves the stream
