@@ -443,7 +443,7 @@ namespace CytaLio
                 // Takes the first group with this name, so with duplicate names every duplicate
                 // timer reads the first group's tags.
                 IEnumerable<TagGroup> matchingTagGroup = TagList.TagGroups.Cast<TagGroup>().Where(tg => tg.GroupName == TagList.TagGroups[iGroups].GroupName);
-                ctg.DataservTagGroup = matchingTagGroup.ToArray<TagGroup>()[0];
+                ctg.DataservTagGroup = matchingTagGroup.ToArray()[0];
 
                 // PollFrequency is cast to int milliseconds. A group with 0 or less gets a timer
                 // that never starts and is read only through ReadTagGroup(string).
@@ -471,7 +471,7 @@ namespace CytaLio
             lock (objSyncLock)
             {
                 IEnumerable<PLCTimer> results = tmrRead.Cast<PLCTimer>().Where(t => t.GroupName == sGroupName);
-                return (results.ToArray<PLCTimer>()[0].CimquestTagGroup.DataservTagGroup);
+                return (results.ToArray()[0].CimquestTagGroup.DataservTagGroup);
             }
         }
 

@@ -238,7 +238,7 @@ namespace CytaLio.Transport
         {
             get
             {
-                return this.Cast<Flowmeter>().FirstOrDefault<Flowmeter>(f => f.Display.Equals(sName));
+                return this.Cast<Flowmeter>().FirstOrDefault(f => f.Display.Equals(sName));
             }
         }
 
