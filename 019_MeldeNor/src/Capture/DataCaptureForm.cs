@@ -46,7 +46,7 @@ namespace MeldeNor.Capture
                     dsGetDirectoryInfo.ReadXmlSchema(new StringReader("<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"BeltaDor_Response\">    <xs:complexType>      <xs:sequence>        <xs:element name=\"Response\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"OriginalRequest\" type=\"xs:string\" />              <xs:element name=\"RequestGUID\" type=\"xs:string\" />              <xs:element name=\"ResponseStatus\" type=\"xs:int\" />              <xs:element name=\"ObjectClass\" type=\"xs:string\" nillable=\"true\" />              <xs:element name=\"ObjectVersion\" type=\"xs:decimal\" nillable=\"true\" />              <xs:element name=\"ObjectData\" type=\"xs:string\" />              <xs:element name=\"ObjectCompressed\" type=\"xs:boolean\" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
                     dsGetDirectoryInfo.ReadXml(sAddress);
 
-                    this.FileList = (List<FileInfo>)(object)AlveZa.Global.Functions.DeserializeFromBase64(dsGetDirectoryInfo.Tables[0].Rows[0]["OBJECTDATA"].ToString());
+                    this.FileList = (List<FileInfo>)AlveZa.Global.Functions.DeserializeFromBase64(dsGetDirectoryInfo.Tables[0].Rows[0]["OBJECTDATA"].ToString());
 
                     var systemName = Address.Replace("HTTP://", "").Replace(":", "_");
                     FileList.ForEach(fileInfo =>
@@ -103,7 +103,7 @@ namespace MeldeNor.Capture
 
             dsGetFile.ReadXml(xmlReader);
 
-            return (byte[])(object)AlveZa.Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string);
+            return (byte[])AlveZa.Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string);
         }
 
         private void CaptureToggleButton_Click(object sender, EventArgs e)
