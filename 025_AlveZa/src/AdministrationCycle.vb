@@ -363,7 +363,7 @@ Public Class AdministrationCycle
         Try
             dsWatchdog.ReadXml(sDataPath & "Watchdog.xml")
         Catch ex As Exception
-            dsWatchdog.WriteXml(sDataPath & "Watchdog.xml")
+            If Not File.Exists(sDataPath & "Watchdog.xml") Then dsWatchdog.WriteXml(sDataPath & "Watchdog.xml")
         End Try
         '----------------------------------------------------------------
         'set up the AutoStart dataset(autostart combo)
