@@ -251,13 +251,20 @@ namespace MeldeNor.Engine.ManualOperation
             checkBox1.Checked = false;
         }
 
-        private void Fields_SelectedIndexChanged(object sender, EventArgs e)
+        /// <summary>
+        /// Fields.Items and OperationFields are parallel lists, so the field is taken at the
+        /// selected index; null when no operation or no field is selected.
+        /// </summary>
+        private UIOperationField SelectedField()
         {
-            // Fields.Items and OperationFields are parallel lists, so the field is taken at the
-            // selected index.
             var operation = groupBox1.Tag as UIOperation;
             var index = Fields.SelectedIndex;
-            var field = operation != null && index >= 0 && index < operation.OperationFields.Count ? operation.OperationFields[index] : null;
+            return operation != null && index >= 0 && index < operation.OperationFields.Count ? operation.OperationFields[index] : null;
+        }
+
+        private void Fields_SelectedIndexChanged(object sender, EventArgs e)
+        {
+            var field = SelectedField();
             if (field == null)
                 return;
 
@@ -667,9 +674,7 @@ namespace MeldeNor.Engine.ManualOperation
             if (!((Control)sender).ContainsFocus)
                 return;
 
-            var operation = groupBox1.Tag as UIOperation;
-            var index = Fields.SelectedIndex;
-            var field = operation != null && index >= 0 && index < operation.OperationFields.Count ? operation.OperationFields[index] : null;
+            var field = SelectedField();
 
             if (field == null) 
                 return;
