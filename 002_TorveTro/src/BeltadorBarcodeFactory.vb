@@ -52,13 +52,15 @@ Public Class BeltadorBarcodeFactory
       ' On the Zen path the colours, tlTextLocation and bCheckDigit are not used. The label is
       ' always drawn in black and centered below, even with TextLocation_None.
       If TypeOf BarcodeGenerator Is Zen.Barcode.BarcodeDraw Then
-         Return DrawCenteredLabel(
-            CType(BarcodeGenerator, Zen.Barcode.BarcodeDraw).Draw(
+         Using barImage As System.Drawing.Image = CType(BarcodeGenerator, Zen.Barcode.BarcodeDraw).Draw(
             sBarcodeText,
             iBarHeight,
-            iUnitPixelSize),
-            fntText,
-            sLabelText)
+            iUnitPixelSize)
+            Return DrawCenteredLabel(
+               barImage,
+               fntText,
+               sLabelText)
+         End Using
       Else
          ' This is a late-bound call on Object, resolved at run time, so it compiles only with
          ' Option Strict Off.
@@ -104,9 +106,10 @@ Public Class BeltadorBarcodeFactory
    ''' </summary>
    Public Shared Function ResizeImage(imgToResize As System.Drawing.Image, size As System.Drawing.Size) As System.Drawing.Image
       Dim b As New System.Drawing.Bitmap(size.Width, size.Height)
-      Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(b)
-      g.Clear(System.Drawing.Color.White)
-      g.DrawImageUnscaled(imgToResize, 0, 0, imgToResize.Width, imgToResize.Height)
+      Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(b)
+         g.Clear(System.Drawing.Color.White)
+         g.DrawImageUnscaled(imgToResize, 0, 0, imgToResize.Width, imgToResize.Height)
+      End Using
       Return b
    End Function
 
