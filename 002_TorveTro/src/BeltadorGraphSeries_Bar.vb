@@ -321,9 +321,10 @@ Public Class BeltadorGraphSeries_Bar
                     YMax = lpoints.Keys.Count
 
             End Select
+            bChangedScale = True
         End If
-        ' ReScale runs only when a value widened the extremes. Adding a key alone does not push
-        ' the new count into the scale fields.
+        ' ReScale runs when a value widened the extremes or a new key changed the count, so the
+        ' new count reaches the scale fields.
         If bChangedScale = True Then
             ReScale()
         End If
