@@ -259,12 +259,12 @@ Public Class BeltadorPrintManager
         Dim PrintingArea As New RectangleF( _
         CType(rPrinterDimensions.Left, System.Single), _
         CType(rPrinterDimensions.Top, System.Single), _
-        CType(rPrinterDimensions.Width - rPrinterDimensions.Left, System.Single), _
-        CType(rPrinterDimensions.Height - rPrinterDimensions.Top, System.Single))
+        CType(rPrinterDimensions.Width, System.Single), _
+        CType(rPrinterDimensions.Height, System.Single))
 
         ' DrawImage with a rectangle scales the image to fill that rectangle, whatever its pixel
         ' size.
-        e.Graphics.DrawImage(Me.imgPrint, PrintingArea)
+        e.Graphics.DrawImage(Me.imgPrint, rContent)
     End Sub
 #End Region
 
