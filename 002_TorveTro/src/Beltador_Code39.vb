@@ -28,7 +28,7 @@ Public Class Beltador_Code39
             iNumChars += 1
 
             'Calculate Mod43 value and add to barcode data
-            sBarcodeText = Mod43(sBarcodeText)
+            sBarcodeText = Mod43(sBarcodeText.ToUpper)
         End If
 
         'Add the start/stop characters
@@ -87,11 +87,13 @@ Public Class Beltador_Code39
 
                 'Draw bar
                 g.FillRectangle(clrBrush, iPos, 0, iBarWidth_Rendering, iCharHeight)
+                clrBrush.Dispose()
 
                 'Increment position
                 iPos += iBarWidth_Rendering
             Next
         Next
+        g.Dispose()
 
         ' This only shrinks the image. A limit of -1, or an image already within the limit, is
         ' left as drawn. The height is kept and only the width changes.
@@ -101,6 +103,7 @@ Public Class Beltador_Code39
             Dim gBig As Graphics = Graphics.FromImage(imgBig)
             gBig.Clear(Color.White)
             gBig.DrawImage(img, 0, 0, imgBig.Width, imgBig.Height)
+            gBig.Dispose()
 
             'Now create output bitmap and draw new image into it.  Interpolation doesn't
             'matter here since we're scaling the image down anyways
@@ -111,8 +114,12 @@ Public Class Beltador_Code39
             gOutput.PixelOffsetMode = Drawing2D.PixelOffsetMode.HighQuality
             gOutput.Clear(Color.White)
             gOutput.DrawImage(imgBig, 0, 0, imgOutput.Width, imgOutput.Height)
+            gOutput.Dispose()
+            imgBig.Dispose()
 
+            img.Dispose()
             img = CType(imgOutput.Clone, Bitmap)
+            imgOutput.Dispose()
         End If
 
         ' A TextAlign of zero returns the barcode without a label.
