@@ -24,7 +24,7 @@ Public Class BufferedPanel
     Private Sub mnuSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSave.Click
         Dim drSave As DialogResult = dlgSave.ShowDialog
         ' Save throws if BackgroundImage is Nothing.
-        If drSave = DialogResult.OK Or drSave = DialogResult.Yes Then Me.BackgroundImage.Save(dlgSave.FileName)
+        If drSave = DialogResult.OK Or drSave = DialogResult.Yes Then Me.BackgroundImage.Save(dlgSave.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
     End Sub
 
     Private Sub mnuCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopy.Click
