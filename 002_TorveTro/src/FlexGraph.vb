@@ -99,7 +99,7 @@ Public Class FlexGraph
             dr("timebase") = TimeBase
             dr("gridcolor") = GridColor.ToArgb
             dr("xaxislabelcolor") = XAxisLabelColor.ToArgb
-            dr("xaxisfontfamily") = XAxisFont.FontFamily
+            dr("xaxisfontfamily") = XAxisFont.FontFamily.Name
             ' Font sizes are stored as whole numbers. CInt rounds half to even, so 10.5 is saved
             ' as 10 and 11.5 as 12. The font unit is not stored.
             dr("xaxisfontsize") = CInt(XAxisFont.Size)
@@ -107,11 +107,11 @@ Public Class FlexGraph
             dr("height") = Height
             dr("width") = Width
             dr("title") = Title
-            dr("titlefontfamily") = TitleFont.FontFamily
+            dr("titlefontfamily") = TitleFont.FontFamily.Name
             dr("titlefontsize") = CInt(TitleFont.Size)
             dr("titlefontstyle") = CInt(TitleFont.Style)
             dr("xaxislegend") = XAxisLegend
-            dr("xaxislegendfontfamily") = XAxisLegendFont.FontFamily
+            dr("xaxislegendfontfamily") = XAxisLegendFont.FontFamily.Name
             dr("xaxislegendfontsize") = CInt(XAxisLegendFont.Size)
             dr("xaxislegendfontstyle") = CInt(XAxisLegendFont.Style)
             dr("xaxistype") = xaXAxisType
@@ -138,14 +138,15 @@ Public Class FlexGraph
         With ser
             drSeries("drawpoints") = .DrawPoints
             drSeries("plotyaxis") = .PlotYAxis
-            drSeries("yaxislabelfontfamily") = .YAxisLabelFont.FontFamily
+            drSeries("yaxislabelfontfamily") = .YAxisLabelFont.FontFamily.Name
             drSeries("yaxislabelfontsize") = CInt(.YAxisLabelFont.Size)
             drSeries("yaxislabelfontstyle") = CInt(.YAxisLabelFont.Style)
-            drSeries("yaxislegendfontfamily") = .YAxisLegendFont.FontFamily
+            drSeries("yaxislegendfontfamily") = .YAxisLegendFont.FontFamily.Name
             drSeries("yaxislegendfontsize") = CInt(.YAxisLegendFont.Size)
             drSeries("yaxislegendfontstyle") = CInt(.YAxisLegendFont.Style)
             drSeries("yaxislegend") = .YAxisLegend
             drSeries("yaxislegendcolor") = .YAxisLegendColor.ToArgb
+            drSeries("yaxislabelcolor") = .YAxisLabelColor.ToArgb
             drSeries("gridcolor") = .GridColor.ToArgb
             drSeries("linecolor") = .LineColor.ToArgb
             drSeries("ylabelstep") = .YLabelStep
@@ -176,7 +177,7 @@ Public Class FlexGraph
 
         With hr
             drHorizontalLine("color") = .Color.ToArgb
-            drHorizontalLine("labelfontfamily") = .LabelFont.FontFamily
+            drHorizontalLine("labelfontfamily") = .LabelFont.FontFamily.Name
             drHorizontalLine("labelfontsize") = CInt(.LabelFont.Size)
             drHorizontalLine("labelfontstyle") = CInt(.LabelFont.Style)
             drHorizontalLine("label") = .Label
@@ -393,8 +394,8 @@ Public Class FlexGraph
     End Sub
     ''' <summary>
     ''' Field initialisers have already set the defaults. Only row 0 of FLEXGRAPH is read, and every
-    ''' SERIES row is added regardless of its FLEXGRAPH_Id. Apart from linewidth and the horizontal
-    ''' lines, a missing or null column raises out of the constructor. No layout is calculated here;
+    ''' SERIES row is added regardless of its FLEXGRAPH_Id. Apart from linewidth, yaxislabelcolor and
+    ''' the horizontal lines, a missing or null column raises out of the constructor. No layout is calculated here;
     ''' BackgroundImage does that on first use.
     ''' </summary>
     Public Sub New(ByVal dsGraph As DataSet)
@@ -425,6 +426,12 @@ Public Class FlexGraph
                 ser.YAxisLegendFont = GetFont(.Item("yaxislegendfontfamily"), CInt(.Item("yaxislegendfontstyle")), CInt(.Item("yaxislegendfontsize")))
                 ser.YAxisLegend = .Item("yaxislegend")
                 ser.YAxisLegendColor = Color.FromArgb(CInt(.Item("yaxislegendcolor")))
+                ' A null or missing yaxislabelcolor keeps the series' default color.
+                Try
+                    ser.YAxisLabelColor = Color.FromArgb(CInt(.Item("yaxislabelcolor")))
+                Catch ex As Exception
+
+                End Try
                 ser.GridColor = Color.FromArgb(.Item("gridcolor"))
                 ser.LineColor = Color.FromArgb(.Item("linecolor"))
                 ser.YLabelStep = .Item("ylabelstep")
@@ -579,10 +586,10 @@ Public Class FlexGraph
                 End If
             Next i
             rectYAxisLeft = New Rectangle(iMarginLeft, iMarginTop - iLabelOffset + iTitleHeight + iObjectSpacing, iLeftAxisLabelWidth, bmpYAxisLabelsAndLegend(0).Height)
-            rectTitle = New Rectangle(iMarginLeft + iLeftAxisLabelWidth + iObjectSpacing, iMarginTop, Width - iMarginLeft - iMarginRight - iObjectSpacing - rectYAxisLeft.Width - rectYAxisRight.Width, iTitleHeight)
+            rectTitle = New Rectangle(iMarginLeft + iLeftAxisLabelWidth + iObjectSpacing, iMarginTop, Width - iMarginLeft - iMarginRight - iObjectSpacing - rectYAxisLeft.Width - iRightAxisLabelWidth, iTitleHeight)
             ' The graph area sits right of the left strip and below the title. It fills the width
             ' left after the margins, two gaps and both strips.
-            rectGraphArea = New Rectangle(iMarginLeft + iLeftAxisLabelWidth + iObjectSpacing, iMarginTop + iTitleHeight + iObjectSpacing, Width - iMarginLeft - iMarginRight - iObjectSpacing - iObjectSpacing - rectYAxisLeft.Width - rectYAxisRight.Width, iGraphGridHeight)
+            rectGraphArea = New Rectangle(iMarginLeft + iLeftAxisLabelWidth + iObjectSpacing, iMarginTop + iTitleHeight + iObjectSpacing, Width - iMarginLeft - iMarginRight - iObjectSpacing - iObjectSpacing - rectYAxisLeft.Width - iRightAxisLabelWidth, iGraphGridHeight)
             ' This is placed after the graph area because its x comes from rectGraphArea.Right.
             rectYAxisRight = New Rectangle(rectGraphArea.Right + iObjectSpacing, iMarginTop - iLabelOffset + iTitleHeight + iObjectSpacing, iRightAxisLabelWidth, bmpYAxisLabelsAndLegend(0).Height)
             rectXAxisLabels = New Rectangle(rectGraphArea.X, rectGraphArea.Bottom + iObjectSpacing, rectGraphArea.Width, iGraphAxisHeight)
@@ -596,29 +603,42 @@ Public Class FlexGraph
             gr.Clear(clrBackgroundColor)
 
             If Not grLeft Is Nothing Then
+                grLeft.Dispose()
                 gr.DrawImage(bmpLeftAxisLabels, rectYAxisLeft)
+                bmpLeftAxisLabels.Dispose()
             End If
             If Not grRight Is Nothing Then
+                grRight.Dispose()
                 gr.DrawImage(bmpRightAxisLabels, rectYAxisRight)
+                bmpRightAxisLabels.Dispose()
             End If
             Dim sr As Size
             sr = CheckStringSize(sTitle, fntTitle)
             ' Centred in rectTitle: left = (rect width - text width) / 2 + rect left, and likewise
             ' vertically.
-            gr.DrawString(sTitle, fntTitle, New SolidBrush(clrTitleForeground), ((rectTitle.Width - sr.Width) / 2) + rectTitle.Left, ((rectTitle.Height - sr.Height) / 2) + rectTitle.Top)
+            Using brTitle As New SolidBrush(clrTitleForeground)
+                gr.DrawString(sTitle, fntTitle, brTitle, ((rectTitle.Width - sr.Width) / 2) + rectTitle.Left, ((rectTitle.Height - sr.Height) / 2) + rectTitle.Top)
+            End Using
             'Draw the background horizontal grid
             For Each serGrid As GraphSeries In colSeries
                 ' Every series' grid is drawn over the same area, whether or not its Y axis is
                 ' shown.
                 Dim bmpHGridLines As Bitmap = GenerateHorizontalGridLines(serGrid, rectGraphArea.Height)
                 gr.DrawImage(bmpHGridLines, rectGraphArea)
+                bmpHGridLines.Dispose()
             Next serGrid
             Dim srAxisLegend As Size
             srAxisLegend = CheckStringSize(sXAxisLegend, fntXAxisLegendFont)
             gr.DrawString(sXAxisLegend, fntXAxisLegendFont, Brushes.Black, (rectXAxisLegend.Width - srAxisLegend.Width) / 2 + rectXAxisLegend.Left, rectXAxisLegend.Top)
 
             ' The border is drawn after the grids so it stays on top.
-            gr.DrawRectangle(New Pen(clrGridColor), rectGraphArea)
+            Using penBorder As New Pen(clrGridColor)
+                gr.DrawRectangle(penBorder, rectGraphArea)
+            End Using
+            gr.Dispose()
+            For Each bmpLabels As Bitmap In bmpYAxisLabelsAndLegend
+                bmpLabels.Dispose()
+            Next
             Me.BackgroundImage = bmp
         End If
     End Sub
@@ -632,7 +652,11 @@ Public Class FlexGraph
         ' Linear: one line per step, e.g. 0 to 100 with step 20 gives 6 lines. A single line (min
         ' equal to max) becomes 5, so the step height below never divides by zero.
         If ser.YAxisType = YAxisType.Arithmatic Then
-            iNoOfLabels = Convert.ToInt32(((iMaximumValue - iMinimumValue) / ser.YLabelStep) + 1)
+            Try
+                iNoOfLabels = Convert.ToInt32(((iMaximumValue - iMinimumValue) / ser.YLabelStep) + 1)
+            Catch ex As Exception
+                iNoOfLabels = 5
+            End Try
             'Store this value in GraphInfo
             If iNoOfLabels = 1 Then
                 iNoOfLabels = 5
@@ -790,6 +814,9 @@ Public Class FlexGraph
     ''' so combined flags survive.
     ''' </summary>
     Private Function GetFont(ByVal sFamily As String, ByVal iStyle As Integer, ByVal iSize As Integer) As Font
+        ' Files saved before the name was stored hold the family's debug text, such as
+        ' "[FontFamily: Name=Arial]". The name is taken from it.
+        If sFamily.StartsWith("[FontFamily: Name=") Then sFamily = sFamily.Substring(18).TrimEnd("]"c)
         Dim fnt As New Font(sFamily, CSng(iSize), CType(iStyle, FontStyle))
         Return fnt
     End Function
@@ -803,6 +830,8 @@ Public Class FlexGraph
         Dim sz As SizeF
         gr = Graphics.FromImage(bmp)
         sz = gr.MeasureString(sString, fntFont)
+        gr.Dispose()
+        bmp.Dispose()
         Return New Size(CInt(sz.Width), CInt(sz.Height))
     End Function
     Public Sub BestFit(ByVal ser As GraphSeries, ByVal pts() As System.Drawing.Point)
@@ -850,6 +879,9 @@ Public Class FlexGraph
     End Function
     Private Function PlotOrdinalValues() As Bitmap
         ' Works on a copy so the cached background stays unchanged for the next plot.
+        If Me.BackgroundImage Is Nothing Then
+            Return Nothing
+        End If
         Dim bmp As Bitmap = CType(Me.BackgroundImage.Clone, Bitmap)
         Dim gr As Graphics = Graphics.FromImage(bmp)
         Dim ObjectValues() As Object = GetUniqueOrdinalValues()
@@ -997,6 +1029,9 @@ Public Class FlexGraph
     ''' Each series computes its X range, X axis and vertical grid from its own data.
     ''' </summary>
     Private Function PlotNumericValues() As Bitmap
+        If BackgroundImage Is Nothing Then
+            Return Nothing
+        End If
         Dim bmp As Bitmap = CType(BackgroundImage.Clone, Bitmap)
         Dim gr As Graphics = Graphics.FromImage(bmp)
         For Each ser As GraphSeries In colSeries
@@ -1038,11 +1073,13 @@ Public Class FlexGraph
                 ' offset.
                 gr.DrawImage(bmpXAxis, 0, rectXAxis.Y)
             End If
-            For i As Integer = 0 To VertLines.Length - 1
-                If rectGraphArea.Left + VertLines(i) <= rectGraphArea.Left + rectGraphArea.Width Then
-                    gr.DrawLine(New Pen(GridColor), VertLines(i) + rectGraphArea.Left, rectGraphArea.Top, VertLines(i) + rectGraphArea.Left, rectGraphArea.Bottom)
-                End If
-            Next
+            If Not VertLines Is Nothing Then
+                For i As Integer = 0 To VertLines.Length - 1
+                    If rectGraphArea.Left + VertLines(i) <= rectGraphArea.Left + rectGraphArea.Width Then
+                        gr.DrawLine(New Pen(GridColor), VertLines(i) + rectGraphArea.Left, rectGraphArea.Top, VertLines(i) + rectGraphArea.Left, rectGraphArea.Bottom)
+                    End If
+                Next
+            End If
             Dim pts() As System.Drawing.Point
             ReDim pts(ser.DataSource.Tables(0).Rows.Count - 1)
             For i As Integer = 0 To ser.DataSource.Tables(0).Rows.Count - 1
