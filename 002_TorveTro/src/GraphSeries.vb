@@ -256,9 +256,9 @@ Public Class GraphSeries
     ''' </summary>
     Public Sub CorrectYRange()
         Dim dTempMaxValue As Decimal = 0
-        ' An empty table leaves the data maximum at 0. CInt rounds the column maximum to a whole
-        ' number.
-        If DataSource.Tables(0).Rows.Count > 0 Then dTempMaxValue = CInt(DataSource.Tables(0).Compute("Max(" & sYColumn & ")", ""))
+        ' An empty table leaves the data maximum at 0. CDec keeps the column maximum without
+        ' rounding.
+        If DataSource.Tables(0).Rows.Count > 0 Then dTempMaxValue = CDec(DataSource.Tables(0).Compute("Max(" & sYColumn & ")", ""))
         Dim i As Decimal = dTempMaxValue
         Dim hlnTempLine As HorizontalLine
         ' The maximum is raised to the highest reference line so every line stays on the scale.
@@ -291,12 +291,12 @@ Public Class GraphSeries
         ' The clamp keeps the multiple at least 10^0=1.
         If iDivisibleByTen < 0 Then iDivisibleByTen = 0
         Dim iDivisibleByTenMemebers As Integer = System.Math.Pow(10, iDivisibleByTen)
-        ' VB Mod keeps the sign of the dividend, hence Math.Abs below. Example: 350 Mod 100 = 50,
+        ' VB Mod keeps the sign of the dividend, hence the second Mod below. Example: 350 Mod 100 = 50,
         ' so the maximum rises by 50 to 400.
         Dim iRemainderHigh As Decimal = (YMaxValue Mod iDivisibleByTenMemebers)
         Dim iFixHighPercent As Decimal = 0
         If iRemainderHigh <> 0 Then
-            iFixHighPercent = iDivisibleByTenMemebers - Math.Abs(iRemainderHigh)
+            iFixHighPercent = (iDivisibleByTenMemebers - iRemainderHigh) Mod iDivisibleByTenMemebers
         End If
         YMaxValue = YMaxValue + iFixHighPercent
         ' For a negative minimum, -30 Mod 100 = -30, the fix is 70, and the minimum moves down to
