@@ -8,7 +8,7 @@ Public Class GraphSeriesCollection
     Inherits CollectionBase
 
     Public Overridable Overloads Function Add(ByVal value As GraphSeries) As Integer
-        List.Add(value)
+        Add = List.Add(value)
         ' Only the first series added gets its Y axis plotted. Later series keep their own
         ' PlotYAxis setting.
         If List.Count = 1 Then value.PlotYAxis = True
