@@ -47,6 +47,7 @@ Public Module GraphicsGlobal
     ''' stride of 400 and 20000 bytes. The byte count comes from b1 alone.
     ''' </summary>
     Public Function CompareMemCmp(b1 As Bitmap, b2 As Bitmap) As Boolean
+        If b1.Size <> b2.Size Then Return False
         Dim data1 As BitmapData = b1.LockBits(New Rectangle(New Point(0, 0), b1.Size), ImageLockMode.[ReadOnly], PixelFormat.Format32bppArgb)
         Dim data2 As BitmapData = b2.LockBits(New Rectangle(New Point(0, 0), b2.Size), ImageLockMode.[ReadOnly], PixelFormat.Format32bppArgb)
         Try
@@ -105,6 +106,7 @@ Public Module GraphicsGlobal
             End If
             y += 1
         Loop
+        g.Dispose()
         Return GH
     End Function
     Public Function GetRectangle(_img As Bitmap, ExcludeColor As Color) As Rectangle
@@ -213,6 +215,7 @@ Public Module GraphicsGlobal
             ' The negative offset moves the bounding box found by GetRectangle to the origin of
             ' the new bitmap.
             grOut.DrawImage(bmpSource, New Point(0 - rect.X, 0 - rect.Y))
+            grOut.Dispose()
 
             Return bmpOut
         End If
@@ -295,10 +298,12 @@ Public Module GraphicsGlobal
 
             ' Stamp in the current cursor
             Cursors.Default.Draw(g, New Rectangle(New Point(Cursor.Position.X - left, Cursor.Position.Y - top), Cursor.Current.Size))
+            g.Dispose()
 
-            ' On any exception the function ends without a Return and yields Nothing.
+            ' Any exception is passed on to the caller.
             Return bmp
         Catch eX As Exception
+            Throw
         End Try
 
     End Function
@@ -326,13 +331,17 @@ Public Module GraphicsGlobal
         Try
             ' The source type is not consulted here. The input is always read as base64 of
             ' compressed image bytes.
-            Dim img As Image = Image.FromStream(Global.AlveZa.Global.Functions.Decompress(Convert.FromBase64String(sSource)))
+            Dim stmImg As Stream = Global.AlveZa.Global.Functions.Decompress(Convert.FromBase64String(sSource))
+            Dim img As Image = Image.FromStream(stmImg)
 
             imgOutput = New Bitmap(img.Width, img.Height)
             Dim grDraw As Graphics = Graphics.FromImage(imgOutput)
             ' Transparent areas of the source end up white after this copy.
             grDraw.Clear(Color.White)
             grDraw.DrawImageUnscaledAndClipped(img, New Rectangle(0, 0, imgOutput.Width, imgOutput.Height))
+            grDraw.Dispose()
+            img.Dispose()
+            stmImg.Dispose()
 
         Catch eX As Exception
             ' Any decode failure yields the red-crossed placeholder at the requested size, so the
@@ -379,9 +388,11 @@ Public Module GraphicsGlobal
 
                 Case ImageSourceTypes.FilePath
                     If System.IO.File.Exists(sSource) = True Then
-                        ' An Image.FromFile result is only replaced by a new bitmap when the size
-                        ' differs. Otherwise the returned image still refers to the file.
-                        imgOutput = Image.FromFile(sSource)
+                        ' The file is copied into a new bitmap, so the returned image does not
+                        ' refer to the file.
+                        Using imgFile As Image = Image.FromFile(sSource)
+                            imgOutput = New Bitmap(imgFile)
+                        End Using
                     Else
                         imgOutput = GetPlaceholder(iWidth, iHeight)
                     End If
@@ -508,7 +519,8 @@ Public Module GraphicsGlobal
 
     Public Function GetBitmapFromURL(sUrl As String) As Bitmap
         Dim objWebClient As New System.Net.WebClient()
-        Dim bmpTempImage As Image = Image.FromStream(objWebClient.OpenRead(sUrl))
+        Dim stmWeb As Stream = objWebClient.OpenRead(sUrl)
+        Dim bmpTempImage As Image = Image.FromStream(stmWeb)
 
         ' The picture is copied into a new Bitmap so the result does not depend on the downloaded
         ' stream.
@@ -516,6 +528,10 @@ Public Module GraphicsGlobal
 
         Dim grWork As Graphics = Graphics.FromImage(bmpOutput)
         grWork.DrawImage(bmpTempImage, New Point(0, 0))
+        grWork.Dispose()
+        bmpTempImage.Dispose()
+        stmWeb.Dispose()
+        objWebClient.Dispose()
 
         Return bmpOutput
     End Function
@@ -573,6 +589,9 @@ Public Module GraphicsGlobal
                 grDrawing.DrawEllipse(myPen, iLineOffset, iLineOffset, iWidth, iHeight)
             Else
 
+                myBrush.Dispose()
+                myPen.Dispose()
+                grDrawing.Dispose()
                 Return bmpReturn
             End If
 
@@ -589,12 +608,18 @@ Public Module GraphicsGlobal
             End If
 
         End If
+        myBrush.Dispose()
+        myPen.Dispose()
+        grDrawing.Dispose()
         Return bmpReturn
     End Function
 
     Public Function GetStringBMP(grReference As Graphics, sString As String, myFont As Font, clrFore As Color, clrBack As Color) As Bitmap
+        Dim bmpHelper As Bitmap = Nothing
+        Dim fntIn As Font = myFont
         If grReference Is Nothing Then
-            grReference = Graphics.FromImage(New Bitmap(10, 10))
+            bmpHelper = New Bitmap(10, 10)
+            grReference = Graphics.FromImage(bmpHelper)
         End If
 
         ' At 120 DPI the font is scaled by 96/120 so the text keeps the pixel size it has at 96
@@ -620,7 +645,15 @@ Public Module GraphicsGlobal
 
         grWork.Clear(clrBack)
         ' Draw the string to the bitmap.
-        grWork.DrawString(sString, myFont, New SolidBrush(clrFore), 0, 0)
+        Using brFore As New SolidBrush(clrFore)
+            grWork.DrawString(sString, myFont, brFore, 0, 0)
+        End Using
+        grWork.Dispose()
+        If bmpHelper IsNot Nothing Then
+            grReference.Dispose()
+            bmpHelper.Dispose()
+        End If
+        If myFont IsNot fntIn Then myFont.Dispose()
 
         Return returnBitmap
     End Function
@@ -642,6 +675,7 @@ Public Module GraphicsGlobal
         Dim iBaseYOffset As Integer = 0
 
         Dim bmpOutput As New Bitmap(iOutputWidth, iOutputHeight)
+        grWork.Dispose()
         grWork = Graphics.FromImage(bmpOutput)
         grWork.Clear(Color.White)
 
@@ -691,6 +725,7 @@ Public Module GraphicsGlobal
 
         grWork.DrawImage(bmpIn, New Point(iBaseXOffset, iBaseYOffset))
         grWork.DrawImage(bmpText, New Point(iTextXOffset, iTextYOffset))
+        grWork.Dispose()
 
         Return bmpOutput
     End Function
