@@ -2215,8 +2215,8 @@ Public Class GraphicsTestForm
     ''' </summary>
     Private WithEvents LargeDataGraph As BeltadorGraph
     ''' <summary>
-    ''' The background task reads this field, not a local copy. It always works on whatever series
-    ''' the field holds at the moment.
+    ''' The background task works on a local copy of this field taken when it is created, so it
+    ''' keeps working on that series after a later click replaces the field.
     ''' </summary>
     Private LargeDataSeries As BeltadorGraphSeries
 
@@ -2304,6 +2304,7 @@ Public Class GraphicsTestForm
 
         ' The lambda captures PrevMax, ApplyVal and Randomizer as variables, not as copies of
         ' their values. The task therefore continues X from where the fill loop stopped.
+        Dim TaskSeries As BeltadorGraphSeries = LargeDataSeries
         Dim MyTakedm As New Threading.Tasks.Task(Sub()
                                                      Dim newdatapoint As New Generic.KeyValuePair(Of Double, Double)(0, 0)
                                                      Dim NewIncrement As Double, NewXMax As Double, NewYVal As Double
@@ -2313,7 +2314,7 @@ Public Class GraphicsTestForm
                                                      ' (close to 2.8 hours). Only the main series' count
                                                      ' is checked. The extra series grow in step with it
                                                      ' because each pass adds to all of them.
-                                                     While LargeDataSeries.XPoints.Count < 100000
+                                                     While TaskSeries.XPoints.Count < 100000
                                                          ' The sleep comes before the add, so the first new
                                                          ' point arrives 200 ms after Start.
                                                          Threading.Thread.Sleep(200)
@@ -2325,7 +2326,7 @@ Public Class GraphicsTestForm
                                                          If NewYVal < -50 Then ApplyVal = 1
 
 
-                                                         LargeDataSeries.Add(NewXMax, NewYVal)
+                                                         TaskSeries.Add(NewXMax, NewYVal)
 
                                                          ' Same fan-out as the fill loop, so the extra series
                                                          ' keep the same point count as the main series after
