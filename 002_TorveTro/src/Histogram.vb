@@ -84,14 +84,16 @@ Public Class Histogram
         Dim dMaxPosition As Decimal = Me.Min + Me.dIntervalSize
         Dim hiTempInterval As HistogramInterval
         ' This is half a unit of the last kept decimal place: 0.05 for one decimal, 0.5 for none.
-        ' It widens each interval on both sides, so RealMin 10.0 to RealMax 10.5 becomes 9.95 to
-        ' 10.55.
+        ' It shifts each interval down by that much, so RealMin 10.0 to RealMax 10.5 becomes 9.95 to
+        ' 10.45, and the next interval starts where this one ends.
         Dim dApparentDiff As Decimal = 5 * Math.Pow(10, -(iDecimalPlaces + 1))
         For i As Integer = 0 To Me.IntervalCount - 1
             hiTempInterval = New HistogramInterval
             hiTempInterval.RealMin = dMinPosition
             hiTempInterval.RealMax = dMaxPosition
-            hiTempInterval.ApparentMax = hiTempInterval.RealMax + dApparentDiff
+            hiTempInterval.ApparentMax = hiTempInterval.RealMax - dApparentDiff
+            ' The last interval keeps the half unit above its RealMax, so the largest value is counted.
+            If i = Me.IntervalCount - 1 Then hiTempInterval.ApparentMax = hiTempInterval.RealMax + dApparentDiff
             hiTempInterval.ApparentMin = hiTempInterval.RealMin - dApparentDiff
             hiTempInterval.Members = GetMembercount(hiTempInterval)
             icIntervals.Add(hiTempInterval)
@@ -102,9 +104,9 @@ Public Class Histogram
     Private Function GetMembercount(ByVal myInterval As HistogramInterval)
         Dim dMaxValue As Decimal = myInterval.ApparentMax
         Dim dMinValue As Decimal = myInterval.ApparentMin
-        ' Counts rows of the raw value column, not the rounded one. The comparisons are strict, so
-        ' a value exactly on an apparent bound is not counted in that interval.
-        Return dsDataSource.Tables(sTableName).Select(sValueColumn + ">" + CStr(dMinValue) + " AND " + sValueColumn + "<" + CStr(dMaxValue)).Length
+        ' Counts rows of the raw value column, not the rounded one. The lower comparison is
+        ' inclusive and the upper strict, so a value exactly on a shared bound is counted once.
+        Return dsDataSource.Tables(sTableName).Select(sValueColumn + ">=" + dMinValue.ToString(System.Globalization.CultureInfo.InvariantCulture) + " AND " + sValueColumn + "<" + dMaxValue.ToString(System.Globalization.CultureInfo.InvariantCulture)).Length
     End Function
     ' Attempt to calculate the number of intevals using the RULE of Thumb method
     Private Function GetIntervalsRuleOfThumb() As Integer
@@ -179,8 +181,8 @@ Public Class Histogram
         Return iReturnValue
     End Function
     Private Sub SetDecimalPlaces()
-        ' Does nothing until TableName is set.
-        If sTableName <> "" Then
+        ' Does nothing until TableName and DataSource are set.
+        If sTableName <> "" AndAlso Not IsNothing(dsDataSource) Then
             Try
                 ' Adding a column whose name already exists throws. The empty Catch lets repeated
                 ' calls reuse the existing RoundedValue column.
