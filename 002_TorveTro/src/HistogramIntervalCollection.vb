@@ -8,7 +8,7 @@ Public Class HistogramIntervalCollection
     Inherits CollectionBase
 
     Public Overridable Overloads Function Add(ByVal value As HistogramInterval) As Integer
-        List.Add(value)
+        Return List.Add(value)
     End Function
 
 
