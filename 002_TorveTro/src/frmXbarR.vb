@@ -121,7 +121,7 @@ Public Class frmXbarR
         NewSeries.CorrectYRange()
         myXBAR.XAxisType = XAxisType.Ordinal
         myXBAR.Series.Add(NewSeries)
-        myXBAR.Size = pnlRBAR.Size()
+        myXBAR.Size = pnlXBAR.Size()
         myXBAR.Title = "X-Bar Chart"
         pnlXBAR.BackgroundImage = myXBAR.Plot()
     End Sub
