@@ -58,6 +58,6 @@ Public Class AdminFileUpload
             canclose = _afucvm.OnClosing()
             e.Cancel = Not canclose 'Cancel is the opposite of CanClose
         End If
-        _Showing = False
+        If Not e.Cancel Then _Showing = False
     End Sub
 End Class
