@@ -35,15 +35,15 @@ Public Class ExpressionBuilder
         'Note that Elements 2 and 3 for an exression can be either a TernaryExression or TernaryElement
         rn = tn.Nodes.Add(elm.Element1.Content.ToString())
         rn.Tag = elm
-        If TypeOf tx.Element2.Content Is TernaryExpression Then
+        If TypeOf elm.Element2.Content Is TernaryExpression Then
             AddExpressionNode(rn, CType(elm.Element2.Content, TernaryExpression))
         Else
-            AddElementNode(rn, CType(tx.Element2.Content, TernaryElement))
+            AddElementNode(rn, elm.Element2)
         End If
-        If TypeOf tx.Element3.Content Is TernaryExpression Then
-            AddExpressionNode(rn, CType(tx.Element3.Content, TernaryExpression))
+        If TypeOf elm.Element3.Content Is TernaryExpression Then
+            AddExpressionNode(rn, CType(elm.Element3.Content, TernaryExpression))
         Else
-            AddElementNode(rn, CType(tx.Element3.Content, TernaryElement))
+            AddElementNode(rn, elm.Element3)
         End If
     End Function
 
