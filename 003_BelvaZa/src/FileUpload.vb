@@ -88,7 +88,7 @@ Public Class FileUpload
             e.Cancel = Not approved
         End If
 
-        _Showing = False
+        If Not e.Cancel Then _Showing = False
 
     End Sub
 
