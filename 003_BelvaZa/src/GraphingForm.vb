@@ -37,6 +37,7 @@ Public Class GraphingForm
     Private myDataSet As DataSet = Nothing
     Private myTable As Table
     Private myLookups As LookupListCollection
+    Private Shared ReadOnly myRandom As New Random()
     Private Sub FillcomboBoxesAndListViews()
         SetNumericFieldListBox(lstYAxisFields)
         SetAllFieldCombo(cboXAxisField)
@@ -282,6 +283,8 @@ Public Class GraphingForm
         Else
             groupList = GetUniqueValues(sOneStepField)
         End If
+        ' No rows, or no time unit for a date field: there is nothing to chart.
+        If groupList Is Nothing Then Exit Sub
         For counter As Integer = 0 To groupList.Length - 1
             Dim sg As TorveTro.SubGroup
             Dim subitem() As DataRow
@@ -304,7 +307,11 @@ Public Class GraphingForm
                 'We are grouping by a single one step field.
                 sg = New TorveTro.SubGroup(CStr(groupList(CInt(counter.ToString))))
                 Dim SubItemSelect As String
-                SubItemSelect = sOneStepField & " = " & groupList(counter).ToString
+                If TypeOf groupList(counter) Is String Then
+                    SubItemSelect = sOneStepField & " = '" & groupList(counter).ToString.Replace("'", "''") & "'"
+                Else
+                    SubItemSelect = sOneStepField & " = " & groupList(counter).ToString
+                End If
                 subitem = myDataSet.Tables(0).Select(SubItemSelect)
             End If
             ' Sub-groups with no more rows than the group size keep every row, and fewer than the
@@ -433,6 +440,8 @@ Public Class GraphingForm
             Case "MINUTE"
                 dtStart = New Date(dtLastDate.Year, dtLastDate.Month, dtLastDate.Day, dtLastDate.Hour, dtLastDate.Minute, 0)
                 dsTimeDifference = TimeSpan.FromTicks(600000000)     'One minute in Ticks.
+            Case Else
+                Return Nothing
         End Select
 
         Dim dtStop As Date = dtStart.Add(dsTimeDifference)
@@ -456,13 +465,13 @@ Public Class GraphingForm
     End Function
     Private Function RandomNumber(ByVal MaxNumber As Integer, Optional ByVal MinNumber As Integer = 0) As Integer
         Dim iReturn As Integer
-        Dim oRnd As New Random(DateTime.Now.Millisecond)
+        Dim oRnd As Random = myRandom
         If MinNumber > MaxNumber Then
             Dim t As Integer = MinNumber
             MinNumber = MaxNumber
             MaxNumber = t
         End If
-        iReturn = oRnd.Next(MinNumber, MaxNumber)
+        iReturn = oRnd.Next(MinNumber, MaxNumber + 1)
         Return iReturn
     End Function
     ''' <summary>
