@@ -27,13 +27,13 @@ Public Class PrintImage
             Dim objItem As New ObjectComboItem(PrinterSettings.InstalledPrinters(iIndex), PrinterSettings.InstalledPrinters(iIndex))
             Dim iNewIndex = cboPrinter.Items.Add(objItem)
             ' Selecting the default printer raises cboPrinter_SelectedIndexChanged, which fills
-            ' cboPaper and cboResolution. The SelectedIndex = 0 lines below rely on those lists
-            ' being filled; if no installed printer matches, they stay empty.
+            ' cboPaper and cboResolution. The SelectedIndex = 0 lines below apply only when those
+            ' lists are filled; if no installed printer matches, they stay empty.
             If (myPrinterSettings.PrinterName = PrinterSettings.InstalledPrinters(iIndex)) Then cboPrinter.SelectedIndex = iNewIndex
         Next
 
-        cboResolution.SelectedIndex = 0
-        cboPaper.SelectedIndex = 0
+        If cboResolution.Items.Count > 0 Then cboResolution.SelectedIndex = 0
+        If cboPaper.Items.Count > 0 Then cboPaper.SelectedIndex = 0
         cboOrientation.SelectedIndex = 0
         cboColor.SelectedIndex = 1
         cboLandscape.SelectedIndex = 1
@@ -109,8 +109,10 @@ Public Class PrintImage
         myPrintPreviewDocument.DefaultPageSettings.Landscape = CBool(cboLandscape.SelectedItem.ToString)
         myPrintPreviewDocument.DefaultPageSettings.Color = (cboColor.SelectedIndex = 0)
 
-        ' RotateFlip changes the image object itself, the same one passed to DisplayForm and shown
-        ' in pbPrint.
+        ' RotateFlip changes the image object itself, so a copy of the image passed to DisplayForm
+        ' and shown in pbPrint is rotated.
+        If myPrintPreviewImage IsNot pbPrint.Image Then myPrintPreviewImage.Dispose()
+        myPrintPreviewImage = DirectCast(pbPrint.Image.Clone(), Image)
         Select Case cboOrientation.SelectedItem
             Case 90
                 myPrintPreviewImage.RotateFlip(RotateFlipType.Rotate90FlipNone)
@@ -120,11 +122,12 @@ Public Class PrintImage
                 myPrintPreviewImage.RotateFlip(RotateFlipType.Rotate270FlipNone)
         End Select
 
-        Dim Preview As New PrintPreviewDialog()
-        Preview.WindowState = FormWindowState.Normal
-        Preview.StartPosition = FormStartPosition.CenterScreen
-        Preview.Document = myPrintPreviewDocument
-        Preview.ShowDialog()
+        Using Preview As New PrintPreviewDialog()
+            Preview.WindowState = FormWindowState.Normal
+            Preview.StartPosition = FormStartPosition.CenterScreen
+            Preview.Document = myPrintPreviewDocument
+            Preview.ShowDialog()
+        End Using
     End Sub
 
     Private Sub PrePrint(ByVal sender As Object, ByVal e As PrintEventArgs) Handles myPrintPreviewDocument.BeginPrint
