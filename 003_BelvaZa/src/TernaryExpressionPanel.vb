@@ -171,7 +171,11 @@ Public Class TernaryExpressionPanel
         pt(3) = New Point(0, bmpExpression1.Height / 2)
         Dim gp As New Drawing2D.GraphicsPath
         gp.AddPolygon(pt)
-        graph.FillPath(New SolidBrush(pnl.BackColor), gp)
+        Using brFill As New SolidBrush(pnl.BackColor)
+            graph.FillPath(brFill, gp)
+        End Using
+        gp.Dispose()
+        graph.Dispose()
         pnl.BackgroundImage = bmpExpression1
     End Sub
 
@@ -207,8 +211,12 @@ Public Class TernaryExpressionPanel
         graph.DrawLine(System.Drawing.Pens.Black, New Point(pnlElement1.Right + Siz_2, iFlowLineHeight), ptRightBend)
         graph.DrawLine(System.Drawing.Pens.Black, ptRightBend, New Point(iFlowLineRightPlace, iFlowLineBendHeight))
 
+        graph.Dispose()
+
         ' Assign bitmap to panel background
+        Dim bmpOld As Image = Me.BackgroundImage
         Me.BackgroundImage = bmpBackground
+        If bmpOld IsNot Nothing Then bmpOld.Dispose()
     End Sub
 
     ''' <summary>
@@ -296,10 +304,12 @@ Public Class TernaryExpressionPanel
     End Sub
 
     Private Sub mnuSetElement2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSetElement2.Click
+        If bElement2IsExpression Then Return
         expMyTernary.Element2.Content = GetElementText ( expMyTernary.Element2.Content )
     End Sub
 
     Private Sub mnuSetElement3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuSetElement3.Click
+        If bElement3IsExpression Then Return
         expMyTernary.Element3.Content = GetElementText ( expMyTernary.Element3.Content )
     End Sub
 
