@@ -168,6 +168,7 @@ Public Class frmEditPrint
             End Try
             If lvVariables.Controls.Contains(txtEditValue) Then
                 lvVariables.Controls.Remove(txtEditValue)
+                txtEditValue.Dispose()
                 txtEditValue = Nothing
             End If
         End If
@@ -212,8 +213,15 @@ Public Class frmEditPrint
                         Select Case gi.GetType
                             Case GetType(PrintItem_Text)
                                 Dim mi As PrintItem_Text = gi
-                                ' This changes the item but does not re-render the preview.
+                                ' This changes the item, then refreshes the row and the preview.
                                 mi.BaseText = oVal
+                                lvVariables.SelectedItems(0).SubItems(0).Text = oVal
+                                If pBaseLayout Is Nothing Then
+                                    pbPrint.Image = pLayout.Render
+                                Else
+                                    pbPrint.Image = pBaseLayout.Render
+                                End If
+                                KillTheTextbox()
                             Case GetType(PrintItem_Barcode)
                                 If txtEditValue.Left = lvVariables.Columns(0).Width Then
                                     MsgBox("Second Column")
@@ -247,7 +255,7 @@ Public Class frmEditPrint
         ' From here on, printing and variable-mode previews use this layout.
         pBaseLayout = LayoutSet
 
-        emCurrentEditMode = EditMode.Variable
+        emCurrentEditMode = EditMode.Field
         lvVariables.Items.Clear()
         For Each i As BeltadorPrintItem In pBaseLayout.Items
             Select Case i.GetType
@@ -282,11 +290,17 @@ Public Class frmEditPrint
 
         ' The same build as the preview after an edit, so the printout matches what was last
         ' rendered in variable mode.
-        b = Clone(pBaseLayout)
+        If pBaseLayout Is Nothing Then
+            b = pLayout
+        Else
+            b = Clone(pBaseLayout)
 
-        For Each v As BeltadorPrintVariable In pLayout.Variables
-            b.Variables(v.Name).Value = v.Value
-        Next
+            For Each v As BeltadorPrintVariable In pLayout.Variables
+                If b.Variables(v.Name) IsNot Nothing Then
+                    b.Variables(v.Name).Value = v.Value
+                End If
+            Next
+        End If
 
         Dim oPrinter As New BeltadorPrintManager(pLink, b, pMapping)
 
