@@ -447,7 +447,7 @@ Public Class OptionCodeByPassForm
 
             sb.Append(kvp.Key)
             sb.Append("=")
-            sb.Append(kvp.Value.Text)
+            sb.Append(Uri.EscapeDataString(kvp.Value.Text))
             sb.Append("&")
         Next
 
@@ -478,7 +478,7 @@ Public Class OptionCodeByPassForm
             Exit Sub
         End If
 
-        sb.Append(sModel)
+        sb.Append(Uri.EscapeDataString(sModel))
 
         sb.Append("&")
 
@@ -488,18 +488,17 @@ Public Class OptionCodeByPassForm
         ' Every code is followed by a comma. For example, codes A and B send "A,B,", and no codes
         ' send an empty value.
         For Each s As String In ActiveOptions
-            sb.Append(s)
+            sb.Append(Uri.EscapeDataString(s))
             sb.Append(",")
         Next
 
 
         Dim client As New Net.WebClient
 
-        Dim sResponse As String = client.DownloadString(sb.ToString())
-
         Dim dsResponse As New DataSet
 
         Try
+            Dim sResponse As String = client.DownloadString(sb.ToString())
             dsResponse.ReadXml(New StringReader(sResponse))
 
             ' A ResponseStatus of 1 closes the dialog. Any other status shows ObjectData, and a
