@@ -256,9 +256,19 @@ Public Class OptionCodeDesignerForm
     Private Sub OptionCodesListView_SelectedIndexChanged(sender As Object, e As EventArgs)
         If OptionCodesListView.SelectedItems.Count() = 1 Then
 
+            Dim clickedIndex As Integer = OptionCodesListView.SelectedIndices(0)
+
             'If We Lose Focus on an Option Code With Data In Effect Rows, Check To See if They Saved Changes
             If CheckForSave() Then
                 Try
+                    ' Abandoning changes rebuilds the list and selects item 0, so the clicked entry is selected again.
+                    If clickedIndex < OptionCodesListView.Items.Count AndAlso Not OptionCodesListView.Items(clickedIndex).Selected Then
+                        RemoveHandler OptionCodesListView.SelectedIndexChanged, AddressOf OptionCodesListView_SelectedIndexChanged
+                        OptionCodesListView.SelectedItems.Clear()
+                        OptionCodesListView.Items(clickedIndex).Selected = True
+                        AddHandler OptionCodesListView.SelectedIndexChanged, AddressOf OptionCodesListView_SelectedIndexChanged
+                    End If
+
                     ' Tag holds the OPTION row set in LoadOptions.
                     Dim row As DataRow = OptionCodesListView.SelectedItems(0).Tag
 
@@ -267,7 +277,7 @@ Public Class OptionCodeDesignerForm
 
                     Dim EffectRows() = dsOptionCodes.Tables("EFFECT").Select("OPTION_Id=" + WorkingOption_ID)
 
-                    EffectDisplayPanel.Controls.Clear()
+                    ClearEffectRows()
                     For Each EffectRow In EffectRows
                         Dim ctrl As New OptionCodeEffectPanel
                         ctrl.SetValidFields(ValidFields)
@@ -312,7 +322,8 @@ Public Class OptionCodeDesignerForm
     ''' nothing else. The same applies in EffectSaveButton_Click.
     ''' </summary>
     Private Sub ClearEffectRows()
-        For Each ctrl As OptionCodeEffectPanel In EffectDisplayPanel.Controls
+        For i As Integer = EffectDisplayPanel.Controls.Count - 1 To 0 Step -1
+            Dim ctrl As OptionCodeEffectPanel = EffectDisplayPanel.Controls(i)
             ctrl.EffectRow = Nothing
             ctrl.Dispose()
         Next
@@ -404,6 +415,8 @@ Public Class OptionCodeDesignerForm
             ' Rows.Remove drops the row outright, so it disappears from GetXml and counts as a
             ' change.
             dsOptionCodes.Tables("EFFECT").Rows.Remove(toRemove.EffectRow)
+            RemoveHandler toRemove.RemoveEffectEvent, AddressOf RemoveEffect
+            toRemove.Dispose()
 
         End If
     End Sub
@@ -415,8 +428,8 @@ Public Class OptionCodeDesignerForm
         End If
 
         Dim newRow = dsOptionCodes.Tables("EFFECT").NewRow
-        ' WorkingOption_ID comes from the last code loaded by the selection handler.
-        newRow.SetField("OPTION_Id", WorkingOption_ID)
+        ' The option id comes from the OPTION row of the selected code.
+        newRow.SetField("OPTION_Id", CType(OptionCodesListView.SelectedItems(0).Tag, DataRow)("OPTION_Id"))
 
         ' The row is added at once, so even an effect left blank counts as a change in
         ' CheckForSave.
@@ -517,7 +530,8 @@ Public Class OptionCodeDesignerForm
         Try
             writeData.ReadBeltadorEngineXML(DSEHost, DSEPort, "PutFile?ToSisters=TRUE&File=" + Functions.SerializeToBase64(serf), 0)
         Catch ex As Exception
-
+            MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+            Return False
         End Try
 
         Try
