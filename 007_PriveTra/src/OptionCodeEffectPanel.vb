@@ -219,6 +219,9 @@ Public Class OptionCodeEffectPanel
             Next
             If ItemToRemove IsNot Nothing Then
                 TypeComboBox.Items.Remove(ItemToRemove)
+                If TypeComboBox.SelectedIndex = -1 AndAlso TypeComboBox.Items.Count > 0 Then
+                    TypeComboBox.SelectedIndex = 0
+                End If
             End If
         End If
     End Sub
