@@ -218,6 +218,9 @@ Public Class AdminFileUploadViewModel
                                ' Taken straight after the read so that closing without edits skips
                                ' the write.
                                _dsFileUploadConfiguration_Original = _dsFileUploadConfiguration.Copy
+                               SyncLock ConfigurationsLock
+                                   Configurations.Clear()
+                               End SyncLock
                                For Each item As DataRow In _dsFileUploadConfiguration.Tables("FileUploadConfig").Rows
                                    SyncLock ConfigurationsLock
                                        Configurations.Add(New FileUploadConfiguration(item))
