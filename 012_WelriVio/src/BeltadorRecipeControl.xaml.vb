@@ -28,7 +28,6 @@ Partial Public Class WPF_BeltadorRecipeControl
                             bDirty = True
                             SetDirtyByColumnName(dcColumn.ColumnName)
                         Else
-                            bDirty = False
                             ResetStyleByColumnName(dcColumn.ColumnName)
                         End If
 
@@ -145,7 +144,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
     End Sub
 
-    Private Sub ValidateAny(ByRef bError As Boolean, sFieldList As String)
+    Private Sub ValidateAny(ByRef bError As Boolean, ByRef sFieldList As String)
 
         ' Sets a given amount of fields into a buffer row to verify the types
         ' and ensure that that data could be fit into the associated table
