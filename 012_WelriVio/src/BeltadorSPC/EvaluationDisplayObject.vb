@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Diagnostics
 Imports System.Runtime.CompilerServices
 Imports AlveZa.SPC.modSPC
 
@@ -129,8 +130,9 @@ Public Class EvaluationDisplayObject
                                                                              dsIDLookups = ds.Copy()
                                                                      End Select
                                                                  Catch ex As Exception
-                                                                     ' The exception itself is discarded, and only the
+                                                                     ' The exception is written to the trace log, and the
                                                                      ' flag records that a file failed.
+                                                                     Trace.TraceError("Failed to load " & xmlNames(index) & ": " & ex.ToString())
                                                                      success = False
                                                                  End Try
                                                              End Sub)
@@ -146,6 +148,9 @@ Public Class EvaluationDisplayObject
     ''' </summary>
     Private Async Sub GetAllData()
         Dim success As Boolean = Await Me.GetStationInfo()
+        If Not success Then
+            Trace.TraceError("One or more station configuration files failed to load.")
+        End If
     End Sub
 
 End Class
