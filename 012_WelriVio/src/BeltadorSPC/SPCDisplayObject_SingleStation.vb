@@ -125,7 +125,7 @@ Public Class SPCDisplayObject_SingleStation
 
     Public Property DefectsPerMillionOpportunities() As String
         Get
-            Return dDefectsPerMillionOpportunities
+            Return dDefectsPerMillionOpportunities.ToString("F3")
         End Get
         Set(ByVal value As String)
             SetField(dDefectsPerMillionOpportunities, Double.Parse(value), "DefectsPerMillionOpportunities")
