@@ -255,12 +255,6 @@ Public Class SPCEvaluationDataPoints
             Cpk = sngCp
         End If
         SetupXbarRChart(dtOutput)
-        ' The control limits are read only when more than three subgroups remain. Otherwise UCL
-        ' and LCL keep the 0 that ResetValues set.
-        If myXbarR.GroupCount > 3 Then
-            UCL = myXbarR.UCL(XBarRBar.XBarRBarMode.XBar)
-            LCL = myXbarR.LCL(XBarRBar.XBarRBarMode.XBar)
-        End If
 
     End Sub
 
@@ -558,7 +552,12 @@ Public Class SPCEvaluationDataPoints
     ''' come back here.
     ''' </summary>
     Private Async Sub SetupXbarRChart(dtOutput As DataTable)
-        myXbarR = New XBarRBar
+        Dim chart As New XBarRBar
+        myXbarR = chart
+        ' The limits of an earlier grouping are cleared, as a regroup does not go through
+        ' ResetValues.
+        SetField(sngUCL, 0, "UCL")
+        SetField(sngLCL, 0, "LCL")
         Dim iSubGroupMemberSize As Integer = 5
         Dim dateList() As Object = Nothing
         dateList = Await Task.Run(Function() GetUniqueDates(dtOutput, thisProcessData.OutputDateField, sDateGroup))
@@ -592,22 +591,28 @@ Public Class SPCEvaluationDataPoints
                     dtReducedResults.Tables(0).ImportRow(drOverallResults(I))
                 Next
                 For I = 1 To iSubGroupMemberSize
-                    Dim iRandomNumber As Integer = RandomNumber(dtReducedResults.Tables(0).Rows.Count - 1, 0)
+                    Dim iRandomNumber As Integer = RandomNumber(dtReducedResults.Tables(0).Rows.Count, 0)
                     sg.Members.Add(New TorveTro.SubGroupMember(dtReducedResults.Tables(0).Rows(iRandomNumber)(rofRelation.OutputField)))
                     dtReducedResults.Tables(0).Rows.RemoveAt(iRandomNumber)
                 Next
             End If
-            myXbarR.SubGroups.Add(sg)
+            chart.SubGroups.Add(sg)
 
         Next
         ' This walks backwards so RemoveAt does not shift indexes that are still to be visited.
         ' Only full subgroups of five survive, so bins with fewer rows, including empty ones,
         ' never reach the chart.
-        For I = myXbarR.GroupCount - 1 To 0 Step -1
-            If myXbarR.SubGroups(I).Size < iSubGroupMemberSize Then
-                myXbarR.SubGroups.RemoveAt(I)
+        For I = chart.GroupCount - 1 To 0 Step -1
+            If chart.SubGroups(I).Size < iSubGroupMemberSize Then
+                chart.SubGroups.RemoveAt(I)
             End If
         Next
+        ' The control limits are read only when more than three subgroups remain. Otherwise UCL
+        ' and LCL keep the 0 set above.
+        If chart Is myXbarR AndAlso chart.GroupCount > 3 Then
+            UCL = chart.UCL(XBarRBar.XBarRBarMode.XBar)
+            LCL = chart.LCL(XBarRBar.XBarRBarMode.XBar)
+        End If
 
     End Sub
 End Class
