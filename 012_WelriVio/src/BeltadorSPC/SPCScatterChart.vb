@@ -52,12 +52,13 @@ Public Class SPCScatterChart
 
     Public ReadOnly Property ScatterPlot() As System.Windows.Media.Imaging.BitmapSource
         Get
-            ' Before the graph exists this throws and is caught, so views get Nothing instead of
-            ' an image.
+            ' Before the graph exists views get Nothing instead of an image.
+            If fgScatterPlot Is Nothing Then Return Nothing
             Try
                 fgScatterPlot.Size = Size
                 Return ConvertBitmapToBitmapSource(fgScatterPlot.Plot)
             Catch ex As Exception
+                System.Diagnostics.Trace.TraceError(ex.ToString())
                 Return Nothing
             End Try
         End Get
