@@ -48,8 +48,8 @@ Public Class ChildTableOptions
         ' Returns Nothing when no saved file exists, so callers must check for Nothing before
         ' using the result.
         Dim dsMyOptions As DataSet = Nothing
-        ' Unlike the save path, loadPath gets no separator added here, so it must already end with
-        ' a backslash.
+        ' As on the save path, the trailing backslash is added here when it is missing.
+        loadPath = If(loadPath.EndsWith("\"), loadPath, loadPath & "\")
         Dim sFileName As String = ComposeChildOptionsFile(tableName, loadPath)
         If File.Exists(sFileName) Then
             dsMyOptions = New DataSet
