@@ -76,10 +76,12 @@ Public Class DetailDisplayItem : Implements INotifyPropertyChanged
 		For Each printedItem In piPrintedItemsCircuit
 			bm = printedItem.Layout.Render()
 			bsPrintedItemsCircuitImages.Add(modWPFGlobals.ConvertBitmapToBitmapSource(bm))
+			bm.Dispose()
 		Next
 		For Each printedItem In piPrintedItemsCycle
 			bm = printedItem.Layout.Render()
 			bsPrintedItemsCycleImages.Add(modWPFGlobals.ConvertBitmapToBitmapSource(bm))
+			bm.Dispose()
 		Next
 	End Sub
 
