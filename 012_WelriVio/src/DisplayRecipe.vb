@@ -180,11 +180,12 @@ Public Class DisplayRecipeField
             Return sValue
         End Get
         Set(ByVal value As String)
+            Dim bWasOriginal As Boolean = (sOriginalValue = sValue)
             sValue = value
 
             OnPropertyChanged("Value")
-            ' HasOriginalValue is raised only when the new value differs from the original.
-            If sOriginalValue <> sValue Then
+            ' HasOriginalValue is raised when the value moves away from or back to the original.
+            If bWasOriginal <> (sOriginalValue = sValue) Then
                 OnPropertyChanged("HasOriginalValue")
             End If
         End Set
