@@ -366,7 +366,7 @@ Public Class MonitorDisplayObject
         If bNoDataAvailable Then
             Exit Sub
         End If
-        bLoadingData = True
+        SetField(bLoadingData, True, "LoadingData")
         Try
             Dim myTables As New Dictionary(Of String, DataTable)
             Dim fld1 As String = ""
@@ -383,7 +383,7 @@ Public Class MonitorDisplayObject
                 Dim oMapping = pProcess.ProcessSystems(sing.GUID)
                 Dim myTable As Table = sing.Tables(oMapping.OutputTable)
                 If myTable Is Nothing OrElse myTable.Fields(myTable.DateField) Is Nothing Then
-                    MsgBox(String.Format("Unable to load data table, invalid field name for {0}.{1}", oMapping.OutputTable, myTable.DateField))
+                    MsgBox(String.Format("Unable to load data table, invalid field name for {0}.{1}", oMapping.OutputTable, If(myTable IsNot Nothing, myTable.DateField, "")))
                     Exit Sub
                 End If
                 Dim myFld As Field = myTable.Fields(myTable.DateField)
@@ -433,10 +433,14 @@ Public Class MonitorDisplayObject
                 ' Listeners get the merged table before the chart and statistics are updated.
                 RaiseEvent NewDataArrived(Me, dtOut)
                 If spcParetoChart Is Nothing Then
-                    ' The lookup comes from the first station's IDLOOKUPS data, so that file must
-                    ' have loaded for it. The key is built as, for example, PrimKey "Results" and
-                    ' fld1 "Code" giving "TABLE::Results::FIELD::Code".
-                    Dim lookupTable As AlveZa.LookupList = CompileLookupListCollectionFromDataset(dsIDLookups(myStations(myStations.Keys(0)).GUID), {"TABLE"}).LookupListFor("TABLE::" & PrimKey & "::FIELD::" & fld1)
+                    ' The lookup comes from the first station's IDLOOKUPS data. If that file did not
+                    ' load, no lookup list is passed. The key is built as, for example, PrimKey
+                    ' "Results" and fld1 "Code" giving "TABLE::Results::FIELD::Code".
+                    Dim lookupTable As AlveZa.LookupList = Nothing
+                    Dim dsLookups As DataSet = Nothing
+                    If dsIDLookups.TryGetValue(myStations(myStations.Keys(0)).GUID, dsLookups) Then
+                        lookupTable = CompileLookupListCollectionFromDataset(dsLookups, {"TABLE"}).LookupListFor("TABLE::" & PrimKey & "::FIELD::" & fld1)
+                    End If
                     ' The chart is created once, so its title and lookup list come from the first
                     ' load. Later loads only replace the source data.
                     Me.SetField(spcParetoChart, New SPCParetoDisplay("Pareto Chart of Unit Failures", dtOut, lookupTable), "ParetoChart")
@@ -457,8 +461,9 @@ Public Class MonitorDisplayObject
             MsgBox(String.Format("{0}{1}{2}", ex.Message, vbCrLf, ex.StackTrace))
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
+        Finally
+            SetField(bLoadingData, False, "LoadingData")
         End Try
-        bLoadingData = False
     End Sub
 #End Region
 End Class
