@@ -197,13 +197,13 @@ Public Class SPCTimeFrame
     Private Function FirstDayOfQuarter(dtIn As Date) As Date
         ' DateSerial rolls a month outside 1 to 12 into the adjacent year. With the fiscal start
         ' in April and a May date, this is 3 * 1 + 4 - 3 = month 4, 1 April.
-        Return DateSerial(Year(dtIn), (3 * GetFiscalQuarter(dtIn) + iFirstMonthOfFiscalYear - 3), 1)
+        Return DateSerial(If(dtIn.Month < iFirstMonthOfFiscalYear, Year(dtIn) - 1, Year(dtIn)), (3 * GetFiscalQuarter(dtIn) + iFirstMonthOfFiscalYear - 3), 1)
     End Function
 
     Private Function LastDayOfQuarter(dtIn As Date) As Date
         ' The first day of the next quarter minus one tick. With the fiscal start in April and
         ' quarter 1, this is month 7, giving 30 June 23:59:59.9999999.
-        Return DateSerial(Year(dtIn), ((3 * GetFiscalQuarter(dtIn) + 1 + iFirstMonthOfFiscalYear - 1)), 1).Subtract(New TimeSpan(1))
+        Return DateSerial(If(dtIn.Month < iFirstMonthOfFiscalYear, Year(dtIn) - 1, Year(dtIn)), ((3 * GetFiscalQuarter(dtIn) + 1 + iFirstMonthOfFiscalYear - 1)), 1).Subtract(New TimeSpan(1))
     End Function
 
     ''' <summary>
@@ -212,7 +212,7 @@ Public Class SPCTimeFrame
     ''' </summary>
     Private Function GetFiscalQuarter(dtIn As Date) As Integer
         Dim iTempStartMonth As Integer = iFirstMonthOfFiscalYear
-        If iTempStartMonth > dtIn.Month Then iTempStartMonth = 12 - iTempStartMonth
+        If iTempStartMonth > dtIn.Month Then iTempStartMonth -= 12
         Return (Month(dtIn) - (iTempStartMonth - 1) - 1) \ 3 + 1
     End Function
 
