@@ -49,6 +49,7 @@ Public Class TimeFrameDropdown : Inherits ComboBox
 
     Private Sub ItemChanged(sender As Object, e As SelectionChangedEventArgs) Handles Me.SelectionChanged
         Dim currtf As SPCTimeFrame = SelectedItem
+        If currtf Is Nothing Then Exit Sub
         SelectedItem = currtf
         ' Dates are refreshed on every selection, before the event, so the reported range comes
         ' from this call rather than from construction.
