@@ -122,6 +122,7 @@ Public Class WPF_BeltadorDocumentationControl
     Public Sub SetHost(ByVal h As String, ByVal p As Integer)
         sHost = h
         iPort = p
+        LocalDocumentDirectory = AppDomain.CurrentDomain.BaseDirectory & "\Files\" & sHost & "_" & iPort & "\Documentation\"
         LabelText = sHost
     End Sub
 
@@ -177,11 +178,11 @@ Public Class WPF_BeltadorDocumentationControl
             Next
         End If
 
-        files.Clear()
         UpdateProgressBar("Populating Directory Info...", 10)
         Try
             DocumentationDataGrid.Dispatcher.Invoke(
             Sub()
+                files.Clear()
                 For Each lf As BeltadorFileInfo In ResponseFileInfo.GetFiles
                     If lf.Name.ToUpper <> "Notes.xml".ToUpper Then
                         Dim ddo As New BeltadorDocumentObject
@@ -317,7 +318,7 @@ Public Class WPF_BeltadorDocumentationControl
     End Function
 
     Private Function HasEscapeCharacters(ByVal file As String) As Boolean
-        Return file.IndexOfAny({"'"c, "&"c, ">"c, "<"c, ControlChars.Quote}) > 0
+        Return file.IndexOfAny({"'"c, "&"c, ">"c, "<"c, ControlChars.Quote}) >= 0
     End Function
 
     Private Sub OpenLocalFile(ByVal localfilename As String)
@@ -331,7 +332,7 @@ Public Class WPF_BeltadorDocumentationControl
 
     Private Sub UpdateProgressBar(ByVal message As String, ByVal increase As Integer, Optional ByVal done As Boolean = False)
         SyncLock lockobject
-            ProgressBarGrid.Dispatcher.Invoke(
+            ProgressBarGrid.Dispatcher.InvokeAsync(
             Sub()
                 MyProgressText.Text = message
                 MyProgressBar.Maximum = 100
@@ -382,13 +383,17 @@ Public Class WPF_BeltadorDocumentationControl
         Dim docobj As BeltadorDocumentObject = DocumentationDataGrid.SelectedItem
         If docobj Is Nothing Then Exit Sub
         System.Threading.ThreadPool.QueueUserWorkItem(Sub()
-                                                          Dim wc As New WebClient
-                                                          Dim bsFileStream() As Byte = wc.DownloadData("http://" & sHost & ":" & iPort & "/RemoveFile?PATH=" & RemoteDocumentDirectory & docobj.Name)
-                                                          'convert it to a string, by reading it to a memory stream
-                                                          Dim ds As New DataSet
-                                                          ds.ReadXml(New StreamReader(New MemoryStream(bsFileStream)))
-                                                          Dim iReturnCode As Double = ds.Tables("Response").Rows(0).Item("ResponseStatus").ToString
-                                                          RaiseEvent RequestRefresh()
+                                                          Try
+                                                              Dim wc As New WebClient
+                                                              Dim bsFileStream() As Byte = wc.DownloadData("http://" & sHost & ":" & iPort & "/RemoveFile?PATH=" & RemoteDocumentDirectory & docobj.Name)
+                                                              'convert it to a string, by reading it to a memory stream
+                                                              Dim ds As New DataSet
+                                                              ds.ReadXml(New StreamReader(New MemoryStream(bsFileStream)))
+                                                              Dim iReturnCode As Double = ds.Tables("Response").Rows(0).Item("ResponseStatus").ToString
+                                                              RaiseEvent RequestRefresh()
+                                                          Catch ex As Exception
+                                                              UpdateProgressBar("Failed to remove File: " & docobj.Name & " ...", 10, True)
+                                                          End Try
                                                       End Sub)
     End Sub
 
@@ -407,11 +412,12 @@ Public Class WPF_BeltadorDocumentationControl
 
     Private Sub PushDocumentFile(ByVal path As String)
         Dim Response As String
+        Dim TC As TcpClient = Nothing
         Try
             UpdateProgressBar("Opening Connection to Upload File...", 10)
             Dim wc As New WebClient
             Dim DocStr As String = [Global].Functions.SerializeToBase64(New BeltaDorFile(path))
-            Dim TC As New TcpClient(sHost, iPort)
+            TC = New TcpClient(sHost, iPort)
             UpdateProgressBar("Connection Opened Successfully...", 10)
             Dim ns As NetworkStream = TC.GetStream
             UpdateProgressBar("Building Command to Upload File...", 10)
@@ -422,10 +428,19 @@ Public Class WPF_BeltadorDocumentationControl
             ns.Write(WriteBytes, 0, WriteBytes.Length)
             UpdateProgressBar("Finished Writing to Remote...", 10)
             Dim ResponseBytes(1300000) As Byte
-            Dim responsesize As Integer = ns.Read(ResponseBytes, 0, ResponseBytes.Length)
-            Response = System.Text.Encoding.UTF8.GetString(ResponseBytes, 0, responsesize)
+            Dim responsesize As Integer = 0
             Dim ResponseDS As New DataSet
-            ResponseDS.ReadXml(New StringReader(Response))
+            Do
+                Dim bytesread As Integer = ns.Read(ResponseBytes, responsesize, ResponseBytes.Length - responsesize)
+                responsesize += bytesread
+                Response = System.Text.Encoding.UTF8.GetString(ResponseBytes, 0, responsesize)
+                Try
+                    ResponseDS = New DataSet
+                    ResponseDS.ReadXml(New StringReader(Response))
+                    Exit Do
+                Catch xex As System.Xml.XmlException When bytesread > 0 AndAlso responsesize < ResponseBytes.Length
+                End Try
+            Loop
             Dim iResponseStatus As Double = ResponseDS.Tables("Response").Rows(0).Item("ResponseStatus").ToString
             If iResponseStatus = 1 Then
                 UpdateProgressBar("Upload Successful.", 10, True)
@@ -437,12 +452,18 @@ Public Class WPF_BeltadorDocumentationControl
             TC.Close()
         Catch ex As Exception
             UpdateProgressBar("Upload Failed!", 10, True)
+        Finally
+            If TC IsNot Nothing Then TC.Close()
         End Try
         RaiseEvent RequestRefresh()
     End Sub
 
     Private Sub HandleRequestRefresh() Handles Me.RequestRefresh
-        RefreshDirectoryList()
+        Try
+            RefreshDirectoryList()
+        Catch ex As Exception
+            MsgBox(ex.Message + vbNewLine + ex.StackTrace)
+        End Try
     End Sub
 
     Public Async Sub Load_Data()
