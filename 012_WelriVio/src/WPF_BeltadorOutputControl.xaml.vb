@@ -594,6 +594,7 @@ Public Class WPF_BeltadorOutputControl
     End Sub
 
     Private Sub LoadDefaults()
+        If myTables Is Nothing Then Exit Sub
         For Each t As Table In myTables
             If t.ShownInOutputView AndAlso t.LoadRange > 0 AndAlso Not t.DateField = "" Then
                 'Add criteria to this table
@@ -1037,6 +1038,7 @@ Public Class WPF_BeltadorOutputControl
                                                            myDetailDisplay.StreamSampleGraphs.Add(CreateGraph(drGraphRows, dsOptions, drParent))
                                                        End Sub)
                         Catch ex As Exception
+                            MsgBox(String.Format("Could not create graph for '{0}': {1}", rel.ChildTable, ex.Message))
                         End Try
                     End If
                 End If
@@ -1345,6 +1347,7 @@ Public Class WPF_BeltadorOutputControl
                 End If
             Next
         Catch ex As Exception
+            MsgBox(String.Format("Error applying default criteria: {0}", ex.Message))
         End Try
     End Sub
 
@@ -1622,7 +1625,7 @@ Public Class WPF_BeltadorOutputControl
                 Dim f As BeltaDorFile = DeserializeFromBase64(dsDSResponse.Tables("Response").Rows(0).Item("ObjectData"))
 
                 Dim sPreviewPath As String = System.AppDomain.CurrentDomain.BaseDirectory
-                sPreviewPath = If(sLayoutFilePath.EndsWith("\"), sLayoutFilePath, sLayoutFilePath & "\")
+                sPreviewPath = If(sPreviewPath.EndsWith("\"), sPreviewPath, sPreviewPath & "\")
                 sPreviewPath &= $"Files\{sDSEHost}_{sDSEPort}\TempPreview\"
                 sPreviewPath = GetPreviewFilePath(sPreviewPath, f.Name)
 
@@ -1781,9 +1784,9 @@ Public Class WPF_BeltadorOutputControl
             If dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
 
                 Dim df As BeltaDorFile = DeserializeFromBase64(dsResponse.Tables("Response").Rows(0).Item("ObjectData"))
-                Dim sPreviewPath As String = sLayoutFilePath
+                Dim sPreviewPath As String = System.AppDomain.CurrentDomain.BaseDirectory
 
-                sPreviewPath = If(sLayoutFilePath.EndsWith("\"), sLayoutFilePath, sLayoutFilePath & "\")
+                sPreviewPath = If(sPreviewPath.EndsWith("\"), sPreviewPath, sPreviewPath & "\")
                 sPreviewPath &= $"Files\{sDSEHost}_{sDSEPort}\TempPreview\"
                 sPreviewPath = GetPreviewFilePath(sPreviewPath, df.Name)
 
