@@ -25,6 +25,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                 Dim sFailureMessage As String = ""
                 ' The request runs off the UI thread so the "Pushing..." overlay can render while
                 ' it waits.
+                Try
                 Await Task.Run(Sub()
                                    Dim dsXMLReturn As New DataSet
                                    ' With SourceTable "Recipes" the command is "GET
@@ -42,6 +43,10 @@ Partial Public Class WPF_BeltadorRecipeControl
                                        sFailureMessage = $"Syncing to Sister Systems Failed. Reason: {dsXMLReturn.Tables(0).Rows(0)("ObjectData")}"
                                    End If
                                End Sub)
+                Catch ex As Exception
+                    bSuccess = False
+                    sFailureMessage = $"Syncing to Sister Systems Failed. Reason: {ex.Message}"
+                End Try
 
                 If Not bSuccess Then
                     ' The task returned by ShowMessageBox is not awaited, so the overlay is hidden
