@@ -57,9 +57,9 @@ Partial Public Class WPF_BeltadorRecipeControl
             httpV = httpV & "&" & sColName & "=" & sColVal
         Next
         If Me.rcpRecipe.RequiresRevisionLogs Then
-            httpV = httpV & "&RecipeRevisionUser=" & sCurrentUser
-            httpV = httpV & "&RecipeRevisionDate=" & Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz")
-            httpV = httpV & "&RecipeRevisionRecipeName=" & Me.rcpRecipe.Name
+            httpV = httpV & "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
+            httpV = httpV & "&RecipeRevisionDate=" & Uri.EscapeDataString(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
+            httpV = httpV & "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(Me.rcpRecipe.Name)
             ' The logged revision is one past the row's RevNum, so RevNum 4 logs revision 5.
             ' The row must have a RevNum column.
             httpV = httpV & "&RecipeRevisionNumber=" & (drCurrent("RevNum") + 1)
