@@ -218,8 +218,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             dsOut.ReadXmlSchema(New StringReader(RTableSchemaString))
 
             ' A failed download or parse is shown to the operator and not rethrown. The query
-            ' below then runs on whatever rows were read. The tables themselves already exist from
-            ' the schemas, so when nothing loads at all the result is an empty list.
+            ' below is then skipped and the result is an empty list.
             Try
                 dsDS.ReadXml(OutUri)
                 dsMap.ReadXml(MapUri)
@@ -227,6 +226,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
             Catch ex As Exception
                 MsgBox(ex.Message)
+                Return tablist
             End Try
 
             ' Walks three files in turn. It takes each CIRCUIT in Circuit.xml whose Recipe
@@ -395,12 +395,25 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         ' Builds a DataTable.Select filter. Single quotes are doubled so the text stays inside the
         ' literal; for example, O'Neil becomes LIKE '%O''Neil%' on the lookup field.
-        FillListView(rcpRecipe.LookupField & " LIKE '%" & Replace(txtSearch.Text, "'", "''") & "%'")
+        FillListView(rcpRecipe.LookupField & " LIKE '%" & Replace(EscapeLikeValue(txtSearch.Text), "'", "''") & "%'")
 
         bFormUpdating = False
 
         UpdatePosition(1, True)
     End Sub
+    Private Function EscapeLikeValue(value As String) As String
+        ' Brackets and wildcard characters are wrapped in brackets so they match literally.
+        Dim sb As New System.Text.StringBuilder()
+        For Each ch As Char In value
+            Select Case ch
+                Case "["c, "]"c, "*"c, "%"c
+                    sb.Append("[").Append(ch).Append("]")
+                Case Else
+                    sb.Append(ch)
+            End Select
+        Next
+        Return sb.ToString()
+    End Function
     Private Sub txtSearch_KeyPress(sender As Object, e As KeyEventArgs) Handles txtSearch.KeyDown
         If e.Key = Key.Return Then
             Search(Nothing, Nothing)
