@@ -97,7 +97,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                       sValue = GetFormValueByColumnName(res.Column.ColumnName)
 
                                   End Sub)
-                If sValue <> "" AndAlso sValue <> "[NULL]" Then sFieldsAndValues &= res.Column.ColumnName & "=" & sValue & "&"
+                If sValue <> "" AndAlso sValue <> "[NULL]" Then sFieldsAndValues &= res.Column.ColumnName & "=" & Uri.EscapeDataString(sValue) & "&"
             ElseIf vt = GetType(ComboBox) Then
 
                 Dim bHasControlError As Boolean = False
@@ -109,7 +109,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                       sValue = GetFormValueByColumnName(res.Column.ColumnName)
 
                                   End Sub)
-                If Not bHasControlError Then sFieldsAndValues &= res.Column.ColumnName & "=" & sValue & "&"
+                If Not bHasControlError Then sFieldsAndValues &= res.Column.ColumnName & "=" & Uri.EscapeDataString(sValue) & "&"
 
             End If
 
@@ -127,7 +127,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             sURL &= "&RecipeRevisionDate=" & sNow.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz")
             sURL &= "&RecipeRevisionRecipeName=" & rcpRecipe.Name
             sURL &= "&RecipeRevisionNumber=++"
-            sURL &= "&RecipeRevisionComment=" & sTheseComments
+            sURL &= "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
         End If
 
 
@@ -338,9 +338,10 @@ Partial Public Class WPF_BeltadorRecipeControl
                     End If
                     Dim dsf As Field = dsTable.Fields.Item(DC.ColumnName)
                     If dsf IsNot Nothing AndAlso Not String.IsNullOrEmpty(dsf.DefaultValue) Then
-                        sReqValue = Uri.EscapeDataString(dsf.DefaultValue)
+                        sReqValue = dsf.DefaultValue
                         If Not IsDBNull(drCurrent.Item(DC.ColumnName)) Then sReqValue = CStr(drCurrent.Item(DC.ColumnName))
                         drUpdateStub.Item(DC.ColumnName) = sReqValue
+                        sReqValue = Uri.EscapeDataString(sReqValue)
                         sReqNEW = DC.ColumnName & "_NEW"
                         sReqColumn = DC.ColumnName & "_OLD"
                         sReqOLD = If(bNewRow,
@@ -387,7 +388,12 @@ Partial Public Class WPF_BeltadorRecipeControl
             Else 'Not a new record, however form still has tha table copy data so update it 
                 For Each DC As DataColumn In drCurrent.Table.Columns
                     If FormContainsField(DC.ColumnName) Then
-                        drCurrent.Item(DC.ColumnName) = Convert.ChangeType(GetFormValueByColumnName(DC.ColumnName), DC.DataType)
+                        Dim sFormValue As String = GetFormValueByColumnName(DC.ColumnName)
+                        If sFormValue = "[NULL]" OrElse (sFormValue = "" AndAlso DC.DataType IsNot GetType(String)) Then
+                            drCurrent.Item(DC.ColumnName) = DBNull.Value
+                        Else
+                            drCurrent.Item(DC.ColumnName) = Convert.ChangeType(sFormValue, DC.DataType)
+                        End If
                     End If
                 Next
                 Dispatcher.Invoke(Sub()
@@ -529,15 +535,18 @@ Partial Public Class WPF_BeltadorRecipeControl
                                                     "[NULL]",
                                                     dt.Rows(0).Item(dc.ColumnName).ToString)))
                     If FormContainsField(dc.ColumnName) Then
-                        sReqValue = If(drSource.Item(dc.ColumnName) Is DBNull.Value,
+                        sReqValue = Uri.EscapeDataString(If(drSource.Item(dc.ColumnName) Is DBNull.Value,
                                                     "[NULL]",
-                                                    drSource.Item(dc.ColumnName).ToString)
+                                                    drSource.Item(dc.ColumnName).ToString))
                     ElseIf dc.ColumnName = "RevUser" Then
                         sReqValue = sCurrentUser
                     ElseIf dc.ColumnName = "RevDate" Then
                         sReqValue = Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz")
                     ElseIf dc.ColumnName = "RevNum" Then
-                        sReqValue = Uri.EscapeDataString(If(dt.Rows.Count = 0, "1", (Int32.Parse(sReqCompare) + 1).ToString))
+                        Dim iRevNum As Integer = 0
+                        sReqValue = Uri.EscapeDataString(If(dt.Rows.Count = 0 OrElse Not Int32.TryParse(sReqCompare, iRevNum), "1", (iRevNum + 1).ToString))
+                    Else
+                        sReqValue = sReqCompare
                     End If
                     If dc.DataType = GetType(Date) Then 'byPass test bug 28723
                         sSISUpdateURL &= "&" & sReqNEW & "=" & sReqValue
