@@ -97,10 +97,12 @@ Partial Public Class WPF_BeltadorRecipeControl
                     Directory.CreateDirectory(tmpdir)
                 End If
 
-                Dim client As WebClient = New WebClient()
+                Dim dse_content As String
+                Using client As WebClient = New WebClient()
 
-                ' The path segment is sent to the DSE host exactly as written.
-                Dim dse_content As String = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                    ' The path segment is sent to the DSE host exactly as written.
+                    dse_content = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                End Using
 
                 Dim dt As New DataSet()
                 Dim settings As New XmlReaderSettings()
@@ -130,9 +132,11 @@ Partial Public Class WPF_BeltadorRecipeControl
                     Directory.CreateDirectory(tmpdir)
                 End If
 
-                Dim client As WebClient = New WebClient()
+                Dim dse_content As String
+                Using client As WebClient = New WebClient()
 
-                Dim dse_content As String = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                    dse_content = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                End Using
 
                 Dim dt As New DataSet()
                 Dim settings As New XmlReaderSettings()
@@ -145,9 +149,11 @@ Partial Public Class WPF_BeltadorRecipeControl
 
             End If
 
-            ' mnuShowData is kept on the instance, so Show Data is created at most once per
-            ' control. It is added only when dgOutput, dgCombo and dgLabel are all in the
-            ' template.
+            ' mnuShowData is rebuilt for each parsed template, so Show Data goes into the menus
+            ' of the grid now shown. It is added only when dgOutput, dgCombo and dgLabel are all
+            ' in the template.
+            Me.mnuShowData = Nothing
+            Me.mnuShowData_Context = Nothing
             If (Me.mnuShowData Is Nothing) Then
 
                 Me.dgOutput = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgOutput")
