@@ -346,6 +346,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
             If myLoader IsNot Nothing Then myLoader.IsAdornerVisible = False
         Catch ex As Exception
+            If myLoader IsNot Nothing Then myLoader.IsAdornerVisible = False
             ' This is an Async Sub, so an exception left unhandled here would be raised on the
             ' dispatcher. It is shown to the user instead.
             MsgBox(ex.Message & vbNewLine & vbNewLine & ex.StackTrace)
