@@ -72,7 +72,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                  Where recipeName.Contains(rcpRecipe.Name)
                                  From maps In dsCircuits.Tables("OUTPUTMAPPING").Select("CIRCUIT_Id = " & id)
                                  Select maps
-                                 From table In dsOutputMapping.Tables("OUTPUTMAPPING").Select("Name = '" & maps("Name") & "'")
+                                 From table In dsOutputMapping.Tables("OUTPUTMAPPING").Select("Name = '" & maps("Name").ToString().Replace("'", "''") & "'")
                                  Select table("Name")
 
                 For Each tableName As String In tableNames
