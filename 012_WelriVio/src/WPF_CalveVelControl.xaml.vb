@@ -56,6 +56,7 @@ Public Class WPF_CalveVelControl
             AdornedLoader.IsAdornerVisible = True
             ThreadPool.QueueUserWorkItem(
                 Sub(o)
+                    Try
 
                     Me.dsAllEnvironmentItems = New DataSet
 
@@ -64,6 +65,9 @@ Public Class WPF_CalveVelControl
 
                     Me.dsAllEnvironmentItems.ReadXml("http://" + sDSEHost + ":" + sDSEPort.ToString + "/GETALLENVIRONMENTITEMS")
                     SetData()
+                    Catch ex As Exception
+                        Me.Dispatcher.Invoke(Sub() AdornedLoader.IsAdornerVisible = False)
+                    End Try
                 End Sub)
         Else
             Me.dsAllEnvironmentItems = dsAllEnvironmentItems
@@ -150,7 +154,7 @@ Public Class WPF_CalveVelControl
                                      SelectedLocation(nIndex)
                                      lstLocation.UpdateLayout()
                                      lstLocation.Focus()
-                                 Else
+                                 ElseIf lstLocation.Items.Count > 0 Then
                                      SelectedLocation(0)
                                  End If
                              End Sub)
@@ -300,8 +304,8 @@ Public Class WPF_CalveVelControl
 
                                 Select Case dr("DataType")
                                     Case "System.Int32", "System.Single"
-                                        Dim nrc = ComponentModel.TypeDescriptor.GetConverter(dr("DataType"))
-                                        Dim nVal As Integer = 0
+                                        Dim nrc = ComponentModel.TypeDescriptor.GetConverter(Type.GetType(dr("DataType")))
+                                        Dim nVal As Object = Nothing
 
                                         If nrc.IsValid(sNewValue) Then
                                             Dim MinVal = nrc.ConvertFromString(dr("RangeValidationMin"))
@@ -329,7 +333,7 @@ Public Class WPF_CalveVelControl
                             End If
                         End If
 
-                        sSaveCommand = sSaveCommand & sNewValue
+                        sSaveCommand = sSaveCommand & Uri.EscapeDataString(sNewValue)
 
                         If bStillGood Then
                             SaveThisEnvironmentItem(sSaveCommand, dr, sNewValue)
