@@ -357,8 +357,9 @@ Public Class WPF_DataservRunThisModel
 				If Not RecipeSourceData.ContainsKey(rec) Then
 					Dim ds As DataSet = Await GetRecipeData(rec)
 					If ds IsNot Nothing Then
-						RecipeSourceData.Add(rec, ds)
+						RecipeSourceData(rec) = ds
 					Else
+						If bLoadModels Then LoadedRecipesByCircuit.Remove(c)
 						MsgBox("Failed to get recipe data.")
 						Return
 					End If
@@ -453,7 +454,7 @@ Public Class WPF_DataservRunThisModel
 		Dim ret_val As String = ""
 
 		If dr.Table.Columns.Contains(sSourceFromRecipe) Then
-			ret_val = CStr(dr(sSourceFromRecipe))
+			If Not IsDBNull(dr(sSourceFromRecipe)) Then ret_val = CStr(dr(sSourceFromRecipe))
 		ElseIf sSourceFromRecipe.ToUpper.StartsWith("ENVIRONMENT::") Then
 			Dim t As String() = Split(sSourceFromRecipe, "::")
 			ret_val = myEnvironment.Item(t(1)).Value.ToString
@@ -479,16 +480,15 @@ Public Class WPF_DataservRunThisModel
 
         Dim sScanItems As String = AlveZa.[Global].Functions.SerializeToBase64(myScanItems)
         Dim oTheseRecipes As New RecipeCollection
-        For i As Integer = 0 To RecipeRunData.Count - 1
+        For Each c As Circuit In GetSelectedCycle.Circuits
 
             ' Get the template recipe for this run
-            Dim c As Circuit = GetSelectedCycle.Circuits(RecipeRunData.Keys(i))
             Dim r As Recipe = CType(AlveZa.[Global].Functions.Clone(myRecipes(Replace(c.Recipe, "RECIPE::", ""))), Recipe)
-            r.RunThisModelCircuit = RecipeRunData.Keys(i)
+            r.RunThisModelCircuit = c.Name
             For Each rf As RecipeField In r.RecipeFields
                 ' Get the DisplayRecipeField
                 Dim drf As DisplayRecipeField = Nothing
-                For Each k As DisplayRecipeField In RecipeRunData(RecipeRunData.Keys(i)).RecipeFields
+                For Each k As DisplayRecipeField In RecipeRunData(c.Name).RecipeFields
                     If k.Display = rf.Display Then
                         drf = k
                         Exit For
