@@ -126,12 +126,20 @@ Public Class WPF_KeyComponent_ByRecipe
         Me.sHost = sHost
         Me.sPort = sPort
 
-        If myRecipes Is Nothing Then System.Threading.ThreadPool.QueueUserWorkItem(Sub() LoadRecipes())
+        If myRecipes Is Nothing Then System.Threading.ThreadPool.QueueUserWorkItem(Sub() RunLoader(AddressOf LoadRecipes))
 
-        If myTables Is Nothing Then System.Threading.ThreadPool.QueueUserWorkItem(Sub() LoadTables())
+        If myTables Is Nothing Then System.Threading.ThreadPool.QueueUserWorkItem(Sub() RunLoader(AddressOf LoadTables))
 
-        System.Threading.ThreadPool.QueueUserWorkItem(Sub() LoadKeyComponent())
+        System.Threading.ThreadPool.QueueUserWorkItem(Sub() RunLoader(AddressOf LoadKeyComponent))
 
+    End Sub
+
+    Private Sub RunLoader(loader As Action)
+        Try
+            loader()
+        Catch ex As Exception
+            MsgBox("Could not load configuration data from Server: " & ex.Message, MsgBoxStyle.Critical, "Beltador Engine Communication Error")
+        End Try
     End Sub
 
     Private Sub SaveKeyComponents(sender As Object, e As RoutedEventArgs)
@@ -228,7 +236,7 @@ Public Class WPF_KeyComponent_ByRecipe
         ' Cleared so a later change does not look up a stale old name.
         sComponentNameChanging = ""
 
-        Dim myRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & sChangingComponent & "'")
+        Dim myRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & Replace(sChangingComponent, "'", "''") & "'")
         Dim myRow As DataRow = myRows(0)
         myRow("NAME") = mySender.Name
         myRow("DISPLAY") = mySender.Display
@@ -294,7 +302,7 @@ Public Class WPF_KeyComponent_ByRecipe
             myModelRow = DR
         Else
             myModelRow = myModelRows(0)
-            myKeyComponentRows = dsKeyComponents.Tables("KEYCOMPONENT").Select("MODEL_Id=" & myModelRows(0)("MODEL_Id").ToString & " AND NAME='" & DC.Name & "'")
+            myKeyComponentRows = dsKeyComponents.Tables("KEYCOMPONENT").Select("MODEL_Id=" & myModelRows(0)("MODEL_Id").ToString & " AND NAME='" & Replace(DC.Name, "'", "''") & "'")
         End If
 
         If Not myKeyComponentRows Is Nothing AndAlso myKeyComponentRows.Length = 1 Then
@@ -382,7 +390,7 @@ Public Class WPF_KeyComponent_ByRecipe
             ' One entry per COMPONENT row, so every model lists all components, whether or not it
             ' has key component data.
             For Each DR As DataRow In dsKeyComponents.Tables("COMPONENT").Rows
-                Dim myKeyComponentsDataSetRows() As DataRow = dsKeyComponents.Tables("KEYCOMPONENT").Select("NAME='" & DR("NAME") & "' AND MODEL_Id=" & sModelID)
+                Dim myKeyComponentsDataSetRows() As DataRow = dsKeyComponents.Tables("KEYCOMPONENT").Select("NAME='" & Replace(DR("NAME"), "'", "''") & "' AND MODEL_Id=" & sModelID)
                 myKeyComponent.Components.Add(New DisplayComponent(DR, myKeyComponentsDataSetRows))
             Next
 
@@ -462,7 +470,7 @@ Public Class WPF_KeyComponent_ByRecipe
         If e.Action = Specialized.NotifyCollectionChangedAction.Add Then
 
             ' Example: adding "Motor" while a "Motor" row exists stores the new one as "Motor_2".
-            If dsKeyComponents.Tables("COMPONENT").Select("NAME='" & DP.Name & "'").Length = 1 Then DP.Name &= "_2"
+            If dsKeyComponents.Tables("COMPONENT").Select("NAME='" & Replace(DP.Name, "'", "''") & "'").Length = 1 Then DP.Name &= "_2"
 
             Dim DR As DataRow = dsKeyComponents.Tables("COMPONENT").NewRow
             DR("NAME") = DP.Name
@@ -492,8 +500,16 @@ Public Class WPF_KeyComponent_ByRecipe
             Next
 
         ElseIf e.Action = Specialized.NotifyCollectionChangedAction.Remove Then
-            Dim myRole_Rows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & DP.Name & "'")
+            Dim myRole_Rows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & Replace(DP.Name, "'", "''") & "'")
             dsKeyComponents.Tables("COMPONENT").Rows.Remove(myRole_Rows(0))
+
+            For Each kcbm As Dictionary(Of String, DisplayKeyComponent) In dictComponentsByRecipeAndModel.Values
+                For Each MyKC As DisplayKeyComponent In kcbm.Values
+                    For i As Integer = MyKC.Components.Count - 1 To 0 Step -1
+                        If MyKC.Components(i).Name = DP.Name Then MyKC.Components.RemoveAt(i)
+                    Next
+                Next
+            Next
 
         End If
 
@@ -517,7 +533,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
     ''' <summary>
     ''' The owning component is found by reference to its ValidNumbers collection. The reconcile
-    ''' runs on a pool thread and touches display collections only through Dispatcher.Invoke.
+    ''' runs on the UI thread, inside this handler.
     ''' </summary>
     Private Sub PartNumbersChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs)
 
@@ -529,7 +545,7 @@ Public Class WPF_KeyComponent_ByRecipe
             Dim VComp As ObservableCollection(Of ValidComponent) = sender
             For Each DComp As DisplayComponent In ocComponents
                 If DComp.ValidNumbers Is VComp Then
-                    System.Threading.ThreadPool.QueueUserWorkItem(Sub() ReconcilePartNumbersWithXMLAndLocalCollections(DComp, e))
+                    ReconcilePartNumbersWithXMLAndLocalCollections(DComp, e)
                     Return
                 End If
             Next
@@ -553,7 +569,7 @@ Public Class WPF_KeyComponent_ByRecipe
                 'Found the DisplayComponent that has the changing ValidComponent...
 
                 ' Change the dsKeyComponent DataSet first...
-                Dim myComponents() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & DC.Name & "'")
+                Dim myComponents() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & Replace(DC.Name, "'", "''") & "'")
                 Dim myParts() As DataRow = dsKeyComponents.Tables("PARTNUMBER").Select("COMPONENT_Id=" & myComponents(0)("COMPONENT_Id").ToString & " AND NUMBER='" & e.OldValue.ToString & "'")
                 Dim myPart As DataRow = myParts(0)
                 myPart("NUMBER") = e.NewValue
@@ -600,7 +616,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
             ' Remove it from the XML...
 
-            Dim myComponentRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("name='" & DP.Name & "'")
+            Dim myComponentRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("name='" & Replace(DP.Name, "'", "''") & "'")
             Dim myPartsRows() As DataRow = dsKeyComponents.Tables("PARTNUMBER").Select("COMPONENT_Id=" & myComponentRows(0)("COMPONENT_Id"))
 
             For i = 0 To myPartsRows.Length - 1
@@ -653,7 +669,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
             ' Add it to the XML...
 
-            Dim myComponentRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & DP.Name & "'")
+            Dim myComponentRows() As DataRow = dsKeyComponents.Tables("COMPONENT").Select("NAME='" & Replace(DP.Name, "'", "''") & "'")
             Dim myDR As DataRow = dsKeyComponents.Tables("PARTNUMBER").NewRow
             myDR("COMPONENT_Id") = myComponentRows(0)("COMPONENT_Id").ToString
             myDR("NUMBER") = VP.Key
@@ -733,7 +749,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
     Private Sub LoadTables()
 
-        myTables = New TableCollection
+        Dim newTables As New TableCollection
 
         Dim TDS As New DataSet
         ' The schema makes Table Name unique, so a file with two tables of the same name fails to
@@ -747,17 +763,18 @@ Public Class WPF_KeyComponent_ByRecipe
             Dim FieldRows() As DataRow = TDS.Tables("Field").Select("Table_Id=" & DR("Table_Id"))
             Dim KeyFieldRows() As DataRow = TDS.Tables("KeyField").Select("Table_Id=" & DR("Table_Id"))
 
-            myTables.Add(New Table(DR, FieldRows, KeyFieldRows))
+            newTables.Add(New Table(DR, FieldRows, KeyFieldRows))
 
         Next
 
+        myTables = newTables
         Return
     End Sub
 
 
     Private Sub LoadRecipes()
 
-        myRecipes = New RecipeCollection
+        Dim newRecipes As New RecipeCollection
 
         Dim myTable As New DataSet
         ' The schema makes RECIPE Name unique, so duplicate recipe names fail to load.
@@ -767,9 +784,10 @@ Public Class WPF_KeyComponent_ByRecipe
         For i = 0 To myTable.Tables("RECIPE").Rows.Count - 1
             Dim DR As DataRow = myTable.Tables("RECIPE").Rows(i)
             Dim FieldRows() As DataRow = myTable.Tables("RecipeField").Select("RECIPE_Id=" & DR("RECIPE_Id"))
-            myRecipes.Add(New Recipe(DR, FieldRows))
+            newRecipes.Add(New Recipe(DR, FieldRows))
         Next
 
+        myRecipes = newRecipes
         Return
     End Sub
 
@@ -796,7 +814,7 @@ Public Class WPF_KeyComponent_ByRecipe
                             myDecipes.Add(New DisplayRecipe(DR, DR(myRecipe.LookupField)))
                         Next
 
-                        myDisplayRecipes.Add(myTable.Name, myDecipes)
+                        myDisplayRecipes(myTable.Name) = myDecipes
                         lstModels.ItemsSource = myDecipes
                     End If
                 End If
