@@ -43,7 +43,7 @@ Public Class WPF_ValleTroControl
   End Sub
 
   Private Sub AllowRecipeManipulation(ByVal sender As Object, ByVal e As System.EventArgs) Handles mlModels.DoneLoading
-    If theRecepies.Count = 1 Then
+    If theRecepies IsNot Nothing AndAlso theRecepies.Count = 1 Then
       sRecipe = theRecepies(0).Name
     End If
     If sRecipe <> "" Then
