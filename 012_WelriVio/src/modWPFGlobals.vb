@@ -30,8 +30,15 @@ Module modWPFGlobals
         Return retVal
     End Function
 
+    Private Declare Function DeleteObject Lib "gdi32.dll" (ByVal hObject As IntPtr) As Boolean
+
     Function ConvertBitmapToBitmapSource(ByVal bmp As System.Drawing.Bitmap) As BitmapSource
-        Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(bmp.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
+        Dim hBitmap As IntPtr = bmp.GetHbitmap()
+        Try
+            Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
+        Finally
+            DeleteObject(hBitmap)
+        End Try
     End Function
 
     Function ConvertBitmapSourceToBitmap(ByVal bitmapsource As BitmapSource) As System.Drawing.Bitmap
@@ -40,7 +47,9 @@ Module modWPFGlobals
             Dim encoder As New BmpBitmapEncoder()
             encoder.Frames.Add(BitmapFrame.Create(bitmapsource))
             encoder.Save(ms)
-            bmp = New System.Drawing.Bitmap(ms)
+            Using tmp As New System.Drawing.Bitmap(ms)
+                bmp = New System.Drawing.Bitmap(tmp)
+            End Using
         End Using
         Return bmp
     End Function
