@@ -163,6 +163,8 @@ Public Class SQLiteSecurityConnector
             CloseConnection(conn)
         End If
 
+        CloseConnection(cmd.Connection)
+
         'Create Master copy of Permissions table.
         For Each Permission As String In Default_Permissions
             ' This runs on every start. NewPermission skips any string that already exists,
@@ -286,6 +288,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(user)
         If row Is Nothing Then
             ' An unknown user gets the master permissions.
+            CloseConnection(conn)
             Return masterpermissions
         End If
 
@@ -445,6 +448,7 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@isadmin", 0))
         conn = TryConnection()
         Dim succ = cmd.ExecuteNonQuery()
+        CloseConnection(cmd.Connection)
         CloseConnection(conn)
         ' ExecuteNonQuery returns the number of rows affected. Only -1 is treated as failure.
         If Not succ = -1 Then
@@ -524,12 +528,14 @@ Public Class SQLiteSecurityConnector
 
         seltab.Load(cmd.ExecuteReader())
         If seltab.Rows.Count > 0 Then
+            CloseConnection(conn)
             Return "User with that Username already exists."
         End If
 
         Dim row = GetUserRow(oldusername)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
 
@@ -553,6 +559,7 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
         conn = TryConnection()
         Dim succ = cmd.ExecuteNonQuery()
+        CloseConnection(cmd.Connection)
         CloseConnection(conn)
         If Not succ = -1 Then
             Return "Success."
@@ -590,6 +597,8 @@ Public Class SQLiteSecurityConnector
 
         Dim oldid As Integer = row.Item("id")
 
+        conn = TryConnection()
+        cmd.Connection = conn
         cmd.CommandText = "UPDATE main.Security_Users SET username = @newusername WHERE id = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@newusername", newusername))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
@@ -644,6 +653,7 @@ Public Class SQLiteSecurityConnector
 
         Dim userGroups As List(Of String) = GetUsersGroups(username)
         If userGroups.Contains(groupname) Then
+            CloseConnection(conn)
             Return "User already belongs to that group"
         End If
 
@@ -683,6 +693,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return retlist
         End If
         Dim oldid As Integer = row.Item("id")
@@ -707,6 +718,7 @@ Public Class SQLiteSecurityConnector
 
         Dim userGroups As List(Of String) = GetUsersGroups(username)
         If Not userGroups.Contains(groupname) Then
+            CloseConnection(conn)
             Return "User: " & username & " does not belong to Group: " & groupname & "."
         End If
 
@@ -761,6 +773,7 @@ Public Class SQLiteSecurityConnector
         conn = TryConnection()
 
         If GetGroupList().Contains(groupname) Then
+            CloseConnection(conn)
             Return "Group: " & groupname & " already exists."
         End If
 
