@@ -519,7 +519,7 @@ Public Class SecurityConfigForm
                 ' Make our changes
                 Dim permName As String = item.SubItems(0).Text
                 Dim permValue As Boolean = CBool(item.SubItems(1).Text)
-                If permValue <> CBool(Permissions_SelectedPermissionLevel.Permissions(permName).ToString) Then
+                If permValue <> (Permissions_SelectedPermissionLevel.IsAdmin OrElse CBool(Permissions_SelectedPermissionLevel.Permissions(permName).ToString)) Then
                     ' Change needed
                     If Permissions_UserSelected Then
                         mySecurityManager.ChangeUserPermission(Permissions_UsersListView.SelectedItems(0).SubItems(0).Text, permName, permValue)
