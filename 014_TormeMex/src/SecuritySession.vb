@@ -19,7 +19,8 @@ Public Class SecuritySessionCollection
         SyncLock collectionLock
             ' Monitor locks are re-entrant, so the nested Item and Remove calls can take this lock
             ' again on the same thread. Item returns Nothing when no key matches.
-            Remove(Item(SessionKey))
+            Dim tmpSession As SecuritySession = Item(SessionKey)
+            If tmpSession IsNot Nothing Then Remove(tmpSession)
         End SyncLock
     End Sub
 
