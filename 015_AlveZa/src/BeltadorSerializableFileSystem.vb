@@ -74,6 +74,7 @@ End Class
                 diGetFiles(iFor) = New BeltadorFileInfo(fis(iFor).FullName)
             Next
         Catch ex As System.Exception
+            diGetFiles = Nothing
         End Try
         If bGetSubDirectories = True Then
             ' Unlike the file list, a failure to read subfolders is not caught, so it propagates
@@ -289,19 +290,22 @@ End Class
             IO.Directory.CreateDirectory(fi.Directory.FullName)
         End If
         Dim fs As System.IO.FileStream = System.IO.File.Create(sPath)
-        fs.Write(btFileBytes, 0, btFileBytes.Count)
-        fs.Flush()
-        fs.Close()
+        Try
+            fs.Write(btFileBytes, 0, btFileBytes.Count)
+            fs.Flush()
+        Finally
+            fs.Close()
+        End Try
+        ' The dates are applied after closing because writing and closing the file would otherwise
+        ' overwrite them.
+        System.IO.File.SetCreationTime(sPath, Me.CreationTime)
+        System.IO.File.SetLastAccessTime(sPath, Me.LastAccessTime)
+        System.IO.File.SetLastWriteTime(sPath, Me.LastWriteTime)
         ' SetAttributes replaces all attributes, so the result is ReadOnly alone rather than an
         ' added flag.
         If Me.IsReadOnly = True Then
             System.IO.File.SetAttributes(sPath, FileAttributes.ReadOnly)
         End If
-        ' The dates are applied last because writing and closing the file would otherwise
-        ' overwrite them.
-        System.IO.File.SetCreationTime(sPath, Me.CreationTime)
-        System.IO.File.SetLastAccessTime(sPath, Me.LastAccessTime)
-        System.IO.File.SetLastWriteTime(sPath, Me.LastWriteTime)
     End Sub
     ''' <summary>
     ''' Strips at most one leading and one trailing double quote, so a quoted path such as "C:\a
