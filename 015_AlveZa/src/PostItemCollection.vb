@@ -23,12 +23,14 @@ Public Class PostItemCollection
 
         ' Matches by reference, not equality, and removes only the first occurrence; an item
         ' not in the list is ignored.
-        For iCount = 0 To List.Count - 1
-            If CType(Me.List.Item(iCount), PostItem) Is value Then
-                Me.List.RemoveAt(iCount)
-                Exit Sub
-            End If
-        Next
+        SyncLock objSyncLock
+            For iCount = 0 To List.Count - 1
+                If CType(Me.List.Item(iCount), PostItem) Is value Then
+                    Me.List.RemoveAt(iCount)
+                    Exit Sub
+                End If
+            Next
+        End SyncLock
     End Sub
 
     Default Public Overridable Property Item(ByVal index As Integer) As PostItem
