@@ -138,15 +138,15 @@ Public Class TelnetServer
         RaiseEvent DataReceived(sender, Data)
 
         ' Only chunks that are not exactly a line ending are buffered, in the connection's own
-        ' sExtraData, so each client builds its command separately. A chunk that merely contains a
-        ' line break is buffered whole and does not complete a command.
+        ' sExtraData, so each client builds its command separately. A chunk that contains a
+        ' line break is buffered whole.
         If Data <> vbLf And Data <> vbCr And Data <> vbCrLf Then
             sender.sExtraData = sender.sExtraData & Data
         End If
 
-        ' A command completes only when a chunk is exactly CR, LF or CRLF. For example, chunks
+        ' A command completes when a chunk ends with CR or LF. For example, chunks
         ' "d", "i", "r", then CR raise CommandReceived with "dir".
-        If Data = vbCr Or Data = vbLf Or Data = vbCrLf Then
+        If Right(Data, 1) = vbCr Or Right(Data, 1) = vbLf Then
             ' Line breaks that arrived inside larger chunks are stripped before the command is
             ' raised.
             sender.sExtraData = Replace(sender.sExtraData, vbLf, "")
