@@ -40,6 +40,7 @@ Public Class AliasForm
                 End Try
             End If
         Next
+        AliasesListView.ResumeLayout()
     End Sub
 
     Private Sub AddButton_Click(sender As Object, e As EventArgs) Handles AddButton.Click
@@ -61,13 +62,13 @@ Public Class AliasForm
     End Sub
 
     ''' <summary>
-    ''' Handles both Done and FormClosing: every close saves the aliases, then hides the form and
-    ''' cancels the close so it is never disposed and can be shown again.
+    ''' Handles both Done and FormClosing: every close saves the aliases and hides the form; a close
+    ''' by the user is cancelled so the form is not disposed and can be shown again.
     ''' </summary>
     Private Sub btnDone_Click(sender As Object, e As System.EventArgs) Handles DoneButton.Click, MyBase.FormClosing
         DataSourceManager.getInstance.Save()
         Me.Hide()
-        If TypeOf (e) Is FormClosingEventArgs Then
+        If TypeOf (e) Is FormClosingEventArgs AndAlso DirectCast(e, FormClosingEventArgs).CloseReason = CloseReason.UserClosing Then
             DirectCast(e, FormClosingEventArgs).Cancel = True
         End If
     End Sub
