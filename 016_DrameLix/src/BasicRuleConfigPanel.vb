@@ -11,7 +11,9 @@ Public Class BasicRuleConfigPanel
         End Get
         Set(ByVal value As DrameLixRule)
             DisplayedRule = value
+            DisableHandlers()
             UpdateDisplay()
+            EnableHandlers()
         End Set
     End Property
 
@@ -22,7 +24,15 @@ Public Class BasicRuleConfigPanel
             DescriptionLabel.Text = DisplayedRule.Description
 
             'add the option control
+            If OptionControl IsNot Nothing Then
+                RemoveHandler OptionControl.OptionUpdated, AddressOf OptionUpdated
+            End If
+            Dim oldControls(OptionPanel.Controls.Count - 1) As Control
+            OptionPanel.Controls.CopyTo(oldControls, 0)
             OptionPanel.Controls.Clear()
+            For Each oldControl As Control In oldControls
+                oldControl.Dispose()
+            Next
             ' Rule type None leaves the option panel empty and OptionControl set to Nothing.
             OptionControl = Nothing
 
