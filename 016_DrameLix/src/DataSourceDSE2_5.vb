@@ -8,7 +8,8 @@ Imports System.Text
 Public Class DataSourceDSE2_5 : Inherits DataSource
 
     Private RunThread As Thread
-    Private ResponseLock As String = "ResponseLock"
+    Private ResponseLock As New Object
+    Private ResponseSignaled As Boolean = False
     Private bKill As Boolean = False
 
     Private sDSEHost As String = ""
@@ -109,7 +110,12 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
     '
     Private Sub ThreadLoop()
         'GetPLC Info from DSE
-        Call GetDSEFiles()
+        Try
+            Call GetDSEFiles()
+        Catch ex As Exception
+            DrameLix_Info.getInstance.LogEvent("Exception Occured: " + ex.Message + " : " + ex.StackTrace, DrameLix_Info.LogLevel.Severe, False)
+            Return
+        End Try
 
         ' ProcessFiles logs its own failures. If it fails, dseplc stays Nothing and the Open call
         ' below throws, which the catch logs.
@@ -205,7 +211,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                 Try
                     ' An interrupt from Close lands here and is ignored. The bKill check below
                     ' decides whether to exit.
-                    Monitor.Wait(DSEConnectionLock)
+                    If sDSEHost = "" OrElse iDSEPort = 0 Then Monitor.Wait(DSEConnectionLock)
                 Catch ex As Exception
 
                 End Try
@@ -239,10 +245,11 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                         ' response before it checks the flags again.
                         Monitor.Enter(ResponseLock)
                         Try
-                            Monitor.Wait(ResponseLock)
+                            If Not ResponseSignaled Then Monitor.Wait(ResponseLock)
                         Catch ex As System.Threading.ThreadInterruptedException
 
                         End Try
+                        ResponseSignaled = False
                         Monitor.Exit(ResponseLock)
                     End If
 
@@ -268,6 +275,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                 DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to download taglist.", DrameLix_Info.LogLevel.ErrorEvent, False)
                 ' Pulse even on error so the waiting thread wakes up and retries.
                 Monitor.Enter(ResponseLock)
+                ResponseSignaled = True
                 Monitor.Pulse(ResponseLock)
                 Monitor.Exit(ResponseLock)
             Else
@@ -278,13 +286,18 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                         ' The XML is read into the DataSet held by this instance. Restart swaps in
                         ' a new DataSet so results from an earlier run are not merged in.
                         Me.DSETaglist.ReadXml(New StreamReader(New MemoryStream(response)))
+                        GotTagList = True
                         Monitor.Enter(ResponseLock)
+                        ResponseSignaled = True
                         Monitor.Pulse(ResponseLock)
                         Monitor.Exit(ResponseLock)
-                        GotTagList = True
                     End SyncLock
                 Catch ex As Exception
-
+                    DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to read taglist.", DrameLix_Info.LogLevel.ErrorEvent, False)
+                    Monitor.Enter(ResponseLock)
+                    ResponseSignaled = True
+                    Monitor.Pulse(ResponseLock)
+                    Monitor.Exit(ResponseLock)
                 End Try
             End If
 
@@ -298,6 +311,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                     'Error Occured
                     DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to download EnvConfig.", DrameLix_Info.LogLevel.ErrorEvent, False)
                     Monitor.Enter(ResponseLock)
+                    ResponseSignaled = True
                     Monitor.Pulse(ResponseLock)
                     Monitor.Exit(ResponseLock)
                 Else
@@ -305,15 +319,20 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                     Dim response As Byte() = e.Result
                     Me.DSEEnvConfig.ReadXml(New StreamReader(New MemoryStream(response)))
 
+                    GotEnvConfig = True
                     Monitor.Enter(ResponseLock)
+                    ResponseSignaled = True
                     Monitor.Pulse(ResponseLock)
                     Monitor.Exit(ResponseLock)
-                    GotEnvConfig = True
                 End If
 
             End If
         Catch ex As Exception
-
+            DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to read EnvConfig.", DrameLix_Info.LogLevel.ErrorEvent, False)
+            Monitor.Enter(ResponseLock)
+            ResponseSignaled = True
+            Monitor.Pulse(ResponseLock)
+            Monitor.Exit(ResponseLock)
         End Try
     End Sub
 #End Region
@@ -371,6 +390,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
             DrameLix_Info.getInstance.LogEvent("DataSource: " + Name + "DSE2.5 Files Processed.", DrameLix_Info.LogLevel.Debug, False)
         Catch ex As Exception
             DrameLix_Info.getInstance.LogEvent(ex.Message + vbNewLine + ex.StackTrace, DrameLix_Info.LogLevel.Severe, False)
+            dseplc = Nothing
         End Try
     End Sub
 
