@@ -24,7 +24,9 @@ Public Class DataSourceDSE3
     End Sub
 
     Private Sub ReadTaglist() Handles ReadTimer.Elapsed
-        ReadTimer.Stop()
+        Dim tmr As System.Timers.Timer = ReadTimer
+        If tmr Is Nothing Then Return
+        tmr.Stop()
 
         Using dsEngineData As New DataSet
             dsEngineData.ReadXmlSchema(New System.IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
@@ -80,17 +82,21 @@ Public Class DataSourceDSE3
             End Try
         End Using
 
-        If Not (ReadTimer Is Nothing) Then
-            ReadTimer.Start()
-        End If
+        SyncLock ValuesLock
+            If bEnabled AndAlso tmr Is ReadTimer Then
+                tmr.Start()
+            End If
+        End SyncLock
     End Sub
 
 #Region "DataSource Overrides"
     Public Overrides Sub Close()
-        Enabled = False
-        ReadTimer.Dispose()
-        ReadTimer = Nothing
-        dValues.Clear()
+        SyncLock ValuesLock
+            Enabled = False
+            ReadTimer.Dispose()
+            ReadTimer = Nothing
+            dValues.Clear()
+        End SyncLock
     End Sub
 
     Public Overrides Function DataTableStructure() As DataTable
