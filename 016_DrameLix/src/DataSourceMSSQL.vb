@@ -138,6 +138,7 @@ Public Class DataSourceMSSQL
             res.value = 0
             ' Several rows give an average, e.g. "0-2" sums rows 0, 1 and 2 and divides by 3.
             If range.Count > 1 Then
+                Try
                 For Each r As Integer In range
                     If r >= 0 AndAlso r < dt.Rows.Count Then
                         tmpLst.Add(dt.Rows(r))
@@ -145,6 +146,11 @@ Public Class DataSourceMSSQL
                     End If
                 Next
                 res.value /= range.Count
+                Catch
+                    Monitor.Pulse(DSLock)
+                    Monitor.Exit(DSLock)
+                    Throw
+                End Try
             ElseIf range.Count > 0 AndAlso range(0) >= 0 AndAlso range(0) < dt.Rows.Count Then
                 res.value = dt.Rows(range(0)).Item(ColumnName)
             End If
@@ -238,13 +244,14 @@ Public Class DataSourceMSSQL
             bConnected = True
         Catch ex As Exception
             bConnected = False
+            If UpdateTimer IsNot Nothing Then UpdateTimer.Start()
             Return
         End Try
 
-        Dim dtSchema As DataTable = conn.GetSchema("Tables")
-
         Try
+            Dim dtSchema As DataTable = conn.GetSchema("Tables")
             For Each r As DataRow In dtSchema.Rows
+                Try
                 Dim IdentityNames As String = SQLUtilities.GetIdentityColumn(dbName, r.Item("TABLE_NAME"), conn)
                 Dim cmdstring As String = ""
                 ' Row order falls back from the identity column to the first column with DATE
@@ -286,10 +293,10 @@ Public Class DataSourceMSSQL
                     dataAdpt.FillSchema(dt, SchemaType.Source)
                     DatabaseSet.Tables.Add(dt)
                 End If
-                DatabaseSet.Tables(r.Item("TABLE_NAME")).rows.clear
                 ' A clone shares the cached schema, so the fetched rows fit the cached table.
                 Dim tmp As DataTable = DatabaseSet.Tables(r.Item("TABLE_NAME")).Clone
                 dataAdpt.Fill(tmp)
+                DatabaseSet.Tables(r.Item("TABLE_NAME")).rows.clear
                 ' The query returns newest first, and copying backwards stores oldest first,
                 ' so the newest row is always the last one. With ids 100 down to 86 fetched,
                 ' row 0 holds 86 and row 14 holds 100.
@@ -319,10 +326,19 @@ Public Class DataSourceMSSQL
                 Catch ex As Exception
 
                 End Try
+                Catch ex As Exception
+                    DrameLix_Info.getInstance().LogEvent("Could not refresh Table: " & r.Item("TABLE_NAME").ToString() & ". " & ex.Message, DrameLix_Info.LogLevel.ErrorEvent, False)
+                    If Monitor.IsEntered(DSLock) Then
+                        Monitor.Pulse(DSLock)
+                        Monitor.Exit(DSLock)
+                    End If
+                End Try
             Next
         Catch ex As Exception
-            Monitor.Pulse(DSLock)
-            Monitor.Exit(DSLock)
+            If Monitor.IsEntered(DSLock) Then
+                Monitor.Pulse(DSLock)
+                Monitor.Exit(DSLock)
+            End If
         End Try
 
         ' Rules are re-evaluated once every table has been refreshed.
@@ -330,7 +346,7 @@ Public Class DataSourceMSSQL
 
         conn.Close()
         BuildValuesTable()
-        UpdateTimer.Start()
+        If UpdateTimer IsNot Nothing Then UpdateTimer.Start()
     End Sub
 
     'True range starts from 0, e.g. 0-1 = 2 Rows
@@ -411,7 +427,7 @@ Public Class DataSourceMSSQL
     ''' nothing.
     ''' </summary>
     Private Sub BuildValuesTable()
-        dValues = New Dictionary(Of String, Object)
+        Dim tmpValues As New Dictionary(Of String, Object)
         For Each dt As DataTable In DatabaseSet.Tables
             Dim c = 4
             If 4 > dt.Rows.Count - 1 Then c = dt.Rows.Count - 1
@@ -419,9 +435,10 @@ Public Class DataSourceMSSQL
                 For Each dcol As DataColumn In dt.Columns
                     Dim strHandle As String = "TABLE::" & dt.TableName & "::ROW::" & dt.Rows.Count - (roffset + 1) & "::FIELD::" & dcol.ColumnName
                     ' GetValue takes DSLock itself, so no lock is held around this call.
-                    dValues.Add(strHandle, GetValue(strHandle).value)
+                    tmpValues.Add(strHandle, GetValue(strHandle).value)
                 Next
             Next
         Next
+        dValues = tmpValues
     End Sub
 End Class
