@@ -48,6 +48,9 @@ Public Class DataSourceManager
 
             If chInstance Is Nothing Then
                 chInstance = New DataSourceManager()
+                chInstance.isRemote = True
+                chInstance.remoteHost = shost
+                chInstance.remotePort = sport
             End If
         End SyncLock
     End Sub
@@ -117,7 +120,7 @@ Public Class DataSourceManager
                         End If
                     End If
                 Catch ex As Exception
-
+                    DrameLix_Info.getInstance.LogEvent("Data source could not be loaded: " & ex.Message, DrameLix_Info.LogLevel.ErrorEvent, False)
                 End Try
             Next
 
@@ -326,7 +329,7 @@ Public Class DataSourceManager
                             Try
                                 If r.BasicOptionType = DrameLixRule.BasicRuleOptions.Replacement Then
                                     Dim saReplace As String() = r.BasicOptionValue.Split(New Char() {":"c}, StringSplitOptions.RemoveEmptyEntries)
-                                    For xReplace As Integer = 2 To saReplace.Length - 1
+                                    For xReplace As Integer = 2 To saReplace.Length - 1 Step 2
                                         sMessage = sMessage.Replace("%%" & saReplace(xReplace - 1) & "%%", saReplace(xReplace))
                                     Next
                                 End If
@@ -365,7 +368,9 @@ Public Class DataSourceManager
                 End If
             Catch ex As Exception
                 SyncLock (RulesLock)
-                    cRules(r.Name).Enabled = False
+                    If Not cRules(r.Name) Is Nothing Then
+                        cRules(r.Name).Enabled = False
+                    End If
                     Monitor.Pulse(RulesLock)
                 End SyncLock
                 DrameLix_Info.getInstance.LogEvent(ex.Message & vbNewLine & ex.StackTrace, DrameLix_Info.LogLevel.Severe, False)

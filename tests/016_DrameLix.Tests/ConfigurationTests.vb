@@ -40,4 +40,13 @@ Public Class ConfigurationTests
         Assert.Equal("DS::Cell::VALUENAME::TAGGROUP::Demo::TAG::Counter", manager.GetAlias("Count"))
         manager.Kill()
     End Sub
+
+    <Fact>
+    Public Sub LoadRemote_KeepsTheManagerOfTheSameHost()
+        DataSourceManager.LoadRemote("plant", "19336")
+        Dim manager As DataSourceManager = DataSourceManager.getInstance()
+        DataSourceManager.LoadRemote("plant", "19336")
+        Assert.Same(manager, DataSourceManager.getInstance())
+        manager.Kill()
+    End Sub
 End Class
