@@ -75,7 +75,7 @@ Public Class DataSourcePLCValueMonitor
                         ' Rows are keyed by value name (li.Name), so each value updates its
                         ' existing row in place.
                         If ValueListView.Items.ContainsKey(i) Then
-                            ValueListView.Items.Item(i).SubItems.Item(1).Text = v.Item(i).ToString
+                            ValueListView.Items.Item(i).SubItems.Item(1).Text = Convert.ToString(v.Item(i))
                         Else
                             ' A null value gets no row until it first has a value.
                             If Not v.Item(i) Is Nothing Then 'we've just created a tag notification
@@ -105,7 +105,7 @@ Public Class DataSourcePLCValueMonitor
 #Region "Mouse Stuff"
     Private Sub DataSourcePLCValueMonitor_MouseClick(sender As Object, e As MouseEventArgs) Handles ValueListView.MouseClick
         If (e.Button = MouseButtons.Right) Then
-            ContextMenuStrip1.Show(Me.PointToScreen(e.Location))
+            ContextMenuStrip1.Show(ValueListView.PointToScreen(e.Location))
         End If
     End Sub
 
