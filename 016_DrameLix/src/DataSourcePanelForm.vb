@@ -31,6 +31,11 @@ Public Class DataSourcePanelForm
         ' This blocks until Done or Cancel hides the form.
         Me.ShowDialog(MasterForm)
 
+        If Not CreationPanel Is Nothing Then
+            ContainerPanel.Controls.Remove(CreationPanel)
+            CreationPanel = Nothing
+        End If
+
     End Sub
 
     Private Sub SubmitBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubmitBtn.Click
@@ -79,6 +84,7 @@ Public Class DataSourcePanelForm
             End If
 
         Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show(Me, ex.Message)
         End Try
 
     End Sub
