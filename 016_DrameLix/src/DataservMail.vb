@@ -332,6 +332,11 @@ Public Class DataservMail
                         End Using
                     Catch ex As Exception
                         DrameLix_Info.getInstance.LogEvent("Could not send message to SMTP server. This likely indicates an authentication issue, if using 'Gmail Default' please contact CyreTor for an updated App Password." & ex.Message & vbCrLf & ex.StackTrace, DrameLix_Info.LogLevel.Severe, True)
+                        Monitor.Enter(QueueLock)
+                        SendQueue.Enqueue(ms)
+                        Monitor.Pulse(QueueLock)
+                        Monitor.Exit(QueueLock)
+                        Exit Do
                     End Try
                 Loop
             Catch ex As Exception
@@ -439,6 +444,8 @@ Public Class DataservMail
             socket.Close()
         Catch ex As System.Exception
             'do nothing
+        Finally
+            socket.Close()
         End Try
         Return bSuccess
     End Function

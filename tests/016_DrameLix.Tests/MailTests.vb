@@ -38,4 +38,22 @@ Public Class MailTests
         End Using
         Assert.False(DataservMail.TestConnection("127.0.0.1", 1))
     End Sub
+
+    <Fact>
+    Public Sub MailQueuedWhileTheServerIsDown_IsSentOnceItIsUp()
+        Dim down As New TcpListener(Net.IPAddress.Loopback, 0)
+        down.Start()
+        Dim downPort As Integer = CType(down.LocalEndpoint, Net.IPEndPoint).Port
+        down.Stop()
+        Using smtp As New SmtpSink
+            BeltadorMailManager.Reset()
+            Dim server As New DataservMail("Down") With {.Host = "127.0.0.1", .Port = CStr(downPort), .SendAddress = New MailAddress("dramelix@localhost")}
+            server.SendMessage("ops@localhost", "Press stopped", "Line 2")
+            Thread.Sleep(4500)
+            server.Port = CStr(smtp.Port)
+            PumpUntil(Function() smtp.Messages.Count > 0)
+            server.Close()
+            Assert.Contains("Press stopped", smtp.Messages.Single())
+        End Using
+    End Sub
 End Class
