@@ -92,13 +92,13 @@ Public Class DatasourceConfigForm
 #Region "Display the panel for a given datasource"
 
     ''' <summary>
-    ''' Also handles FormClosing. The close is cancelled and the form only hidden, so this instance
+    ''' Also handles FormClosing. A close by the user is cancelled and the form only hidden, so this instance
     ''' and its dspf are reused. Saving comes first, so closing by the title bar saves too.
     ''' </summary>
     Private Sub btnDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDone.Click, Me.FormClosing
         Call DataSourceManager.getInstance().Save()
         Me.Hide()
-        If TypeOf e Is FormClosingEventArgs Then
+        If TypeOf e Is FormClosingEventArgs AndAlso DirectCast(e, FormClosingEventArgs).CloseReason = CloseReason.UserClosing Then
             DirectCast(e, FormClosingEventArgs).Cancel = True
         End If
         If DrameLix_Info.getInstance().MainForm IsNot Nothing Then
