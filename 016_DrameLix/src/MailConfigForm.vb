@@ -22,6 +22,8 @@ Public Class MailConfigForm
 
         If DrameLix_Info.getInstance().MainForm IsNot Nothing Then
             Me.Show(DrameLix_Info.getInstance().MainForm)
+        Else
+            Me.Show()
         End If
 
         If DrameLix_Info.getInstance().MainForm IsNot Nothing Then
@@ -61,6 +63,7 @@ Public Class MailConfigForm
                 "HTTP://" + host + ":" + port + "/%%SPECIAL::CONFIGURATIONDATAPATH%%MailConfiguration.encrypted"
 
         Dim ds As New DataSet
+        Dim tmpFile As String = ""
         Try
             Dim mailconfig As New DataSet("MailConfiguration")
             ' The schema is read before the data, so the Servers, AddressGroups and MailSettings
@@ -69,7 +72,7 @@ Public Class MailConfigForm
 
             Dim wc As New Net.WebClient
 
-            Dim tmpFile As String = IO.Path.GetTempFileName
+            tmpFile = IO.Path.GetTempFileName
 
             Dim encryptedStream As Byte() = wc.DownloadData(RemoteConfigurationFile)
 
@@ -95,6 +98,10 @@ Public Class MailConfigForm
         Catch ex As Exception
             ' Any failure in download, decryption or parsing ends here. The form is not shown.
             MsgBox("Could not open remote mail configuration file.")
+            Try
+                If tmpFile <> "" Then IO.File.Delete(tmpFile)
+            Catch
+            End Try
             Exit Sub
         End Try
 
@@ -113,6 +120,9 @@ Public Class MailConfigForm
     ''' </summary>
     Private Sub LoadServerTab()
         Me.MailServersListView.Items.Clear()
+        For i As Integer = Me.MailServersListView.Controls.Count - 1 To 0 Step -1
+            Me.MailServersListView.Controls(i).Dispose()
+        Next
         Me.MailServersListView.Controls.Clear()
         For Each serv As DataservMail In BeltadorMailManager.getInstance.MailServers
             Dim lvi As New ListViewItem(serv.Name)
@@ -416,8 +426,8 @@ Public Class MailConfigForm
                 
                 Dim tmpFile As String = IO.Path.GetTempFileName
 
-                ' ASCII encoding turns any character outside ASCII in the settings into '?'.
-                Dim ms As New MemoryStream(System.Text.ASCIIEncoding.ASCII.GetBytes(ds.GetXml))
+                ' UTF-8 encoding keeps any character outside ASCII in the settings intact.
+                Dim ms As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(ds.GetXml))
 
                 Dim ms2 As MemoryStream = TormeMex.SecurityManager.Encrypt(ms, True)
                 Using fs As FileStream = New FileStream(tmpFile, FileMode.OpenOrCreate,
@@ -451,6 +461,13 @@ Public Class MailConfigForm
 
                 Catch ex As Exception
                     MsgBox("Error updating remote. " & ex.Message)
+                    Try
+                        IO.File.Delete(tmpFile)
+                    Catch
+                    End Try
+                    If TypeOf (e) Is System.Windows.Forms.FormClosingEventArgs AndAlso DirectCast(e, FormClosingEventArgs).CloseReason = CloseReason.UserClosing Then
+                        DirectCast(e, FormClosingEventArgs).Cancel = True
+                    End If
                     Exit Sub
                 End Try
 
@@ -471,7 +488,7 @@ Public Class MailConfigForm
         Me.Hide()
         ' Only the FormClosing path carries a Cancel flag. Cancelling the close and hiding keeps
         ' this instance alive so it can be shown again.
-        If TypeOf (e) Is System.Windows.Forms.FormClosingEventArgs Then
+        If TypeOf (e) Is System.Windows.Forms.FormClosingEventArgs AndAlso DirectCast(e, FormClosingEventArgs).CloseReason = CloseReason.UserClosing Then
             DirectCast(e, FormClosingEventArgs).Cancel = True
         End If
     End Sub
