@@ -15,6 +15,10 @@ Public Class RegularExpression
                 sbReturnVal.Append(Mid(sBaseText, StartIndex, nextIndex - StartIndex + 1))
                 sBaseText = Mid(sBaseText, nextIndex + 3, sBaseText.Length - nextIndex - 2)
                 Dim lastIndex As Integer = sBaseText.IndexOf("%%")
+                If lastIndex = -1 Then
+                    sbReturnVal.Append("%%" & sBaseText)
+                    Exit While
+                End If
                 Dim sInsertToken As String = Mid(sBaseText, 1, lastIndex)
                 sBaseText = Mid(sBaseText, lastIndex + 3, sBaseText.Length - lastIndex - 2)
                 Dim temp As Object = Parse(sInsertToken)
@@ -41,10 +45,11 @@ Public Class RegularExpression
             Dim val As Char = str(i)
             Select Case val
                 Case "("
-                    ' Takes everything between the first "(" and the last ")" as the argument
-                    ' list; the length works out to last - first - 1, so for "ADD(1,2)" it is
+                    ' Takes everything between the first "(" and its matching ")" as the argument
+                    ' list; the length works out to close - first - 1, so for "ADD(1,2)" it is
                     ' "1,2".
-                    Dim nextStr As String = str.Substring(str.IndexOf("(") + 1, (str.Length - str.IndexOf("(")) - (str.Length - str.LastIndexOf(")")) - 1)
+                    Dim openIndex As Integer = str.IndexOf("(")
+                    Dim nextStr As String = str.Substring(openIndex + 1, FindClosingParen(str, openIndex) - openIndex - 1)
                     Dim parseFuncVal = parseFunc(tempVal, nextStr)
                     ' Text after the closing ")" is kept by prefixing the result with LITERAL::
                     ' and parsing again, so "ADD(1,2)=3" becomes "LITERAL::3=3" and reaches
@@ -69,6 +74,19 @@ Public Class RegularExpression
         End If
 
         Return parseVal
+    End Function
+
+    Private Function FindClosingParen(ByVal s As String, ByVal openIndex As Integer) As Integer
+        Dim depth As Integer = 0
+        For j As Integer = openIndex To s.Length - 1
+            If s(j) = "("c Then
+                depth += 1
+            ElseIf s(j) = ")"c Then
+                depth -= 1
+                If depth = 0 Then Return j
+            End If
+        Next
+        Return s.LastIndexOf(")")
     End Function
 
     ''' <summary>
@@ -202,7 +220,7 @@ Public Class RegularExpression
         Dim lastScore As String = scoreVals(scoreVals.Length - 1)
         ' The operator is whatever remains once both outer operands are removed, so two-character
         ' operators such as "<=" and "<>" survive: "5<=3" splits to "5", "", "3" and leaves "<=".
-        Dim Op As String = exp.Replace(firstScore, "").Replace(lastScore, "").Trim()
+        Dim Op As String = Mid(exp, firstScore.Length + 1, Math.Max(0, exp.Length - firstScore.Length - lastScore.Length)).Trim()
 
         Dim a As Object = Parse(firstScore)
         Dim b As Object = Parse(lastScore)
@@ -296,12 +314,12 @@ Public Class RegularExpression
 
         'Check to see if the value is a datasource.
         If val.ToUpper().StartsWith("DATASOURCE::") Then
-            Dim tempStr As String = val.Replace("DATASOURCE::", "")
+            Dim tempStr As String = val.Substring("DATASOURCE::".Length)
             ' Expected form is DATASOURCE::name::VALUENAME::query;
             ' "DATASOURCE::Plant::VALUENAME::SELECT x" gives dsName "Plant" and, after the leading
             ' "::" is removed, the query "SELECT x".
             Dim dsName As String = tempStr.Substring(0, tempStr.IndexOf("::"))
-            Dim sql As String = tempStr.Replace(dsName, "").Replace("VALUENAME::", "")
+            Dim sql As String = tempStr.Substring(dsName.Length).Replace("VALUENAME::", "")
             sql = sql.Remove(0, 2)
 
             'The data source validation struct will give the value and hash of the value returned. 

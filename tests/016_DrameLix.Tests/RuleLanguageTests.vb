@@ -52,4 +52,14 @@ Public Class RuleLanguageTests
         Assert.Equal(True, re.Parse("OR(DS::Press::VALUENAME::x=3,DATASOURCE::Press::VALUENAME::x=4)"))
         Assert.False(re.ValidateRun())
     End Sub
+
+    <Fact>
+    Public Sub Parse_ComparesCallsAndNumbersAndKeepsAnUnclosedMarker()
+        DataSourceManager.getInstance().DataSources.Add(New ChangingSource With {.Name = "Oven"})
+        Dim re As New RegularExpression
+        Assert.Equal(True, re.Parse("ADD(1,2)=ADD(2,1)"))
+        Assert.Equal(True, re.Parse("2<12"))
+        Assert.Equal(True, re.Parse("datasource::Oven::VALUENAME::x=3"))
+        Assert.Equal("Batch %%Speed", re.ParseInserts("Batch %%Speed"))
+    End Sub
 End Class
