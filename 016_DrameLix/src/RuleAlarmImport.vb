@@ -225,29 +225,45 @@ Public Class RuleAlarmImport
                 ' GetTempFileName creates an empty file, which DownloadFile then overwrites.
                 Dim file As String = IO.Path.GetTempFileName( _
                                    )
-                client.DownloadFile(sDatapath + "Aliases.encrypted", file)
-                fileAlias = New AlveZa.BeltaDorFile(file)
+                Try
+                    client.DownloadFile(sDatapath + "Aliases.encrypted", file)
+                    fileAlias = New AlveZa.BeltaDorFile(file)
+                Finally
+                    DeleteTempFile(file)
+                End Try
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `Aliases.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
                 Dim file As String = IO.Path.GetTempFileName()
-                client.DownloadFile(sDatapath + "DataSources.encrypted", file)
-                fileDataSources = New AlveZa.BeltaDorFile(file)
+                Try
+                    client.DownloadFile(sDatapath + "DataSources.encrypted", file)
+                    fileDataSources = New AlveZa.BeltaDorFile(file)
+                Finally
+                    DeleteTempFile(file)
+                End Try
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `DataSources.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
                 Dim file As String = IO.Path.GetTempFileName()
-                client.DownloadFile(sDatapath + "MailConfiguration.encrypted", file)
-                fileMail = New AlveZa.BeltaDorFile(file)
+                Try
+                    client.DownloadFile(sDatapath + "MailConfiguration.encrypted", file)
+                    fileMail = New AlveZa.BeltaDorFile(file)
+                Finally
+                    DeleteTempFile(file)
+                End Try
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `MailConfiguration.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
                 Dim file As String = IO.Path.GetTempFileName()
-                client.DownloadFile(sDatapath + "Rules.encrypted", file)
-                fileRule = New AlveZa.BeltaDorFile(file)
+                Try
+                    client.DownloadFile(sDatapath + "Rules.encrypted", file)
+                    fileRule = New AlveZa.BeltaDorFile(file)
+                Finally
+                    DeleteTempFile(file)
+                End Try
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `Rules.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
@@ -342,6 +358,13 @@ Public Class RuleAlarmImport
             ' Catches errors outside the inner handlers, such as a failed encryption to the temp
             ' folder.
             MsgBox(String.Format("Error saving Notification Rules.{0}Ex: {1}", vbNewLine, ex.Message))
+        End Try
+    End Sub
+
+    Private Sub DeleteTempFile(ByVal path As String)
+        Try
+            IO.File.Delete(path)
+        Catch ex As Exception
         End Try
     End Sub
 
