@@ -22,6 +22,11 @@ Public Class RuleConfigForm
     'NOTE: this means you should avoid using the Panels and Controls collection in SimpleModePanel so as to not confuse the program
     Dim simplepanellist As New List(Of SimpleRuleMorePanel)
 
+    ' Size and place of the start box before it was widened for a rule without an operator.
+    Dim bStartWidened As Boolean = False
+    Dim startTBWidth As Integer
+    Dim startTBLocation As Point
+
     ''' <summary>
     ''' The dialog is only shown when a main form exists. It opens offset 10 pixels right and down
     ''' from it.
@@ -229,6 +234,15 @@ Public Class RuleConfigForm
         SimpleRuleStartTB.Text = ""
         OperatorCB.SelectedItem = ""
         EvalTB.Text = ""
+        If bStartWidened Then
+            OperatorCB.Enabled = True
+            EvalTB.Enabled = True
+            OperatorCB.Visible = True
+            EvalTB.Visible = True
+            SimpleRuleStartTB.Width = startTBWidth
+            SimpleRuleStartTB.Location = startTBLocation
+            bStartWidened = False
+        End If
         ' Only panels tracked in simplepanellist are removed, so any other control added to
         ' SimpleModePanel stays.
         For Each pnl As SimpleRuleMorePanel In simplepanellist
@@ -328,6 +342,11 @@ Public Class RuleConfigForm
                 EvalTB.Enabled = False
                 OperatorCB.Visible = False
                 EvalTB.Visible = False
+                If Not bStartWidened Then
+                    startTBWidth = SimpleRuleStartTB.Width
+                    startTBLocation = SimpleRuleStartTB.Location
+                    bStartWidened = True
+                End If
                 SimpleRuleStartTB.Width = SimpleModePanel.Width - 4
                 SimpleRuleStartTB.Location = New Point(2, SimpleRuleStartTB.Location.Y)
                 Me.ResumeLayout()
@@ -446,8 +465,10 @@ Public Class RuleConfigForm
     End Sub
 
     Private Sub AddressGroupList_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddressGroupList.DoubleClick
-        MailList.Items.Add(AddressGroupList.SelectedItem)
-        MailList.SelectedItem = AddressGroupList.SelectedItem
+        If AddressGroupList.SelectedItem IsNot Nothing Then
+            MailList.Items.Add(AddressGroupList.SelectedItem)
+            MailList.SelectedItem = AddressGroupList.SelectedItem
+        End If
     End Sub
 
     Public Sub New()
