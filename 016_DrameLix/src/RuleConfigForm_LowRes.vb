@@ -26,6 +26,9 @@ Public Class RuleConfigForm_LowRes
     'List of simple mode panels
     Dim simplepanellist As List(Of SimpleRuleMorePanel) = New List(Of SimpleRuleMorePanel)
 
+    'Designer bounds of the first rule line box
+    Dim simpleStartBounds As Rectangle
+
 
     Public Sub DisplayForm() Implements DisplayFormInterface.DisplayForm
 
@@ -285,7 +288,7 @@ Public Class RuleConfigForm_LowRes
         SimpleModePanel.SuspendLayout()
 
         SimpleRuleStartTB.Text = ""
-        OperatorCB.SelectedItem = ""
+        OperatorCB.SelectedIndex = -1
         EvalTB.Text = ""
 
         For Each srmp As SimpleRuleMorePanel In simplepanellist
@@ -369,16 +372,16 @@ Public Class RuleConfigForm_LowRes
             'If there is a base operator, extract it
             If base_param.Contains("<") Then
                 base_operator_index = base_param.IndexOf("<")
-                If base_param(base_operator_index + 1) = "=" Then
+                If base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = "=" Then
                     base_operator = "<="
-                ElseIf base_param(base_operator_index + 1) = ">" Then
+                ElseIf base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = ">" Then
                     base_operator = "<>"
                 Else
                     base_operator = "<"
                 End If
             ElseIf base_param.Contains(">") Then
                 base_operator_index = base_param.IndexOf(">")
-                If base_param(base_operator_index + 1) = "=" Then
+                If base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = "=" Then
                     base_operator = ">="
                 Else
                     base_operator = ">"
@@ -405,6 +408,11 @@ Public Class RuleConfigForm_LowRes
                 ResumeLayout()
             Else
 
+                OperatorCB.Enabled = True
+                EvalTB.Enabled = True
+                OperatorCB.Visible = True
+                EvalTB.Visible = True
+                SimpleRuleStartTB.Bounds = simpleStartBounds
                 SimpleRuleStartTB.Text = base_param.Substring(0, base_operator_index)
                 OperatorCB.SelectedItem = base_operator
                 EvalTB.Text = base_param.Substring(base_operator_index + base_operator.Length, base_param.Length - (base_operator_index + base_operator.Length))
@@ -545,14 +553,18 @@ Public Class RuleConfigForm_LowRes
     End Sub
 
     Private Sub AddressGroupList_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddressGroupList.DoubleClick
-        MailList.Items.Add(AddressGroupList.SelectedItem)
-        MailList.SelectedItem = AddressGroupList.SelectedItem
+        If AddressGroupList.SelectedItem IsNot Nothing Then
+            MailList.Items.Add(AddressGroupList.SelectedItem)
+            MailList.SelectedItem = AddressGroupList.SelectedItem
+        End If
     End Sub
 
     Sub New()
 
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
+
+        simpleStartBounds = SimpleRuleStartTB.Bounds
 
         ' Add any initialization after the InitializeComponent() call.
 
@@ -673,7 +685,7 @@ Public Class RuleConfigForm_LowRes
     Private Sub DataSourcePLCValueMonitor_MouseClick(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles DataSourcePLCValueMonitor1.MouseClick
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            ContextMenuStrip1.Show(Me.PointToScreen((AliasLV.Location + e.Location)))
+            ContextMenuStrip1.Show(DataSourcePLCValueMonitor1.PointToScreen(e.Location))
         End If
 
     End Sub
