@@ -250,7 +250,7 @@ Public Class Rule_UpdateForm_Remote
 
                 For Each dr As DataRow In dsData.Tables("DataSource").Rows
                     Dim lvi As ListViewItem = Nothing
-                    lvDataSources.Invoke(Sub() lvi = lvDataSources.FindItemWithText(dr.Item("SourceName")))
+                    lvDataSources.Invoke(Sub() lvi = lvDataSources.FindItemWithText(dr.Item("SourceName"), False, 0, False))
                     If lvi IsNot Nothing Then
                         ' Update
                         If Not (lvi.SubItems.Item(2).Text.Equals(dr.Item("Connected")) AndAlso lvi.SubItems.Item(1).Text.Equals(dr.Item("Active"))) Then
@@ -306,7 +306,7 @@ Public Class Rule_UpdateForm_Remote
                             lvValues.Invoke(Sub() lvValues.Items.Add(lvi))
                         Else
                             If Not lvi.SubItems.Item(2).Text.Equals(IIf(IsDBNull(rows(n).Item("Value")), "[NULL]", rows(n).Item("Value"))) Then
-                                lvValues.Invoke(Sub() lvi.SubItems.Item(2).Text = rows(n).Item("Value"))
+                                lvValues.Invoke(Sub() lvi.SubItems.Item(2).Text = IIf(IsDBNull(rows(n).Item("Value")), "[NULL]", rows(n).Item("Value")))
                             End If
                         End If
 
