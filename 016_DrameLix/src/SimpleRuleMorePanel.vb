@@ -33,10 +33,12 @@ Public Class SimpleRuleMorePanel
 
     Public Sub LoadConditionalParts(ByVal logicop As String, ByVal value As String, ByVal op As String, ByVal eval As String)
 
-        ' Re-enabled because the single-expression overload disables these when no operator is
-        ' found.
+        ' Re-enabled and shown because the single-expression overload disables and hides these
+        ' when no operator is found.
         OperatorCB.Enabled = True
         EvalTB.Enabled = True
+        OperatorCB.Visible = True
+        EvalTB.Visible = True
 
         ' Upper-cased to match the AND/OR/XOR items.
         LogicCB.SelectedItem = logicop.ToUpper()
@@ -55,9 +57,9 @@ Public Class SimpleRuleMorePanel
         If expression.Contains("<") Then
 
             i = expression.IndexOf("<")
-            If expression(i + 1) = "=" Then
+            If i + 1 < expression.Length AndAlso expression(i + 1) = "=" Then
                 f = "<="
-            ElseIf expression(i + 1) = ">" Then
+            ElseIf i + 1 < expression.Length AndAlso expression(i + 1) = ">" Then
                 f = "<>"
             Else
                 f = "<"
@@ -66,7 +68,7 @@ Public Class SimpleRuleMorePanel
         ElseIf expression.Contains(">") Then
 
             i = expression.IndexOf(">")
-            If expression(i + 1) = "=" Then
+            If i + 1 < expression.Length AndAlso expression(i + 1) = "=" Then
                 f = ">="
             Else
                 f = ">"
@@ -89,7 +91,7 @@ Public Class SimpleRuleMorePanel
 
             SuspendLayout()
 
-            LogicCB.SelectedItem = logicop
+            LogicCB.SelectedItem = logicop.ToUpper()
             ValueTB.Text = expression
             OperatorCB.Enabled = False
             EvalTB.Enabled = False
@@ -102,7 +104,7 @@ Public Class SimpleRuleMorePanel
         Else
             ' The character before the operator is dropped, expecting the space GetConditional
             ' writes. "Temp >= 5" gives "Temp", ">=", " 5".
-            LoadConditionalParts(logicop, expression.Substring(0, i - 1), f, expression.Substring(i + f.Length, expression.Length - (i + f.Length)))
+            LoadConditionalParts(logicop, expression.Substring(0, Math.Max(i - 1, 0)), f, expression.Substring(i + f.Length, expression.Length - (i + f.Length)))
         End If
     End Sub
 

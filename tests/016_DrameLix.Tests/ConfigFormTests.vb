@@ -133,4 +133,12 @@ Public Class ConfigFormTests
         Assert.Equal("Plant", pushed.Tables("Servers").Rows(0)("Name"))
         Assert.Equal("Acme", pushed.Tables("MailSettings").Rows(0)("Company"))
     End Sub
+
+    <Fact>
+    Public Sub RuleRow_LoadsAConditionThatEndsWithItsOperator()
+        Using row As New SimpleRuleMorePanel
+            row.LoadConditionalParts("AND", "Temp >")
+            Assert.Equal(Tuple.Create("AND", "Temp > "), row.GetConditional())
+        End Using
+    End Sub
 End Class
