@@ -25,8 +25,9 @@ Public Class SpecificTagSelector
             Else
                 Dim tmprExpr = New RegularExpression()
                 Dim val As Object = tmprExpr.Parse(QualifiedTextBox.Text, Nothing)
-                If val = "[NULL]" OrElse val = "[DBNULL]" Then
+                If IsNothing(val) OrElse IsDBNull(val) OrElse val.ToString() = "[NULL]" OrElse val.ToString() = "[DBNULL]" Then
                     MsgBox("Fully Qualified Tag: " & QualifiedTextBox.Text & " is not a valid tag.")
+                    Me.DialogResult = Windows.Forms.DialogResult.None
                 Else
                     SelectedTag = QualifiedTextBox.Text
                 End If
