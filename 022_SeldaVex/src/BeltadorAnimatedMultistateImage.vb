@@ -75,7 +75,8 @@ Partial Public Class BeltadorAnimatedMultistateImage
                             bResult = Functions.DeserializeFromBase64(sSourceText)
                         Case ImageSourceTypes.FilePath
                             Console.WriteLine(RegularExpression.ParseInserts(sSourceText))
-                            bResult = Image.FromFile(RegularExpression.ParseInserts(sSourceText))
+                            ' Read through a memory copy: the file is not locked, and a GIF keeps its frames.
+                            bResult = Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(RegularExpression.ParseInserts(sSourceText))))
                         Case ImageSourceTypes.Http
                             Try
                                 bResult = GetBitmapFromUrl(sSourceText)
@@ -85,7 +86,12 @@ Partial Public Class BeltadorAnimatedMultistateImage
                             End Try
 
                     End Select
+                    Dim oldImage As Image = CType(DisplayPanel.Controls.Item("Picture"), TargetedPictureBox).Image
                     CType(DisplayPanel.Controls.Item("Picture"), TargetedPictureBox).Image = bResult
+                    ' Off the UI thread the old image is released on it, so no paint still draws it.
+                    If oldImage IsNot Nothing AndAlso oldImage IsNot bResult Then
+                        If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
+                    End If
                 Catch ex As Exception
                     Console.WriteLine(ex.Message + ex.StackTrace)
                     'Show placeholder image if there was a problem loading the one specified
@@ -93,6 +99,7 @@ Partial Public Class BeltadorAnimatedMultistateImage
                     Dim g As Graphics = Graphics.FromImage(bmp)
                     g.Clear(Color.White)
                     g.DrawString("Error Loading Image", Me.Font, Brushes.Black, New Point(1, 1))
+                    g.Dispose()
                     CType(DisplayPanel.Controls.Item("Picture"), TargetedPictureBox).Image = bmp
                 End Try
             End If
@@ -317,7 +324,10 @@ Partial Public Class BeltadorAnimatedMultistateImage
         If result.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
         If SourceType = ImageSourceTypes.Encapsulated Then
-            Dim ResultText As String = Functions.SerializeToBase64(Image.FromFile(result.FileName))
+            Dim ResultText As String
+            Using loadedImage As Image = Image.FromFile(result.FileName)
+                ResultText = Functions.SerializeToBase64(loadedImage)
+            End Using
             Me.SourceText = ResultText
         ElseIf SourceType = ImageSourceTypes.FilePath Then
             Me.SourceText = result.FileName
@@ -346,6 +356,8 @@ Partial Public Class BeltadorAnimatedMultistateImage
                 Exit For
             End If
         Next
+
+        mnuContext.Items("mnuSetup").Enabled = SourceType = ImageSourceTypes.Encapsulated OrElse SourceType = ImageSourceTypes.FilePath
 
     End Sub
 
