@@ -792,6 +792,7 @@ Public Class BeltadorButton
                         Me.OffForeGroundColor = CType(dlgColor.Color, Color)
                     End If
             End Select
+            If dlgColor IsNot Nothing Then dlgColor.Dispose()
         End If
     End Sub
 
