@@ -527,6 +527,7 @@ Partial Public Class BeltadorGauge
                     If Not bFirstPass Then
                         Exit Sub
                     End If
+                    bFirstPass = False
                 End If
             End If
         Catch ex As Exception
@@ -808,16 +809,16 @@ Partial Public Class BeltadorGauge
                             Else
                                 rImage.Size = New Size(rImage.Width * 2 - 4 * iDrawWidth + 1, rImage.Width * 2 - 4 * iDrawWidth + 1)
                             End If
-                            rImage.Location = New Point(ClientRectangle.X + ClientRectangle.Width / 2 - rImage.Width / 2, _
-                                                        0 - rImage.Height / 2 + (2 * iDrawWidth - 1))
+                            rImage.Location = New Point(0 - rImage.Width / 2 + (2 * iDrawWidth - 1), _
+                                                        ClientRectangle.Y + ClientRectangle.Height / 2 - rImage.Height / 2)
                         Case GaugeStyle.Eastern
                             If ((rImage.Width * 2) - 4 * iDrawWidth + 1) > rImage.Height Then
                                 rImage.Size = New Size(rImage.Height, rImage.Height)
                             Else
                                 rImage.Size = New Size(rImage.Width * 2 - 4 * iDrawWidth + 1, rImage.Width * 2 - 4 * iDrawWidth + 1)
                             End If
-                            rImage.Location = New Point(ClientRectangle.X + ClientRectangle.Width / 2 - rImage.Width / 2, _
-                                                        0 - rImage.Height / 2 + (2 * iDrawWidth - 1))
+                            rImage.Location = New Point(ClientRectangle.Width - rImage.Width / 2 - (2 * iDrawWidth - 1), _
+                                                        ClientRectangle.Y + ClientRectangle.Height / 2 - rImage.Height / 2)
                     End Select
                     ' realRect keeps the outer outline before it is shrunk. The Full style's clip
                     ' path is built from it.
@@ -1006,9 +1007,18 @@ Partial Public Class BeltadorGauge
                             Region = New Region(ClientRectangle)
                         End If
                     End If
+                    g.Dispose()
+                    scalePen.Dispose()
+                    currentValueVector.Dispose()
+                    framePath.Dispose()
                     ' The panel gets a clone because bmpBackgroundPassing is disposed at the start
                     ' of the next draw.
+                    Dim oldImage As Image = DisplayPanel.BackgroundImage
                     DisplayPanel.BackgroundImage = bmpBackgroundPassing.Clone()
+                    ' Off the UI thread the old image is released on it, so no paint still draws it.
+                    If oldImage IsNot Nothing Then
+                        If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
+                    End If
                     ' This line is reached only when no exception was thrown, so a failed draw
                     ' does not start the 16 ms window.
                     LastDrawTime = Now
