@@ -153,10 +153,12 @@ Partial Public Class BeltadorGraphControl
                                       slope = 1
                                   End If
 
-                                  Series(0).graphseries.Add(x1, z)
-                                  For i = 1 To Series.Count - 1
-                                      Series(i).graphseries.Add(x1, 50 * Math.Sin(slope) + i)
-                                  Next
+                                  SyncLock graphUpdateLock
+                                      Series(0).graphseries.Add(x1, z)
+                                      For i = 1 To Series.Count - 1
+                                          Series(i).graphseries.Add(x1, 50 * Math.Sin(slope) + i)
+                                      Next
+                                  End SyncLock
                                   x = x1
                               End While
                           End Sub)
@@ -206,10 +208,12 @@ Partial Public Class BeltadorGraphControl
         AddTag(ytag)
 
         'add to collection
-        cSeriesCollection.Add(cgs)
+        SyncLock graphUpdateLock
+            cSeriesCollection.Add(cgs)
 
-        'add to core graphseries
-        Graph.AddSeries(series)
+            'add to core graphseries
+            Graph.AddSeries(series)
+        End SyncLock
 
     End Sub
     Public Sub AddSeries(ByVal series As ControlGraphSeries)
@@ -222,10 +226,12 @@ Partial Public Class BeltadorGraphControl
         AddTag(series.ytag)
 
         'add to collection
-        cSeriesCollection.Add(series)
+        SyncLock graphUpdateLock
+            cSeriesCollection.Add(series)
 
-        'add to core graphseries
-        Graph.AddSeries(series.graphseries)
+            'add to core graphseries
+            Graph.AddSeries(series.graphseries)
+        End SyncLock
 
     End Sub
 
@@ -245,18 +251,22 @@ Partial Public Class BeltadorGraphControl
         End If
 
         ' List.Remove compares the structures field by field and removes the first equal entry.
-        cSeriesCollection.Remove(series)
-        Graph.RemoveSeries(series.graphseries)
+        SyncLock graphUpdateLock
+            cSeriesCollection.Remove(series)
+            Graph.RemoveSeries(series.graphseries)
+        End SyncLock
     End Sub
     Public Function GetSeries(ByVal name As String) As ControlGraphSeries
         Dim series As ControlGraphSeries = nothingcgs
 
-        For Each cgs In cSeriesCollection
-            If cgs.name = name Then
-                series = cgs
-                Exit For
-            End If
-        Next
+        SyncLock graphUpdateLock
+            For Each cgs In cSeriesCollection
+                If cgs.name = name Then
+                    series = cgs
+                    Exit For
+                End If
+            Next
+        End SyncLock
 
         Return series
     End Function
@@ -354,7 +364,12 @@ Partial Public Class BeltadorGraphControl
                                                              ' reports a change. A copy is made so the panel does
                                                              ' not hold the graph's own bitmap.
                                                              If ggraph.HasChanged Then
-                                                                 DisplayPanel.BackgroundImage = New Bitmap(graphimage)
+                                                                 Dim newimage As New Bitmap(graphimage)
+                                                                 DisplayPanel.BeginInvoke(New MethodInvoker(Sub()
+                                                                                                                Dim oldimage As Image = DisplayPanel.BackgroundImage
+                                                                                                                DisplayPanel.BackgroundImage = newimage
+                                                                                                                If oldimage IsNot Nothing Then oldimage.Dispose()
+                                                                                                            End Sub))
                                                              End If
 
                                                          End If
@@ -457,7 +472,7 @@ Partial Public Class BeltadorGraphControl
                             returnObject.Graph.ScaleFont = New Font(values.Rows(0).Item("ScaleFont_family").ToString, CSng(values.Rows(0).Item("ScaleFont_size")), CType(values.Rows(0).Item("ScaleFont_style"), FontStyle))
                         Catch ex As Exception
                             'Revert to default in case of failure
-                            returnObject.Graph.GraphFont = New Font("Arial", 12)
+                            returnObject.Graph.ScaleFont = New Font("Arial", 12)
                         End Try
                     Case "GraphLabelColor"
                         returnObject.Graph.GraphLabelColor = Color.FromArgb(values.Rows(0).Item(column.ColumnName))
