@@ -101,7 +101,7 @@ Public Class BeltadorGraphControlDesigner
             ' Only the graph changes inside the loop, so SelectedItems stays fixed while it is
             ' walked. LoadSeries rebuilds the list afterwards.
             For Each lvi As ListViewItem In SeriesLV.SelectedItems
-                workinggraph.RemoveSeries(CType(lvi.Tag, BeltadorGraphControl.ControlGraphSeries).name)
+                workinggraph.RemoveSeries(CType(lvi.Tag, BeltadorGraphControl.ControlGraphSeries))
             Next
             LoadSeries()
         End If
