@@ -37,6 +37,7 @@ Public Class BeltadorImage
         End Get
         Set(ByVal value As String)
             sSourceText = value
+            bInitialized = False
             UpdateDisplay()
         End Set
     End Property
@@ -69,7 +70,7 @@ Public Class BeltadorImage
     Protected Overrides Sub UpdateDisplay()
         Dim bUpd As Boolean = False
         ' VB keeps a Static local per instance, so each image remembers the last file path it
-        ' loaded, and the same path is not read from disk twice.
+        ' loaded, and the same path is not read from disk twice while the source stays a file path.
         Static sLastPath As String = ""
 
         'Initialize PictureBox if not present
@@ -86,10 +87,11 @@ Public Class BeltadorImage
             DirectCast(DisplayPanel.Controls("Picture"), PictureBox).SizeMode = lsLayoutStyle
 
             Try
+                If stSourceType <> GraphicsGlobal.ImageSourceTypes.FilePath Then sLastPath = ""
                 Select Case stSourceType
                     'Encapsulated instance of image
                     Case GraphicsGlobal.ImageSourceTypes.Encapsulated
-                        ' Embedded text is decoded only on the first pass that has text. Later
+                        ' Embedded text is decoded on the first pass after the text is set. Later
                         ' updates in this mode leave the shown image as it is.
                         If bInitialized = False Then
                             i = AlveZa.Global.Functions.DeserializeFromBase64(Me.sSourceText)
@@ -113,7 +115,7 @@ Public Class BeltadorImage
                         Try
                             i = GraphicsGlobal.GetBitmapFromURL(sSourceText)
                         Catch ex As Exception
-                            i = GraphicsGlobal.GetPlaceholder(GetDisplayPanel.Width, GetDisplayPanel.Width)
+                            i = GraphicsGlobal.GetPlaceholder(GetDisplayPanel.Width, GetDisplayPanel.Height)
                         End Try
                         bUpd = True
                 End Select
@@ -137,7 +139,14 @@ Public Class BeltadorImage
                 Dim g As Graphics = Graphics.FromImage(b)
                 g.Clear(Color.White)
                 g.DrawString("Error Loading Image", Font, Brushes.Black, New Point(1, 1))
-                DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = b
+                g.Dispose()
+                If DisplayPanel.InvokeRequired = True Then
+                    DisplayPanel.BeginInvoke(Sub()
+                                                 DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = b
+                                             End Sub)
+                Else
+                    DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = b
+                End If
             End Try
         End If
     End Sub
@@ -345,7 +354,9 @@ Public Class BeltadorImage
             If SourceType = GraphicsGlobal.ImageSourceTypes.Encapsulated Then
                 ' Embedded mode stores the whole image as Base64 text in SourceText, so it is
                 ' saved with the settings.
-                sSource = AlveZa.Global.Functions.SerializeToBase64(Image.FromFile(dOpenFileDialog.FileName))
+                Using img As Image = Image.FromFile(dOpenFileDialog.FileName)
+                    sSource = AlveZa.Global.Functions.SerializeToBase64(img)
+                End Using
                 SourceText = sSource
             ElseIf SourceType = GraphicsGlobal.ImageSourceTypes.FilePath Then
                 SourceText = dOpenFileDialog.FileName
