@@ -146,7 +146,7 @@ Partial Public Class BeltadorManualOperation
 
     ''' <summary>
     ''' Only a text box confirmed with Enter raises this event. TAB moves focus on. For
-    ''' PLC-triggered operations, SubmitButton_Clicked is then called once for each panel that is
+    ''' PLC-triggered operations, SubmitButton_Clicked is then called once if any panel is
     ''' filled in and valid while Submit is enabled and visible. Validate repaints every label it
     ''' checks.
     ''' </summary>
@@ -159,6 +159,7 @@ Partial Public Class BeltadorManualOperation
             For Each op As OperationFieldPanel In OpFiPanels
                 If op.FilledIn AndAlso op.Validate AndAlso Operation.TriggerType = Operation.TriggerTypes.PLCValue AndAlso SubmitButton.Enabled AndAlso SubmitButton.Visible Then
                     SubmitButton_Clicked()
+                    Exit For
                 End If
             Next
         End If
@@ -258,6 +259,7 @@ Partial Public Class BeltadorManualOperation
         End If
 
 
+        Me.DisplayPanel.Controls.Add(Me.InputPanel)
         For Each ofp As OperationFieldPanel In OpFiPanels
 
             Me.InputPanel.Controls.Add(ofp)
@@ -270,7 +272,6 @@ Partial Public Class BeltadorManualOperation
         Me.ResultLabel.Visible = True
         Me.NameLabel.Visible = True
         Me.ClearButton.Visible = False
-        Me.DisplayPanel.Controls.Add(Me.InputPanel)
         Me.DisplayPanel.Controls.Add(Me.SubmitButton)
         Me.DisplayPanel.Controls.Add(Me.ResultLabel)
         Me.DisplayPanel.Controls.Add(Me.ClearButton)
@@ -820,10 +821,10 @@ Partial Public Class BeltadorManualOperation
                     Me.InputPanel.Size = New Size(Me.InputPanel.Size.Width, (frmMainScreen.getInstance.Height * 0.9) - (resultlabel_height * 2) - name_height)
 
                 End If
-                ' Rows are Max(1, Floor(n / 2)), and fields alternate left and right by the low
+                ' Rows are Max(1, Ceiling(n / 2)), and fields alternate left and right by the low
                 ' bit of the index. Four fields in 704 px get 352 px rows. With five fields, the
-                ' fifth is placed on a third row below that height.
-                Dim Item_height As Integer = CInt(Me.InputPanel.Height / Math.Max(1, Math.Floor(Me.OpFiPanels.Count / 2))) 'HOPEFULLY setting this to "as big as possible"
+                ' fifth is placed on a third row within that height.
+                Dim Item_height As Integer = CInt(Me.InputPanel.Height / Math.Max(1, Math.Ceiling(Me.OpFiPanels.Count / 2))) 'HOPEFULLY setting this to "as big as possible"
                 Dim Item_width As Integer = CInt(Me.InputPanel.Width / 2)
                 For i = 0 To Me.OpFiPanels.Count - 1
                     OpFiPanels.Item(i).Size = New Drawing.Size(Item_width, Item_height)
@@ -1027,6 +1028,9 @@ Partial Public Class BeltadorManualOperation
                     Case InputTypes.CheckBox
                         Return CType(InputControl, CheckBox).Checked
                     Case InputTypes.ComboBox
+                        If CType(InputControl, ComboBox).SelectedItem Is Nothing Then
+                            Return ""
+                        End If
                         Return CType(CType(InputControl, ComboBox).SelectedItem, ManualOperationHandler.LookupItem).Value
                     Case InputTypes.TextBox
                         Return CType(InputControl, TextBox).Text
@@ -1079,10 +1083,12 @@ Partial Public Class BeltadorManualOperation
 
                 Select Case True
                     Case OperField.Source.ToUpper.StartsWith("DISPLAYTEXTTAG::")
-                        Me.DisplayTag = OperField.Source.Replace("DISPLAYTEXTTAG::", "")
+                        Me.DisplayTag = OperField.Source.Substring("DISPLAYTEXTTAG::".Length)
+                        Me._DisplayType = DisplayTypes.Text
                     Case OperField.Source.ToUpper.StartsWith("DISPLAYIMAGETAG::")
                         'necessary? I could imagine some poor sap putting the value back to the tag name in display. 
-                        Me.DisplayTag = OperField.Source.Replace("DISPLAYIMAGETAG::", "")
+                        Me.DisplayTag = OperField.Source.Substring("DISPLAYIMAGETAG::".Length)
+                        Me._DisplayType = DisplayTypes.Image
                     Case OperField.Source.ToUpper.StartsWith("IMAGEPATH::")
                         Dim img As New BeltadorImage
                         img.LayoutStyle = PictureBoxSizeMode.Zoom 'static...
@@ -1264,7 +1270,7 @@ Partial Public Class BeltadorManualOperation
                 Case InputTypes.CheckBox
                     ret.Append(CType(InputControl, CheckBox).Checked)
                 Case InputTypes.ComboBox
-                    ret.Append(CType(CType(InputControl, ComboBox).SelectedItem, ManualOperationHandler.LookupItem).Value)
+                    ret.Append(Me.Value)
                 Case InputTypes.TextBox
                     ret.Append(CType(InputControl, TextBox).Text)
             End Select
@@ -1332,7 +1338,11 @@ Partial Public Class BeltadorManualOperation
         Public Sub RegisterTag()
 
             If Not Me.DisplayTag Is Nothing AndAlso Me.DisplayTag <> "" Then
-                Me.ParentBeltadorManOp = CType(Me.Parent.Parent, BeltadorManualOperation)
+                Dim p As Control = Me.Parent
+                Do While p IsNot Nothing AndAlso Not TypeOf p Is BeltadorManualOperation
+                    p = p.Parent
+                Loop
+                Me.ParentBeltadorManOp = CType(p, BeltadorManualOperation)
                 Me.ParentBeltadorManOp.AddTag(Me.DisplayTag)
             End If
 
