@@ -124,7 +124,7 @@ Public Class BeltadorMultiStatePanel
                 SetVisible(Not dStateFromTag.HidesElement)
 
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError("BeltadorMultiStatePanel '" & Name & "' display update failed: " & ex.ToString())
             Finally
                 ' Pulse must be called while the lock is still held, so it has to come before
                 ' Exit.
@@ -295,7 +295,7 @@ Public Class BeltadorMultiStatePanel
         retTable.Columns.Add("Alignment")
         retTable.Columns.Add("StyleName")
 
-        retTable.Rows.Add(New Object() {"BeltadorMultiStatePanel", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, CInt(BorderStyle.Fixed3D), "", "", "[STATENAME=Default,WATCHTAG=,WATCHVALUE=,DISPLAYTEXT=,WRITETAG=,WRITEVALUE=,BACKGROUNDTAG=" & Color.Black.ToArgb & ",FOREGROUNDTAG=" & Control.DefaultForeColor.ToArgb & "]", "BeltadorMultiStatePanel"})
+        retTable.Rows.Add(New Object() {"BeltadorMultiStatePanel", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, CInt(BorderStyle.Fixed3D), "", "", "[STATENAME=Default,WATCHTAG=,WATCHVALUE=,DISPLAYTEXT=,WRITETAG=,WRITEVALUE=,BACKGROUNDTAG=" & Color.Black.ToArgb & ",FOREGROUNDTAG=" & Control.DefaultForeColor.ToArgb & "]", DBNull.Value, DBNull.Value, DBNull.Value, DBNull.Value, "BeltadorMultiStatePanel"})
 
         Return retTable
     End Function
