@@ -2,7 +2,7 @@
 Partial Class BeltadorOperatorBox
     Inherits DisplayObject
 
-    Public Overloads Sub Dispose(disposing As Boolean)
+    Protected Overrides Sub Dispose(disposing As Boolean)
         Try
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
