@@ -213,6 +213,7 @@ Public Class BeltadorOperatorBox
     ''' hands focus to the scanner box, which fires Leave and so validates the ID.
     ''' </summary>
     Public Sub tbOP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tbOP.KeyDown
+        If e.Shift AndAlso e.KeyCode <> Keys.Enter Then Return
         Select Case e.KeyCode
             Case Keys.Up
                 If tbOP.SelectionStart - 1 >= 0 Then tbOP.SelectionStart = tbOP.SelectionStart - 1
@@ -224,9 +225,11 @@ Public Class BeltadorOperatorBox
                 If tbOP.SelectionStart + 1 <= tbOP.Text.Length Then tbOP.SelectionStart = tbOP.SelectionStart + 1
             Case Keys.Enter
                 ControlHandler.GetInstance.ScannerBox.Focus()
+            Case Else
+                Return
         End Select
-        ' Every key is marked handled, but KeyPress still runs, so typed characters still reach
-        ' the box.
+        ' Only the keys above are marked handled, and KeyPress still runs, so typed characters
+        ' still reach the box.
         e.Handled = True
     End Sub
 
@@ -287,6 +290,7 @@ Public Class BeltadorOperatorBox
                 Dim promptResult = p.ShowPrompt("'" & ScannedOPID & "' Operator Login Has Timed Out, Please Resubmit Login.", "Operator Timeout", PromptForm.PromptType.OK, PromptForm.PromptThemes.Warning).Result
             End If
 
+            ResultOPID = ""
             changeText(DEFAULT_TEXT)
             Return False
         End If
