@@ -8,7 +8,7 @@ Public Class BeltadorPanel
     ''' <summary>
     ''' Lets callers pass a message to the base default window procedure.
     ''' </summary>
-    Public Sub ProcessDefWndProc(msg As Message)
+    Public Sub ProcessDefWndProc(ByRef msg As Message)
         DefWndProc(msg)
     End Sub
 
