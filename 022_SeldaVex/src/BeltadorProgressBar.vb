@@ -230,6 +230,7 @@ Partial Public Class BeltadorProgressBar
         If csMain.ShowDialog = Windows.Forms.DialogResult.OK Then
             Me.VacuumColor = csMain.Color
         End If
+        csMain.Dispose()
     End Sub
     Protected Sub PullStreamsMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PullStreamsMenuItem.Click
         Dim ctrlList As New List(Of DisplayObject)(ControlHandler.GetInstance().GetCaptureControlList().ToArray)
@@ -532,17 +533,18 @@ Partial Public Class BeltadorProgressBar
                                            Catch ex As Exception
                                                graph.Clear(Color.FromName("Control"))
                                            End Try
-                                           graph.FillRectangle(New SolidBrush(BackgroundColor), 0, 0, tempWidth, tempHeight)
+                                           FillWithBrush(graph, BackgroundColor, 0, 0, tempWidth, tempHeight)
                                            If DisplayMode = ProgressBarDisplayMode.Vacuum Then
                                                Dim LogCurrent As Single = ConvertLog(dCurrentValue)
                                                Dim LogMax As Single = ConvertLog(dMaxValue)
                                                Dim LogMin As Single = ConvertLog(dMinValue)
-                                               ' The scale is log10 of the value divided by (6 -
-                                               ' log10 of the minimum), with 1,000,000 as a fixed
+                                               ' The scale is log10 of the value minus log10 of the
+                                               ' minimum, divided by (6 - log10 of the minimum),
+                                               ' with 1,000,000 as a fixed
                                                ' top. With min 0 (ConvertLog gives 0) and current
                                                ' 1000, this is 3 / 6 = 0.5. dMaxValue does not set
                                                ' the top; it only sizes the vacuum-colour strip.
-                                               Dim LogPercentage As Single = LogCurrent / (ConvertLog(1000 * 1000) - LogMin)
+                                               Dim LogPercentage As Single = (LogCurrent - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
                                                ' A minimum of 1,000,000 makes the span zero. Single
                                                ' division then gives Infinity or NaN without
                                                ' throwing, and this check replaces the result with
@@ -550,7 +552,7 @@ Partial Public Class BeltadorProgressBar
                                                If ConvertLog(1000 * 1000) - LogMin = 0 Then
                                                    LogPercentage = 0
                                                End If
-                                               Dim maxLogPercentage As Single = LogMax / (ConvertLog(1000 * 1000) - LogMin)
+                                               Dim maxLogPercentage As Single = (LogMax - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
                                                If ConvertLog(1000 * 1000) - LogMin = 0 Then
                                                    maxLogPercentage = 0
                                                End If
@@ -560,21 +562,21 @@ Partial Public Class BeltadorProgressBar
                                                    ' takes the other two thirds. Both grow from the
                                                    ' bottom. For a panel 30 wide, the strip covers 0-10
                                                    ' and the bar 10-30.
-                                                   graph.FillRectangle(New SolidBrush(VacuumColor), 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
-                                                   graph.FillRectangle(New SolidBrush(ForegroundColor), CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
+                                                   FillWithBrush(graph, VacuumColor, 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
+                                                   FillWithBrush(graph, ForegroundColor, CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
                                                ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
                                                    ' In the horizontal layout the strip takes the top
                                                    ' third of the height and the bar the lower two
                                                    ' thirds, both growing from the left. A height of 30
                                                    ' gives 10 and 20 pixels.
-                                                   graph.FillRectangle(New SolidBrush(VacuumColor), 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
-                                                   graph.FillRectangle(New SolidBrush(ForegroundColor), 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
+                                                   FillWithBrush(graph, VacuumColor, 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
+                                                   FillWithBrush(graph, ForegroundColor, 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
                                                End If
                                            ElseIf DisplayMode = ProgressBarDisplayMode.Progress Then
-                                               ' The ratio is the current value over the span, and
-                                               ' the minimum is not subtracted from the current
-                                               ' value. Max 100, min 0 and current 75 give 0.75.
-                                               Dim percentage As Single = dCurrentValue / (dMaxValue - dMinValue)
+                                               ' The ratio is the current value above the minimum
+                                               ' over the span. Max 100, min 0 and current 75 give
+                                               ' 0.75.
+                                               Dim percentage As Single = (dCurrentValue - dMinValue) / (dMaxValue - dMinValue)
                                                ' Only ratios above 1.5 are clamped, to 1. A value
                                                ' of 120 against 100 gives 1.2 and is drawn as is.
                                                If percentage > 1.5 Then
@@ -591,12 +593,15 @@ Partial Public Class BeltadorProgressBar
                                                If Me.Orientation = ProgressBarOrientation.Vertical Then
                                                    ' Vertical bars grow upward, with the top edge at
                                                    ' height times (1 - ratio).
-                                                   graph.FillRectangle(New SolidBrush(ForegroundColor), 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
+                                                   FillWithBrush(graph, ForegroundColor, 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
                                                ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                                   graph.FillRectangle(New SolidBrush(ForegroundColor), 0, 0, tempWidth * percentage, tempHeight)
+                                                   FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
                                                End If
                                            End If
+                                           graph.Dispose()
+                                           Dim oldImage As Image = DisplayPanel.BackgroundImage
                                            DisplayPanel.BackgroundImage = bmp
+                                           If oldImage IsNot Nothing Then oldImage.Dispose()
                                            PreviousCurrentValue = dCurrentValue
                                            PreviousMaxValue = dMaxValue
                                            PreviousMinValue = dMinValue
@@ -613,28 +618,28 @@ Partial Public Class BeltadorProgressBar
                             graph.Clear(Color.FromName("Control"))
                         End Try
                         Try
-                            graph.FillRectangle(New SolidBrush(BackgroundColor), 0, 0, tempWidth, tempHeight)
+                            FillWithBrush(graph, BackgroundColor, 0, 0, tempWidth, tempHeight)
                             If DisplayMode = ProgressBarDisplayMode.Vacuum Then
                                 Dim LogCurrent As Single = ConvertLog(dCurrentValue)
                                 Dim LogMax As Single = ConvertLog(dMaxValue)
                                 Dim LogMin As Single = ConvertLog(dMinValue)
-                                Dim LogPercentage As Single = LogCurrent / (ConvertLog(1000 * 1000) - LogMin)
+                                Dim LogPercentage As Single = (LogCurrent - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
                                 If ConvertLog(1000 * 1000) - LogMin = 0 Then
                                     LogPercentage = 0
                                 End If
-                                Dim maxLogPercentage As Single = LogMax / (ConvertLog(1000 * 1000) - LogMin)
+                                Dim maxLogPercentage As Single = (LogMax - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
                                 If ConvertLog(1000 * 1000) - LogMin = 0 Then
                                     maxLogPercentage = 0
                                 End If
                                 If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                    graph.FillRectangle(New SolidBrush(VacuumColor), 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
-                                    graph.FillRectangle(New SolidBrush(ForegroundColor), CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
+                                    FillWithBrush(graph, VacuumColor, 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
+                                    FillWithBrush(graph, ForegroundColor, CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
                                 ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                    graph.FillRectangle(New SolidBrush(VacuumColor), 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
-                                    graph.FillRectangle(New SolidBrush(ForegroundColor), 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
+                                    FillWithBrush(graph, VacuumColor, 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
+                                    FillWithBrush(graph, ForegroundColor, 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
                                 End If
                             ElseIf DisplayMode = ProgressBarDisplayMode.Progress Then
-                                Dim percentage As Single = dCurrentValue / (dMaxValue - dMinValue)
+                                Dim percentage As Single = (dCurrentValue - dMinValue) / (dMaxValue - dMinValue)
                                 If percentage > 1.5 Then
                                     percentage = 1
                                 End If
@@ -643,12 +648,14 @@ Partial Public Class BeltadorProgressBar
                                     percentage = 0
                                 End If
                                 If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                    graph.FillRectangle(New SolidBrush(ForegroundColor), 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
+                                    FillWithBrush(graph, ForegroundColor, 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
                                 ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                    graph.FillRectangle(New SolidBrush(ForegroundColor), 0, 0, tempWidth * percentage, tempHeight)
+                                    FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
                                 End If
                             End If
+                            Dim oldImage As Image = DisplayPanel.BackgroundImage
                             DisplayPanel.BackgroundImage = bmp
+                            If oldImage IsNot Nothing Then oldImage.Dispose()
                             PreviousCurrentValue = dCurrentValue
                             PreviousMaxValue = dMaxValue
                             PreviousMinValue = dMinValue
@@ -656,6 +663,8 @@ Partial Public Class BeltadorProgressBar
                             LastDrawWidth = tempWidth
                             LastDrawHeight = tempHeight
                         Catch ex As OverflowException
+                        Finally
+                            graph.Dispose()
                         End Try
                     End If
                 Catch ex As Exception
@@ -704,6 +713,11 @@ Partial Public Class BeltadorProgressBar
             End Try
         End If
     End Function
+    Private Sub FillWithBrush(ByVal graph As Graphics, ByVal c As Color, ByVal x As Single, ByVal y As Single, ByVal w As Single, ByVal h As Single)
+        Using brush As New SolidBrush(c)
+            graph.FillRectangle(brush, x, y, w, h)
+        End Using
+    End Sub
 #End Region
     Public Sub New()
         ' This call is required by the Windows Form Designer.
