@@ -155,19 +155,29 @@ Public Class BeltadorProgressCircle
                 ' CInt rounds to the nearest integer, with halves going to the even number. If val
                 ' or max cannot convert, the exception is swallowed below and the previous image
                 ' stays on the panel.
-                b = MeldeNor.HMI.ProgressCircle.GetRender(r,
-                                                                    New SolidBrush(InColor),
-                                                                    New SolidBrush(TextColor),
+                Using inBrush As New SolidBrush(InColor), textBrush As New SolidBrush(TextColor)
+                    b = MeldeNor.HMI.ProgressCircle.GetRender(r,
+                                                                    inBrush,
+                                                                    textBrush,
                                                                     TextValue,
                                                                     CInt(val),
                                                                     CInt(max),
                                                                     DisplayMode,
                                                                     ArcColor,
                                                                     panel2Bg)
+                End Using
 
                 ' The image and timestamp are only replaced when GetRender returns a bitmap.
                 If b IsNot Nothing Then
+                    Dim oldImage As Image = DisplayPanel.BackgroundImage
                     DisplayPanel.BackgroundImage = b
+                    ' Tag updates render on a pool thread, while the UI thread may still be painting
+                    ' the old image, so there it is disposed on the UI thread.
+                    If oldImage IsNot Nothing AndAlso DisplayPanel.InvokeRequired Then
+                        DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
+                    ElseIf oldImage IsNot Nothing Then
+                        oldImage.Dispose()
+                    End If
                     LastDrawTime = DateAndTime.Now
                 End If
 
@@ -307,6 +317,8 @@ Public Class BeltadorProgressCircle
                         StyleGauge.BackgroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
                     Case ForegroundColorStr
                         StyleGauge.ForegroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                    Case "TakeParentColors"
+                        StyleGauge.TakeParentColors = CBool(values.Rows(0).Item(dc.ColumnName))
 
                     Case TextValueStr
                         StyleGauge.TextValue = values.Rows(0).Item(dc.ColumnName)
@@ -437,7 +449,7 @@ Public Class BeltadorProgressCircle
     End Sub
     Private Sub ChangeText()
         Dim nt As String = InputBox("Enter new text")
-        If nt IsNot Nothing Then
+        If Not String.IsNullOrEmpty(nt) Then
             TextValue = nt
         End If
 
