@@ -28,7 +28,7 @@ Partial Class BeltadorShapedStateDisplay
                 End If
 
                 If Not Me.mnuDisplayShapeToolStripMenuItem Is Nothing Then
-                    For i As Integer = 0 To Me.mnuDisplayShapeToolStripMenuItem.DropDownItems.Count - 1
+                    For i As Integer = Me.mnuDisplayShapeToolStripMenuItem.DropDownItems.Count - 1 To 0 Step -1
                         If TypeOf Me.mnuDisplayShapeToolStripMenuItem.DropDownItems(i) Is ToolStripMenuItem Then
                             With CType(mnuDisplayShapeToolStripMenuItem.DropDownItems(i), System.Windows.Forms.ToolStripMenuItem)
                                 RemoveHandler .Click, ShapeClickHandler
