@@ -122,7 +122,9 @@ Partial Public Class BeltadorShapedStateDisplay
             ' Widening turns the path into the outline of its stroke. An unwidened line encloses
             ' no area, which is why lines keep a minimum width. A circle with width 0 stays a
             ' filled disc.
-            path.Widen(New Pen(Brushes.Black, drawWidth))
+            Using widenPen As New Pen(Brushes.Black, drawWidth)
+                path.Widen(widenPen)
+            End Using
         End If
 
         drawRegion = New Region(path)
