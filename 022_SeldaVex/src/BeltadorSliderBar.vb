@@ -668,7 +668,7 @@ Public Class BeltadorSliderBar
         dt.Rows.Add("BeltadorSliderBar",
                     "shouldhavethis",
                     "needthistoo",
-                    1, 1, 0, 100, 100, True, 0, DefaultBackColor.ToArgb, DefaultForeColor, False,
+                    1, 1, 0, 100, 100, True, 0, DefaultBackColor.ToArgb, DefaultForeColor.ToArgb, False,
                     "= gx - gn + gx", "= gn - gx + gn", "", "", "",
                     Color.Yellow.ToArgb, Color.Red.ToArgb, Color.Green.ToArgb,
                     "Arial", 1, 12,
@@ -774,6 +774,7 @@ Public Class BeltadorSliderBar
 
                         'fill the box and draw in lines
                         gBackgroundPassing.FillRectangle(lgbGoodSection, rectGoodSection)
+                        lgbGoodSection.Dispose()
                         If Math.Abs(dMaxGood - dMinGood) = 0 Then
                             Console.WriteLine(String.Format("min good: {0}, max good: {1}", dMinGood, dMaxGood))
                         End If
@@ -835,13 +836,17 @@ Public Class BeltadorSliderBar
                                 drawColorpass = Color.Black
                                 drawColorNoPass = Color.Red
                             End Try
-                            gBackgroundPassing.DrawString(labelText, sFont, New SolidBrush(drawColorpass), New Point(
-                                iLabelWidth - sTextSize.Width, Convert.ToInt32(yOffset)))
-                            gBackgroundNotPassing.DrawString(labelText, sFont, New SolidBrush(drawColorNoPass), New Point(
-                                iLabelWidth - sTextSize.Width, Convert.ToInt32(yOffset)))
+                            Using brPass As New SolidBrush(drawColorpass), brNoPass As New SolidBrush(drawColorNoPass)
+                                gBackgroundPassing.DrawString(labelText, sFont, brPass, New Point(
+                                    iLabelWidth - sTextSize.Width, Convert.ToInt32(yOffset)))
+                                gBackgroundNotPassing.DrawString(labelText, sFont, brNoPass, New Point(
+                                    iLabelWidth - sTextSize.Width, Convert.ToInt32(yOffset)))
+                            End Using
                             gBackgroundPassing.DrawLine(Pens.Black, iLabelWidth, YTrans(ThisValue), iLabelWidth + iBarWidth, YTrans(ThisValue))
                             gBackgroundNotPassing.DrawLine(Pens.Black, iLabelWidth, YTrans(ThisValue), iLabelWidth + iBarWidth, YTrans(ThisValue))
                         Next
+                        gBackgroundNotPassing.Dispose()
+                        gBackgroundPassing.Dispose()
 
                         Dim bmpBack As Bitmap
                         Dim markerColor As Color
@@ -865,31 +870,40 @@ Public Class BeltadorSliderBar
                         ' and the center line.
                         Using bmpMarker As Bitmap = New Drawing.Bitmap(iBarWidth + 6, 20)
                             Dim markerGraphics As Graphics = Graphics.FromImage(bmpMarker)
+                            Dim markerPen As New Pen(markerColor, 5.0F)
+                            Dim markerBrush As New SolidBrush(markerColor)
+                            Dim markerLinePen As New Pen(markerColor, 1.0F)
                             markerGraphics.FillRectangle(Brushes.Magenta, New Rectangle(0, 0, iBarWidth, 20))
-                            markerGraphics.DrawPolygon(New Pen(markerColor, 5.0F),
+                            markerGraphics.DrawPolygon(markerPen,
                                                        New Point() {New Point(0, 0), New Point(bmpMarker.Width, 0),
                                                                     New Point(bmpMarker.Width, bmpMarker.Height),
                                                                     New Point(0, bmpMarker.Height)})
-                            markerGraphics.FillPolygon(New SolidBrush(markerColor),
+                            markerGraphics.FillPolygon(markerBrush,
                                                        New Point() {New Point(0, bmpMarker.Height / 4),
                                                                     New Point(bmpMarker.Width / 4, bmpMarker.Height / 2),
                                                                     New Point(0, 3 * bmpMarker.Height / 4)})
-                            markerGraphics.FillPolygon(New SolidBrush(markerColor),
+                            markerGraphics.FillPolygon(markerBrush,
                                                        New Point() {New Point(bmpMarker.Width, bmpMarker.Height / 4),
                                                                     New Point(3 * bmpMarker.Width / 4,
                                                                           bmpMarker.Height / 2),
                                                                     New Point(bmpMarker.Width,
                                                                           3 * bmpMarker.Height / 4)})
-                            markerGraphics.DrawLine(New Pen(markerColor, 1.0F),
+                            markerGraphics.DrawLine(markerLinePen,
                                                     New Point(0, bmpMarker.Height / 2),
                                                     New Point(bmpMarker.Width, bmpMarker.Height / 2))
+                            markerLinePen.Dispose()
+                            markerBrush.Dispose()
+                            markerPen.Dispose()
+                            markerGraphics.Dispose()
 
                             bmpMarker.MakeTransparent(Color.Magenta)
                             ' Subtracting half the 20 px marker height centers the marker on the
                             ' current value.
                             iMarkerGraphics.DrawImage(bmpMarker, iLabelWidth - 3, CType(YTrans(dCurrentValue) - (bmpMarker.Height / 2), Integer))
                         End Using
+                        iMarkerGraphics.Dispose()
                         If Me.IsHandleCreated Then
+                            Dim oldImage As Image = Me.DisplayPanel.BackgroundImage
                             If bEnable Then
                                 If bHorizontal Then
                                     bmpBack.RotateFlip(RotateFlipType.Rotate90FlipNone)
@@ -899,9 +913,19 @@ Public Class BeltadorSliderBar
                                 End If
 
                             ElseIf bEnable = False Then
-                                DisplayPanel.BackgroundImage = MakeGrayScale(New Bitmap(bmpBack))
+                                DisplayPanel.BackgroundImage = MakeGrayScale(bmpBack)
+                            End If
+                            ' Tag updates draw on a pool thread, while the UI thread may still be painting
+                            ' the old image, so there it is disposed on the UI thread.
+                            If oldImage IsNot Nothing AndAlso oldImage IsNot Me.DisplayPanel.BackgroundImage Then
+                                If Me.DisplayPanel.InvokeRequired Then
+                                    Me.DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
+                                Else
+                                    oldImage.Dispose()
+                                End If
                             End If
                         End If
+                        bmpBack.Dispose()
                         bFirstPass = False
                         LastDrawTime = Now
                     End If
