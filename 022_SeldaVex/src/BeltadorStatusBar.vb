@@ -225,6 +225,7 @@ Public Class BeltadorStatusBar
                 End If
             End If
         End If
+        myColorSelector.Dispose()
     End Sub
 
     Public Sub New()
