@@ -210,6 +210,7 @@ Public Class BeltadorStepPanel
         ' DisplayPanel keeping the control's size, as the designer sets it.
         Dim br As New SolidBrush(Parent.BackColor)
         g.FillRectangle(br, DisplayPanel.ClientRectangle)
+        br.Dispose()
         Dim shadowBrush As TextureBrush = New TextureBrush(shadowRight, WrapMode.Tile)
         Dim shadowBrushDown As TextureBrush = New TextureBrush(shadowDown, WrapMode.Tile)
         ' A TextureBrush tiles from the drawing origin; shifting it to the strip's edge makes each
@@ -320,8 +321,6 @@ Public Class BeltadorStepPanel
                 'Disable if value boolean and true
                 If TypeOf disabledValue Is Boolean AndAlso CBool(disabledValue) = True Then
                     disabled = True
-                ElseIf currentState = StepPanelState.Disabled Then
-                    disabled = False
                 End If
             End If
         End If
