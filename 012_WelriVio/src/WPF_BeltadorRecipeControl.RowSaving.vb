@@ -123,9 +123,9 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         Dim sURL As String = "/UPDATEMULTIPLEMODELS?" & sFieldsAndValues & "MODELLIST=" & sSelectedCSV & "&RECIPENAME=" & Uri.EscapeUriString(rcpRecipe.Name)
         If rcpRecipe.RequiresRevisionLogs Then
-            sURL &= "&RecipeRevisionUser=" & sCurrentUser
-            sURL &= "&RecipeRevisionDate=" & sNow.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz")
-            sURL &= "&RecipeRevisionRecipeName=" & rcpRecipe.Name
+            sURL &= "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
+            sURL &= "&RecipeRevisionDate=" & Uri.EscapeDataString(sNow.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
+            sURL &= "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(rcpRecipe.Name)
             sURL &= "&RecipeRevisionNumber=++"
             sURL &= "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
         End If
@@ -284,11 +284,11 @@ Partial Public Class WPF_BeltadorRecipeControl
             SetRevisionFields(drCurrent, sUpdateURL)
 
             If rcpRecipe.RequiresRevisionLogs Then
-                sUpdateURL &= "&RecipeRevisionUser=" & sCurrentUser
-                sUpdateURL &= "&RecipeRevisionDate=" & If(bNewRow, sNow, drCurrent.Item("RevDate"))
-                sUpdateURL &= "&RecipeRevisionRecipeName=" & rcpRecipe.Name
+                sUpdateURL &= "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
+                sUpdateURL &= "&RecipeRevisionDate=" & Uri.EscapeDataString(CStr(If(bNewRow, sNow, drCurrent.Item("RevDate"))))
+                sUpdateURL &= "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(rcpRecipe.Name)
                 sUpdateURL &= "&RecipeRevisionNumber=" & If(bNewRow, "1", drCurrent.Item("RevNum"))
-                sUpdateURL &= "&RecipeRevisionComment=" & sTheseComments
+                sUpdateURL &= "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
 
                 If bNewRow And bRecipeCopied Then
                     sUpdateURL &= "&RecipeCopied=True&RecipeCopiedFrom=" & sRecipeCopiedFrom
@@ -539,9 +539,9 @@ Partial Public Class WPF_BeltadorRecipeControl
                                                     "[NULL]",
                                                     drSource.Item(dc.ColumnName).ToString))
                     ElseIf dc.ColumnName = "RevUser" Then
-                        sReqValue = sCurrentUser
+                        sReqValue = Uri.EscapeDataString(If(sCurrentUser, ""))
                     ElseIf dc.ColumnName = "RevDate" Then
-                        sReqValue = Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz")
+                        sReqValue = Uri.EscapeDataString(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
                     ElseIf dc.ColumnName = "RevNum" Then
                         Dim iRevNum As Integer = 0
                         sReqValue = Uri.EscapeDataString(If(dt.Rows.Count = 0 OrElse Not Int32.TryParse(sReqCompare, iRevNum), "1", (iRevNum + 1).ToString))
