@@ -97,7 +97,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             If bNewRow Then
 
                 sPrevValue = ("[NULL]")
-                sNewValue = (Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
+                sNewValue = Uri.EscapeDataString(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
 
             Else
 
