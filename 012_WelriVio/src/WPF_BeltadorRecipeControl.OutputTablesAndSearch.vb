@@ -241,7 +241,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                             Let recipeName = row("Recipe")
                                             Where recipeName.Contains(rcpRecipe.Name)
                                             From circuitMap In dsMap.Tables("OUTPUTMAPPING").Select("CIRCUIT_Id=" & id)
-                                            Select dsDS.Tables("OUTPUTMAPPING").Select("Name='" & circuitMap("Name") & "'")(0))
+                                            Select dsDS.Tables("OUTPUTMAPPING").Select("Name='" & circuitMap("Name").ToString().Replace("'", "''") & "'")(0))
                               From table In dsOut.Tables("Table").Select("Name='" & maps("Table") & "'")
                               Where table("ConnectionString").ToString.Contains("localhost")
                               Select table("Name")).Cast(Of String))
