@@ -146,11 +146,7 @@ Public Class ChildTableGraphSetup
         objGraphics.DrawString("Sample", fnt, Drawing.Brushes.Black,
                                New Drawing.Point(5, 5))
         Dim src As System.Windows.Media.Imaging.BitmapSource =
-                Interop.Imaging.CreateBitmapSourceFromHBitmap(
-                    objBitmap.GetHbitmap(),
-                    IntPtr.Zero,
-                    Int32Rect.Empty,
-                    Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+                ConvertBitmapToBitmapSource(objBitmap)
         imgFont.Source = src
     End Sub
     ''' <summary>
