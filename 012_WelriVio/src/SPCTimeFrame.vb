@@ -174,7 +174,7 @@ Public Class SPCTimeFrame
                 Dim iMonth As Integer = dQFirst.Month - iQuartrsToSubtract
                 ' A month of zero or less means the fiscal year began in the previous calendar
                 ' year.
-                Dim iYear As Integer = If(iMonth > 0, dtNow.Year, dtNow.Year - 1)
+                Dim iYear As Integer = If(iMonth > 0, dQFirst.Year, dQFirst.Year - 1)
                 If iMonth < 1 Then
                     iMonth += 12
                 End If
