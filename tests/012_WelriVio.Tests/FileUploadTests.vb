@@ -59,4 +59,19 @@ Public Class FileUploadTests
         Assert.Equal("/tmp", ds.Tables("FileUploadConfig").Rows(0)("DefaultBrowsePath"))
     End Sub
 
+    <Fact>
+    Public Sub AdminConfigurations_DatapathSetAgain_ListsEachConfigurationOnce()
+        Dim iRows As Integer = AlveZa.Files.ReadDataSet(AlveZa.Files.FILEUPLOADCONFIGURATION, AlveZa.Files.GetSchema(AlveZa.Files.FILEUPLOADCONFIGURATION), engine.Folder).Tables("FileUploadConfig").Rows.Count
+        Dim vm As New WelriVio.AdminFileUploadViewModel()
+        vm.Datapath = engine.Url & "%%SPECIAL::CONFIGURATIONDATAPATH%%"
+        WaitFor(Function() vm.Configurations.Count = iRows)
+        Dim iAdded As Integer = 0
+        AddHandler vm.Configurations.CollectionChanged, Sub(sender, e) If e.Action = Collections.Specialized.NotifyCollectionChangedAction.Add Then Threading.Interlocked.Increment(iAdded)
+
+        vm.Datapath = engine.Folder
+        WaitFor(Function() iAdded = iRows)
+
+        Assert.Equal(iRows, vm.Configurations.Count)
+    End Sub
+
 End Class

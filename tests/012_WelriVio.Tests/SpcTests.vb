@@ -50,6 +50,37 @@ Public Class SpcTests
     End Sub
 
     <Fact>
+    Public Sub Evaluation_FourFullDaysOfResults_GiveTheXBarControlLimits()
+        Dim dsTables As DataSet = AlveZa.Files.ReadDataSet(AlveZa.Files.TABLE, AlveZa.Files.GetSchema(AlveZa.Files.TABLE), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Spc") & Path.DirectorySeparatorChar)
+        Dim drTable As DataRow = dsTables.Tables("Table").Rows(0)
+        Dim tables As New TableCollection
+        tables.Add(New Table(drTable, drTable.GetChildRows("Table_Field"), drTable.GetChildRows("Table_KeyField")))
+        Dim dsOutput As New DataSet
+        dsOutput.Tables.Add(Results())
+        ' Five passed units a day on four days: each day averages 10 with a range of 2.
+        For iDay As Integer = 1 To 4
+            For Each dValue As Double In {9.0, 10.0, 11.0, 10.0, 10.0}
+                dsOutput.Tables(0).Rows.Add("S" & dsOutput.Tables(0).Rows.Count, "M1", 1, Date.Today.AddDays(-iDay).AddHours(12).AddMinutes(dsOutput.Tables(0).Rows.Count), dValue)
+            Next
+        Next
+        Dim dsRecipe As New DataSet
+        Dim dtRecipe As DataTable = dsRecipe.Tables.Add("Recipes")
+        dtRecipe.Columns.Add("Model")
+        dtRecipe.Columns.Add("MaxPressure", GetType(Double))
+        dtRecipe.Columns.Add("MinPressure", GetType(Double))
+        dtRecipe.Rows.Add("M1", 14.0, 6.0)
+        Dim process As New SPCProcessEvaluation_StationProcess(dsRecipe, dsOutput, tables, "Results", "Recipes", "Model")
+        Dim relation As New DorsaTia.RecipeToOutputField("RANGE", "MaxPressure", "MinPressure", "Recipes", "Pressure", "Results")
+
+        Dim spc As New SPCEvaluationDataPoints(New DorsaTia.DataservSystem() With {.Tables = tables}, Nothing, relation, dtRecipe.Rows(0), process)
+        spc.GetDataByRange()
+        FileUploadTests.WaitFor(Function() spc.UCL <> "0")
+
+        ' 10 +/- A2(5) 0.577 x 2.
+        Assert.Equal({"11.15", "8.85"}, {spc.UCL, spc.LCL})
+    End Sub
+
+    <Fact>
     Public Sub Pareto_CountsFailureCodesMostFrequentFirst()
         Dim dtNow As Date = Now
         Dim dt As DataTable = Results({"S1", "M1", 1, dtNow, 1.0}, {"S2", "M1", 7, dtNow, 1.0}, {"S3", "M1", 3, dtNow, 1.0},
@@ -80,6 +111,20 @@ Public Class SpcTests
         Dim dtThisMonth As New Date(dtToday.Year, dtToday.Month, 1)
         Assert.Equal(dtThisMonth.AddMonths(-1), lastMonth.StartDate)
         Assert.Equal(dtThisMonth.AddTicks(-1), lastMonth.StopDate)
+    End Sub
+
+    <Fact>
+    Public Sub FiscalQuarters_BeforeTheFiscalStartMonth_FallInTheRightYears()
+        Dim fiscal As New SPCTimeFrame("This Fiscal Quarter", SPCTimeFrame.SPCTimeFrameTypes.ThisFiscalQuarter)
+        ' RefreshDates works from today, so the quarter bounds are read for a given date.
+        Dim quarter As Func(Of String, Date, Date) = Function(sBound, dtIn) CDate(GetType(SPCTimeFrame).GetMethod(sBound, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(fiscal, {dtIn}))
+
+        fiscal.FirstMonthOfFiscalYear = 4
+        Assert.Equal(New Date(2027, 1, 1), quarter("FirstDayOfQuarter", New Date(2027, 2, 15)))
+        Assert.Equal(New Date(2027, 4, 1).AddTicks(-1), quarter("LastDayOfQuarter", New Date(2027, 2, 15)))
+        fiscal.FirstMonthOfFiscalYear = 11
+        Assert.Equal(New Date(2026, 11, 1), quarter("FirstDayOfQuarter", New Date(2027, 1, 15)))
+        Assert.Equal(New Date(2027, 2, 1).AddTicks(-1), quarter("LastDayOfQuarter", New Date(2027, 1, 15)))
     End Sub
 
     <Fact>
