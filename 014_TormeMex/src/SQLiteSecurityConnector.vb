@@ -361,6 +361,7 @@ Public Class SQLiteSecurityConnector
 
         Dim row = GetUserRow(username)
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
 
@@ -470,6 +471,7 @@ Public Class SQLiteSecurityConnector
 
         Dim row = GetUserRow(username)
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim userid As Integer = row.Item("id")
@@ -620,6 +622,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(oldusername)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
 
@@ -662,6 +665,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim oldid As Integer = row.Item("id")
@@ -727,6 +731,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim oldid As Integer = row.Item("id")
@@ -803,6 +808,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim oldid As Integer = row.Item("id")
@@ -846,6 +852,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim oldid As Integer = row.Item("id")
@@ -878,6 +885,7 @@ Public Class SQLiteSecurityConnector
         Dim row = GetUserRow(username)
 
         If row Is Nothing Then
+            CloseConnection(conn)
             Return "User does not exist."
         End If
         Dim oldid As Integer = row.Item("id")
