@@ -17,6 +17,17 @@ Public Class SecurityTests
     End Sub
 
     <Fact>
+    Public Sub LocalUser_IsRenamedToAFreeName()
+        Dim sm As SecurityManager = Store.Local()
+        sm.CreateNewUser("T_bob", "pw", False, "")
+
+        Assert.Equal("Success.", sm.UpdateUsername("T_bob", "T_robert"))
+        Assert.True(sm.GetUser("T_robert").IsValidLogin("T_robert", "pw"))
+        Assert.False(sm.UserNameExists("T_bob"))
+        sm.RemoveUser("T_robert")
+    End Sub
+
+    <Fact>
     Public Sub UnknownPermission_IsRegisteredWhenChallenged()
         Dim sm As SecurityManager = Store.Local()
 
@@ -65,6 +76,14 @@ Public Class SecurityTests
 
         sm.LogoutTime = 60000
         Assert.False(sm.BypassTimeout)
+    End Sub
+
+    <Fact>
+    Public Sub SessionRemove_ByAnUnknownKey_LeavesTheSessions()
+        Dim sessions As New SecuritySessionCollection()
+        sessions.Add(New SecuritySession("operator", "127.0.0.1"))
+        sessions.Remove("T unknown key")
+        Assert.Equal(1, sessions.Count)
     End Sub
 
     <Fact>
