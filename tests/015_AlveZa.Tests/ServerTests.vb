@@ -88,6 +88,27 @@ Public Class ServerTests
     End Sub
 
     <Fact>
+    Public Sub TelnetServer_RaisesALineSentWithItsLineBreakInOneChunk()
+        Dim server As New TelnetServer()
+        Dim command As New ManualResetEvent(False), sCommand As String = Nothing
+        AddHandler server.CommandReceived, Sub(c, d)
+                                               sCommand = d
+                                               command.Set()
+                                           End Sub
+        server.StartServer()
+        Try
+            Using client As TcpClient = Connect(server.cServer.Port)
+                Assert.Equal(server.WelcomeMessage, ReadText(client.GetStream(), server.WelcomeMessage.Length))
+                client.GetStream().Write(Encoding.UTF8.GetBytes("dir" & vbCrLf), 0, 5)
+                Assert.True(command.WaitOne(5000))
+                Assert.Equal("dir", sCommand)
+            End Using
+        Finally
+            server.StopServer()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TimeServer_SendsUtcTimeThenDisconnects()
         Dim server As New TimeServer()
         Dim iConnected As Integer = 0, gone As New ManualResetEvent(False)
