@@ -232,7 +232,7 @@ Public Class RuleConfigForm
         SimpleModePanel.SuspendLayout()
 
         SimpleRuleStartTB.Text = ""
-        OperatorCB.SelectedItem = ""
+        OperatorCB.SelectedIndex = -1
         EvalTB.Text = ""
         If bStartWidened Then
             OperatorCB.Enabled = True
@@ -309,19 +309,19 @@ Public Class RuleConfigForm
             Dim lookfor = ""
             Dim index As Integer
             ' "<" is tested before ">" and "=" so that "<=" and "<>" are recognised as one
-            ' operator. At least one character must follow the operator.
+            ' operator.
             If start.Contains("<") Then
                 index = start.IndexOf("<")
-                If start(index + 1) = "=" Then
+                If index + 1 < start.Length AndAlso start(index + 1) = "=" Then
                     lookfor = "<="
-                ElseIf start(index + 1) = ">" Then
+                ElseIf index + 1 < start.Length AndAlso start(index + 1) = ">" Then
                     lookfor = "<>"
                 Else
                     lookfor = "<"
                 End If
             ElseIf start.Contains(">") Then
                 index = start.IndexOf(">")
-                If start(index + 1) = "=" Then
+                If index + 1 < start.Length AndAlso start(index + 1) = "=" Then
                     lookfor = ">="
                 Else
                     lookfor = ">"
