@@ -164,16 +164,16 @@ Public Class Rule_UpdateForm_Remote
                 ' operator. Only the first operator in the condition is used.
                 If searchText.Contains("<") = True Then
                     pos = searchText.IndexOf("<")
-                    If (searchText(pos + 1) = "=") Then
+                    If pos + 1 < searchText.Length AndAlso (searchText(pos + 1) = "=") Then
                         sign = "<="
-                    ElseIf searchText(pos + 1) = ">" Then
+                    ElseIf pos + 1 < searchText.Length AndAlso searchText(pos + 1) = ">" Then
                         sign = "<>"
                     Else
                         sign = "<"
                     End If
                 ElseIf searchText.Contains(">") = True Then
                     pos = searchText.IndexOf(">")
-                    If (searchText(pos + 1) = "=") Then
+                    If pos + 1 < searchText.Length AndAlso (searchText(pos + 1) = "=") Then
                         sign = ">="
                     Else
                         sign = ">"
@@ -430,7 +430,7 @@ Public Class Rule_UpdateForm_Remote
         SimpleModePanel.SuspendLayout()
 
         SimpleRuleStartTB.Text = ""
-        OperatorCB.SelectedItem = ""
+        OperatorCB.SelectedIndex = -1
         EvalTB.Text = ""
         For Each panel As SimpleRuleMorePanel In simplepanellist
             SimpleModePanel.Controls.Remove(panel)
