@@ -20,12 +20,12 @@ Public Class ExpressionBuilder
         If TypeOf tx.Element2.Content Is TernaryExpression Then
             AddExpressionNode(rn, CType(tx.Element2.Content, TernaryExpression))
         Else
-            AddElementNode(rn, CType(tx.Element2.Content, TernaryElement))
+            AddElementNode(rn, tx.Element2)
         End If
         If TypeOf tx.Element3.Content Is TernaryExpression Then
             AddExpressionNode(rn, CType(tx.Element3.Content, TernaryExpression))
         Else
-            AddElementNode(rn, CType(tx.Element3.Content, TernaryElement))
+            AddElementNode(rn, tx.Element3)
         End If
     End Sub
 
