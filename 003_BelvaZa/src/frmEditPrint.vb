@@ -193,10 +193,11 @@ Public Class frmEditPrint
                         ' pBaseLayout is kept as the template.
                         b = Clone(pBaseLayout)
 
-                        ' Every variable name in pLayout is looked up in the clone with no
-                        ' existence check.
+                        ' Variables of pLayout that the clone lacks are skipped.
                         For Each v As BeltadorPrintVariable In pLayout.Variables
-                            b.Variables(v.Name).Value = v.Value
+                            If b.Variables(v.Name) IsNot Nothing Then
+                                b.Variables(v.Name).Value = v.Value
+                            End If
                         Next
 
                         pbPrint.Image = b.Render
