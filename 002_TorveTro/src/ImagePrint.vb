@@ -36,22 +36,22 @@ Public Class ImagePrint
                 cboPrinter.SelectedIndex = i
             End If
         Next
-        ' This works only because selecting a printer above already raised
-        ' cboPrinter_SelectedIndexChanged, which fills cboPaper and cboResolution.
+        ' Selecting a printer above raised cboPrinter_SelectedIndexChanged, which fills cboPaper
+        ' and cboResolution; with no printer they stay empty.
         With cboPaper
-            .SelectedIndex = 0
+            If .Items.Count > 0 Then .SelectedIndex = 0
         End With
         With cboColor
             .SelectedIndex = 0
         End With
         With cboResolution
-            .SelectedIndex = 0
+            If .Items.Count > 0 Then .SelectedIndex = 0
         End With
         With cboOrientation
             .SelectedIndex = 0
         End With
         With cboPrinter
-            .SelectedIndex = 0
+            If .Items.Count > 0 Then .SelectedIndex = 0
         End With
 
         With cboOrientation
