@@ -11,16 +11,18 @@ Public Class ImagePrint
                         yPos_PrintPreview As Integer = 0
     Private WithEvents myPrintpPreviewDocument As New PrintDocument
     Private myPrintPreviewBitmap As Bitmap
+    Private myOriginalBitmap As Bitmap
     Private myPrintAction As PrintAction
     ''' <summary>
-    ''' The bitmap is kept as given, not copied, so rotations in cmdPreview_Click change the
-    ''' caller's image.
+    ''' The bitmap is kept as given; cmdPreview_Click rotates a copy of it, so rotations neither add
+    ''' up nor change the caller's image.
     ''' </summary>
     Public Sub DisplayForm(ByVal bmp As Bitmap)
         ' Mono gives a bitmap made in memory no resolution, where .NET gives it the screen's 96 DPI;
         ' the preview scales by it.
         If bmp.HorizontalResolution = 0 Then bmp.SetResolution(96, 96)
         myPrintPreviewBitmap = bmp
+        myOriginalBitmap = bmp
         MyBase.Show()
     End Sub
     Private Sub AdministrationPrintLink_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -123,25 +125,26 @@ Public Class ImagePrint
             Next
             .DefaultPageSettings.Landscape = If(cboLandscape.SelectedIndex = 0, True, False)
             .DefaultPageSettings.Color = If(cboColor.SelectedIndex = 0, True, False)
+            If myPrintPreviewBitmap IsNot myOriginalBitmap Then myPrintPreviewBitmap.Dispose()
+            myPrintPreviewBitmap = CType(myOriginalBitmap.Clone(), Bitmap)
             Select Case cboOrientation.SelectedIndex
                 Case 1 ' 90
-                    ' RotateFlip changes the stored bitmap itself, so each Preview click rotates
-                    ' it again on top of earlier clicks.
                     myPrintPreviewBitmap.RotateFlip(RotateFlipType.Rotate90FlipNone)
                 Case 2 ' 180
                     myPrintPreviewBitmap.RotateFlip(RotateFlipType.Rotate180FlipNone)
                 Case 3 ' 270
                     myPrintPreviewBitmap.RotateFlip(RotateFlipType.Rotate270FlipNone)
             End Select
-            Dim prtView As New PrintPreviewDialog
-            prtView.WindowState = FormWindowState.Normal
-            prtView.StartPosition = FormStartPosition.CenterScreen
-            prtView.Document = myPrintpPreviewDocument
-            Try
-                prtView.ShowDialog()
-            Catch ex As Exception
-                MsgBox(ex.Message & ", " & ex.StackTrace)
-            End Try
+            Using prtView As New PrintPreviewDialog
+                prtView.WindowState = FormWindowState.Normal
+                prtView.StartPosition = FormStartPosition.CenterScreen
+                prtView.Document = myPrintpPreviewDocument
+                Try
+                    prtView.ShowDialog()
+                Catch ex As Exception
+                    MsgBox(ex.Message & ", " & ex.StackTrace)
+                End Try
+            End Using
         End With
     End Sub
     Private Sub PrePrint(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles myPrintpPreviewDocument.BeginPrint
