@@ -71,4 +71,38 @@ Public Class GraphTests
                 answer:=DialogResult.Yes)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub XBarR_GroupsByATextField_OneGroupPerValue()
+        Using frm As GraphingForm = Graphing()
+            ' Serial numbers cut to their batch, SN1 and SN2, three units each.
+            For Each dr As DataRow In Find(Of DataSet)(frm, "myDataSet").Tables(0).Rows
+                dr("Serial") = dr("Serial").ToString.Substring(0, 3)
+            Next
+            Choose(frm, "cboGroupField", "Serial")
+            Choose(frm, "cboValueField", "Pressure")
+            Find(Of ComboBox)(frm, "cboSelection").SelectedItem = "First"
+            Find(Of NumericUpDown)(frm, "udGroupSize").Value = 2
+            WhileShown(Of frmXbarR)(
+                Sub() Invoke(frm, "cmdShowXBarR_Click", frm, EventArgs.Empty),
+                Sub(xbar)
+                    Dim chart As XBarRBar = Find(Of XBarRBar)(xbar, "myChart")
+                    Assert.Equal({"SN1", "SN2"}, chart.SubGroups.Cast(Of SubGroup).Select(Function(g) g.Symbol).ToArray())
+                    Assert.Equal({40.5D, 41D}, chart.SubGroups(0).Members.Cast(Of SubGroupMember).Select(Function(m) m.Value).ToArray())
+                    Assert.Equal({40.8D, 11.5D}, chart.SubGroups(1).Members.Cast(Of SubGroupMember).Select(Function(m) m.Value).ToArray())
+                End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub XBarR_OnATableWithNoRows_ShowsNoChart()
+        Using frm As GraphingForm = Graphing()
+            Find(Of DataSet)(frm, "myDataSet").Tables(0).Rows.Clear()
+            Choose(frm, "cboGroupField", "FailCode")
+            Choose(frm, "cboValueField", "Pressure")
+            Find(Of ComboBox)(frm, "cboSelection").SelectedItem = "First"
+            Invoke(frm, "cmdShowXBarR_Click", frm, EventArgs.Empty)
+            Assert.Empty(Application.OpenForms.OfType(Of frmXbarR))
+        End Using
+    End Sub
 End Class

@@ -82,4 +82,48 @@ Public Class ReprintTests
                 Assert.True(GraphicsGlobal.CompareMemCmp(expected.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub EditPrint_ALabelWithAVariableTheLayoutDropped_RerendersAnEnteredValue()
+        Dim pi As DatabasePrintedItem = engine.PrintedItem("SN1001", "OLDVAR")
+        WhileShown(Of frmEditPrint)(
+            Sub() Call New frmEditPrint().DisplayDialog(pi.Link, pi.Mapping, pi.Layout, "127.0.0.1", engine.Port.ToString),
+            Sub(frm)
+                Dim lvVariables As ListView = Find(Of ListView)(frm, "lvVariables")
+                lvVariables.Items(0).Selected = True
+                Pump(200)
+                Dim txt As TextBox = Find(Of TextBox)(frm, "txtEditValue")
+                txt.Text = "SN9999"
+                Invoke(frm, "SetCurrentVariable", txt, New KeyPressEventArgs(ChrW(Keys.Enter)))
+
+                Dim expected As BeltadorPrintLayout = AlveZa.Global.Functions.Clone(Find(Of BeltadorPrintLayout)(frm, "pBaseLayout"))
+                expected.Variables("SERIAL").Value = "SN9999"
+                expected.Variables("MODEL").Value = "A100"
+                Assert.True(GraphicsGlobal.CompareMemCmp(expected.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub EditPrint_AfterChoosingAnotherLayout_AnEditedTextShowsInTheListAndPreview()
+        Dim pi As DatabasePrintedItem = engine.PrintedItem("SN1001")
+        WhileShown(Of frmEditPrint)(
+            Sub() Call New frmEditPrint().DisplayDialog(pi.Link, pi.Mapping, pi.Layout, "127.0.0.1", engine.Port.ToString),
+            Sub(frm)
+                Find(Of ToolStripMenuItem)(frm, "mnuLayouts").DropDownItems(1).PerformClick()
+                Dim lvVariables As ListView = Find(Of ListView)(frm, "lvVariables")
+                Assert.Equal({"%%MODEL%% / %%SERIAL%%"}, lvVariables.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+
+                lvVariables.Items(0).Selected = True
+                Pump(200)
+                Dim txt As TextBox = Find(Of TextBox)(frm, "txtEditValue")
+                Assert.Equal("%%MODEL%% / %%SERIAL%%", txt.Text)
+                txt.Text = "%%SERIAL%%"
+                Invoke(frm, "SetCurrentVariable", txt, New KeyPressEventArgs(ChrW(Keys.Enter)))
+
+                Assert.Equal("%%SERIAL%%", lvVariables.Items(0).Text)
+                Dim carton As BeltadorPrintLayout = Find(Of BeltadorPrintLayout)(frm, "pBaseLayout")
+                Assert.Equal("%%SERIAL%%", CType(carton.Items.OfType(Of PrintItem_Text).Single(), PrintItem_Text).BaseText)
+                Assert.True(GraphicsGlobal.CompareMemCmp(carton.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
+            End Sub)
+    End Sub
 End Class

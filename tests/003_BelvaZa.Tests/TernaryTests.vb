@@ -26,4 +26,16 @@ Public Class TernaryTests
             Assert.Throws(Of ArgumentException)(Sub() pnl.TernaryExpression.Element1.Content = New TernaryExpression)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub SettingTextOnANestedRule_KeepsTheRule()
+        Using frm As New Form With {.ClientSize = New Size(800, 300)}
+            Dim pnl As New TernaryExpressionPanel
+            frm.Controls.Add(pnl)
+            frm.Show()
+            Invoke(pnl, "mnu3Expression_Click", pnl, EventArgs.Empty)
+            Invoke(pnl, "mnuSetElement3_Click", pnl, EventArgs.Empty)
+            Assert.Equal("IIF(LITERAL::1=LITERAL::1,LITERAL::TRUE,IIF(LITERAL::1=LITERAL::1,LITERAL::TRUE,LITERAL::FALSE))", pnl.TernaryExpression.ToString())
+        End Using
+    End Sub
 End Class
