@@ -166,6 +166,35 @@ Public Class OptionCodeTests
     End Sub
 
     <Fact>
+    Public Sub Designer_AnAdjustmentOnALookupField_ShowsAType_AndSaves()
+        Dim port As Integer = StartEngine()
+        ' FillVolume gets a lookup list, so HD's Adjustment (type 2) is not offered for it.
+        Dim lookups As String = Path.Combine(work, "IDLookups.xml")
+        File.WriteAllText(lookups, File.ReadAllText(lookups).Replace("ENV::ControlHMI", "TABLE::Models::FIELD::FillVolume"))
+        Using frm As New OptionCodeDesignerForm("A100", "Models", "127.0.0.1", port), tmr As New Timer With {.Interval = 100}
+            ' The shown type differs from the stored one, so leaving the code asks to save; No keeps the file.
+            AddHandler tmr.Tick, Sub()
+                                     For Each dlg As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot frm AndAlso f.Visible).ToList()
+                                         dlg.DialogResult = DialogResult.No
+                                     Next
+                                 End Sub
+            tmr.Start()
+            frm.Show()
+            Application.DoEvents()
+            Dim list As ListView = Find(Of ListView)(frm, "OptionCodesListView")
+            list.Items(0).Selected = False
+            list.Items(0).Selected = True
+            Dim effect As OptionCodeEffectPanel = Find(Of Control)(frm, "EffectDisplayPanel").Controls.OfType(Of OptionCodeEffectPanel).Single()
+            Assert.Equal("New Base Value", Find(Of ComboBox)(effect, "TypeComboBox").Text)
+
+            Find(Of Button)(frm, "EffectSaveButton").PerformClick()
+            Assert.Equal(1, CInt(effect.EffectRow("type")))
+            frm.Close()
+            Assert.True(frm.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ByPassForm_StartsACycleWithTheEnteredCodes()
         Dim port As Integer = StartEngine()
         Dim engineLog As New StringWriter
@@ -188,4 +217,27 @@ Public Class OptionCodeTests
         End Try
     End Sub
 
+
+    <Fact>
+    Public Sub ByPassForm_SendsAScanWithAHashWhole()
+        Dim port As Integer = StartEngine()
+        Dim engineLog As New StringWriter
+        Dim console As TextWriter = System.Console.Out
+        System.Console.SetOut(engineLog)
+        Try
+            Dim frm As New OptionCodeByPassForm("127.0.0.1", port)
+            frm.Show()
+            Application.DoEvents()
+            Find(Of Panel)(frm, "ScanningPanel").Controls.OfType(Of TextBox).Single().Text = "LOT#5"
+            Find(Of Panel)(frm, "ModelPanel").Controls.OfType(Of ListView).Single().Items(0).Selected = True
+            Find(Of TextBox)(frm, "EnterOptionCodeTB").Text = "HD"
+            Find(Of Button)(frm, "EnterOptionCodeButton").PerformClick()
+            Find(Of Button)(frm, "StartCycleButton").PerformClick()
+
+            Assert.True(frm.IsDisposed)
+            Assert.Contains("StartCycle?Serial=LOT%235&ByPassOptionCodes=1&ByPassModel=A100&ByPassActiveOptions=HD, -> 1", engineLog.ToString())
+        Finally
+            System.Console.SetOut(console)
+        End Try
+    End Sub
 End Class
