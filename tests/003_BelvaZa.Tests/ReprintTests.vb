@@ -126,4 +126,13 @@ Public Class ReprintTests
                 Assert.True(GraphicsGlobal.CompareMemCmp(carton.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub PrintImage_OpensWithoutAnInstalledPrinter()
+        Using bmp As New Bitmap(200, 100), frm As New PrintImage
+            frm.DisplayForm(bmp)
+            Assert.True(frm.Visible)
+            Assert.Same(bmp, Find(Of PictureBox)(frm, "pbPrint").Image)
+        End Using
+    End Sub
 End Class
