@@ -31,6 +31,11 @@ Public Class BarcodeTests
     End Sub
 
     <Fact>
+    Public Sub Code39LowerCaseTextGetsTheCheckOfItsCapitals()
+        Assert.Equal("AB-12", Decode(Make(Sym.BeltadorBarcodeStyle_Code39, "ab-12"), BarcodeFormat.CODE_39, True))
+    End Sub
+
+    <Fact>
     Public Sub Code128Decodes()
         Assert.Equal("Lot 42/b", Decode(Make(Sym.BeltadorBarcodeStyle_Code128, "Lot 42/b"), BarcodeFormat.CODE_128))
     End Sub

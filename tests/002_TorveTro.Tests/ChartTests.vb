@@ -40,6 +40,56 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub FlexGraphPlotsWithoutAYAxisWithAZeroLabelStepAndOnALogXAxis()
+        Dim g As New FlexGraph(400, 300)
+        g.Series.Add(New GraphSeries With {.DataSource = Table({1, 2, 3}, {1, 2, 3}), .YMaxValue = 3})
+        g.Series(0).PlotYAxis = False
+        Assert.Null(g.Plot())
+        g = New FlexGraph(400, 300)
+        g.Series.Add(New GraphSeries With {.DataSource = Table({1, 2, 3}, {1, 2, 3}), .YMaxValue = 3, .YLabelStep = 0, .LineColor = Color.Red})
+        Assert.True(Count(g.Plot(), Color.Red) > 100)
+        g = New FlexGraph(400, 300) With {.XAxisType = XAxisType.Logarithmic}
+        g.Series.Add(New GraphSeries With {.DataSource = Table({1, 10, 100}, {1, 2, 3}), .YMaxValue = 3, .LineColor = Color.Red})
+        Assert.True(Count(g.Plot(), Color.Red) > 100)
+    End Sub
+
+    <Fact>
+    Public Sub FlexGraphShowsAllOfARightYAxis()
+        Dim counts As New List(Of Integer)
+        For Each side As HorizontalAlignment In {HorizontalAlignment.Left, HorizontalAlignment.Right}
+            Dim g As New FlexGraph(400, 300)
+            g.Series.Add(New GraphSeries With {.DataSource = Table({1, 2}, {0, 100}), .YMaxValue = 100, .YLabelStep = 20, .YAxisLabelColor = Color.Red, .YAxisAlignment = side})
+            counts.Add(Count(g.Plot(), Color.Red))
+        Next
+        Assert.True(counts(0) > 50)
+        Assert.Equal(counts(0), counts(1))
+    End Sub
+
+    <Fact>
+    Public Sub FlexGraphConfigurationReloadsFontFamiliesAndTheYLabelColour()
+        Dim serif As String = FontFamily.GenericSerif.Name
+        Dim g As New FlexGraph(400, 300) With {.Title = "T", .XAxisLegend = "X", .TitleFont = New Font(serif, 12)}
+        g.Series.Add(New GraphSeries With {.DataSource = Table({1, 2}, {1, 2}), .TableName = "Data", .XColumn = "XCol", .YColumn = "YCol", .YAxisLegend = "Y", .YAxisLabelColor = Color.Red})
+        Dim ds As DataSet = g.ConfigDataset
+        Dim back As New FlexGraph(ds)
+        Assert.Equal(serif, back.TitleFont.FontFamily.Name)
+        Assert.Equal(Color.Red.ToArgb, back.Series(0).YAxisLabelColor.ToArgb)
+        ' A configuration saved before the fix holds the family's debug text.
+        ds.Tables("FLEXGRAPH").Rows(0)("titlefontfamily") = "[FontFamily: Name=" & serif & "]"
+        Assert.Equal(serif, New FlexGraph(ds).TitleFont.FontFamily.Name)
+    End Sub
+
+    <Fact>
+    Public Sub CorrectYRangeRoundsSmallAndNegativeMaximaUp()
+        Dim s As New GraphSeries With {.DataSource = Table({1, 2}, {0.2, 0.3}), .YColumn = "YCol"}
+        s.CorrectYRange()
+        Assert.Equal(1D, s.YMaxValue)
+        s = New GraphSeries With {.DataSource = Table({1, 2}, {-50, -37}), .YColumn = "YCol", .YMinValue = -230}
+        s.CorrectYRange()
+        Assert.Equal(-30D, s.YMaxValue)
+    End Sub
+
+    <Fact>
     Public Sub XBarRLimitsUseTheSubgroupSizeConstants()
         Dim chart As New XBarRBar
         For Each values As Decimal() In {New Decimal() {9, 10, 11, 10, 10, 10, 10}, New Decimal() {10, 11, 12, 11, 11, 11, 11}}
@@ -76,6 +126,28 @@ Public Class ChartTests
         Assert.Equal(7, bars.Rows.Count)
         Assert.Equal(10D, h.IntervalSize)
         Assert.Equal(17, CInt(bars.Rows(3)("YCOL")))
+    End Sub
+
+    <Fact>
+    Public Sub HistogramCountsAValueOnASharedBoundOnceUnderACommaCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim ds As New DataSet
+            ds.Tables.Add("V").Columns.Add("Val", GetType(Decimal))
+            For Each v As Decimal In {0, 10, 20, 20, 30, 40, 40, 50, 60}
+                ds.Tables(0).Rows.Add(v)
+            Next
+            ' DataSource set last, after the decimal places.
+            Dim h As New Histogram With {.TableName = "V", .ValueColumn = "Val", .DecimalPlaces = 1}
+            h.DataSource = ds
+            h.IntervalSize = 20
+            Dim bars As DataTable = h.CreateGraph().Series(0).DataSource.Tables(0)
+            ' Three intervals of 20: a value on 20 or 40 goes to the upper one, and 60 to the last.
+            Assert.Equal({2, 3, 4}, bars.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("YCOL"))).ToArray())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
