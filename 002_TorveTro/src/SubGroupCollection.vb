@@ -8,7 +8,7 @@ Public Class SubGroupCollection
     Inherits CollectionBase
 
     Public Overridable Overloads Function Add(ByVal value As SubGroup) As Integer
-        List.Add(value)
+        Return List.Add(value)
     End Function
 
     Default Public Overridable Overloads Property Item(ByVal index As Integer) As SubGroup
