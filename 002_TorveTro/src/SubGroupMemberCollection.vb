@@ -8,7 +8,7 @@ Public Class SubGroupMemberCollection
     Inherits CollectionBase
 
     Public Overridable Overloads Function Add(ByVal value As SubGroupMember) As Integer
-        List.Add(value)
+        Return List.Add(value)
     End Function
 
     Default Public Overridable Overloads Property Item(ByVal index As Integer) As SubGroupMember
