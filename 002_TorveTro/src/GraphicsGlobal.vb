@@ -316,6 +316,7 @@ Public Module GraphicsGlobal
             Dim bmp As New Bitmap(rect.Width, rect.Height, PixelFormat.Format32bppArgb)
             Dim g As Graphics = Graphics.FromImage(bmp)
             g.CopyFromScreen(rect.Left, rect.Top, 0, 0, bmp.Size)
+            g.Dispose()
 
             Return bmp
 
