@@ -213,7 +213,7 @@ Partial Public Class AdministrationPrintLayout
                 dr = dsPrintLayout.Tables("TEXT").NewRow
                 dr("basetext") = "New Label " & Now.ToLongTimeString
                 dr("fontsize") = Me.Font.Size
-                dr("fontfamily") = Me.Font.FontFamily
+                dr("fontfamily") = Me.Font.FontFamily.Name
                 dr("fontstyle") = Me.Font.Style
                 dr("forecolor") = Color.Black.ToArgb
                 dr("backcolor") = Color.White.ToArgb
@@ -224,7 +224,7 @@ Partial Public Class AdministrationPrintLayout
                 dr("basetext") = "DEFAULT"
                 dr("labeltext") = "DEFAULT"
                 dr("fontsize") = Me.Font.Size
-                dr("fontfamily") = Me.Font.FontFamily
+                dr("fontfamily") = Me.Font.FontFamily.Name
                 dr("fontstyle") = Me.Font.Style
                 dr("forecolor") = Color.Black.ToArgb
                 dr("backcolor") = Color.White.ToArgb
