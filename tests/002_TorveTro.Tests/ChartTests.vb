@@ -179,6 +179,15 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub BarCategoryAxisCountsABarThatDoesNotWidenTheValues()
+        Dim bars As New BeltadorGraphSeries_Bar With {.AutoScaleX = True, .AutoScaleY = True}
+        bars.Add("A", 8)
+        bars.Add("B", 2)
+        bars.Add("C", 5)
+        Assert.Equal(3, bars.XScaleMax)
+    End Sub
+
+    <Fact>
     Public Sub LinearBestFitGivesTheLineAndItsFormula()
         Dim s As New BeltadorGraphSeries
         For x As Integer = 1 To 5
