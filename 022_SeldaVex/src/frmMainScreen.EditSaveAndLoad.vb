@@ -258,7 +258,7 @@ Partial Public Class frmMainScreen
     ''' Exposes the protected DefWndProc so code outside this form can pass a message to default
     ''' handling.
     ''' </summary>
-    Public Sub ProcessDefWndProc(msg As Message)
+    Public Sub ProcessDefWndProc(ByRef msg As Message)
         DefWndProc(msg)
     End Sub
 
