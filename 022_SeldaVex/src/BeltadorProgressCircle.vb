@@ -460,6 +460,7 @@ Public Class BeltadorProgressCircle
             InColor = frmColor.Color
             RenderAndSet(True)
         End If
+        frmColor.Dispose()
 
     End Sub
     Private Sub ArcColorChanged()
@@ -468,6 +469,7 @@ Public Class BeltadorProgressCircle
             ArcColor = frmColor.Color
             RenderAndSet(True)
         End If
+        frmColor.Dispose()
 
     End Sub
     Private Sub TextColorChanged()
@@ -476,6 +478,7 @@ Public Class BeltadorProgressCircle
             TextColor = frmColor.Color
             RenderAndSet(True)
         End If
+        frmColor.Dispose()
     End Sub
     ''' <summary>
     ''' A sender that matches none of the items leaves the mode unchanged but still forces a redraw.
