@@ -454,6 +454,7 @@ Public Class BeltadorSliderBar
             'ok from the button dialog
             OkColor = cClrPick.Color
         End If
+        cClrPick.Dispose()
     End Sub
     Private Sub GoodColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles GoodColorToolStripMenuItem.Click
         Dim cClrPick As New ColorSelector(GoodColor)
@@ -461,6 +462,7 @@ Public Class BeltadorSliderBar
             'ok from the button dialog
             GoodColor = cClrPick.Color
         End If
+        cClrPick.Dispose()
     End Sub
     Private Sub BadColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles BadColorToolStripMenuItem.Click
         Dim cClrPick As New ColorSelector(BadColor)
@@ -468,6 +470,7 @@ Public Class BeltadorSliderBar
             'ok from the button dialog
             BadColor = cClrPick.Color
         End If
+        cClrPick.Dispose()
     End Sub
     Private Sub HorizontalMenuItem_Click(sender As Object, e As EventArgs) Handles HorizontalMenuItem.Click
         Horizontal = True
