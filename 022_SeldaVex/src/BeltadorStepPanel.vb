@@ -805,6 +805,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.InactiveBackgroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuInactiveForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuInactiveForeColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -812,6 +813,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.InactiveForegroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuActiveBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuActiveBackColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -819,6 +821,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.ActiveBackgroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuActiveForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuActiveForeColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -826,6 +829,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.ActiveForegroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuDoneBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDoneBackColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -833,6 +837,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.DoneBackgroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuDoneForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDoneForeColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -840,6 +845,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.DoneForegroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuErrorBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuErrorBackColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -847,6 +853,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.ErrorBackgroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
     Protected Sub mnuErrorForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuErrorForeColorMenuItem.Click
         Dim cSelect As New MeldeNor.HMI.ColorSelector()
@@ -854,6 +861,7 @@ Public Class BeltadorStepPanel
         If (cSelect.ShowDialog() = DialogResult.OK) Then
             Me.ErrorForegroundColor = cSelect.Color
         End If
+        cSelect.Dispose()
     End Sub
 
     Protected Sub mnuDefaultColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDefaultColorsMenuItem.Click
