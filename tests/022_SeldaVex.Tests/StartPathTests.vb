@@ -164,6 +164,29 @@ Public Class StartPathTests
     End Sub
 
     <Fact>
+    Public Sub ProgressBar_FillsFromItsMinimum()
+        MainScreen()
+        ' Minimum 50, maximum 150 and value 100: the bar, rising from the bottom, is half full.
+        Dim table = SeldaVex.BeltadorProgressBar.CreationFields()
+        Dim name As String = "bar_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("tagfor_TagMinValue") = "LITERAL::50"
+        table.Rows(0)("tagfor_TagMaxValue") = "LITERAL::150"
+        table.Rows(0)("tagfor_TagCurrentValue") = "LITERAL::100"
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
+        Dim bar = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorProgressBar)
+        Assert.True(WaitFor(Function()
+                                bar.ForceUpdateDisplay()
+                                Return Member(Of Single)(bar, "PreviousMinValue") = 50 AndAlso Member(Of Single)(bar, "PreviousCurrentValue") = 100
+                            End Function, 5), "The bar was not drawn with its tags' values.")
+        Dim image = CType(bar.GetDisplayPanel.BackgroundImage, Bitmap)
+        Assert.Equal(bar.ForegroundColor.ToArgb, image.GetPixel(image.Width \ 2, image.Height * 3 \ 4).ToArgb)
+        Assert.NotEqual(bar.ForegroundColor.ToArgb, image.GetPixel(image.Width \ 2, image.Height \ 4).ToArgb)
+    End Sub
+
+    <Fact>
     Public Sub ModeTag_SwitchesTheScreens_AndServiceModeMenuWritesTheServiceTag()
         Dim screen = MainScreen()
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")
