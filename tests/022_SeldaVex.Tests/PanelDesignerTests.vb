@@ -78,6 +78,24 @@ Public Class PanelDesignerTests
     End Sub
 
     <Fact>
+    Public Sub StepPanel_StaysDisabled_WhileItsDisabledTagIsHigh()
+        If Handler.EditMode Then Handler.EditMode = False
+        Dim table = SeldaVex.BeltadorStepPanel.CreationFields()
+        Dim name As String = "stp_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("tagfor_DisabledTag") = "LITERAL::1"
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        Handler.LoadScreenFromDataSet(ds, False, False, False)
+        Dim panel = CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorStepPanel)
+        ' Each tag update works the state out again: the panel stays disabled.
+        For i = 1 To 3
+            panel.ForceUpdateDisplay()
+            Assert.Equal("Disabled", Member(Of Object)(panel, "sState").ToString())
+        Next
+    End Sub
+
+    <Fact>
     Public Sub WireTest_PutsAStateForEachCheckedWire()
         Dim was = Before()
         Click("CreateWireTestToolStripMenuItem")
