@@ -151,4 +151,19 @@ Public Class ScreenEditingTests2
         Assert.Equal(SeldaVex.BeltadorShapedStateDisplay.ShapeStyles.HorizonalLine, CType(ScreenEditingTests.Handler.GetDisplayObject("shp_" & key), SeldaVex.BeltadorShapedStateDisplay).DisplayShape)
     End Sub
 
+    <Fact>
+    Public Sub RemovedShapedStateDisplay_LetsGoOfItsShapeMenu()
+        If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Load(SeldaVex.BeltadorShapedStateDisplay.CreationFields(), {"shp_" & key, "doMainScreen", 300, 300})
+        Dim shape = ScreenEditingTests.Handler.GetDisplayObject("shp_" & key)
+        Mouse(shape.GetDisplayPanel, "MouseDown", MouseButtons.Right, shape.GetDisplayPanel.PointToScreen(New Point(5, 5)))
+        shape.mnuContext.Close()
+        Assert.True(CType(shape.mnuContext.Items.Find("mnuDisplayShapeToolStripMenuItem", False).Single(), ToolStripMenuItem).DropDownItems.Count > 1)
+        ScreenEditingTests.Handler.Remove(shape)
+        Assert.True(shape.IsDisposed)
+        ' Its clean-up ran to the end: the shape menu and its items are let go.
+        Assert.Null(Member(Of ToolStripMenuItem)(shape, "mnuDisplayShapeToolStripMenuItem"))
+    End Sub
+
 End Class
