@@ -756,6 +756,7 @@ Public Class DisplayObject
         If frmColor.ShowDialog = Windows.Forms.DialogResult.OK Then
             BackgroundColor = frmColor.Color
         End If
+        frmColor.Dispose()
     End Sub
 
     Private Sub ForegroundColorToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForegroundColorToolStripMenuItem1.Click
@@ -763,6 +764,7 @@ Public Class DisplayObject
         If frmColor.ShowDialog = Windows.Forms.DialogResult.OK Then
             ForegroundColor = frmColor.Color
         End If
+        frmColor.Dispose()
     End Sub
 
     ''' <summary>
