@@ -78,6 +78,7 @@ Public Class CircuitPanelDesigner
             ' color once more.
             colorTextbox.Text = colorToString(tempColorSelector.Color)
         End If
+        tempColorSelector.Dispose()
     End Sub
 
     Private Function colorToString(color As Color) As String
