@@ -161,6 +161,7 @@ Public Class frmStateDialog
                     ' edits in them are lost.
                     Tile_Click(c, EventArgs.Empty)
                 End If
+                clrdlg.Dispose()
             End If
         End If
     End Sub
@@ -179,6 +180,7 @@ Public Class frmStateDialog
                     ds.Foreground = clrdlg.Color
                     Tile_Click(c, EventArgs.Empty)
                 End If
+                clrdlg.Dispose()
             End If
         End If
     End Sub
