@@ -1609,6 +1609,7 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
                 SetStateBackGroundColor(sender.Tag, picker.Color)
             End If
         End If
+        picker.Dispose()
 
     End Sub
 
