@@ -127,8 +127,19 @@ Public Class BeltadorWireTestMultiState
                         g.DrawLine(DrawError, CType(symbolRect.Left, Single), CType(symbolRect.Top, Single), CType(symbolRect.Right, Single), CType(symbolRect.Bottom, Single))
                         g.DrawLine(DrawError, CType(symbolRect.Left, Single), CType(symbolRect.Bottom, Single), CType(symbolRect.Right, Single), CType(symbolRect.Top, Single))
                 End Select
+                DrawError.Dispose()
+                DrawNormal.Dispose()
+                g.Dispose()
 
+                Dim oldImage As Image = DisplayPanel.BackgroundImage
                 DisplayPanel.BackgroundImage = oBitmapBase
+                ' Tag updates draw on a pool thread, while the UI thread may still be painting
+                ' the old image, so there it is disposed on the UI thread.
+                If oldImage IsNot Nothing AndAlso DisplayPanel.InvokeRequired Then
+                    DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
+                ElseIf oldImage IsNot Nothing Then
+                    oldImage.Dispose()
+                End If
                 ' Set only after a full draw, so the early exits above never restart the 100 ms
                 ' window.
                 lastdrawtime = Now
