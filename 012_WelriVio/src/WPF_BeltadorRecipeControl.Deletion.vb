@@ -24,12 +24,15 @@ Partial Public Class WPF_BeltadorRecipeControl
                     If TextEntryArea Is Nothing Then
                         Dim rdgComments As RecipeRevisionNotes = New RecipeRevisionNotes() 'a custom window for capturing comments with the change
                         AddHandler rdgComments.CommentsAccepted, AddressOf CommentsFromPrompt
+                        Dim bNotesClosed As Boolean = False
+                        AddHandler rdgComments.Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
                         rdgComments.ShowWithUser(sCurrentUser)
                         ' DoEvents keeps messages flowing so the comments window stays usable
-                        ' while this handler waits.
-                        While sTheseComments = ""
+                        ' while this handler waits; closing the window without comments cancels the delete.
+                        While sTheseComments = "" AndAlso Not bNotesClosed
                             DoEvents()
                         End While
+                        If sTheseComments = "" Then Exit Sub
                     Else
                         Await ShowMessageBox("Please enter required Revision Comments for this recipe change. (500 character max)", "OK", "Revision Notes Required", 200, 300, 500)
                     End If

@@ -257,13 +257,16 @@ Partial Public Class WPF_BeltadorRecipeControl
                 If Me.TextEntryArea Is Nothing Then
                     Dim RevisionPrompt As New RecipeRevisionNotes
                     AddHandler RevisionPrompt.CommentsAccepted, AddressOf CommentsFromPrompt
+                    Dim bNotesClosed As Boolean = False
+                    AddHandler RevisionPrompt.Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
                     RevisionPrompt.ShowWithUser(sCurrentUser)
 
                     ' Pumps messages until CommentsFromPrompt supplies non-empty text. The save
-                    ' does not start before that.
-                    Do Until Not sTheseComments = ""
+                    ' does not start before that; closing the window without comments cancels it.
+                    Do Until Not sTheseComments = "" OrElse bNotesClosed
                         DoEvents()
                     Loop
+                    If sTheseComments = "" Then Exit Sub
                 Else
                     ' Here the comments are entered in the message box itself, limited to 500
                     ' characters.
