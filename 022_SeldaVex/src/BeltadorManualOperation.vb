@@ -1094,7 +1094,7 @@ Partial Public Class BeltadorManualOperation
                         img.LayoutStyle = PictureBoxSizeMode.Zoom 'static...
                         img.BackgroundColor = Me.BackColor
                         img.SourceType = TorveTro.GraphicsGlobal.ImageSourceTypes.FilePath
-                        img.SourceText = OperField.Source.Replace("IMAGEPATH::", "")
+                        img.SourceText = OperField.Source.Substring("IMAGEPATH::".Length)
 
                         img.ForceUpdate()
                         dynamicControls.Add(img)
@@ -1105,7 +1105,7 @@ Partial Public Class BeltadorManualOperation
                         img.LayoutStyle = PictureBoxSizeMode.Zoom 'static...
                         img.BackgroundColor = Me.BackColor
                         img.SourceType = TorveTro.GraphicsGlobal.ImageSourceTypes.Encapsulated
-                        img.SourceText = OperField.Source.Replace("IMAGEBASE64::", "")
+                        img.SourceText = OperField.Source.Substring("IMAGEBASE64::".Length)
                         img.ForceUpdate()
                         dynamicControls.Add(img)
                         Me._DisplayType = DisplayTypes.Image
