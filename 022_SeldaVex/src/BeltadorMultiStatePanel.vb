@@ -77,7 +77,7 @@ Public Class BeltadorMultiStatePanel
 
                 ' Compared by ARGB value, so the same colour given as a named colour and as a raw
                 ' value counts as unchanged.
-                If currentState Is Nothing OrElse Not currentState.DisplayText = dStateFromTag.DisplayText OrElse currentState.Foreground.ToArgb <> dStateFromTag.Foreground.ToArgb OrElse currentState.Background.ToArgb <> dStateFromTag.Background.ToArgb Then
+                If currentState Is Nothing OrElse currentState IsNot dStateFromTag OrElse Not currentState.DisplayText = dStateFromTag.DisplayText OrElse currentState.Foreground.ToArgb <> dStateFromTag.Foreground.ToArgb OrElse currentState.Background.ToArgb <> dStateFromTag.Background.ToArgb Then
                     currentState = dStateFromTag
                 End If
 
