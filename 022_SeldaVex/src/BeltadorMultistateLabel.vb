@@ -59,10 +59,9 @@ Partial Public Class BeltadorMultistateLabel
                         sState.DisplayText = "No State for Value: %%" & sWatchTag & "%%"
                     End If
                 End If
-                ' currentState is kept when the text and both colours match by ARGB value, even if
-                ' sState is a different object, so the style lookup below can use the earlier
-                ' state's name.
-                If currentState Is Nothing OrElse currentState.DisplayText <> sState.DisplayText OrElse currentState.Foreground.ToArgb <> sState.Foreground.ToArgb OrElse currentState.Background.ToArgb <> sState.Background.ToArgb Then
+                ' A different state object always becomes currentState, so the style lookup below
+                ' uses the new state's name even when its text and colours match the old one.
+                If currentState Is Nothing OrElse currentState IsNot sState OrElse currentState.DisplayText <> sState.DisplayText OrElse currentState.Foreground.ToArgb <> sState.Foreground.ToArgb OrElse currentState.Background.ToArgb <> sState.Background.ToArgb Then
                     currentState = sState
                 End If
                 ' Returning here still runs the Finally block, so the lock is released; an
