@@ -452,6 +452,7 @@ Partial Public Class BeltadorGauge
         If csel.ShowDialog() = DialogResult.OK Then
             GaugeFieldColor = csel.Color
         End If
+        csel.Dispose()
     End Sub
 
     Private Sub GaugeNeedleColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GaugeNeedleColorToolStripMenuItem.Click
@@ -459,6 +460,7 @@ Partial Public Class BeltadorGauge
         If csel.ShowDialog() = DialogResult.OK Then
             GaugeNeedleColor = csel.Color
         End If
+        csel.Dispose()
     End Sub
 
     Private Sub GaugeLineColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GaugeLineColorToolStripMenuItem.Click
@@ -466,6 +468,7 @@ Partial Public Class BeltadorGauge
         If csel.ShowDialog() = DialogResult.OK Then
             GaugeLineColor = csel.Color
         End If
+        csel.Dispose()
     End Sub
 
     Private Sub GoodColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles GoodColorToolStripMenuItem.Click
@@ -473,6 +476,7 @@ Partial Public Class BeltadorGauge
         If csel.ShowDialog() = DialogResult.OK Then
             GoodColor = csel.Color
         End If
+        csel.Dispose()
     End Sub
 
     Private Sub mnuFontToolStripMenuItem_Clicked(sender As Object, e As EventArgs) Handles mnuFontToolStripMenuItem.Click
