@@ -8,17 +8,26 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class ManualOperationTests
 
-    ''' <summary>One sequence of two operations: Inspect opens from the menu, Refill when the Message tag reads Refill.</summary>
-    Private Shared Function Operations(inspect As String) As String
-        Dim op = Function(name As String, display As String, triggerType As Integer, trigger As String, value As String)
+    ''' <summary>
+    ''' One sequence of two operations: Inspect opens from the menu, Refill when the Message tag reads Refill. Both ask
+    ''' for a Serial unless Refill's fields are given.
+    ''' </summary>
+    Private Shared Function Operations(inspect As String, Optional refillFields As String = Nothing) As String
+        Dim serial As String = Field("Serial", "Serial")
+        Dim op = Function(name As String, display As String, triggerType As Integer, trigger As String, value As String, fields As String)
                      Return $"<OPERATION><Name>{name}</Name><Type>0</Type><Display>{display}</Display><TriggerType>{triggerType}</TriggerType>" &
                             $"<Trigger>{trigger}</Trigger><TriggerValue>{value}</TriggerValue><SpecificScreen /><WriteTagGroup><Name /></WriteTagGroup>" &
-                            $"<OperationField><Name>Serial</Name><Display>Serial</Display><DataType>System.String</DataType><LookupList /><Required>true</Required>" &
-                            $"<Direction>1</Direction><Source>Serial</Source><Destination /></OperationField></OPERATION>"
+                            fields & "</OPERATION>"
                  End Function
         Return "<?xml version=""1.0"" standalone=""yes""?><SEQUENCEOFOPERATIONS><SEQUENCE><Name>Service</Name><EntryPoint>Inspect</EntryPoint>" &
-               op("Inspect", inspect, 0, "", "") & op("Refill", "Refill the tank", 1, "TAGGROUP::Demo::TAG::Message", "LITERAL::Refill") &
+               op("Inspect", inspect, 0, "", "", serial) & op("Refill", "Refill the tank", 1, "TAGGROUP::Demo::TAG::Message", "LITERAL::Refill", If(refillFields, serial)) &
                "</SEQUENCE></SEQUENCEOFOPERATIONS>"
+    End Function
+
+    ''' <summary>A field the operator gives (direction 1), or with direction 2 one the HMI shows.</summary>
+    Private Shared Function Field(name As String, source As String, Optional direction As Integer = 1, Optional required As Boolean = True, Optional lookupList As String = "") As String
+        Return $"<OperationField><Name>{name}</Name><Display>{name}</Display><DataType>System.String</DataType><LookupList>{lookupList}</LookupList>" &
+               $"<Required>{required.ToString().ToLower()}</Required><Direction>{direction}</Direction><Source>{source}</Source><Destination /></OperationField>"
     End Function
 
     Private Shared Function MenuItem(display As String) As ToolStripItem
@@ -110,6 +119,65 @@ Public Class ManualOperationTests
         message.Dispose()
         prompted.Dispose()
         Assert.True(refused AndAlso stillShown)
+    End Sub
+
+    ''' <summary>Refill, with the fields given, shown by its trigger tag; answer runs on it, then the tag clears.</summary>
+    Private Shared Sub Refill(inspect As String, fields As String, answer As Action(Of SeldaVex.BeltadorManualOperation))
+        MainScreen()
+        ProcessScreenTests.DeliverFile("ManualOperation.xml", Operations(inspect, fields))
+        Assert.NotNull(MenuItem(inspect))
+        Dim answered As Boolean
+        ' The prompt is modal: it is answered, and the tag cleared, while it shows.
+        Using WhenPrompted("Refill", Sub(manop)
+                                         answer(manop)
+                                         answered = True
+                                         ' The prompt watches its trigger tag from 3 s after it shows.
+                                         WaitFor(Function() False, 4)
+                                         WriteTag("Message", "Done")
+                                     End Sub)
+            WriteTag("Message", "Refill")
+            Assert.True(WaitFor(Function() answered AndAlso Prompt("Refill") Is Nothing, 20))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnterInTheLastField_SendsTheTriggeredOperationOnce()
+        Const sent As String = "Refill?Serial=B7&Lot=L5&Result=1&GUID="
+        Refill("Inspect the lot", Field("Serial", "Serial") & Field("Lot", "Lot"),
+               Sub(manop)
+                   For Each pair In manop.OpFiPanels.Zip({"B7", "L5"}, Function(p, v) New With {p, v})
+                       Dim box = pair.p.Controls.OfType(Of TextBox).Single()
+                       box.Text = pair.v
+                       Raise(box, "OnKeyPress", New KeyPressEventArgs(ChrW(Keys.Enter)))
+                   Next
+                   EngineGot(sent)
+               End Sub)
+        Dim log As String = EngineLog.ToString()
+        Assert.Equal(1, (log.Length - log.Replace(sent, "").Length) \ sent.Length)
+    End Sub
+
+    <Fact>
+    Public Sub DisplayTextTagField_ShowsTheTagValue()
+        Dim shown As String = Nothing
+        Refill("Inspect the gauge", Field("Serial", "Serial") & Field("Count", "DISPLAYTEXTTAG::TAGGROUP::Demo::TAG::Counter", direction:=2),
+               Sub(manop)
+                   WriteTag("Counter", "317")
+                   Dim label = manop.OpFiPanels.Single(Function(p) p.OperationField.Name = "Count").Controls.OfType(Of Label).Single()
+                   WaitFor(Function() label.Text = "317", 10)
+                   shown = label.Text
+               End Sub)
+        Assert.Equal("317", shown)
+    End Sub
+
+    <Fact>
+    Public Sub LookupFieldWithoutItsList_IsSentEmpty()
+        Refill("Inspect the colour", Field("Serial", "Serial") & Field("Colour", "Colour", required:=False, lookupList:="No Such List"),
+               Sub(manop)
+                   manop.OpFiPanels(0).Controls.OfType(Of TextBox).Single().Text = "C3"
+                   AllControls(manop).OfType(Of Button).First(Function(b) b.Text = "Submit" AndAlso b.Visible).PerformClick()
+                   EngineGot("Refill?Serial=C3&Colour=&Result=1&GUID=")
+               End Sub)
+        Assert.Contains("Refill?Serial=C3&Colour=&Result=1&GUID=", EngineLog.ToString())
     End Sub
 
 End Class

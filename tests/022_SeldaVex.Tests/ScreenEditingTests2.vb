@@ -166,4 +166,20 @@ Public Class ScreenEditingTests2
         Assert.Null(Member(Of ToolStripMenuItem)(shape, "mnuDisplayShapeToolStripMenuItem"))
     End Sub
 
+    <Fact>
+    Public Sub ImageSourceText_SetAgain_ShowsTheNewEmbeddedImage()
+        MainScreen()
+        Dim image As New SeldaVex.BeltadorImage With {.SourceType = TorveTro.GraphicsGlobal.ImageSourceTypes.Encapsulated}
+        For Each c In {Color.Red, Color.Blue}
+            Using bmp As New Bitmap(4, 4)
+                Using g = Graphics.FromImage(bmp)
+                    g.Clear(c)
+                End Using
+                image.SourceText = AlveZa.Global.Functions.SerializeToBase64(bmp)
+            End Using
+        Next
+        Dim shown = CType(Find(Of PictureBox)(image, "Picture").Image, Bitmap)
+        Assert.Equal(Color.Blue.ToArgb, shown.GetPixel(1, 1).ToArgb)
+    End Sub
+
 End Class

@@ -199,6 +199,29 @@ Public Class StartPathTests
     End Sub
 
     <Fact>
+    Public Sub MultistateButton_WritesTheStateItNowShows_WhenTwoStatesLookAlike()
+        MainScreen()
+        Dim table = SeldaVex.BeltadorMultistateButton.CreationFields()
+        Dim state = Function(stateName As String, watch As Integer) $"[STATENAME={stateName},WATCHTAG=,WATCHVALUE={watch},DISPLAYTEXT=Pump," &
+                                                                    $"WRITETAG=TAGGROUP::Demo::TAG::Message,WRITEVALUE={stateName},BACKGROUNDTAG={Color.Gray.ToArgb},FOREGROUNDTAG={Color.Black.ToArgb}]"
+        table.Rows(0)("name") = "msbPump"
+        table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("tagfor_WatchTag") = "TAGGROUP::Demo::TAG::Counter"
+        table.Rows(0)("displaystates") = state("Fill", 71) & state("Drain", 72)
+        ' Made as a screen load makes it, and out of edit mode, as the operator uses it: it takes its clicks.
+        Dim button = CType(SeldaVex.BeltadorMultistateButton.Create(table), SeldaVex.BeltadorMultistateButton)
+        button.Editing = False
+        ' Both states read "Pump" in the same colours; each writes its own name.
+        For Each value In {"71", "72"}
+            Dim wrote = Engine("Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=" & value)
+            Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Demo::TAG::Counter")) = value, 10))
+            button.ForceUpdateDisplay()
+        Next
+        Raise(Member(Of Button)(button, "btnDisplayButton"), "OnClick", EventArgs.Empty)
+        Assert.True(EngineGot("Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Message=Drain"))
+    End Sub
+
+    <Fact>
     Public Sub StartACycle_SendsTheScanItemsAndTheOperator()
         MainScreen()
         WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("ScannerConfig.xml") IsNot Nothing, 10)
