@@ -88,10 +88,7 @@ Partial Public Class BeltadorAnimatedMultistateImage
                     End Select
                     Dim oldImage As Image = CType(DisplayPanel.Controls.Item("Picture"), TargetedPictureBox).Image
                     CType(DisplayPanel.Controls.Item("Picture"), TargetedPictureBox).Image = bResult
-                    ' Off the UI thread the old image is released on it, so no paint still draws it.
-                    If oldImage IsNot Nothing AndAlso oldImage IsNot bResult Then
-                        If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
-                    End If
+                    DisposeReplacedImage(oldImage, bResult)
                 Catch ex As Exception
                     Console.WriteLine(ex.Message + ex.StackTrace)
                     'Show placeholder image if there was a problem loading the one specified

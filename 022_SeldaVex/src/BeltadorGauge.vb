@@ -1019,10 +1019,7 @@ Partial Public Class BeltadorGauge
                     ' of the next draw.
                     Dim oldImage As Image = DisplayPanel.BackgroundImage
                     DisplayPanel.BackgroundImage = bmpBackgroundPassing.Clone()
-                    ' Off the UI thread the old image is released on it, so no paint still draws it.
-                    If oldImage IsNot Nothing Then
-                        If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
-                    End If
+                    DisposeReplacedImage(oldImage, DisplayPanel.BackgroundImage)
                     ' This line is reached only when no exception was thrown, so a failed draw
                     ' does not start the 16 ms window.
                     LastDrawTime = Now

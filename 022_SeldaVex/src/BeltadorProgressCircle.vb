@@ -171,13 +171,7 @@ Public Class BeltadorProgressCircle
                 If b IsNot Nothing Then
                     Dim oldImage As Image = DisplayPanel.BackgroundImage
                     DisplayPanel.BackgroundImage = b
-                    ' Tag updates render on a pool thread, while the UI thread may still be painting
-                    ' the old image, so there it is disposed on the UI thread.
-                    If oldImage IsNot Nothing AndAlso DisplayPanel.InvokeRequired Then
-                        DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
-                    ElseIf oldImage IsNot Nothing Then
-                        oldImage.Dispose()
-                    End If
+                    DisposeReplacedImage(oldImage, b)
                     LastDrawTime = DateAndTime.Now
                 End If
 

@@ -918,15 +918,7 @@ Public Class BeltadorSliderBar
                             ElseIf bEnable = False Then
                                 DisplayPanel.BackgroundImage = MakeGrayScale(bmpBack)
                             End If
-                            ' Tag updates draw on a pool thread, while the UI thread may still be painting
-                            ' the old image, so there it is disposed on the UI thread.
-                            If oldImage IsNot Nothing AndAlso oldImage IsNot Me.DisplayPanel.BackgroundImage Then
-                                If Me.DisplayPanel.InvokeRequired Then
-                                    Me.DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
-                                Else
-                                    oldImage.Dispose()
-                                End If
-                            End If
+                            DisposeReplacedImage(oldImage, Me.DisplayPanel.BackgroundImage)
                         End If
                         bmpBack.Dispose()
                         bFirstPass = False

@@ -159,13 +159,7 @@ Partial Public Class BeltadorTrackBar
             If Rendering IsNot Nothing Then
                 Dim oldImage As Image = DisplayPanel.BackgroundImage
                 DisplayPanel.BackgroundImage = Rendering
-                ' Tag updates render on a pool thread, while the UI thread may still be painting
-                ' the old image, so there it is disposed on the UI thread.
-                If oldImage IsNot Nothing AndAlso DisplayPanel.InvokeRequired Then
-                    DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
-                ElseIf oldImage IsNot Nothing Then
-                    oldImage.Dispose()
-                End If
+                DisposeReplacedImage(oldImage, Rendering)
                 trackBar.ReDraw = False
             End If
         End If

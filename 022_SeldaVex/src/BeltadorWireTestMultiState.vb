@@ -133,13 +133,7 @@ Public Class BeltadorWireTestMultiState
 
                 Dim oldImage As Image = DisplayPanel.BackgroundImage
                 DisplayPanel.BackgroundImage = oBitmapBase
-                ' Tag updates draw on a pool thread, while the UI thread may still be painting
-                ' the old image, so there it is disposed on the UI thread.
-                If oldImage IsNot Nothing AndAlso DisplayPanel.InvokeRequired Then
-                    DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose))
-                ElseIf oldImage IsNot Nothing Then
-                    oldImage.Dispose()
-                End If
+                DisposeReplacedImage(oldImage, oBitmapBase)
                 ' Set only after a full draw, so the early exits above never restart the 100 ms
                 ' window.
                 lastdrawtime = Now

@@ -234,6 +234,16 @@ Public Class DisplayObject
     Protected Overridable Sub AddAllHandlers()
     End Sub
 
+    ''' <summary>
+    ''' Disposes an image the display has just replaced, unless it is the new one. Tag updates draw
+    ''' on a pool thread while the UI thread may still be painting the old image, so off the UI
+    ''' thread it is disposed on it.
+    ''' </summary>
+    Protected Sub DisposeReplacedImage(ByVal oldImage As Image, ByVal newImage As Image)
+        If oldImage Is Nothing OrElse oldImage Is newImage Then Return
+        If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
+    End Sub
+
     Protected Sub CleanUpToolStripSeparators()
         Dim starterSeparators As New List(Of ToolStripSeparator)
         Dim index As Integer
