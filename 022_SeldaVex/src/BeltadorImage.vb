@@ -48,16 +48,23 @@ Public Class BeltadorImage
     ''' </summary>
     Public WriteOnly Property ForceSourceText As String
         Set(value As String)
-            Dim i As Image = AlveZa.Global.Functions.DeserializeFromBase64(value)
-            If DisplayPanel.InvokeRequired = True Then
-                DisplayPanel.BeginInvoke(Sub()
-                                             DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
-                                         End Sub)
-            Else
-                DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
-            End If
+            ShowImage(AlveZa.Global.Functions.DeserializeFromBase64(value))
         End Set
     End Property
+
+    ''' <summary>
+    ''' UpdateDisplay can run off the UI thread, so the image is handed to the control through
+    ''' BeginInvoke.
+    ''' </summary>
+    Private Sub ShowImage(ByVal i As Image)
+        If DisplayPanel.InvokeRequired = True Then
+            DisplayPanel.BeginInvoke(Sub()
+                                         DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
+                                     End Sub)
+        Else
+            DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
+        End If
+    End Sub
 
     Public Sub New()
         MyBase.New()
@@ -120,17 +127,7 @@ Public Class BeltadorImage
                         bUpd = True
                 End Select
 
-                If bUpd Then
-                    ' UpdateDisplay can run off the UI thread, so the image is handed to the
-                    ' control through BeginInvoke.
-                    If DisplayPanel.InvokeRequired = True Then
-                        DisplayPanel.BeginInvoke(Sub()
-                                                     DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
-                                                 End Sub)
-                    Else
-                        DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = i
-                    End If
-                End If
+                If bUpd Then ShowImage(i)
             Catch ex As Exception
                 Console.WriteLine(ex.Message & ex.StackTrace)
                 ' If the panel has zero width or height, this constructor throws and the exception
@@ -140,13 +137,7 @@ Public Class BeltadorImage
                 g.Clear(Color.White)
                 g.DrawString("Error Loading Image", Font, Brushes.Black, New Point(1, 1))
                 g.Dispose()
-                If DisplayPanel.InvokeRequired = True Then
-                    DisplayPanel.BeginInvoke(Sub()
-                                                 DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = b
-                                             End Sub)
-                Else
-                    DirectCast(DisplayPanel.Controls("Picture"), PictureBox).Image = b
-                End If
+                ShowImage(b)
             End Try
         End If
     End Sub
