@@ -93,13 +93,16 @@ Public Class GlobalPreset
             Dim myData As New DataSet
             myData.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
             Dim sUrl As String = "http://" & myHost & ":" & myPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & System.Uri.EscapeDataString(If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text)) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
+            ' The revision-log parameters go with this station's request and each sister's.
+            Dim sRevisionParams As String = ""
             If myRecipe.RequiresRevisionLogs Then
-                sUrl &= "&RecipeRevisionUser=" & sCurrentUser
-                sUrl &= "&RecipeRevisionDate=" & sRevDate
-                sUrl &= "&RecipeRevisionRecipeName=" & myRecipe.Name
-                sUrl &= "&RecipeRevisionNumber=" & "++"
-                sUrl &= "&RecipeRevisionComment=" & System.Uri.EscapeDataString(sTheseComments)
+                sRevisionParams &= "&RecipeRevisionUser=" & sCurrentUser
+                sRevisionParams &= "&RecipeRevisionDate=" & sRevDate
+                sRevisionParams &= "&RecipeRevisionRecipeName=" & myRecipe.Name
+                sRevisionParams &= "&RecipeRevisionNumber=" & "++"
+                sRevisionParams &= "&RecipeRevisionComment=" & System.Uri.EscapeDataString(sTheseComments)
             End If
+            sUrl &= sRevisionParams
             myData.ReadBeltadorEngineXML(sUrl)
             If myData.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                 cboValue.Visibility = Visibility.Hidden
@@ -111,13 +114,7 @@ Public Class GlobalPreset
                 Dim myData2 As DataSet
                 For Each sis As DataservSystem In colSystems
                     Dim sUrl2 As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & System.Uri.EscapeDataString(If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text)) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
-                    If myRecipe.RequiresRevisionLogs Then
-                        sUrl2 &= "&RecipeRevisionUser=" & sCurrentUser
-                        sUrl2 &= "&RecipeRevisionDate=" & sRevDate
-                        sUrl2 &= "&RecipeRevisionRecipeName=" & myRecipe.Name
-                        sUrl2 &= "&RecipeRevisionNumber=" & "++"
-                        sUrl2 &= "&RecipeRevisionComment=" & System.Uri.EscapeDataString(sTheseComments)
-                    End If
+                    sUrl2 &= sRevisionParams
                     myData2 = New DataSet
                     myData2.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
                     myData2.ReadBeltadorEngineXML(sUrl2)
