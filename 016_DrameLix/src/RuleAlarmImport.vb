@@ -222,48 +222,22 @@ Public Class RuleAlarmImport
         Using client As New Net.WebClient()
 
             Try
-                ' GetTempFileName creates an empty file, which DownloadFile then overwrites.
-                Dim file As String = IO.Path.GetTempFileName( _
-                                   )
-                Try
-                    client.DownloadFile(sDatapath + "Aliases.encrypted", file)
-                    fileAlias = New AlveZa.BeltaDorFile(file)
-                Finally
-                    DeleteTempFile(file)
-                End Try
+                fileAlias = ReadRemoteFile(client, sDatapath + "Aliases.encrypted")
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `Aliases.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
-                Dim file As String = IO.Path.GetTempFileName()
-                Try
-                    client.DownloadFile(sDatapath + "DataSources.encrypted", file)
-                    fileDataSources = New AlveZa.BeltaDorFile(file)
-                Finally
-                    DeleteTempFile(file)
-                End Try
+                fileDataSources = ReadRemoteFile(client, sDatapath + "DataSources.encrypted")
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `DataSources.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
-                Dim file As String = IO.Path.GetTempFileName()
-                Try
-                    client.DownloadFile(sDatapath + "MailConfiguration.encrypted", file)
-                    fileMail = New AlveZa.BeltaDorFile(file)
-                Finally
-                    DeleteTempFile(file)
-                End Try
+                fileMail = ReadRemoteFile(client, sDatapath + "MailConfiguration.encrypted")
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `MailConfiguration.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
             Try
-                Dim file As String = IO.Path.GetTempFileName()
-                Try
-                    client.DownloadFile(sDatapath + "Rules.encrypted", file)
-                    fileRule = New AlveZa.BeltaDorFile(file)
-                Finally
-                    DeleteTempFile(file)
-                End Try
+                fileRule = ReadRemoteFile(client, sDatapath + "Rules.encrypted")
             Catch ex As Exception
                 MessageBox.Show(String.Format("Could not load `Rules.encrypted` from remote `{0}`.{1}Ex: {2}", sDatapath, vbNewLine, ex.Message))
             End Try
@@ -361,12 +335,23 @@ Public Class RuleAlarmImport
         End Try
     End Sub
 
-    Private Sub DeleteTempFile(ByVal path As String)
+    ''' <summary>
+    ''' Downloads one remote file to a temp file and reads it; the temp file is deleted either way
+    ''' (BeltaDorFile reads the whole file when made).
+    ''' </summary>
+    Private Function ReadRemoteFile(ByVal client As Net.WebClient, ByVal url As String) As AlveZa.BeltaDorFile
+        ' GetTempFileName creates an empty file, which DownloadFile then overwrites.
+        Dim file As String = IO.Path.GetTempFileName()
         Try
-            IO.File.Delete(path)
-        Catch ex As Exception
+            client.DownloadFile(url, file)
+            Return New AlveZa.BeltaDorFile(file)
+        Finally
+            Try
+                IO.File.Delete(file)
+            Catch ex As Exception
+            End Try
         End Try
-    End Sub
+    End Function
 
     Private Sub CloseForFailure()
         MessageBox.Show("Something went wrong and closing to prevent data corruption.")
