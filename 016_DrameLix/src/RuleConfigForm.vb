@@ -22,10 +22,8 @@ Public Class RuleConfigForm
     'NOTE: this means you should avoid using the Panels and Controls collection in SimpleModePanel so as to not confuse the program
     Dim simplepanellist As New List(Of SimpleRuleMorePanel)
 
-    ' Size and place of the start box before it was widened for a rule without an operator.
-    Dim bStartWidened As Boolean = False
-    Dim startTBWidth As Integer
-    Dim startTBLocation As Point
+    ' Designer bounds of the start box, which a rule without an operator widens.
+    Dim simpleStartBounds As Rectangle
 
     ''' <summary>
     ''' The dialog is only shown when a main form exists. It opens offset 10 pixels right and down
@@ -234,15 +232,11 @@ Public Class RuleConfigForm
         SimpleRuleStartTB.Text = ""
         OperatorCB.SelectedIndex = -1
         EvalTB.Text = ""
-        If bStartWidened Then
-            OperatorCB.Enabled = True
-            EvalTB.Enabled = True
-            OperatorCB.Visible = True
-            EvalTB.Visible = True
-            SimpleRuleStartTB.Width = startTBWidth
-            SimpleRuleStartTB.Location = startTBLocation
-            bStartWidened = False
-        End If
+        OperatorCB.Enabled = True
+        EvalTB.Enabled = True
+        OperatorCB.Visible = True
+        EvalTB.Visible = True
+        SimpleRuleStartTB.Bounds = simpleStartBounds
         ' Only panels tracked in simplepanellist are removed, so any other control added to
         ' SimpleModePanel stays.
         For Each pnl As SimpleRuleMorePanel In simplepanellist
@@ -342,11 +336,6 @@ Public Class RuleConfigForm
                 EvalTB.Enabled = False
                 OperatorCB.Visible = False
                 EvalTB.Visible = False
-                If Not bStartWidened Then
-                    startTBWidth = SimpleRuleStartTB.Width
-                    startTBLocation = SimpleRuleStartTB.Location
-                    bStartWidened = True
-                End If
                 SimpleRuleStartTB.Width = SimpleModePanel.Width - 4
                 SimpleRuleStartTB.Location = New Point(2, SimpleRuleStartTB.Location.Y)
                 Me.ResumeLayout()
@@ -475,6 +464,7 @@ Public Class RuleConfigForm
 
         ' This call is required by the designer.
         InitializeComponent()
+        simpleStartBounds = SimpleRuleStartTB.Bounds
 
         ' Set after InitializeComponent so the setter hides the advanced panel. No rule is
         ' selected yet, so nothing is loaded.
