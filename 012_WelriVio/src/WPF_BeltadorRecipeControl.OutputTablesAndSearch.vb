@@ -393,27 +393,15 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         bFormUpdating = True
 
-        ' Builds a DataTable.Select filter. Single quotes are doubled so the text stays inside the
-        ' literal; for example, O'Neil becomes LIKE '%O''Neil%' on the lookup field.
-        FillListView(rcpRecipe.LookupField & " LIKE '%" & Replace(EscapeLikeValue(txtSearch.Text), "'", "''") & "%'")
+        ' Builds a DataTable.Select filter. Wildcards and brackets are bracketed so they match
+        ' literally, and single quotes are doubled so the text stays inside the literal; for
+        ' example, O'Neil becomes LIKE '%O''Neil%' on the lookup field.
+        FillListView(rcpRecipe.LookupField & " LIKE '%" & Replace(AlveZa.Global.Functions.EscapeDataTableSelect(txtSearch.Text), "'", "''") & "%'")
 
         bFormUpdating = False
 
         UpdatePosition(1, True)
     End Sub
-    Private Function EscapeLikeValue(value As String) As String
-        ' Brackets and wildcard characters are wrapped in brackets so they match literally.
-        Dim sb As New System.Text.StringBuilder()
-        For Each ch As Char In value
-            Select Case ch
-                Case "["c, "]"c, "*"c, "%"c
-                    sb.Append("[").Append(ch).Append("]")
-                Case Else
-                    sb.Append(ch)
-            End Select
-        Next
-        Return sb.ToString()
-    End Function
     Private Sub txtSearch_KeyPress(sender As Object, e As KeyEventArgs) Handles txtSearch.KeyDown
         If e.Key = Key.Return Then
             Search(Nothing, Nothing)
