@@ -387,11 +387,11 @@ Public Class BeltadorTabPanel
                     Me.PreviousReadTagValue = tagValue
                     For Each p As TabPage In Me.DisplayTabControl.TabPages
                         ' Tabs with an empty read value are never selected from the tag.
-                        If Not p.Tag Is Nothing AndAlso p.Tag <> "" AndAlso tagValue = p.Tag AndAlso Me.DisplayTabControl.SelectedIndex <> p.TabIndex Then
+                        If Not p.Tag Is Nothing AndAlso p.Tag <> "" AndAlso tagValue = p.Tag AndAlso Me.DisplayTabControl.SelectedIndex <> Me.DisplayTabControl.TabPages.IndexOf(p) Then
                             If Me.InvokeRequired Then
-                                Me.BeginInvoke(Sub() Me.DisplayTabControl.SelectTab(p.TabIndex))
+                                Me.BeginInvoke(Sub() Me.DisplayTabControl.SelectTab(p))
                             Else
-                                Me.DisplayTabControl.SelectTab(p.TabIndex)
+                                Me.DisplayTabControl.SelectTab(p)
                             End If
 
                         End If
