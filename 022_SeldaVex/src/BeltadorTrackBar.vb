@@ -56,10 +56,8 @@ Partial Public Class BeltadorTrackBar
         End Get
         Set(ByVal value As String)
             ' Drops the old binding from dTagMap before storing the new one, so the previous tag
-            ' is no longer tracked for this element.
-            If dTagMap.ContainsKey(tagValidMaxValue) Then
-                dTagMap.Remove(tagValidMaxValue)
-            End If
+            ' is no longer tracked for this element unless another binding still uses it.
+            RemoveUnsharedTag(tagValidMaxValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagValidMaxValue = value
             AddTag(tagValidMaxValue)
         End Set
@@ -70,9 +68,7 @@ Partial Public Class BeltadorTrackBar
             Return tagValidMinValue
         End Get
         Set(ByVal value As String)
-            If dTagMap.ContainsKey(tagValidMinValue) Then
-                dTagMap.Remove(tagValidMinValue)
-            End If
+            RemoveUnsharedTag(tagValidMinValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagValidMinValue = value
             AddTag(tagValidMinValue)
         End Set
@@ -83,9 +79,7 @@ Partial Public Class BeltadorTrackBar
             Return tagMaxValue
         End Get
         Set(ByVal value As String)
-            If dTagMap.ContainsKey(tagMaxValue) Then
-                dTagMap.Remove(tagMaxValue)
-            End If
+            RemoveUnsharedTag(tagMaxValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
         End Set
@@ -96,9 +90,7 @@ Partial Public Class BeltadorTrackBar
             Return tagMinValue
         End Get
         Set(ByVal value As String)
-            If dTagMap.ContainsKey(tagMinValue) Then
-                dTagMap.Remove(tagMinValue)
-            End If
+            RemoveUnsharedTag(tagMinValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMinValue = value
             AddTag(tagMinValue)
         End Set
@@ -109,9 +101,7 @@ Partial Public Class BeltadorTrackBar
             Return tagCurrentValue
         End Get
         Set(ByVal value As String)
-            If dTagMap.ContainsKey(tagCurrentValue) Then
-                dTagMap.Remove(tagCurrentValue)
-            End If
+            RemoveUnsharedTag(tagCurrentValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
         End Set
@@ -211,23 +201,18 @@ Partial Public Class BeltadorTrackBar
     ''' DBNull value.
     ''' </summary>
     Public Overrides Sub UpdateTagFields(ByVal values As DataTable)
-        dTagMap.Remove(MaxTag)
         MaxTag = CStr(values.Rows(0)(TagforTagmaxvalueStr))
         AddTag(MaxTag)
 
-        dTagMap.Remove(MinTag)
         MinTag = CStr(values.Rows(0)(TagforTagminvalueStr))
         AddTag(MinTag)
 
-        dTagMap.Remove(ValueTag)
         ValueTag = CStr(values.Rows(0)(TagforTagcurrentvalueStr))
         AddTag(ValueTag)
 
-        dTagMap.Remove(ValidMinTag)
         ValidMinTag = CStr(values.Rows(0)(TagforTagValidminvalueStr))
         AddTag(ValidMinTag)
 
-        dTagMap.Remove(ValidMaxTag)
         ValidMaxTag = CStr(values.Rows(0)(TagforTagValidmaxvalueStr))
         AddTag(ValidMaxTag)
 

@@ -270,6 +270,14 @@ Public Class ReadDisplayObject
         dTagMap.Clear()
     End Sub
 
+    ''' <summary>
+    ''' For a tag property's setter: drops its old tag from dTagMap unless another of the
+    ''' control's tag fields (tagFields, the changing one included) still holds that tag.
+    ''' </summary>
+    Protected Sub RemoveUnsharedTag(ByVal tag As String, ByVal ParamArray tagFields() As String)
+        If tagFields.Count(Function(t) t = tag) < 2 Then dTagMap.Remove(tag)
+    End Sub
+
     Protected Overridable Sub UpdateDisplay()
 
     End Sub
