@@ -123,6 +123,7 @@ Public Class BeltadorWorkOrderDisplay
                 If String.IsNullOrEmpty(activeWorkOrder) OrElse activeWorkOrder.Equals("N/A") OrElse (String.IsNullOrEmpty(workOrder) OrElse workOrder.Equals("N/A")) AndAlso (Not Editing AndAlso WorkOrderWebView.Visible) Then
                     ToggleWebView(False)
                     activeWorkOrderDefinition = Nothing
+                    If workOrder Is Nothing Then activeWorkOrder = "N/A"
                 End If
 
                 If activeWorkOrder IsNot Nothing Then
@@ -239,12 +240,15 @@ Public Class BeltadorWorkOrderDisplay
     End Sub
 
     Private Async Sub UpdateActiveWorkOrder()
+        Dim requestedWorkOrder = activeWorkOrder
         Try
             Using client = New HttpClient()
-                Dim result = Await client.GetStringAsync(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=LIST&WorkOrder={activeWorkOrder}"))
+                Dim result = Await client.GetStringAsync(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=LIST&WorkOrder={Uri.EscapeDataString(requestedWorkOrder)}"))
+                If Not requestedWorkOrder.Equals(activeWorkOrder) Then Return
 
+                activeWorkOrderDefinition = Nothing
                 Try
-                    ' A reply without braces leaves activeWorkOrderDefinition unchanged. A missing
+                    ' A reply without braces leaves activeWorkOrderDefinition empty. A missing
                     ' "Pages" field throws here and is swallowed the same way.
                     If result.Contains("{") AndAlso result.Contains("}") Then
                         Dim parsedJson = JToken.Parse(result)
@@ -270,6 +274,8 @@ Public Class BeltadorWorkOrderDisplay
             Else
                 NavigatePage(-1)
             End If
+        Catch ex As Exception When TypeOf ex Is HttpRequestException OrElse TypeOf ex Is TaskCanceledException
+            If requestedWorkOrder.Equals(activeWorkOrder) Then activeWorkOrder = "N/A"
         Catch ex As Exception
 
         End Try
