@@ -249,6 +249,9 @@ Public Class CircuitPanelDesigner
     End Sub
 
     Private Sub createCircuitPanels()
+        If circuitStates Is Nothing Then
+            Return
+        End If
         Dim size = DEFAULT_SIZE
         Dim location As New Point(50, 50)
         ' The order of ConcurrentDictionary keys need not match the list view order.
