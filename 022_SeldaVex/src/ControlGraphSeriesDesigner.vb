@@ -219,6 +219,7 @@ Public Class ControlGraphSeriesDesigner
             workingseries.graphseries.RemoveFormula(FormulaLV.SelectedItems(0).Tag)
             workingseries.graphseries.AddFormula(formuladesigner.workingformula)
         End If
+        formuladesigner.Dispose()
         LoadFormula()
     End Sub
     ''' <summary>
