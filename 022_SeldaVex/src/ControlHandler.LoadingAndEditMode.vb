@@ -9,6 +9,7 @@ Imports MibeNix.FormValidation
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports System.Reflection
+Imports System.Globalization
 Imports System.Xml.Serialization
 Imports Newtonsoft.Json
 Imports SeldaVex.Styling
@@ -57,9 +58,12 @@ Partial Public Class ControlHandler
         Try
             ' Tables("name") returns Nothing for a missing table. No table or no rows ends the
             ' load with nothing added.
-            If screenset.Tables("DisplayObject") Is Nothing Then Exit Sub
-            If screenset.Tables("DisplayObject").Rows.Count < 1 Then Exit Sub
+            If screenset.Tables("DisplayObject") Is Nothing OrElse screenset.Tables("DisplayObject").Rows.Count < 1 Then
+                If Me.EditMode <> em Then Me.EditMode = em
+                Exit Sub
+            End If
         Catch ex As Exception
+            If Me.EditMode <> em Then Me.EditMode = em
             Exit Sub
         End Try
 
@@ -166,6 +170,7 @@ Partial Public Class ControlHandler
             End If
         Catch ex As Exception
             ErrorConsumer.Consume(New DirectedError($"Failure Loading HMI Screen - {ex.Message} @ {ex.StackTrace}.", Nothing, Nothing))
+            If Me.EditMode <> em Then Me.EditMode = em
         Finally
             ' The Finally may run off the UI thread, so resuming is marshalled there with a
             ' blocking Invoke.
@@ -188,7 +193,7 @@ Partial Public Class ControlHandler
 
         ' Produces "Name,Size,Style", e.g. "Arial,12,BI". DeserializeFont only accepts names of
         ' word characters and spaces and a size of digits with an optional "." fraction.
-        Dim grammar As String = value.Name & "," & value.Size.ToString & ","
+        Dim grammar As String = value.Name & "," & value.Size.ToString(CultureInfo.InvariantCulture) & ","
         If value.Style = FontStyle.Regular Then
             grammar &= "R"
         Else
@@ -212,7 +217,7 @@ Partial Public Class ControlHandler
             ' Groups.Count is always 4 and a missing style reaches the Else branch with an empty
             ' value, giving Regular.
             If match.Groups.Count < 4 OrElse match.Groups(3).Value = "R" Then
-                result = New Font(match.Groups("Font").Value, Single.Parse(match.Groups("Size").Value)) ' Regular Font - Should be.
+                result = New Font(match.Groups("Font").Value, Single.Parse(match.Groups("Size").Value, CultureInfo.InvariantCulture)) ' Regular Font - Should be.
             Else
                 ' IgnoreCase lets "b", "i" or "u" match the pattern, but IndexOf is case-sensitive
                 ' here, so lowercase letters yield Regular. Example: "Segoe UI,9.75,BU" gives Bold
@@ -220,7 +225,7 @@ Partial Public Class ControlHandler
                 Dim style = CType(If(match.Groups(3).Value.IndexOf("B") >= 0, FontStyle.Bold, FontStyle.Regular) Or
                     If(match.Groups(3).Value.IndexOf("I") >= 0, FontStyle.Italic, FontStyle.Regular) Or
                     If(match.Groups(3).Value.IndexOf("U") >= 0, FontStyle.Underline, FontStyle.Regular), FontStyle)
-                result = New Font(match.Groups("Font").Value, Single.Parse(match.Groups("Size").Value), style)
+                result = New Font(match.Groups("Font").Value, Single.Parse(match.Groups("Size").Value, CultureInfo.InvariantCulture), style)
             End If
         Else
             Throw New FormatException("Value is not properly formatted.")
