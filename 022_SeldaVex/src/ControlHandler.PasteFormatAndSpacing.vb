@@ -33,7 +33,7 @@ Partial Public Class ControlHandler
         ' Rows under the first row's parent are reparented to the paste target.
         htParentList.Add(CopyTable.Rows(0)("parent"), sender.Name)
         ds.Tables.Clear()
-        For Each dr As DataRow In dt.Rows
+        For Each dr As DataRow In dt.Rows.Cast(Of DataRow).ToList()
             Dim strNewName = dr("controltype").ToString & "-" & Me.NextNameNumber
             If htParentList.Keys.Contains(dr("name")) Then
                 dt.Rows.Remove(dr)
@@ -184,9 +184,8 @@ Partial Public Class ControlHandler
             If mCapture.TakeParentColors <> mMaster.TakeParentColors Then
                 mCapture.TakeParentColors = mMaster.TakeParentColors
             End If
-            ' Return ends the whole loop, so controls after the first one taking parent colours
-            ' keep their own colours.
-            If mCapture.TakeParentColors Then Return
+            ' Controls taking parent colours are skipped and keep their own colours.
+            If mCapture.TakeParentColors Then Continue For
             mCapture.BackgroundColor = mMaster.BackgroundColor
 
             If TypeOf mMaster Is MultistateControlInterface Then
@@ -214,9 +213,8 @@ Partial Public Class ControlHandler
             If mCapture.TakeParentColors <> mMaster.TakeParentColors Then
                 mCapture.TakeParentColors = mMaster.TakeParentColors
             End If
-            ' Return ends the whole loop, so controls after the first one taking parent colours
-            ' keep their own colours.
-            If mCapture.TakeParentColors Then Return
+            ' Controls taking parent colours are skipped and keep their own colours.
+            If mCapture.TakeParentColors Then Continue For
             mCapture.ForegroundColor = mMaster.ForegroundColor
             If TypeOf mMaster Is MultistateControlInterface Then
                 If TypeOf mCapture Is MultistateControlInterface Then
