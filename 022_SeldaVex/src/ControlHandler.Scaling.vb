@@ -47,8 +47,8 @@ Partial Public Class ControlHandler
             Dim factor As Double
 
             If scaleScreenFactor = 0 Then
-                appliedGridSizeX = scaleTargetWidth / ScaleFactorX
-                appliedGridSizeY = scaleTargetHeight / ScaleFactorY
+                appliedGridSizeX = (scaleTargetWidth - minX) / ScaleFactorX
+                appliedGridSizeY = (scaleTargetHeight - minY) / ScaleFactorY
 
                 ' Takes the smaller ratio and applies it to both axes, so the layout keeps its
                 ' aspect ratio. Example: target 1600x900 and extent 800x600 give 2.0 and 1.5, so

@@ -79,7 +79,8 @@ Public Class ScreenEditingTests2
         Dim made = ScreenEditingTests.MadeLabels(New Rectangle(100, 100, 100, 40), New Rectangle(300, 260, 100, 40))
         Dim names = made.Select(Function(d) d.Name).ToArray()
         Dim main = MainScreen()
-        Dim factor As Double = Math.Min(main.ClientSize.Width / 300, (main.ClientSize.Height - main.Controls.OfType(Of SeldaVex.BeltadorStatusBar).Single().Bottom - main.Controls.OfType(Of MenuStrip).Single().Height) / 200)
+        ' The layout keeps its top-left corner (100, 100), so it is fitted to the window less that offset.
+        Dim factor As Double = Math.Min((main.ClientSize.Width - 100) / 300, (main.ClientSize.Height - main.Controls.OfType(Of SeldaVex.BeltadorStatusBar).Single().Bottom - main.Controls.OfType(Of MenuStrip).Single().Height - 100) / 200)
         Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
             Click("ToCurrentResolutionToolStripMenuItem")
             Assert.True(WaitFor(Function() ScreenEditingTests.Handler.GetDisplayObject(names(1))?.Left > 300, 10), "The screen was not scaled.")
