@@ -41,17 +41,19 @@ Public Class CaptureReplay
             MessageBox.Show($"Frame count in file did not match recorded frame count in header. {header.FrameCount} vs {_frames.Count}")
         End If
 
-        ' Needs at least one frame, so a capture with no frames throws here.
-        initialTime = _frames(0).Time
+        ' A capture with no frames keeps the default start time.
+        If _frames.Count > 0 Then
+            initialTime = _frames(0).Time
+        End If
 
         ' Initialize UI
         TitleLabel.Text = $"Replay: {initialTime.ToShortDateString}"
-        ' The "mm" format holds minutes 0-59, so a capture over an hour loses its hours.
-        MaxTimeLabel.Text = duration.ToString("mm\:ss")
+        ' Hours are shown only when the capture lasts an hour or more.
+        MaxTimeLabel.Text = FormatTime(duration)
         ReplayProgress.Minimum = 0
         ' Maximum is the last frame index, which keeps ReplayProgress.Value = currentFrame in
-        ' range.
-        ReplayProgress.Maximum = _frames.Count - 1
+        ' range. A negative Maximum throws, so no frames gives 0.
+        ReplayProgress.Maximum = Math.Max(0, _frames.Count - 1)
     End Sub
 
     Private Sub Loaded() Handles MyBase.Load
@@ -70,9 +72,19 @@ Public Class CaptureReplay
         End If
     End Sub
 
+    Private Function FormatTime(ByVal ts As TimeSpan) As String
+        If ts.TotalHours >= 1 Then
+            Return $"{CLng(Math.Floor(ts.TotalHours))}:{ts.ToString("mm\:ss")}"
+        End If
+        Return ts.ToString("mm\:ss")
+    End Function
+
     Private Sub Update()
+        If _frames.Count = 0 Then
+            Return
+        End If
         Dim elapsedTime = _frames(currentFrame).Time - initialTime
-        CurrentTimeLabel.Text = elapsedTime.ToString("mm\:ss")
+        CurrentTimeLabel.Text = FormatTime(elapsedTime)
         FrameLabel.Text = $"Frame {currentFrame + 1}/{_frames.Count}"
         ReplayProgress.Value = currentFrame
         PausePlayButton.IconChar = IIf(isPlaying, IconChar.Pause, IconChar.Play)
@@ -150,7 +162,8 @@ Public Class CaptureReplay
 
     Private Async Function RunLogicLoop() As Task
         ' Ends when StopTask clears isPlaying or cancels the token.
-        While isPlaying AndAlso Not cts.Token.IsCancellationRequested
+        Dim token = cts.Token
+        While isPlaying AndAlso Not token.IsCancellationRequested
             Dim frame As CaptureFrame = _frames(currentFrame)
 
             '' Handle values
@@ -180,6 +193,10 @@ Public Class CaptureReplay
                 End Try
             Next
 
+            If token.IsCancellationRequested Then
+                Exit While
+            End If
+
             '' Sleepytime 
             Dim sleepTime = 0
             If currentFrame < _frames.Count - 1 Then
@@ -193,7 +210,7 @@ Public Class CaptureReplay
 
             UpdateLabels()
             ' Cancellation makes this delay throw, ending the task.
-            Await Task.Delay(sleepTime, cts.Token)
+            Await Task.Delay(sleepTime, token)
         End While
     End Function
 End Class
