@@ -120,7 +120,7 @@ Public Class CoilScanForm
 				Dim iLastLine As Integer = CInt(IIf(Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "REMOVE", sLines.Length - 3, sLines.Length - 2))
 				For iLine As Integer = 0 To iLastLine
 					oTextBox.Text += Trim(sLines(iLine)).ToUpper
-					If iLine <> sLines.Length - iLastLine Then
+					If iLine <> iLastLine Then
 						oTextBox.Text += vbCrLf
 					End If
 				Next
@@ -165,11 +165,16 @@ Public Class CoilScanForm
 				TagValues((iPanel - 1) * 3 + 2) = Replace(oPanel.Controls("txtDetails" & iPanel.ToString).Text, vbCrLf, ",") 'txtDetails
 			End If
 		Next
-		WriteTags()
-		' The leak-test preset is written only after all coil tags have been written.
-		Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag("TAGGROUP::LeakPreset::TAG::DSLeakTest1.PRESET[51]")
-		t.Value = "1"
-		WriteTag(t)
+		Try
+			WriteTags()
+			' The leak-test preset is written only after all coil tags have been written.
+			Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag("TAGGROUP::LeakPreset::TAG::DSLeakTest1.PRESET[51]")
+			t.Value = "1"
+			WriteTag(t)
+		Catch ex As Exception
+			MessageBox.Show(ex.Message)
+			Exit Sub
+		End Try
 		RaiseEvent CoilsScanned(Me, sQueryString)
 		frmMainScreen.getInstance.GalvezaCustomForm = Nothing
 		Me.Close()
@@ -185,6 +190,7 @@ Public Class CoilScanForm
 				WriteTag(t)
 			Next
 		Catch ex As Exception
+			Throw
 		End Try
 	End Sub
 
@@ -196,11 +202,13 @@ Public Class CoilScanForm
 		Try
 			' Each tag is a separate HTTP request. Host and Port must be set before the scan
 			' finishes.
-			dsreply.ReadXml(String.Format("http://{0}:{1}/WRITE?WRITESTYLE=KEYPAIR&{2}={3}", Host, Port, t.FullName, t.Value))
+			dsreply.ReadXml(String.Format("http://{0}:{1}/WRITE?WRITESTYLE=KEYPAIR&{2}={3}", Host, Port, t.FullName, Uri.EscapeDataString(t.Value)))
 			If dsreply.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
 			Else
+				Throw New Exception("Tag write failed: " & t.FullName)
 			End If
 		Catch ex As Exception
+			Throw
 		End Try
 	End Sub
 
