@@ -20,7 +20,8 @@ Partial Class DisplayObject
                 pSelectionFrame = Nothing
 
                 'Must first clear all it's children.
-                For Each d As Control In DisplayPanel.Controls
+                For i As Integer = DisplayPanel.Controls.Count - 1 To 0 Step -1
+                    Dim d As Control = DisplayPanel.Controls(i)
                     Try
                         d.Dispose()
                     Catch ex As Exception
