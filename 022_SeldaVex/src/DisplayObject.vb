@@ -379,17 +379,25 @@ Public Class DisplayObject
             y = Height - disobj.Height
         End If
 
+        Dim z As Integer = disobj.iZOrder
+        ' Kept as PreviousZOrder, as the ZOrder getter did; ControlHandler's group move restores it.
+        disobj.iPreviousZOrder = z
+
         ' Adding to the panel is marshalled to the UI thread when called from another thread.
         If DisplayPanel.InvokeRequired Then
-            DisplayPanel.Invoke(Sub() DisplayPanel.Controls.Add(disobj))
+            DisplayPanel.Invoke(Sub()
+                                    DisplayPanel.Controls.Add(disobj)
+                                    disobj.Location = New Point(x, y)
+                                    DisplayPanel.Controls.SetChildIndex(disobj, z)
+                                End Sub)
         Else
             DisplayPanel.Controls.Add(disobj)
-        End If
 
-        disobj.Location = New Point(x, y)
-        ' SetChildIndex throws for a control that is not in the collection, so this must follow
-        ' the Add.
-        DisplayPanel.Controls.SetChildIndex(disobj, disobj.ZOrder)
+            disobj.Location = New Point(x, y)
+            ' SetChildIndex throws for a control that is not in the collection, so this must follow
+            ' the Add.
+            DisplayPanel.Controls.SetChildIndex(disobj, z)
+        End If
     End Sub
 
     ''' <summary>
