@@ -6,9 +6,10 @@ Module HMICustomizations
         Dim tdv As New MelremexDataVac
         Dim opid = GetOPIDFromCommand(sbin)
         AddHandler tdv.SelectionMade, AddressOf AcceptMelremexSelection
+        sb = Nothing
         tdv.ShowDialog(opid)
 
-        ' Set by AcceptMelremexSelection; stays Nothing, or the previous response, if no selection
+        ' Set by AcceptMelremexSelection; stays Nothing if no selection
         ' arrives.
         Return sb
 
