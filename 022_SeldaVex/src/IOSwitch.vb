@@ -137,7 +137,7 @@ Public Class IOSwitch
     ''' <param name="values"></param>
     ''' <returns></returns>
     Public Shared Function Create(values As DataTable) As BeltadorImage
-        Dim newObj As New VirtualButton
+        Dim newObj As New IOSwitch
         newObj.Name = values.Rows(0)("name")
         newObj.ParentDisplayObject = SeldaVex.ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)("parent"))
         newObj.Location = New Point(values.Rows(0)("x"), values.Rows(0)("y"))
