@@ -47,7 +47,9 @@ Public Class InputMultistateDesigner
         Next
         lvTagList.SelectedItems.Clear()
         lvTagList.FullRowSelect = True
-        lvTagList.Items(0).Selected = True
+        If lvTagList.Items.Count > 0 Then
+            lvTagList.Items(0).Selected = True
+        End If
         lvTagList.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
     End Sub
 
