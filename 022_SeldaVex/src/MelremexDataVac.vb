@@ -135,7 +135,12 @@ Public Class MelremexDataVac
 
         ' sOperatorName goes into the filter unquoted, so an all-digit badge is compared as a
         ' number. sOperatorName must already be set by ShowDialog(String).
-        Dim ahOP = dsEmployees.Tables(0).Select(sBadgeNumberField + "=" + sOperatorName)
+        Dim ahOP As DataRow()
+        Try
+            ahOP = dsEmployees.Tables(0).Select(sBadgeNumberField + "=" + sOperatorName)
+        Catch ex As Exception
+            ahOP = New DataRow() {}
+        End Try
 
         If (ahOP.Length = 0 And sOperatorName <> "19335") Then
             MsgBox("No Information Exists for Badge #" + sOperatorName, MsgBoxStyle.Exclamation, "User Violation")
