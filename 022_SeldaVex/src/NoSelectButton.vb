@@ -33,16 +33,17 @@ Public Class NoSelectButton
         ' and centered text below remain visible.
         MyBase.OnPaint(e)
         g.SmoothingMode = SmoothingMode.AntiAlias
-        g.TextRenderingHint = TextRenderingHint.AntiAliasGridFit
+        g.TextRenderingHint = _hint
         Using b As New SolidBrush(BackColor)
             g.FillRectangle(b, ClientRectangle)
         End Using
-        Dim sf As New StringFormat With {
+        Using sf As New StringFormat With {
         .Alignment = StringAlignment.Center,
         .LineAlignment = StringAlignment.Center
     }
         Using b As New SolidBrush(ForeColor)
             g.DrawString(Text, Font, b, CType(ClientRectangle, RectangleF), sf)
+        End Using
         End Using
     End Sub
 
