@@ -33,6 +33,7 @@ Public Class ProcessSwitchImporter
 
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim previousGridSize As Integer = ControlHandler.GetInstance().GridSize
         Try
             ' Parse the pasted data
             Dim lines As String() = PasteBox.Text.Split(New String() {Environment.NewLine, vbLf}, StringSplitOptions.RemoveEmptyEntries)
@@ -71,7 +72,7 @@ Public Class ProcessSwitchImporter
             End If
 
             ' Create layout
-            Dim previousGridSize As Integer = ControlHandler.GetInstance().GridSize
+            previousGridSize = ControlHandler.GetInstance().GridSize
             ' Grid size 1 keeps the computed positions from snapping to the grid. It is set back
             ' after the switches are added.
             ControlHandler.GetInstance().GridSize = 1
@@ -106,12 +107,12 @@ Public Class ProcessSwitchImporter
                 Dim columnSwitches = columnGroup.ToList()
                 Dim columnNumber = columnGroup.Key
 
-                ' Each row is the panel height shared over at most itemsPerColumn switches, capped
-                ' at 100. With height 400 and 6 per column, 3 switches give 133.3, capped to 100,
-                ' and 10 switches give 66.7. A column with more switches than itemsPerColumn still
-                ' places every one of them at that row height. When itemsPerColumn is 0, the
-                ' division gives Infinity and the cap yields 100.
-                Dim maxItemHeight As Double = Math.Min(100, CDbl(panelHeight) / CDbl(Math.Min(itemsPerColumn, columnSwitches.Count)))
+                ' Each row is the panel height below the 40-pixel header shared over at most
+                ' itemsPerColumn switches, capped at 100. With height 400 and 6 per column,
+                ' 3 switches give 120, capped to 100, and 10 switches give 60. A column with more
+                ' switches than itemsPerColumn still places every one of them at that row height.
+                ' When itemsPerColumn is 0, the division gives Infinity and the cap yields 100.
+                Dim maxItemHeight As Double = Math.Min(100, CDbl(panelHeight - 40) / CDbl(Math.Min(itemsPerColumn, columnSwitches.Count)))
 
                 ' Column 2 with width 200 starts at x = 2 * 220 = 440.
                 Dim columnPanel As DisplayObject = CreatePanel($"Column{columnNumber}", (columnNumber * (panelWidth + paddingBetweenPanels)), 0, panelWidth, panelHeight, mainPanel.Name)
@@ -145,6 +146,7 @@ Public Class ProcessSwitchImporter
             Dim message As MessageDisplay = New MessageDisplay("Success! Process switches have been generated.", Theme.Themes.Success, ButtonType.Okay, Nothing)
 
         Catch ex As Exception
+            ControlHandler.GetInstance().GridSize = previousGridSize
             Dim result As Windows.Forms.DialogResult = New MessageDisplay("Encountered a parsing error", "Opening notepad to stackTrace", Theme.Themes.Question, ButtonType.Okay, Nothing).DialogResult
 
             Dim errorFilePath As String = "C://siq/DSE 3.0/process_switch_error_" & DateTime.Now.Ticks & ".txt"
@@ -268,7 +270,7 @@ Public Class ProcessSwitchImporter
         End If
         PasteBox.SuspendLayout()
 
-        Dim lines As String() = PasteBox.Text.Split(New String() {Environment.NewLine, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Dim lines As String() = PasteBox.Lines
         If lines IsNot Nothing AndAlso lines.Length > 0 Then
             Dim foundHeader As Boolean = False
             For Each line As String In lines
