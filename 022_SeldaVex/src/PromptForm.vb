@@ -211,9 +211,9 @@ Public Class PromptForm
 
     Private Async Function GetResult(btn As System.Windows.Forms.Button) As Task(Of DialogResult)
         Dim r = btn.Text
-        ' Credentials are checked for a "Yes" answer, or for either answer when the type is
-        ' PasswordYes_PasswordNo.
-        If LoginPanel.Visible AndAlso (r = "Yes" OrElse currentType = PromptType.PasswordYes_PasswordNo) Then
+        ' Credentials are checked for the answer that follows "Password" in the type name, or for
+        ' either answer when the type is PasswordYes_PasswordNo.
+        If LoginPanel.Visible AndAlso ((r = "Yes" AndAlso currentType <> PromptType.Yes_PasswordNo) OrElse (r = "No" AndAlso currentType <> PromptType.PasswordYes_No)) Then
             user = UserText.Text
             If String.IsNullOrEmpty(UserText.Text) Then
                 UserText.Focus()
