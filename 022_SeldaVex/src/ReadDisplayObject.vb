@@ -38,14 +38,14 @@ Public Class ReadDisplayObject
             dTagMap = New Dictionary(Of String, Object)
         End If
 
-        ' The refresh runs on a thread-pool task, so UpdateValues returns at once. Anything that
-        ' overrides UpdateDisplay is called off the UI thread.
+        ' The refresh runs on a thread-pool task, so UpdateValues returns at once. UpdateDisplay
+        ' and the style are then run on the UI thread through BeginInvoke.
         Dim t As New Task(New Action(
                           Sub()
-                              ' TryEnter drops this update if another one (or Dispose) holds the
-                              ' lock, rather than queuing it. Later updates can still carry the
-                              ' value.
-                              If Monitor.TryEnter(updateLock) Then
+                              ' TryEnter with an infinite timeout waits while another update (or
+                              ' Dispose) holds the lock, so this update is queued rather than
+                              ' dropped.
+                              If Monitor.TryEnter(updateLock, Timeout.Infinite) Then
                                   Try
                                       If Me.IsHandleCreated = False Then
                                           Exit Sub
@@ -72,8 +72,9 @@ Public Class ReadDisplayObject
                                                   ' three values, but the display redraws only at 0
                                                   ' and 120.
                                                   If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
-                                                      UpdateDisplay()
                                                       lastUpdateTime = Date.Now
+                                                      Me.BeginInvoke(New Action(Sub()
+                                                      UpdateDisplay()
 
                                                       Dim s As Styling.Style = Styling.StyleManager.GetStyle(StyleName)
                                                       ' Exact type checks: the three multi-state types get
@@ -92,6 +93,7 @@ Public Class ReadDisplayObject
                                                       If s IsNot Nothing Then
                                                           s.Apply(Me)
                                                       End If
+                                                      End Sub))
                                                   End If
                                               End If
                                           End If
@@ -114,8 +116,9 @@ Public Class ReadDisplayObject
                                               Dim t2 As New Task(Sub()
                                                                      If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
                                                                          If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
-                                                                             UpdateDisplay()
                                                                              lastUpdateTime = Date.Now
+                                                                             Me.BeginInvoke(New Action(Sub()
+                                                                             UpdateDisplay()
                                                                              Dim st As Styling.Style = Styling.StyleManager.GetStyle(StyleName)
                                                                              If Me.GetType Is GetType(BeltadorMultistateButton) Then
                                                                                  Dim mb = CType(Me, BeltadorMultistateButton)
@@ -130,6 +133,7 @@ Public Class ReadDisplayObject
                                                                              If st IsNot Nothing Then
                                                                                  st.Apply(Me)
                                                                              End If
+                                                                             End Sub))
                                                                          End If
                                                                      End If
                                                                  End Sub)
@@ -171,9 +175,11 @@ Public Class ReadDisplayObject
         Dim s As New StringBuilder
         ' Tags are joined with a trailing separator, e.g. "A;B;". Create drops the empty last
         ' entry, so tag names must not contain ';'.
-        For Each tag As String In dTagMap.Keys.ToList
-            s.Append(tag & ";")
-        Next
+        SyncLock updateLock
+            For Each tag As String In dTagMap.Keys.ToList
+                s.Append(tag & ";")
+            Next
+        End SyncLock
         n.Rows(0).SetField("tags", s.ToString)
 
         Return n
@@ -245,29 +251,35 @@ Public Class ReadDisplayObject
             End If
         End If
 
-        If dTagMap Is Nothing Then 'in case it was decided in the past that controls should delete these things
-            dTagMap = New Dictionary(Of String, Object)
-        End If
-        ' Duplicate keys are ignored, so the first value added stays.
-        If dTagMap.Keys.Contains(s) = False Then
-            Try
-                dTagMap.Add(s, val)
-            Catch ex As Exception
+        SyncLock updateLock
+            If dTagMap Is Nothing Then 'in case it was decided in the past that controls should delete these things
+                dTagMap = New Dictionary(Of String, Object)
+            End If
+            ' Duplicate keys are ignored, so the first value added stays.
+            If dTagMap.Keys.Contains(s) = False Then
+                Try
+                    dTagMap.Add(s, val)
+                Catch ex As Exception
 
-            End Try
+                End Try
 
-        End If
+            End If
+        End SyncLock
     End Sub
 
     ''' <summary>
     ''' Unlike the string overload, this throws on a duplicate key or when the map is Nothing.
     ''' </summary>
     Public Sub AddTag(t As Tag)
-        dTagMap.Add("TAGGROUP::" & t.GroupName & "::TAG::" & t.Name, t.Value)
+        SyncLock updateLock
+            dTagMap.Add("TAGGROUP::" & t.GroupName & "::TAG::" & t.Name, t.Value)
+        End SyncLock
     End Sub
 
     Public Sub ClearTagMap()
-        dTagMap.Clear()
+        SyncLock updateLock
+            dTagMap.Clear()
+        End SyncLock
     End Sub
 
     ''' <summary>
