@@ -29,7 +29,7 @@ Module RegularExpression
                 End If
                 sBaseText = Mid(sBaseText,j + 3, sBaseText.Length - j -2)
                 Dim o As Object = Parse(sTemp, Nothing)
-                Dim t As Type = o.GetType
+                Dim t As Type = If(o Is Nothing, Nothing, o.GetType)
                 select case t
                     Case GetType(AlveZa.Components.Tags.Tag)
                         ' Tag values are appended without the format, which applies only to String
@@ -37,8 +37,8 @@ Module RegularExpression
                         sbOutput.Append(DirectCast(o,AlveZa.Components.Tags.Tag).Value)
                     Case GetType(String)
                         sbOutput.Append(String.Format(sFormat, DirectCast(o,String).ToString))
-                    Case GetType(Integer), GetType(Long), GetType(Single), GetType(Double), GetType(Decimal)
-                        sbOutput.Append(String.Format(sFormat, DirectCast(o,Object).ToString))
+                    Case GetType(Integer), GetType(Long), GetType(Single), GetType(Double), GetType(Decimal), GetType(Date)
+                        sbOutput.Append(String.Format(sFormat, o))
                     Case GetType(Boolean)
                         ' Should never happen. Done for safety and completeness.
                         sbOutput.Append(o.ToString)
@@ -387,11 +387,13 @@ Module RegularExpression
         Dim p1 As Object = Parse(sArgs(0))
         For i As Integer = 1 To sArgs.Length - 1
             If TypeOf p1 Is AlveZa.Components.Tags.Tag Then
-                If DirectCast(p1,AlveZa.Components.Tags.Tag).Value.ToString <> Parse(sArgs(i)).ToString Then Continue For
+                Dim oCand As Object = Parse(sArgs(i))
+                If oCand Is Nothing OrElse DirectCast(p1,AlveZa.Components.Tags.Tag).Value.ToString <> oCand.ToString Then Continue For
                 bRet = True
                 Exit For
             ElseIf TypeOf p1 Is String Then
-                If p1.ToString <> Parse(sArgs(i)).ToString Then Continue For
+                Dim oCand As Object = Parse(sArgs(i))
+                If oCand Is Nothing OrElse p1.ToString <> oCand.ToString Then Continue For
                 bRet = True
                 Exit For
             Else
@@ -512,7 +514,7 @@ Module RegularExpression
         If eSplit.Length = 1 Then Return result
         Dim p0 As String = eSplit(0)
         Dim p1 As String = eSplit(eSplit.Length - 1)
-        Dim comp As String = exp.Replace(p0, "").Replace(p1, "").Trim()
+        Dim comp As String = exp.Substring(exp.IndexOf(p0) + p0.Length, exp.LastIndexOf(p1) - exp.IndexOf(p0) - p0.Length).Trim()
 
         Dim eval0 As Object = parse(p0.Trim)
         Dim eval1 As Object = parse(p1.Trim)
