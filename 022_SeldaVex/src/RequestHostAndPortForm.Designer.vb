@@ -59,7 +59,7 @@ Partial Class RequestHostAndPortForm
         'PortUD
         '
         Me.PortUD.Location = New System.Drawing.Point(16, 72)
-        Me.PortUD.Maximum = New Decimal(New Integer() {65565, 0, 0, 0})
+        Me.PortUD.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.PortUD.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
         Me.PortUD.Name = "PortUD"
         Me.PortUD.Size = New System.Drawing.Size(120, 20)
