@@ -220,6 +220,8 @@ Public Class FileHandler
                     FileUpdate(file.Name.ToUpper())
                 End If
             Catch ex As Exception
+                TagHandler.GetInstance().SystemMessage($"Could not process file '{file.Name}'. With Message '{ex.Message}' @ File Handler Process.")
+                Log.GetInstance.AddLogItem($"Could not process file '{file.Name}'.", LogItem.BeltadorEvents.FileOperationFailed, ex.Message, ex.StackTrace, LogLevel.Info)
             End Try
         End If
     End Sub
