@@ -52,6 +52,7 @@ Public Class ServiceModeImporter
     ''' error file.
     ''' </summary>
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+        Dim gs As Integer = ControlHandler.GetInstance().GridSize
         Try
 
             Dim lines = PasteBox.Text.Split({Environment.NewLine, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
@@ -77,13 +78,13 @@ Public Class ServiceModeImporter
             ' the column constants exactly. A lookup of any other name returns Nothing.
             Dim test As String() = headers.Split(SplitChars, StringSplitOptions.RemoveEmptyEntries)
 
-            If test.Length <> COLUMNS_ALL.Count Then
+            If Not COLUMNS_ALL.All(Function(c) test.Contains(c)) Then
                 MsgBox("A Required Column is missing. Must have (5) columns: " & String.Join(",", COLUMNS_ALL))
+                Exit Sub
             End If
 
-            Dim gs As Integer = ControlHandler.GetInstance().GridSize
             ' The grid size is set to 1 while the controls are generated, and the saved value is
-            ' put back after the loop.
+            ' put back when generation ends.
             ControlHandler.GetInstance().GridSize = 1
 
             'create our button data
@@ -185,6 +186,7 @@ Public Class ServiceModeImporter
                         ' Items fill the grid column by column. The item for column i, row j is
                         ' number j + i * numberOfRows. With 16 items at 2 per row there are 8
                         ' rows, so column 1 starts with item 8.
+                        If CInt(j + (i * numberOfRows)) >= itemCountPerGroup Then Exit For
                         Dim b As ButtonData = groupedButtons(index)(CInt(j + (i * numberOfRows)))
 
                         Dim LocalTag As String = b(LOCAL_TAG)
@@ -240,6 +242,8 @@ Public Class ServiceModeImporter
             File.WriteAllText(errorPath, ex.Message & " - " & ex.StackTrace)
             ' Opens the error file with the program associated with .txt files.
             Process.Start(errorPath)
+        Finally
+            ControlHandler.GetInstance().GridSize = gs
         End Try
     End Sub
 
@@ -477,7 +481,7 @@ Public Class ServiceModeImporter
             ' Suspend and Resume are paired around the recolouring. Continue For stays inside the
             ' pair.
             Helpers.Suspend(PasteBox)
-            Dim lines = PasteBox.Text.Split({Environment.NewLine, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim lines = PasteBox.Lines
 
             Dim headers As String() = Nothing
             If lines IsNot Nothing AndAlso lines.Length > 0 Then
@@ -514,8 +518,8 @@ Public Class ServiceModeImporter
 
                     ' Indicator rows are checked against the local input group and button rows
                     ' against the local output group.
-                    Dim localTagFull = String.Format("{0}{1}", If(multiState, OutputPrefix, localPrefix), LocalTag)
-                    Dim forceTagFull = forcepre + forceTag
+                    Dim localTagFull = If(LocalTag.Contains("::"), LocalTag, String.Format("{0}{1}", If(multiState, OutputPrefix, localPrefix), LocalTag))
+                    Dim forceTagFull = If(forceTag.Contains("::"), forceTag, forcepre + forceTag)
 
                     'checkTAGS
                     If TagHandler.GetInstance().TagExists(localTagFull) = False Then
