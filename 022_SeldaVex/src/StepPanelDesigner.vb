@@ -11,8 +11,9 @@ Public Class StepPanelDesigner
     Private SelectedRow As Integer
 
     Public Sub DisplayForm(ByVal parentForm As Form)
-        ' Each call adds one more subscription to TagValueUpdatedEvent. Disable_Handler removes
-        ' only one.
+        ' Any earlier subscription to TagValueUpdatedEvent is removed first, so each call leaves
+        ' exactly one.
+        Disable_Handler()
         Enable_Handler()
         ' One step row exists before the form is shown.
         CreateRow()
@@ -25,6 +26,10 @@ Public Class StepPanelDesigner
 
     Private Sub Disable_Handler()
         RemoveHandler tagHandlerInstance.TagValueUpdatedEvent, AddressOf TagsUpdated
+    End Sub
+
+    Private Sub StepPanelDesigner_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        Disable_Handler()
     End Sub
 
     '----------------------------------------------------------------------------------------------
@@ -57,14 +62,14 @@ Public Class StepPanelDesigner
                 If lviMap.ContainsKey(currentTag.FullName) Then
                     ' If the key (tagname) already exists, just update the value.
                     Dim s As ListViewItem = lviMap.Item(currentTag.FullName)
-                    If s.SubItems(2).Text <> currentTag.Value.ToString Then
+                    If s.SubItems(2).Text <> Convert.ToString(currentTag.Value) Then
                         ' Do not update the listview if the values are the same.
                         ' Otherwise the ENTIRE listview gets repainted anytime a tag gets updated.
                         ' This would cause flickering.
                         If lvTagList.InvokeRequired Then
-                            lvTagList.BeginInvoke(New MethodInvoker(Sub() s.SubItems(2).Text = currentTag.Value.ToString))
+                            lvTagList.BeginInvoke(New MethodInvoker(Sub() s.SubItems(2).Text = Convert.ToString(currentTag.Value)))
                         Else
-                            s.SubItems(2).Text = currentTag.Value.ToString
+                            s.SubItems(2).Text = Convert.ToString(currentTag.Value)
                         End If
                     End If
                 Else
@@ -74,9 +79,9 @@ Public Class StepPanelDesigner
                     ' The group name is shown only on the first item of each group. Later items of
                     ' the same group get an empty first column.
                     If groupMap.ContainsKey(currentTag.GroupName) Then
-                        s = New String() {"", currentTag.Name, currentTag.Value.ToString}
+                        s = New String() {"", currentTag.Name, Convert.ToString(currentTag.Value)}
                     Else
-                        s = New String() {currentTag.GroupName, currentTag.Name, currentTag.Value.ToString}
+                        s = New String() {currentTag.GroupName, currentTag.Name, Convert.ToString(currentTag.Value)}
                         ' Records the list's item count at the moment the group is first seen.
                         groupMap.Add(currentTag.GroupName, lvTagList.Items.Count)
                     End If
@@ -94,12 +99,20 @@ Public Class StepPanelDesigner
                 Me.ResumeLayout()
             End If
         Catch ex As Exception
-
+            System.Diagnostics.Debug.WriteLine(ex.ToString())
+            ' A failed pass still resumes the layout it suspended.
+            If Not Me.IsDisposed Then
+                If Me.InvokeRequired Then
+                    Me.BeginInvoke(New MethodInvoker(Sub() Me.ResumeLayout()))
+                Else
+                    Me.ResumeLayout()
+                End If
+            End If
+        Finally
+            ' Reached even when an update fails, so the lock is always released.
+            Monitor.Pulse(lock)
+            Monitor.Exit(lock)
         End Try
-        ' Reached even when an update fails, because the Catch above swallows every exception, so
-        ' the lock is always released.
-        Monitor.Pulse(lock)
-        Monitor.Exit(lock)
     End Sub
 
     '----------------------------------------------------------------------------------------------
@@ -229,15 +242,21 @@ Public Class StepPanelDesigner
 
     ' Removes row from the table and shifts things up
     Private Sub RemoveRow(ByVal row As Integer)
+        ' The last row is the trailing empty row and is never removed.
+        If row < 0 OrElse row >= TableLayoutPanel1.RowCount - 1 Then Return
 
         ' Remove the controls from the row
         For y As Integer = 0 To TableLayoutPanel1.ColumnCount
             Dim ctrl As Control = TableLayoutPanel1.GetControlFromPosition(y, row)
             TableLayoutPanel1.Controls.Remove(ctrl)
+            If ctrl IsNot Nothing Then ctrl.Dispose()
         Next
 
         ' Remove the row
         TableLayoutPanel1.RowCount -= 1
+        If TableLayoutPanel1.RowStyles.Count > TableLayoutPanel1.RowCount Then
+            TableLayoutPanel1.RowStyles.RemoveAt(TableLayoutPanel1.RowStyles.Count - 1)
+        End If
 
         ' Now shift the tags down
         For i As Integer = row + 1 To TableLayoutPanel1.RowCount - 1
@@ -251,6 +270,10 @@ Public Class StepPanelDesigner
                 End If
             Next
         Next
+
+        ' Keep the selection on a row that still exists and show it.
+        If SelectedRow > row Then SelectedRow -= 1
+        SetRowSelection(SelectedRow, True)
     End Sub
 
     ' Track when a new row is selected
