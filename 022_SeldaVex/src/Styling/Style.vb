@@ -51,9 +51,9 @@ Public Class Style
                     Case "bottom"
                         If Not ctrl.ParentDisplayObject Is Nothing Then
                             Dim parent = ctrl.ParentDisplayObject
-                            ' Sets the top edge relative to the parent's height: height 300 and
-                            ' bottom 40 give Y 260.
-                            ctrl.Location = New Drawing.Point(ctrl.Location.X, parent.Height - Integer.Parse(value))
+                            ' Sets the bottom edge relative to the parent's height: height 300,
+                            ' control height 50 and bottom 40 give Y 210.
+                            ctrl.Location = New Drawing.Point(ctrl.Location.X, parent.Height - Integer.Parse(value) - ctrl.Height)
                         End If
                     Case "box-shadow"
                         ' Exact type match only; subclasses are not given a shadow.
@@ -70,17 +70,20 @@ Public Class Style
                         End If
                     Case "font-family"
                         If Not ctrl.TextFont Is Nothing Then
-                            ctrl.Font = New Drawing.Font(value, ctrl.TextFont.Size, ctrl.TextFont.Style)
+                            ctrl.TextFont = New Drawing.Font(value, ctrl.TextFont.Size, ctrl.TextFont.Style)
+                            ctrl.Font = ctrl.TextFont
                         End If
                     Case "font-size"
                         If Not ctrl.TextFont Is Nothing Then
                             ctrl.TextFont = New Drawing.Font(ctrl.TextFont.FontFamily, Single.Parse(value), ctrl.TextFont.Style)
+                            ctrl.Font = ctrl.TextFont
                         End If
                     Case "font-style"
 
                         If Not ctrl.TextFont Is Nothing Then
                             ' Integer FontStyle flags: 1 Bold, 2 Italic, 3 Bold and Italic.
-                            ctrl.Font = New Drawing.Font(ctrl.TextFont.FontFamily, ctrl.TextFont.Size, CType(Integer.Parse(value), Drawing.FontStyle))
+                            ctrl.TextFont = New Drawing.Font(ctrl.TextFont.FontFamily, ctrl.TextFont.Size, CType(Integer.Parse(value), Drawing.FontStyle))
+                            ctrl.Font = ctrl.TextFont
                         End If
                     Case "height"
 
@@ -92,8 +95,9 @@ Public Class Style
                     Case "right"
                         If Not ctrl.ParentDisplayObject Is Nothing Then
                             Dim parent = ctrl.ParentDisplayObject
-                            ' Sets the left edge: parent width 400 and right 50 give X 350.
-                            ctrl.Location = New Drawing.Point(parent.Width - Integer.Parse(value), ctrl.Location.Y)
+                            ' Sets the right edge: parent width 400, control width 100 and right 50
+                            ' give X 250.
+                            ctrl.Location = New Drawing.Point(parent.Width - Integer.Parse(value) - ctrl.Width, ctrl.Location.Y)
                         End If
                     Case "text-align"
                         ' Controls that are not a BeltadorLabel throw InvalidCastException, which
