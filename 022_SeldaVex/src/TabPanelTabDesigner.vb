@@ -1,6 +1,7 @@
 Public Class TabPanelTabDesigner
     Private WorkingTabControl As BeltadorTabPanel
     Private CurrentSelectedItemText As String = ""
+    Private CurrentSelectedIndex As Integer = -1
     Public Sub New(ByVal WorkingTabPanel As BeltadorTabPanel)
 
         ' This call is required by the designer.
@@ -29,13 +30,11 @@ Public Class TabPanelTabDesigner
                 TabListView.Items(0).Selected = True
             End If
         Else
-            ' Tabs are matched by display text, so the previous selection survives a rebuild only
-            ' if its text is unchanged.
-            For Each item As ListViewItem In TabListView.Items
-                If item.Text = CurrentSelectedItemText Then
-                    item.Selected = True
-                End If
-            Next
+            ' Tabs are matched by position, so the previous selection survives a rebuild while
+            ' its index is still in range.
+            If CurrentSelectedIndex >= 0 AndAlso CurrentSelectedIndex < TabListView.Items.Count Then
+                TabListView.Items(CurrentSelectedIndex).Selected = True
+            End If
         End If
     End Sub
 
@@ -49,13 +48,14 @@ Public Class TabPanelTabDesigner
             WorkingTabControl.RemoveTab(TabListView.SelectedItems(0).Text)
             ' Cleared so RefreshData falls back to selecting the first tab.
             CurrentSelectedItemText = ""
+            CurrentSelectedIndex = -1
             RefreshData()
         End If
     End Sub
 
     Private Sub TabListView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabListView.SelectedIndexChanged
         If TabListView.SelectedItems.Count = 1 Then
-            Dim TabPage As TabPage = WorkingTabControl.GetTabPageByText(TabListView.SelectedItems(0).Text)
+            Dim TabPage As TabPage = WorkingTabControl.DisplayTabControl.TabPages(TabListView.SelectedIndices(0))
             If Not TabPage Is Nothing Then
                 CurrentTabDisplayTextTB.Text = TabPage.Text
                 If TabPage.Tag Is Nothing Then
@@ -64,6 +64,7 @@ Public Class TabPanelTabDesigner
                     CurrentTabReadValueTB.Text = TabPage.Tag.ToString()
                 End If
                 CurrentSelectedItemText = TabPage.Text
+                CurrentSelectedIndex = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
                 IndexLabel.Text = CStr(WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage))
             End If
         End If
@@ -72,31 +73,33 @@ Public Class TabPanelTabDesigner
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
         If TabListView.SelectedItems.Count = 1 Then
-            ' The lookup uses the stored text because the text box may already hold the new name.
-            Dim TabPage As TabPage = WorkingTabControl.GetTabPageByText(CurrentSelectedItemText)
+            ' The lookup uses the stored index because the text box may already hold the new name.
+            Dim TabPage As TabPage = WorkingTabControl.DisplayTabControl.TabPages(CurrentSelectedIndex)
             TabPage.Text = CurrentTabDisplayTextTB.Text
             TabPage.Tag = CurrentTabReadValueTB.Text
-            ' Store the new name so RefreshData can select the renamed tab again.
+            ' Store the new name of the selected tab.
             CurrentSelectedItemText = TabPage.Text
             RefreshData()
         End If
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        Dim TabPage As TabPage = WorkingTabControl.GetTabPageByText(CurrentSelectedItemText)
+        Dim TabPage As TabPage = If(CurrentSelectedIndex >= 0, WorkingTabControl.DisplayTabControl.TabPages(CurrentSelectedIndex), Nothing)
         Dim index As Integer = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
         ' The first tab cannot move up, but the list is still refreshed.
         If index - 1 >= 0 Then
             SwapTabs(index, index - 1)
+            CurrentSelectedIndex = index - 1
         End If
         RefreshData()
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        Dim TabPage As TabPage = WorkingTabControl.GetTabPageByText(CurrentSelectedItemText)
+        Dim TabPage As TabPage = If(CurrentSelectedIndex >= 0, WorkingTabControl.DisplayTabControl.TabPages(CurrentSelectedIndex), Nothing)
         Dim index As Integer = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
         If index + 1 < WorkingTabControl.DisplayTabControl.TabPages.Count Then
             SwapTabs(index, index + 1)
+            CurrentSelectedIndex = index + 1
         End If
         RefreshData()
     End Sub
