@@ -76,7 +76,7 @@ Public Class WireTestDesigner
     End Sub
 
     Private Sub btnRemoveTagPreset_Click(sender As Object, e As EventArgs) Handles btnRemoveTagPreset.Click
-        For i = 0 To (lvPresetTags.SelectedItems.Count() - 1)
+        For i = (lvPresetTags.SelectedItems.Count() - 1) To 0 Step -1
             lvPresetTags.Items.Remove(lvPresetTags.SelectedItems(i))
         Next
         lvPresetTags.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
@@ -84,7 +84,7 @@ Public Class WireTestDesigner
     End Sub
 
     Private Sub btnRemoveTagResult_Click(sender As Object, e As EventArgs) Handles btnRemoveTagResult.Click
-        For i = 0 To (lvResultTags.SelectedItems.Count() - 1)
+        For i = (lvResultTags.SelectedItems.Count() - 1) To 0 Step -1
             lvResultTags.Items.Remove(lvResultTags.SelectedItems(i))
         Next
         lvPresetTags.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
@@ -94,6 +94,9 @@ Public Class WireTestDesigner
     Private Sub UpdateTableView()
         ' Layout is suspended so the grid is laid out once, not after every added control.
         DesignTabPanel.SuspendLayout()
+        While DesignTabPanel.Controls.Count > 0
+            DesignTabPanel.Controls(0).Dispose()
+        End While
         DesignTabPanel.Controls.Clear()
         'place controls for wirecolumn and tablerow values
         DesignTabPanel.ColumnCount = XWiresUD.Value + 1
@@ -147,6 +150,20 @@ Public Class WireTestDesigner
     End Sub
 
     Private Sub CreateButton_Click(sender As Object, e As EventArgs) Handles CreateButton.Click
+
+        Dim iCheckedCount As Integer = 0
+        For Each c As Control In DesignTabPanel.Controls
+            Dim cbx As CheckBox = TryCast(c, CheckBox)
+            If cbx IsNot Nothing AndAlso cbx.Checked Then iCheckedCount += 1
+        Next
+        If iCheckedCount > lvPresetTags.Items.Count Then
+            MessageBox.Show("There are not enough preset tags for all of the checked states.")
+            Return
+        End If
+        If iCheckedCount > lvResultTags.Items.Count Then
+            MessageBox.Show("There are not enough result tags for all of the checked states.")
+            Return
+        End If
 
         'Establish block name
         Dim blockName As String = "WireTestContainer" & "_" & ControlHandler.GetInstance().NextNameNumber
