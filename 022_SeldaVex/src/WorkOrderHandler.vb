@@ -333,11 +333,12 @@ Public Class WorkOrderHandler
             Try
                 ' The shell resolves the bare name "msedge.exe" rather than a fixed path. This
                 ' step is reached when no candidate path exists or the tracked start failed.
-                Process.Start(New ProcessStartInfo() With {
+                Using Process.Start(New ProcessStartInfo() With {
                                         .FileName = "msedge.exe",
                                         .Arguments = "--app=""" & workOrderUrl & """",
                                         .UseShellExecute = True
                                     })
+                End Using
 
 
                 ' The cooldown starts only after Process.Start returns without throwing. An
