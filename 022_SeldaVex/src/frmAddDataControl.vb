@@ -289,12 +289,14 @@ Public Class frmAddDataControl
                 DoSecondary()
                 ' These handlers are removed again in ManualOperationAdd_Click once the control
                 ' has been created.
+                RemoveHandler SecondaryCreateButton.Click, AddressOf ManualOperationAdd_Click
+                RemoveHandler SecondaryListBox.DoubleClick, AddressOf ManualOperationAdd_Click
                 AddHandler SecondaryCreateButton.Click, AddressOf ManualOperationAdd_Click
                 AddHandler SecondaryListBox.DoubleClick, AddressOf ManualOperationAdd_Click
             Case "BeltadorButton"
                 Dim dt As DataTable = BeltadorButton.CreationFields
-                dt.Rows(0).Item("controltype") = "BeltadorMessage"
-                dt.Rows(0).Item("name") = "BeltadorMessage-" & ch.NextNameNumber
+                dt.Rows(0).Item("controltype") = "BeltadorButton"
+                dt.Rows(0).Item("name") = "BeltadorButton-" & ch.NextNameNumber
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
@@ -526,7 +528,7 @@ Public Class frmAddDataControl
 
     Private Sub ManualOperationAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim dt As DataTable = BeltadorManualOperation.CreationFields
-        dt.Rows(0).Item("controltype") = "BeltadorTimeBar"
+        dt.Rows(0).Item("controltype") = "BeltadorManualOperation"
         dt.Rows(0).Item("name") = "BeltadorManualOperation-" & ch.NextNameNumber
         dt.Rows(0).Item("parent") = NewControlParent.Name
         dt.Rows(0).Item("x") = NewControlLocation.X
