@@ -206,7 +206,7 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        lvHMISettings.Controls.Clear()
+        ClearEditBoxes()
         If lvHMISettings.SelectedItems.Count = 1 Then
             Dim HMISettingChangeBox As New TextBox
             HMISettingChangeBox.Name = "HMISettingChangeBox"
@@ -230,7 +230,7 @@ Public Class frmHMISetting
             If e.KeyCode = Keys.Enter Then
                 Dim TextBox As TextBox = sender
                 AcceptTextBoxValue(TextBox)
-                lvHMISettings.Controls.Clear()
+                ClearEditBoxes()
             End If
         End If
     End Sub
@@ -253,13 +253,20 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        lvHMISettings.Controls.Clear()
-        For Each lvitem As ListViewItem In lvHMISettings.Items
-            ' The first column holds the column name. Values go in as text, so the column's type
-            ' decides whether they are accepted.
-            HMISettings.Rows(0).SetField(lvitem.SubItems(0).Text, lvitem.SubItems(1).Text)
+        ClearEditBoxes()
+        HMISettings.Rows(0).BeginEdit()
+        Try
+            For Each lvitem As ListViewItem In lvHMISettings.Items
+                ' The first column holds the column name. Values go in as text, so the column's type
+                ' decides whether they are accepted.
+                HMISettings.Rows(0).SetField(lvitem.SubItems(0).Text, lvitem.SubItems(1).Text)
+            Next
             HMISettings.AcceptChanges()
-        Next
+        Catch ex As ArgumentException
+            HMISettings.Rows(0).CancelEdit()
+            MessageBox.Show(Me, ex.Message)
+            Return
+        End Try
         ' Colours are stored as ARGB integers. Opaque red, for example, is stored as -65536
         ' (0xFFFF0000).
         HMISettings.Rows(0)("InactiveBackgroundColor") = TagHandler.InactiveBackgroundColor.ToArgb()
@@ -286,6 +293,12 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        lvHMISettings.Controls.Clear()
+        ClearEditBoxes()
+    End Sub
+
+    Private Sub ClearEditBoxes()
+        Do While lvHMISettings.Controls.Count > 0
+            lvHMISettings.Controls(0).Dispose()
+        Loop
     End Sub
 End Class
