@@ -333,6 +333,7 @@ Public Class frmLeakLocations
 
     Private Sub Me_Closed() Handles Me.Closed
         Me.oDataParameter = Nothing
+        If frmLeakLocations.currentForm Is Me Then frmLeakLocations.currentForm = Nothing
 
         If dsIDLookups Is Nothing = False Then
             dsIDLookups.Dispose()
@@ -354,6 +355,7 @@ Public Class frmLeakLocations
                                                                         OpenForm.TopMost = True
                                                                         OpenForm.StartPosition = FormStartPosition.CenterParent
                                                                         OpenForm.ShowDialog(frmMainScreen.getInstance)
+                                                                        OpenForm.Dispose()
                                                                     End Sub))
         Else
             'we are already running on the main thread
@@ -362,6 +364,7 @@ Public Class frmLeakLocations
             OpenForm.TopMost = True
             OpenForm.StartPosition = FormStartPosition.CenterParent
             OpenForm.ShowDialog(frmMainScreen.getInstance)
+            OpenForm.Dispose()
         End If
 
     End Sub
@@ -492,7 +495,7 @@ Public Class frmLeakLocations
                                                                 Me.CommitedLeakLV.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
                                                             End Sub))
         Else
-            Me.CommitedLeakLV.AutoResizeColumns(ColumnHeaderAutoResizeStyle.None)
+            Me.CommitedLeakLV.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
         End If
 
     End Sub
@@ -508,6 +511,7 @@ Public Class frmLeakLocations
     ''' where the controls are built.
     ''' </summary>
     Private Async Sub Me_Load() Handles Me.Load
+        frmLeakLocations.currentForm = Me
         Dim LookupTask As New Task(AddressOf PullRequiredInfo)
         LookupTask.Start()
         Await LookupTask
@@ -595,7 +599,11 @@ Public Class frmLeakLocations
 
                                                         End Sub)
                 WriteBackNewLeak.Start()
-                Await WriteBackNewLeak
+                Try
+                    Await WriteBackNewLeak
+                Catch ex As Exception
+                    UpdateNoticeText("Failed to get response from engine: " & ex.Message, True)
+                End Try
             Next
         Else
             Dim WriteBackNewLeak As Task = New Task(Sub()
@@ -633,7 +641,11 @@ Public Class frmLeakLocations
                                                         End If
                                                     End Sub)
             WriteBackNewLeak.Start()
-            Await WriteBackNewLeak
+            Try
+                Await WriteBackNewLeak
+            Catch ex As Exception
+                UpdateNoticeText("Failed to get response from engine: " & ex.Message, True)
+            End Try
 
         End If
 
