@@ -136,7 +136,7 @@ Partial Public Class frmMainScreen
                                                      End If
                                                      ' remove old handlers
                                                      Try
-                                                         For ndx = 0 To itemAnnotation.DropDownItems.Count - 1
+                                                         For ndx = itemAnnotation.DropDownItems.Count - 1 To 0 Step -1
 
                                                              Using tsmiSender As ToolStripMenuItem = itemAnnotation.DropDownItems(ndx)
                                                                  RemoveHandler tsmiSender.Click, AddressOf TableAnnotation_Click
