@@ -97,10 +97,12 @@ Partial Public Class frmMainScreen
         If Not ExitCalled Then
             Try
                 If ControlHandler.EditMode AndAlso Not b Then
-                    ' HasScreenChanged_Async is an Async Sub and is not awaited. It returns at its
-                    ' first Await, so the check can finish after EditMode is already set, and its
-                    ' exceptions never reach the Catch below.
-                    HasScreenChanged_Async(_currentscreenset)
+                    ' The dataset is awaited here, so the check finishes before EditMode is set and
+                    ' its exceptions reach the Catch below.
+                    If _currentscreenset Is Nothing Then
+                        _currentscreenset = Await ControlHandler.GenerateScreenDataSet()
+                    End If
+                    HasScreenChanged(_currentscreenset)
                 End If
 
                 ControlHandler.DrawGrid = False
@@ -428,6 +430,9 @@ Partial Public Class frmMainScreen
         ' A load requested while another is running is dropped, not queued.
         If _isLoadingScreen Then Return
 
+        Dim _currentscreenlocation As Point
+        Dim displayMoved As Boolean = False
+
         Try
 
             ' The overlay is created only when none is showing. It covers doMainScreen exactly, in
@@ -445,7 +450,7 @@ Partial Public Class frmMainScreen
                 Using g As Graphics = Graphics.FromImage(loadpanel_image)
                     ' The font size scales with width: a 1600-pixel-wide overlay gets a 100-point
                     ' font.
-                    Dim loadpanel_font As New System.Drawing.Font("Arial", Single.Parse(loadpanel.DesktopBounds.Width / 16), FontStyle.Bold)
+                    Using loadpanel_font As New System.Drawing.Font("Arial", Single.Parse(loadpanel.DesktopBounds.Width / 16), FontStyle.Bold), loadpanel_format As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
 
                     g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.AntiAlias
                     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
@@ -456,11 +461,13 @@ Partial Public Class frmMainScreen
                     ' a drop shadow.
                     r2.Location = r.Location + New Point(5, 5)
 
-                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.DarkSlateGray, r2, New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
-                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.CornflowerBlue, r, New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center})
+                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.DarkSlateGray, r2, loadpanel_format)
+                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.CornflowerBlue, r, loadpanel_format)
+                    End Using
                 End Using
 
                 loadpanel.BackgroundImage = loadpanel_image
+                AddHandler loadpanel.Disposed, Sub() loadpanel_image.Dispose()
                 loadpanel.FormBorderStyle = FormBorderStyle.None
                 loadpanel.ShowInTaskbar = False
 
@@ -518,11 +525,12 @@ Partial Public Class frmMainScreen
 
             End Try
 
-            Dim _currentscreenlocation As Point = doMainScreen.Location
+            _currentscreenlocation = doMainScreen.Location
 
             ' The display is moved far off-screen while its controls are rebuilt and is put back
             ' once layout has resumed.
             doMainScreen.Location = New Point(10000, 10000)
+            displayMoved = True
 
             SuspendLayout()
 
@@ -661,9 +669,14 @@ Partial Public Class frmMainScreen
             End Try
 
             doMainScreen.Location = _currentscreenlocation
+            displayMoved = False
 
             sScreenFile = screenpath
         Catch ex As Exception
+            Log.GetInstance.AddLogItem($"Load Screen Exception Thrown: {ex.Message}", LogItem.BeltadorEvents.GenericLoggedError,
+                                       ex.Message,
+                                       ex.StackTrace,
+                                       LogLevel.Info)
         Finally
             ' The Finally block runs on every exit, including the early returns. It cancels the
             ' 10-second fallback and schedules the overlay to close after about one second.
@@ -708,6 +721,15 @@ Partial Public Class frmMainScreen
 
                         End SyncLock
                     End Sub, ScreenLoadCancelToken)
+
+            ' A load that ended early still puts the display back and resumes layout.
+            If displayMoved Then
+                _isLoadingScreen = False
+                doMainScreen.DisplayPanel.ResumeLayout()
+                doMainScreen.ResumeLayout()
+                ResumeLayout()
+                doMainScreen.Location = _currentscreenlocation
+            End If
         End Try
 
         Try
@@ -762,6 +784,8 @@ Partial Public Class frmMainScreen
                         If dataMenus Is Nothing OrElse dataMenus.Length = 0 Then Exit Sub
 
                         Invoke(Sub()
+                                   ' Another fetch may already have added the menu.
+                                   If parentMenu IsNot Nothing Then Return
                                    Dim hasParent As Boolean = False
                                    For Each dm In dataMenus
                                        ' now that you have it, you can create your menu item
