@@ -274,7 +274,7 @@ Partial Public Class frmMainScreen
                                     ElseIf ServiceModeValues.Contains(RM) Then
                                         SetServiceModeText("Run")
                                     Else
-                                        SetServiceModeText("Run")
+                                        SetServiceModeText("Service")
                                     End If
 
                                     ' The file is queued for refresh and requested before
