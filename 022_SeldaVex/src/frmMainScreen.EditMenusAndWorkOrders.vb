@@ -106,7 +106,7 @@ Partial Public Class frmMainScreen : Inherits JumpListMainFormBase
 
     Private Sub doMainScreen_Load(sender As Object, e As EventArgs) Handles doMainScreen.Load
         Dim ScreenCount = Screen.AllScreens.Count
-        For i = 0 To ScreenCount
+        For i = 0 To ScreenCount - 1
             Dim MenuItem = CType(MoveToScreen.DropDownItems.Add("Screen " & CStr(i + 1)), ToolStripMenuItem)
             Dim ScreenNum = i + 1
             AddHandler MenuItem.Click, New EventHandler(
