@@ -612,6 +612,7 @@ Partial Public Class frmMainScreen
                 g.DrawLine(drawpen, New Point(0, j * grid), New Point(doMainScreen.DisplayPanel.Width, j * grid))
                 j += 1.0
             End While
+            drawpen.Dispose()
 
         End If
 
