@@ -152,15 +152,20 @@ Public Class frmPrompt
             Dim gauss As GaussianBlur
 
             gauss = New GaussianBlur(bgr)
+            Dim src As System.Drawing.Bitmap = bgr
             bgr = gauss.Process(5)
+            If src IsNot bgr Then src.Dispose()
             g = Graphics.FromImage(bgr)
+            g.Dispose()
 
             For Each temp As Control In Me.LoginPanel.Controls
                 temp.Visible = False
             Next
             Me.LoginPanel.BackgroundImage = bgr
         Else
+            Dim oldImage As Image = Me.LoginPanel.BackgroundImage
             Me.LoginPanel.BackgroundImage = Nothing
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             For Each temp As Control In Me.LoginPanel.Controls
                 temp.Visible = True
             Next
@@ -178,7 +183,9 @@ Public Class frmPrompt
         If etype = PromptType.PasswordYes_No OrElse etype = PromptType.PasswordYes_PasswordNo Then
             EnableWaiting(True)
             ' Yes needs the CanAcceptPasswordPrompts right; No needs CanCancelPasswordPrompts.
-            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(Me.LoginUsernameTB.Text, Me.LoginPasswordTB.Text, "CanAcceptPasswordPrompts"))
+            Dim uname As String = Me.LoginUsernameTB.Text
+            Dim pwd As String = Me.LoginPasswordTB.Text
+            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
             ' The typed name is recorded whether or not the check passes.
             user = Me.LoginUsernameTB.Text
             If rst = True Then
@@ -204,7 +211,9 @@ Public Class frmPrompt
 
         If etype = PromptType.Yes_PasswordNo OrElse etype = PromptType.PasswordYes_PasswordNo Then
             EnableWaiting(True)
-            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(Me.LoginUsernameTB.Text, Me.LoginPasswordTB.Text, "CanCancelPasswordPrompts"))
+            Dim uname As String = Me.LoginUsernameTB.Text
+            Dim pwd As String = Me.LoginPasswordTB.Text
+            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(uname, pwd, "CanCancelPasswordPrompts"))
             user = Me.LoginUsernameTB.Text
             If rst = True Then
                 result = DialogResult.No
