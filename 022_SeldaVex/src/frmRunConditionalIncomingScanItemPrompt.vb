@@ -449,7 +449,7 @@ Public Class frmRunConditionalIncomingScanItemPrompt
                     For Each tePanel In TextEntryPanelList.Where(Function(kvp) System.Text.RegularExpressions.Regex.IsMatch(kvp.Key, $"^({opf.Name})(_\d+)?$")).Select(Function(kvp) kvp.Value).ToArray()
                         ' make the values from the textentrypanels into a comma separated list
                         If index > 0 Then commandRequest.Append(",")
-                        commandRequest.Append(tePanel.EnteredText)
+                        commandRequest.Append(Uri.EscapeDataString(tePanel.EnteredText))
                         index += 1
                     Next
 
