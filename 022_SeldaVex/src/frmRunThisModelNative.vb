@@ -157,7 +157,7 @@ Public Class frmRunThisModelNative
 
             Dim Divider As New Panel
             Divider.Size = New Size(3, 3)
-            Divider.Location = New Point(3, ScanningPanel.Controls(ScanningPanel.Controls.Count - 1).Location.Y + ScanningPanel.Controls(ScanningPanel.Controls.Count - 1).Height)
+            Divider.Location = New Point(3, If(ScanningPanel.Controls.Count = 0, 0, ScanningPanel.Controls(ScanningPanel.Controls.Count - 1).Location.Y + ScanningPanel.Controls(ScanningPanel.Controls.Count - 1).Height))
             ScanningPanel.Controls.Add(Divider)
 
             Try
@@ -276,6 +276,7 @@ Public Class frmRunThisModelNative
                         Next
 
                     Catch ex As Exception
+                        Dim MD As New BeltadorMessaging.MessageDisplay(ex.Message, BeltadorMessaging.Theme.Themes.Caution, BeltadorMessaging.ButtonType.Okay, Nothing)
                     End Try
 
                 Next
@@ -345,6 +346,7 @@ Public Class frmRunThisModelNative
 
                 End If
             Catch ex As Exception
+                Dim MD As New BeltadorMessaging.MessageDisplay(ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
             End Try
 
 
@@ -372,10 +374,15 @@ Public Class frmRunThisModelNative
         End If
 
         If Not ModelTextBox Is Nothing Then
-            If Not String.IsNullOrWhiteSpace(ModelTextBox.Text) Then
+            If String.IsNullOrWhiteSpace(ModelTextBox.Text) Then
                 Dim messageDisplay = New BeltadorMessaging.MessageDisplay("Run This Model Must Be Named.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                 Exit Sub
             End If
+        End If
+
+        If ModelListView Is Nothing Then
+            Dim messageDisplay = New BeltadorMessaging.MessageDisplay("A Model Must Be Selected To Start A Cycle.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+            Exit Sub
         End If
 
         Dim modelInfo As Model_Info = ModelListView.Items(ModelListView.SelectedIndices(0)).Tag
@@ -415,7 +422,7 @@ Public Class frmRunThisModelNative
         ' Must find the recipes and update the values.
 
         If ModelListView.SelectedIndices.Count = 1 Then
-            Dim circuitRows As DataRow() = dsCircuit.Tables("CIRCUIT").Select("Cycle LIKE '*" & SelectedCycle & "*'")
+            Dim circuitRows As DataRow() = dsCircuit.Tables("CIRCUIT").Select("Cycle = '" & SelectedCycle & "'")
 
             If circuitRows.Count < 1 Then
                 Dim messageDisplay = New BeltadorMessaging.MessageDisplay("There are no circuits attached to this cycle, nothing to run.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
@@ -652,7 +659,7 @@ Public Class frmRunThisModelNative
             Next
 
             For Each keyPair In modelInfo.FieldValues
-                If keyPair.Key.ToString.ToUpper.Contains("ENABLE") Then
+                If keyPair.Key.ToString.ToUpper.Contains("ENABLE") AndAlso RecipeFieldDisplays.ContainsKey(keyPair.Key) = False Then
                     Dim fieldInfo As New RecipeFieldInfo
                     fieldInfo.Source = keyPair.Key
                     fieldInfo.Display = keyPair.Key
@@ -735,7 +742,7 @@ Public Class frmRunThisModelNative
         End If
 
         If S.ToUpper.Contains("LITERAL::") Then
-            S = S.ToUpper.Replace("LITERAL::", "")
+            S = System.Text.RegularExpressions.Regex.Replace(S, "LITERAL::", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
 
         Return S
