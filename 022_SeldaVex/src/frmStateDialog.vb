@@ -45,6 +45,9 @@ Public Class frmStateDialog
 
     Private Sub PopulateStateListView()
 
+        For i As Integer = StatePanel.Controls.Count - 1 To 0 Step -1
+            StatePanel.Controls(i).Dispose()
+        Next
         StatePanel.Controls.Clear()
 
         For Each d As DisplayState In cStateCollection
@@ -108,7 +111,7 @@ Public Class frmStateDialog
         StateWriteValueTextBox.Text = ""
     End Sub
     Private Sub SaveButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
-        If lastTile IsNot Nothing Then
+        If lastTile IsNot Nothing AndAlso StatePanel.Controls.Contains(lastTile) Then
             ' The index is valid only because PopulateStateListView adds tiles in collection
             ' order, so panel position equals collection position.
             Dim tileIndex As Integer = StatePanel.Controls.IndexOf(lastTile)
@@ -259,7 +262,7 @@ Public Class frmStateDialog
         If TypeOf sender Is ContextMenuStrip Then
             Dim itm As Object = sender.SourceControl
             If TypeOf itm Is MatteTile Then
-                lastTile = itm
+                If itm IsNot lastTile Then Tile_Click(itm, EventArgs.Empty)
                 Dim ds As DisplayState = itm.Tag
                 ' Checked is synced to the tile under the cursor so the Hide toggle starts from
                 ' that state's own flag.
