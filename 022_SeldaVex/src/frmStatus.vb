@@ -137,8 +137,9 @@ Public Class frmStatus
                     End Select
                     If lvSystemMessages.InvokeRequired Then
                         ' BeginInvoke queues the add without waiting, so the tag event thread does
-                        ' not block on the UI while holding insertlock. The list item is stored
-                        ' only when the queued call runs.
+                        ' not block on the UI while holding insertlock. A placeholder item marks the
+                        ' message as pending until the queued call stores the real one.
+                        l.DisplayListViewItem = New ListViewItem()
                         lvSystemMessages.BeginInvoke(Sub() l.DisplayListViewItem = AddSystemMessage(l.Message, c1, c2))
                     Else
                         l.DisplayListViewItem = AddSystemMessage(l.Message, c1, c2)
@@ -221,6 +222,7 @@ Public Class frmStatus
         End If
     End Sub
     Private Sub frm_closing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        If e.CloseReason <> CloseReason.UserClosing Then Return
         e.Cancel = True 'don't close the window (dispose); just hide it
         Me.Hide()
     End Sub
