@@ -127,7 +127,7 @@ Public Class frmTagPicker
 
         lvTagList.SelectedItems.Clear()
         lvTagList.FullRowSelect = True
-        lvTagList.Items(0).Selected = True
+        If lvTagList.Items.Count > 0 Then lvTagList.Items(0).Selected = True
     End Sub
     Private Sub btnFromTaglist_Click(sender As Object, e As EventArgs) Handles btnFromTaglist.Click, lvTagList.DoubleClick
         If CurrentType = FormMode.Generic Then
@@ -144,7 +144,9 @@ Public Class frmTagPicker
             Next
         ElseIf CurrentType = FormMode.Specific Then
             ' Needs one selected row in each list; the field gets the text of the tag's ToString.
-            lvSpecificTags.Items(lvSpecificTags.SelectedIndices(0)).SubItems(1).Text = lvTagList.SelectedItems(0).Tag.ToString
+            If lvSpecificTags.SelectedIndices.Count > 0 AndAlso lvTagList.SelectedItems.Count > 0 Then
+                lvSpecificTags.Items(lvSpecificTags.SelectedIndices(0)).SubItems(1).Text = lvTagList.SelectedItems(0).Tag.ToString
+            End If
         End If
     End Sub
     Private Sub btnRemoveTag_Click(sender As Object, e As EventArgs) Handles btnRemoveTag.Click
@@ -159,7 +161,7 @@ Public Class frmTagPicker
                 lbSelectedTags.Items.Remove(item)
             Next
         ElseIf CurrentType = FormMode.Specific Then
-            lvSpecificTags.SelectedItems(0).SubItems(1).Text = ""
+            If lvSpecificTags.SelectedItems.Count > 0 Then lvSpecificTags.SelectedItems(0).SubItems(1).Text = ""
         End If
     End Sub
     Private Sub lbSelectedTagList_KeyPressed(sender As Object, e As KeyEventArgs) Handles lbSelectedTags.KeyUp
@@ -217,6 +219,10 @@ Public Class frmTagPicker
         Dim Count As Integer = 0
 
         For Each lv In lviMap.Values
+            For Each si As ListViewItem.ListViewSubItem In lv.SubItems
+                si.BackColor = lvTagList.BackColor
+                si.ForeColor = lvTagList.ForeColor
+            Next
             For sti = 0 To lv.SubItems.Count - 1
                 ' Without this, per-cell colours are ignored and the whole row uses the item's
                 ' style.
@@ -308,6 +314,7 @@ Public Class frmTagPicker
 
         Dim dialogResult As DialogResult = form.ShowDialog()
         value = textBox.Text
+        form.Dispose()
         Return dialogResult
     End Function
 
