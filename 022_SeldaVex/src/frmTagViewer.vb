@@ -5,7 +5,7 @@ Imports System.Threading.Tasks
 
 Public Class frmTagViewer
     ''' <summary>
-    ''' This map is keyed by tag FullName and holds every row ever created, including rows the
+    ''' This map is keyed by tag FullName and holds every row not removed from a monitor, including rows the
     ''' filter has taken out of the ListView. Filtering rebuilds the list from it.
     ''' </summary>
     Protected lviMap As New Dictionary(Of String, ListViewItem)
@@ -52,8 +52,11 @@ Public Class frmTagViewer
 
     Public Sub RemoveFromMonitorList(s As String)
         If MonitorList.Contains(s) = True Then
-            ' Only the visible row is removed here; the lviMap entry is left in place.
+            ' The visible row and its lviMap entry are both removed here.
             MonitorList.Remove(s)
+            SyncLock lviMap
+                lviMap.Remove(s)
+            End SyncLock
             Dim lvi As ListViewItem
             For Each l As ListViewItem In lvTagList.Items
                 If l.Tag = s Then
@@ -127,10 +130,9 @@ Public Class frmTagViewer
 
                                                                   For i As Integer = 0 To allTags.Count - 1
                                                                       Dim t As Tag = allTags.Item(i) 'Note: just because its in allTags doesn't mean its Not gonna get removed by the PLC
-                                                                      ' A Nothing entry ends the whole pass, not only this
-                                                                      ' tag; the remaining tags wait for the next tick,
-                                                                      ' and LastUpdate and firstRun stay unchanged.
-                                                                      If t Is Nothing Then Return
+                                                                      ' A Nothing entry is skipped, and the remaining
+                                                                      ' tags in this pass are still processed.
+                                                                      If t Is Nothing Then Continue For
 
                                                                       If lviMap.ContainsKey(t.FullName) Then
                                                                           Dim lvi As ListViewItem = lviMap(t.FullName)
@@ -187,10 +189,7 @@ Public Class frmTagViewer
                                                                       ' read, is shown as "ERR".
                                                                       Dim lviData() As String = {}
                                                                       Try
-                                                                          If t.Value Is Nothing Then
-                                                                              t.Value = "ERR"
-                                                                          End If
-                                                                          lviData = {"", t.Name, t.Value.ToString()}
+                                                                          lviData = {"", t.Name, If(t.Value Is Nothing, "ERR", t.Value.ToString())}
                                                                       Catch ex As Exception
                                                                           lviData = {"", t.Name, "ERR"}
                                                                           'value can be null
@@ -212,7 +211,9 @@ Public Class frmTagViewer
                                                                       ' FullName must be unique among the returned tags; a
                                                                       ' repeat makes Add throw, and the outer Catch then
                                                                       ' ends the pass.
-                                                                      lviMap.Add(t.FullName, newLvi)
+                                                                      SyncLock lviMap
+                                                                          lviMap.Add(t.FullName, newLvi)
+                                                                      End SyncLock
 
 
                                                                       AddLVIToListView(newLvi)
@@ -268,11 +269,17 @@ Public Class frmTagViewer
 
     Protected Sub AddLVIToListView(lvi As ListViewItem)
         If lvTagList.InvokeRequired Then
-            lvTagList.BeginInvoke(Sub() lvTagList.Items.Add(lvi))
+            lvTagList.BeginInvoke(Sub() If lvi.ListView Is Nothing Then lvTagList.Items.Add(lvi))
         Else
             lvTagList.Items.Add(lvi)
         End If
     End Sub
+
+    Private Function SnapshotMap() As List(Of ListViewItem)
+        SyncLock lviMap
+            Return lviMap.Values.ToList()
+        End SyncLock
+    End Function
 
     Protected Sub ClearListView()
         If lvTagList.InvokeRequired Then
@@ -421,7 +428,7 @@ Public Class frmTagViewer
         Dim f As String = FilterBox.Text.ToLower
 
         If String.IsNullOrWhiteSpace(f) = True Then
-            For Each l As ListViewItem In lviMap.Values
+            For Each l As ListViewItem In SnapshotMap()
                 For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
                     lvsi.BackColor = Color.White
                     lvsi.ForeColor = Color.Black
@@ -432,7 +439,11 @@ Public Class frmTagViewer
 
         Else
             Dim int As Integer = 0
-            For Each l As ListViewItem In lviMap.Values
+            For Each l As ListViewItem In SnapshotMap()
+                For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
+                    lvsi.BackColor = Color.White
+                    lvsi.ForeColor = Color.Black
+                Next
                 For i As Integer = 0 To l.SubItems.Count - 1
                     ' Per-cell colours are shown only when this is False. Only the first matching
                     ' cell is highlighted, and each row is added and counted once, so "3 items
@@ -485,7 +496,7 @@ Public Class frmTagViewer
     Private Sub ClearFilter()
         ClearListView()
         FilterBox.Text = ""
-        For Each l As ListViewItem In lviMap.Values
+        For Each l As ListViewItem In SnapshotMap()
             For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
                 lvsi.BackColor = Color.White
                 lvsi.ForeColor = Color.Black
