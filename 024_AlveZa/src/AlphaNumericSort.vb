@@ -60,9 +60,10 @@ Public Class AlphaNumericSort
             Dim result As Integer
 
             If Char.IsDigit(space1(0)) AndAlso Char.IsDigit(space2(0)) Then
-                Dim thisNumericChunk As Integer = Integer.Parse(str1)
-                Dim thatNumericChunk As Integer = Integer.Parse(str2)
-                result = thisNumericChunk.CompareTo(thatNumericChunk)
+                Dim thisNumericChunk As String = New String(space1, 0, loc1).TrimStart("0"c)
+                Dim thatNumericChunk As String = New String(space2, 0, loc2).TrimStart("0"c)
+                result = thisNumericChunk.Length.CompareTo(thatNumericChunk.Length)
+                If result = 0 Then result = String.CompareOrdinal(thisNumericChunk, thatNumericChunk)
             Else
                 result = str1.CompareTo(str2)
             End If
