@@ -8,6 +8,8 @@ Public Class DatePicker
 	Private Sub DatePicker_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		dtStart.CustomFormat = "MM/dd/yyyy - hh:mm:ss tt"
 		dtStop.CustomFormat = "MM/dd/yyyy - hh:mm:ss tt"
+		dtStart.Format = DateTimePickerFormat.Custom
+		dtStop.Format = DateTimePickerFormat.Custom
 	End Sub
 
 	Private Sub cmdAccept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAccept.Click
