@@ -39,6 +39,7 @@ Public Module Extensions
 		Dim sError = ""
 
 		Dim lBufferData As New List(Of Byte)
+		Try
 
 		While clientSocket.Available <= 0
 			System.Threading.Thread.Sleep(10)
@@ -82,8 +83,10 @@ Public Module Extensions
 		End While
 
 		clientSocket.Shutdown(System.Net.Sockets.SocketShutdown.Both)
+		Finally
 		clientSocket.Close()
 		clientSocket.Dispose()
+		End Try
 		sTimer.Stop()
 
 		If lBufferData.Count = 0 AndAlso stringReceived Then
@@ -92,7 +95,7 @@ Public Module Extensions
 			If lBufferData.Count > 0 AndAlso stringReceived Then
 				Dim dset As DataSet = Nothing
 				Try
-					dset = New DataSet
+					dset = ds
 					dset.ReadXml(New MemoryStream(lBufferData.ToArray()))
 				Catch ex As Exception
 					Throw New ArgumentException(String.Format("Response from DSE Malformed. {0}", sError))
@@ -123,7 +126,7 @@ Public Module Extensions
 		sServer = url.Host
 		sPort = url.Port
 
-		Dim sHeader As String = "GET " & url.AbsoluteUri.Substring(url.AbsoluteUri.IndexOf(url.LocalPath)) & vbCrLf & vbCrLf
+		Dim sHeader As String = "GET " & url.PathAndQuery & url.Fragment & vbCrLf & vbCrLf
 
 		Dim clientSocket As New System.Net.Sockets.Socket(System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
 		clientSocket.Connect(sServer, sPort)
@@ -133,6 +136,7 @@ Public Module Extensions
 
 		While clientSocket.Available <= 0
 			System.Threading.Thread.Sleep(10)
+			If clientSocket.Poll(0, System.Net.Sockets.SelectMode.SelectRead) AndAlso clientSocket.Available <= 0 Then Exit While
 		End While
 
 		While True
@@ -152,6 +156,8 @@ Public Module Extensions
 							End If
 						End If
 					End If
+				Case Else
+					If clientSocket.Poll(10000, System.Net.Sockets.SelectMode.SelectRead) AndAlso clientSocket.Available <= 0 Then Exit While
 			End Select
 		End While
 
@@ -234,6 +240,14 @@ Public Module Extensions
 							innerBuffer.Add(CByte(bRead))
 						End If
 					End While
+					If httpTrailers(HttpRequestHeader.ContentLength) Is Nothing Then
+						Using body As New MemoryStream()
+							reader.CopyTo(body)
+							body.Position = 0
+							ds.ReadXml(body)
+						End Using
+						Return
+					End If
 					Dim sContentLength As Int32 = CType(httpTrailers(HttpRequestHeader.ContentLength), Int32)
 
 					If sContentLength < 0 Then
@@ -282,9 +296,13 @@ Public Module Extensions
 		clientSocket.Connect(sServer, sPort)
 		clientSocket.Send(System.Text.Encoding.UTF8.GetBytes(sHeader))
 		Dim ns = New System.Net.Sockets.NetworkStream(clientSocket, False)
+		Try
 		ds.ReadXmlSchema(ns)
+		Finally
+		ns.Close()
 		clientSocket.Close()
 		clientSocket.Dispose()
+		End Try
 	End Sub
 
 #Region "Transform Extensions"
