@@ -9,7 +9,7 @@ Public Module GlobalCustomizations
     ''' </summary>
     Public Function GenerateDrariviaCheckDigit(sBarcodeIn As String) As String
         Dim sScrubbedBarcode As String
-        sScrubbedBarcode = Replace(sBarcodeIn, "~", "")
+        sScrubbedBarcode = If(Replace(sBarcodeIn, "~", ""), "")
 
         Dim iStartBarcodeLen As Integer
         Dim iTotalCount As Integer
