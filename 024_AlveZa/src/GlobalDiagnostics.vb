@@ -53,7 +53,7 @@ Public Class GlobalDiagnostics
             End If
 
             arrIP = System.Net.Dns.GetHostEntry(sMachineName).AddressList
-            Me.lvThisComputerAddress.Items.Clear()
+            Me.Invoke(Sub() Me.lvThisComputerAddress.Items.Clear())
             For iIndex = 0 To arrIP.GetUpperBound(0)
                 If Me.lvThisComputerAddress.InvokeRequired Then
                     Me.Invoke(Sub()
@@ -118,7 +118,7 @@ Public Class GlobalDiagnostics
                          End If
                      End Sub)
         Catch ex As Exception
-
+            MessageBox.Show("Network details could not be listed: " & ex.Message)
         End Try
     End Sub
 
@@ -126,20 +126,26 @@ Public Class GlobalDiagnostics
         ' The timer is stopped while the ping runs, so a slow ping cannot overlap the next Elapsed
         ' for the same row.
         CType(sender, Timers.Timer).Stop()
+        Dim sAddress As String = Nothing
+        Dim liTarget As System.Windows.Forms.ListViewItem = Nothing
         Me.Invoke(Sub()
                       For Each li As System.Windows.Forms.ListViewItem In Me.lvPLC.Items
                           If li.Tag Is sender Then
-                              Dim objPing As PingReply = [Global].Functions.PingAddress(li.SubItems(1).Text)
-                              If Me.lvPLC.InvokeRequired() Then
-                                  Me.Invoke(Sub() li.SubItems(2).Text = objPing.Status.ToString)
-                              Else
-                                  li.SubItems(2).Text = objPing.Status.ToString
-                              End If
+                              liTarget = li
+                              sAddress = li.SubItems(1).Text
                               Exit For
                           End If
                       Next
 
                   End Sub)
+        If liTarget IsNot Nothing Then
+            Dim objPing As PingReply = [Global].Functions.PingAddress(sAddress)
+            If Me.lvPLC.InvokeRequired() Then
+                Me.Invoke(Sub() liTarget.SubItems(2).Text = objPing.Status.ToString)
+            Else
+                liTarget.SubItems(2).Text = objPing.Status.ToString
+            End If
+        End If
         ' This is the steady rate after the first 1000 ms tick.
         CType(sender, Timers.Timer).Interval = 5000
         CType(sender, Timers.Timer).Start()
@@ -315,7 +321,7 @@ Public Class GlobalDiagnostics
 
         End Try
 
-        UpdateMobileQr()
+        Task.Run(AddressOf UpdateMobileQr)
 
         ' The machine name is added after any forest domains, so the list always has at least one
         ' entry and SelectedIndex 0 is valid.
@@ -330,8 +336,10 @@ Public Class GlobalDiagnostics
             If String.IsNullOrEmpty(payload) Then Return
 
             ' Zoom fits the drawn code into the 133x133 box without distortion.
-            MobileQrBox.SizeMode = PictureBoxSizeMode.Zoom
-            MobileQrBox.Image = BarcodeDrawFactory.CodeQr.Draw(payload, 4)
+            Me.Invoke(Sub()
+                          MobileQrBox.SizeMode = PictureBoxSizeMode.Zoom
+                          MobileQrBox.Image = BarcodeDrawFactory.CodeQr.Draw(payload, 4)
+                      End Sub)
         Catch
         End Try
     End Sub
