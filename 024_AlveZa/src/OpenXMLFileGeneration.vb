@@ -39,6 +39,7 @@ Public Class OpenXMLFileGeneration
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            Throw
         End Try
 
 
@@ -63,12 +64,15 @@ Public Class OpenXMLFileGeneration
             shData.Cell("A2").InsertData(listData)
 
 
-            Dim rngTable As ClosedXML.Excel.IXLRange = shData.Range(shData.FirstCellUsed(), shData.LastCellUsed())
-            Dim tblCheck As ClosedXML.Excel.IXLTable = rngTable.CreateTable()
+            If listData.Count > 0 Then
+                Dim rngTable As ClosedXML.Excel.IXLRange = shData.Range(shData.FirstCellUsed(), shData.LastCellUsed())
+                Dim tblCheck As ClosedXML.Excel.IXLTable = rngTable.CreateTable()
+            End If
             shData.Columns().AdjustToContents()
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+            Throw
         End Try
 
     End Sub
