@@ -62,9 +62,9 @@ Public Class AdministrationAnalogCalibration
             Try
                 dsAnalogCalibs.ReadXml(DataPath & "AnalogCalibration.xml")
             Catch ex As Exception
-                ' Any read failure writes out whatever the dataset holds after the failed read.
-                ' This creates a missing file, but it also replaces an existing file that could
-                ' not be read.
+                ' A missing file is created from the dataset. An existing file that could not be
+                ' read is left untouched and the failure propagates to the caller.
+                If System.IO.File.Exists(DataPath & "AnalogCalibration.xml") Then Throw
                 dsAnalogCalibs.WriteXml(DataPath & "AnalogCalibration.xml")
             End Try
         End If
@@ -168,16 +168,15 @@ Public Class AdministrationAnalogCalibration
             Return
         End If
 
-        ' Any exception stops loading at that field and the empty Catch hides it. This includes a
-        ' null Display with a non-null AnalogNumber, or a number outside a NumericUpDown range
-        ' (DeviceUD keeps the default 0 to 100, the default-range boxes allow -50000 to 1000000).
-        ' The fields after that point keep the previous device's text.
+        ' Any exception stops loading at that field, such as a number outside a NumericUpDown
+        ' range (DeviceUD keeps the default 0 to 100, the default-range boxes allow -50000 to
+        ' 1000000). The device is then detached so the remaining fields are not committed to it.
         Try
-            DeviceDisplayTB.Text = drDevice("Display")
+            DeviceDisplayTB.Text = drDevice("Display").ToString
             DeviceUD.Value = CDec(drDevice("AnalogNumber"))
             DeviceUD.Text = drDevice("AnalogNumber").ToString
-            DeviceRawTagTB.Text = drDevice("RawTag")
-            DeviceScaledTagTB.Text = drDevice("ScaledTag")
+            DeviceRawTagTB.Text = drDevice("RawTag").ToString
+            DeviceScaledTagTB.Text = drDevice("ScaledTag").ToString
 
             Dim dblDefault As Double = 0.0
             ' The defaults are stored as strings. A null or unparsable value shows as 0, for
@@ -234,7 +233,8 @@ Public Class AdministrationAnalogCalibration
             End If
 
         Catch ex As Exception
-
+            currentDevice = Nothing
+            MsgBox("Failed to load Analog Calibration device: " & ex.Message, MsgBoxStyle.Exclamation, "Load Failure")
         End Try
 
     End Sub
@@ -273,8 +273,8 @@ Public Class AdministrationAnalogCalibration
     Private Sub SaveData()
         CommitDevice(currentDevice)
 
-        ' bChanged is set before any write. The event therefore fires even when the server upload
-        ' fails. Only the local branch returns early and skips the event.
+        ' bChanged is set before any write and cleared when the server upload fails. The local
+        ' branch returns early on failure and skips the event.
         Dim bChanged As Boolean = False
 
         ' Changes are detected by comparing the serialized XML against the snapshot taken at load
@@ -304,9 +304,11 @@ Public Class AdministrationAnalogCalibration
                         dsAnalogCalibs_Original = dsAnalogCalibs.Copy()
                     Else
                         MsgBox("Failed to write Analog Calibration Dataset: " & dsResponse.Tables(0).Rows(0)("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        bChanged = False
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Analog Calibration Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    bChanged = False
                 End Try
                 Try
                     ' Failing to delete the temp file is ignored.
@@ -427,11 +429,14 @@ Public Class AdministrationAnalogCalibration
         CommitDevice(currentDevice)
 
         If Not dsAnalogCalibs.GetXml = dsAnalogCalibs_Original.GetXml Then
-            ' Yes saves and closes even if the save fails. No discards the changes. Cancel keeps
-            ' the form open.
+            ' Yes saves and closes, but keeps the form open if the save fails. No discards the
+            ' changes. Cancel keeps the form open.
             Dim result As MsgBoxResult = MsgBox("Analog Calibration information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If result = MsgBoxResult.Yes Then
                 SaveData()
+                If Not dsAnalogCalibs.GetXml = dsAnalogCalibs_Original.GetXml Then
+                    e.Cancel = True
+                End If
             ElseIf result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
