@@ -38,35 +38,43 @@ Public Class AdministrationBarCode
             ElseIf sym.StartsWith("Code11") Then
                 Dim dr As BarcodeDraw
                 If Checksum.Checked Then dr = BarcodeDrawFactory.Code11WithChecksum Else dr = BarcodeDrawFactory.Code11WithoutChecksum
-                i = DrawCenteredLabel(dr.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(dr.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code25") Then
                 Dim dr As BarcodeDraw
                 If Checksum.Checked Then dr = BarcodeDrawFactory.Code25StandardWithChecksum Else dr = BarcodeDrawFactory.Code25StandardWithoutChecksum
-                i = DrawCenteredLabel(dr.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(dr.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code39") Then
                 i = New Beltador_Code39().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, Checksum.Checked, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, -1)
             ElseIf sym.StartsWith("Code93") Then
                 ' Code93, EAN-13, EAN-8 and QR ignore the Checksum box.
-                i = DrawCenteredLabel(BarcodeDrawFactory.Code93WithChecksum.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(BarcodeDrawFactory.Code93WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code128") Then
                 i = New Beltador_Code128().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter)
             ElseIf sym.StartsWith("UPC") Then
                 i = New BeltadorBarcode_UPCa().GetBarcode(BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_UPC, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
             ElseIf sym.StartsWith("CodeEAN13") Then
-                i = DrawCenteredLabel(BarcodeDrawFactory.CodeEan13WithChecksum.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(BarcodeDrawFactory.CodeEan13WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("CodeEAN8") Then
-                i = DrawCenteredLabel(BarcodeDrawFactory.CodeEan8WithChecksum.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(BarcodeDrawFactory.CodeEan8WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("CodeQR") Then
-                i = DrawCenteredLabel(BarcodeDrawFactory.CodeQr.Draw(txt, height, unitSizeValue), font, txt)
+                i = LabelAndRelease(BarcodeDrawFactory.CodeQr.Draw(txt, height, unitSizeValue), txt)
 
 
             End If
+            Dim oldImage As Image = PictureBox1.Image
             PictureBox1.Image = i
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
             MsgBox($"Invalid Base Text For Specified Type ({ex.Message})")
         End Try
 
     End Sub
+
+    Private Function LabelAndRelease(bars As Image, text As String) As Image
+        Using bars
+            Return DrawCenteredLabel(bars, font, text)
+        End Using
+    End Function
 
     Public Shared Function DrawCenteredLabel(i As Image, font As Font, text As String)
         ' Adds a 20 px strip under the bars for the text, e.g. 200x50 becomes 200x70. Far line
@@ -87,11 +95,12 @@ Public Class AdministrationBarCode
     ''' </summary>
     Public Shared Function ResizeImage(imgToResize As Image, size As Size) As Image
         Dim b As New Bitmap(size.Width, size.Height)
-        Dim g As Graphics = Graphics.FromImage(b)
+        Using g As Graphics = Graphics.FromImage(b)
 
-        g.Clear(Color.White)
+            g.Clear(Color.White)
 
-        g.DrawImageUnscaled(imgToResize, 0, 0, imgToResize.Width, imgToResize.Height)
+            g.DrawImageUnscaled(imgToResize, 0, 0, imgToResize.Width, imgToResize.Height)
+        End Using
 
         Return b
 
@@ -113,17 +122,24 @@ Public Class AdministrationBarCode
     End Sub
 
     Private Sub CopyToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem.Click
+        If PictureBox1.Image Is Nothing Then Return
         Clipboard.SetImage(PictureBox1.Image)
     End Sub
 
     Private Sub SaveToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveToolStripMenuItem.Click
+        If PictureBox1.Image Is Nothing Then Return
         Dim dsave = New SaveFileDialog
         dsave.CreatePrompt = True
         dsave.DefaultExt = "png"
         dsave.Filter = "File Images (*.jpg;*.jpeg;) | *.jpg;*.jpeg; |PNG Images | *.png |GIF Images | *.GIF"
         dsave.InitialDirectory = Application.ExecutablePath
         If dsave.ShowDialog = Windows.Forms.DialogResult.OK Then
-            PictureBox1.Image.Save(dsave.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Dim fmt As System.Drawing.Imaging.ImageFormat = System.Drawing.Imaging.ImageFormat.Png
+            Select Case IO.Path.GetExtension(dsave.FileName).ToLowerInvariant()
+                Case ".jpg", ".jpeg" : fmt = System.Drawing.Imaging.ImageFormat.Jpeg
+                Case ".gif" : fmt = System.Drawing.Imaging.ImageFormat.Gif
+            End Select
+            PictureBox1.Image.Save(dsave.FileName, fmt)
         End If
 
     End Sub
@@ -142,6 +158,7 @@ Public Class AdministrationBarCode
 
     Private Sub OpenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem.Click
         ' The unique temp name gets a .png ending so the shell opens it with the image viewer.
+        If PictureBox1.Image Is Nothing Then Return
         Dim path As String = IO.Path.GetTempFileName.Replace(".tmp", ".png")
         PictureBox1.Image.Save(path, System.Drawing.Imaging.ImageFormat.Png)
         Process.Start(path)
