@@ -44,8 +44,8 @@ Public Class AdministrationCalibration
         ' We'll use this pattern for things like lookups that have fixed values
         ' Populate the Lookup DataSet Object
         dsIDLookups = New DataSet
-        ' A failure reading the schema or the lookup file exits Load before tools are read or
-        ' handlers are added. isFormFullyLoaded then stays False, so FormClosing will not prompt.
+        ' A failure reading the schema or the lookup file leaves no lookups, so the import menu
+        ' gets no items, and Load goes on to read the tools and add the handlers.
         Try
             ' Read the empty schema of the lookup file
             dsIDLookups.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-16""?>" &
@@ -94,8 +94,8 @@ Public Class AdministrationCalibration
             If File.Exists(DataPath & "IDLookups.xml") Then dsIDLookups.ReadXml(DataPath & "IDLookups.xml")
 
         Catch ex As Exception
-            ' If the data set is empty, assume it was cancelled by the user and cancel out of the form
-            Exit Sub
+            ' If the lookups can't be read, continue without them
+            dsIDLookups = Nothing
         End Try
 
         ' Now create a menu of items for all available lookups
@@ -112,8 +112,8 @@ Public Class AdministrationCalibration
 
         Dim filePath As Object = DataPath + "FluidCalibration.xml"
         If File.Exists(filePath) Then
-            ' If reading or deserializing fails, ToolConfigurations keeps its initial empty list
-            ' and the form opens with no tools.
+            ' If reading or deserializing fails, the error is shown and the form closes, so the
+            ' existing file is not replaced by an empty list.
             Try
                 Dim xmlSerializer As New XmlSerializer(GetType(List(Of ToolConfiguration)))
 
@@ -124,6 +124,9 @@ Public Class AdministrationCalibration
                 End Using
             Catch ex As Exception
                 ' Handle any exceptions that occur during the loading process
+                MessageBox.Show("Error loading file: " & ex.Message, "Load Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Me.Close()
+                Exit Sub
             End Try
         End If
 
@@ -414,6 +417,7 @@ Public Class AdministrationCalibration
                 KFactorTagBox.Text = data
         End Select
         Me.isNotUserInput = False
+        Tag_TextChanged(Nothing, EventArgs.Empty)
     End Sub
 
 
@@ -478,24 +482,28 @@ Public Class AdministrationCalibration
         ToolConfigurations.ForEach(Sub(t)
                                        t.TypeTag = Me.TypeBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button13_Click(sender As Object, e As EventArgs) Handles Button13.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.RequestedTag = Me.RequestedBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button12_Click(sender As Object, e As EventArgs) Handles Button12.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.MeasuredTag = Me.MeasuredBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.KFactorTag = Me.KFactorTagBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
 
@@ -503,24 +511,28 @@ Public Class AdministrationCalibration
         ToolConfigurations.ForEach(Sub(t)
                                        t.DisplayedTag = Me.DisplayedBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button10_Click(sender As Object, e As EventArgs) Handles Button10.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.RecipeFieldTag = Me.RecipeBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button9_Click(sender As Object, e As EventArgs) Handles Button9.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.OutputFieldTag = Me.OutputBox.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
     Private Sub Button15_Click(sender As Object, e As EventArgs) Handles Button15.Click
         ToolConfigurations.ForEach(Sub(t)
                                        t.Unit = Me.FlowUnitCombo.Text
                                    End Sub)
+        hasUnsavedChanges = True
     End Sub
 
 
