@@ -47,7 +47,7 @@ Partial Public Class AdministrationCircuit
             For Each dr As DataRow In outputData.Tables("Mapping").Rows
                 Dim tempArray() As String = DirectCast(dr("Source"), String).Split(":")
                 If tempArray.Any(Function(x) x = old) Then
-                    dr("Source") = DirectCast(dr("Source"), String).Replace(old, current)
+                    dr("Source") = String.Join(":", tempArray.Select(Function(x) If(x = old, current, x)))
                     replaced += 1
                 End If
             Next
@@ -95,6 +95,7 @@ Partial Public Class AdministrationCircuit
         SelectSNT.TextChanged, SelectFDW.TextChanged, SelectFDT.TextChanged, txtSerialScanItem.TextChanged, CircuitHistoryFailureTagTB.TextChanged, SelectESNT.TextChanged, CircuitHistoryFailureValueTB.TextChanged, CircuitIDTagTextBox.TextChanged, CircuitHistoryFailureFunctionTB.TextChanged, cbAllowCaptureManualMode.CheckedChanged
         Try
             txtName.BackColor = System.Drawing.SystemColors.Window
+            DetectNameInput()
             If bChangingForm = False AndAlso lvCircuit.SelectedItems.Count = 1 Then
                 Dim d As DataRow = lvCircuit.SelectedItems(0).Tag
                 SetCircuitRow(d)
@@ -205,7 +206,7 @@ Partial Public Class AdministrationCircuit
         txtName.Enabled = False
         SelectFDW.Enabled = False
         SelectSNT.Enabled = False
-        SelectFDW.Enabled = False
+        SelectFDT.Enabled = False
         FDWBTN.Enabled = False
         FDTBTN.Enabled = False
         SNTBTN.Enabled = False
@@ -326,7 +327,7 @@ Partial Public Class AdministrationCircuit
 
         ' The schema is loaded before the file so that column types apply and the unique
         ' constraint on RECIPE Name is enforced. A file with a repeated recipe name makes ReadXml
-        ' throw. The recipe list is then left unfilled without any message.
+        ' throw. The recipe combo is then left with no selection, without any message.
         Dim dsRecipe As DataSet = New DataSet
         dsRecipe.ReadXmlSchema(New IO.StringReader(
             "<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" &
@@ -369,7 +370,7 @@ Partial Public Class AdministrationCircuit
                 Dim recipes() As DataRow = dsRecipe.Tables("RECIPE").Select
                 FillObjectCombo(cboRecipe, recipes, dr("Recipe"))
             Catch ex As Exception
-
+                cboRecipe.SelectedIndex = -1
             End Try
         End If
 
