@@ -75,6 +75,7 @@ Partial Public Class AdministrationCircuit
         For i As Integer = 0 To dsPrintLink.Tables("PRINTLINK").Rows.Count - 1
             Dim bFound As Boolean = False
             Dim CircuitLines() As DataRow
+            If lvCircuit.SelectedItems.Count = 0 Then Exit For
             Dim CircuitId As Integer = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
             CircuitLines = dsCircuitDataset.Tables("PRINTLINK").Select("CIRCUIT_Id=" & CircuitId.ToString)
             For j As Integer = 0 To CircuitLines.Length - 1
@@ -112,7 +113,7 @@ Partial Public Class AdministrationCircuit
             drs = dsCircuitDataset.Tables("PRINTLINK").Select("CIRCUIT_Id=" & nCircuitId)
 
             For Each dr As DataRow In drs
-                If dsPrintLink.Tables("PRINTLINK").Select("NAME='" & dr.Item("name") & "'").Count = 0 Then
+                If dsPrintLink.Tables("PRINTLINK").Select("NAME='" & dr.Item("name").ToString().Replace("'", "''") & "'").Count = 0 Then
                     Dim lvItemMissing As ListViewItem
                     lvItemMissing = lvPrintLink.Items.Add(dr.Item("name"))
                     lvItemMissing.BackColor = Color.Red
@@ -232,7 +233,7 @@ Partial Public Class AdministrationCircuit
             drs = dsCircuitDataset.Tables("OUTPUTMAPPING").Select("Circuit_Id=" & nCircuitId)
 
             For Each dr As DataRow In drs
-                If dsOutputMappings.Tables("OUTPUTMAPPING").Select("Name='" & dr.Item("Name") & "'").Count = 0 Then
+                If dsOutputMappings.Tables("OUTPUTMAPPING").Select("Name='" & dr.Item("Name").ToString().Replace("'", "''") & "'").Count = 0 Then
                     Dim lvItemMissing As ListViewItem
                     lvItemMissing = lvOutput.Items.Add(dr.Item("Name"))
                     lvItemMissing.BackColor = Color.Red
@@ -258,13 +259,13 @@ Partial Public Class AdministrationCircuit
         Dim AvailableSpawns() As DataRow
         ' Spawn candidates are the other circuits sharing this circuit's Cycle value; the circuit
         ' itself is excluded.
-        AvailableSpawns = dsCircuitDataset.Tables("CIRCUIT").Select("Cycle='" & CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("Cycle") & "' AND CIRCUIT_Id<>" & CircuitId.ToString)
+        AvailableSpawns = dsCircuitDataset.Tables("CIRCUIT").Select("Cycle='" & CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("Cycle").ToString().Replace("'", "''") & "' AND CIRCUIT_Id<>" & CircuitId.ToString)
 
 
         For i As Integer = 0 To AvailableSpawns.Length - 1
 
             Dim CycleLines() As DataRow
-            CycleLines = dsCircuitDataset.Tables("SPAWNEDCIRCUIT").Select("Name='" & AvailableSpawns(i).Item("Name") & "' AND CIRCUIT_Id=" & CircuitId.ToString)
+            CycleLines = dsCircuitDataset.Tables("SPAWNEDCIRCUIT").Select("Name='" & AvailableSpawns(i).Item("Name").ToString().Replace("'", "''") & "' AND CIRCUIT_Id=" & CircuitId.ToString)
             ' A candidate already spawned by this circuit goes to the list with its style. Only
             ' the first matching spawn row is shown.
             If CycleLines.Length <= 0 Then
@@ -295,7 +296,7 @@ Partial Public Class AdministrationCircuit
 
             For Each dr As DataRow In drs
                 ' Spawn rows whose name matches no circuit at all are flagged in red.
-                If dsCircuitDataset.Tables("CIRCUIT").Select("Name='" & dr.Item("Name") & "'").Count = 0 Then
+                If dsCircuitDataset.Tables("CIRCUIT").Select("Name='" & dr.Item("Name").ToString().Replace("'", "''") & "'").Count = 0 Then
                     Dim lvItemMissing As ListViewItem
                     lvItemMissing = lvSpawn.Items.Add(dr.Item("Name"))
                     lvItemMissing.BackColor = Color.Red
@@ -497,6 +498,7 @@ Partial Public Class AdministrationCircuit
     Private Sub AddTheCombo()
         ' A fresh combo is built on each single selection and placed over the style column, so the
         ' style is edited in place.
+        KillTheCombo()
         cboSpawnStyle = New ComboBox
         FillEnumCombo(cboSpawnStyle, New LanvoVo.SpawnedCircuit.SpawnStyles, CInt(CType(lvSpawn.SelectedItems.Item(0).Tag, DataRow).Item("SpawnStyle")))
         lvSpawn.Controls.Add(cboSpawnStyle)
@@ -517,6 +519,8 @@ Partial Public Class AdministrationCircuit
         ' The check lets this run even when no combo has been added yet.
         If lvSpawn.Controls.Contains(cboSpawnStyle) Then
             lvSpawn.Controls.Remove(cboSpawnStyle)
+            RemoveHandler cboSpawnStyle.SelectedIndexChanged, AddressOf SetCurrentSpawnStyle
+            cboSpawnStyle.Dispose()
         End If
     End Sub
 
