@@ -27,9 +27,9 @@ Public Class AdministrationColor
     ' <summary>Since only one of these forms could be active, use a single instance dataset that is applied to the listview.</summary>
     Public Sub DisplayForm(ByVal ds As DataSet, ByVal sDataPath As String)
         Me.sDataPath = sDataPath
-        dsColor = ds
-        ' Snapshot taken before any edit. dsColor is the caller's own dataset, so edits change it
-        ' directly; this copy is what the save passes as the original.
+        dsColor = ds.Copy()
+        ' Snapshot taken before any edit. dsColor is a working copy of the caller's dataset, so
+        ' edits stay local until saved; this copy is what the save passes as the original.
         dsColor_Original = dsColor.Copy()
         FillListView()
         Show()
