@@ -20,8 +20,8 @@ Public Class AdministrationCustomizations
 
         ' run through all the items in the customization table
         For Each drCustom As DataRow In dtCustomizations.Rows
-            Dim oName As Object = drCustom.Item("Name")
-            Dim oDesc As Object = drCustom.Item("Description")
+            Dim oName As Object = drCustom.Item("Name").ToString
+            Dim oDesc As Object = drCustom.Item("Description").ToString
 
             ' Rows with neither name nor description are not listed but stay in the dataset and
             ' are saved as they are.
@@ -177,6 +177,8 @@ Public Class AdministrationCustomizations
 
             If iResult = MsgBoxResult.Yes Then
                 SaveData()
+                ' A failed save keeps the old baseline, so the form stays open.
+                e.Cancel = dsCustoms.GetXml <> dsCustomsInitial.GetXml
             ElseIf iResult = MsgBoxResult.Cancel Then
                 ' Cancel keeps the form open. No closes it and drops the changes.
                 e.Cancel = True
