@@ -171,6 +171,7 @@ Public Class AdministrationCycle
             ' filled.
             If Not bChangingForm AndAlso lvCycle.SelectedItems.Count = 1 Then
                 SetCycleRow(lvCycle.SelectedItems(0).Tag)
+                If txtName.BackColor = Color.IndianRed Then txtName.BackColor = SystemColors.Window
             End If
 
         Catch ex As ConstraintException
@@ -258,6 +259,7 @@ Public Class AdministrationCycle
         cboWatchdog.Enabled = False
         cboAutoStart.Items.Clear()
         cboAutoStart.Enabled = False
+        lvSelectedAutostarts.Items.Clear()
         lvSelectedWatchdog.Items.Clear()
         lvSelectedWatchdog.Enabled = False
         lvSniffers.Items.Clear()
@@ -466,6 +468,7 @@ Public Class AdministrationCycle
         '----------------------------------------------------------------
         'watchdog and sniffer lists
         cboWatchdog.Enabled = True
+        cboAutoStart.Enabled = True
         lvSelectedWatchdog.Enabled = True
         cboSniffers.Enabled = True
         lvSniffers.Enabled = True
@@ -679,7 +682,7 @@ Public Class AdministrationCycle
                 name = dr.Item("Name")
                 dsCycleDataset.Tables("AUTOSTART").Rows.Remove(dr)
                 lvSelectedAutostarts.Items.Item(i).Remove()
-                cboWatchdog.Items.Add(name)
+                cboAutoStart.Items.Add(name)
             End If
         Next i
     End Sub
@@ -739,7 +742,7 @@ Public Class AdministrationCycle
         dr("Name") = cboAutoStart.SelectedItem.ToString  'autostart name
         dsCycleDataset.Tables("AUTOSTART").Rows.Add(dr)
         lvSelectedAutostarts.Items.Add(cboAutoStart.SelectedItem.ToString).Tag = dr
-        cboAutoStart.Items.Remove(cboWatchdog.SelectedItem)
+        cboAutoStart.Items.Remove(cboAutoStart.SelectedItem)
     End Sub
     ''' <summary>
     ''' Adds a watchdog rule to the service
@@ -852,6 +855,11 @@ Public Class AdministrationCycle
     Private Sub KillTheCombo()
         Try
             lvSelectedWatchdog.Controls.Remove(cboWatchdogPopup)
+            If cboWatchdogPopup IsNot Nothing Then
+                RemoveHandler cboWatchdogPopup.SelectedIndexChanged, AddressOf SetCurrentAction
+                cboWatchdogPopup.Dispose()
+                cboWatchdogPopup = Nothing
+            End If
         Catch ex As Exception
             'there was no combobox on the watchdog/autostart list, no need to do anything
         End Try
@@ -932,25 +940,25 @@ Public Class AdministrationCycle
     Dim tempString = ""
 
     Private Sub NameChanged(old As String, current As String)
-        ' Cascading renames work only on file paths. Here the check is case-sensitive, unlike the
+        ' Cascading renames work only on file paths. Here the check ignores case, like the
         ' ToUpper checks in SaveData.
-        If DataPath.StartsWith("HTTP") Then
+        If DataPath.ToUpper.StartsWith("HTTP") Then
             MsgBox("Cascading name changes are not currently supported on the dashboard.")
             txtName.BackColor = SystemColors.Window
             Exit Sub
         End If
 
-        If old <> current Then
+        If old <> current AndAlso Not txtName.BackColor = Color.IndianRed Then
             txtName.BackColor = SystemColors.Window
             Dim cnt As Integer = 0
 
             For Each row As DataRow In outputData.Tables("Mapping").Rows
                 ' Source is split on ':' and each piece is compared as a whole to the old name.
-                ' For example, "Leak:Out1" matches "Leak" but not "Lea". The Replace below then
-                ' substitutes within the whole Source string.
+                ' For example, "Leak:Out1" matches "Leak" but not "Lea". Only the matching
+                ' pieces are then replaced.
                 Dim items = DirectCast(row("Source"), String).Split(CType(":", Char))
                 If items.Any(Function(subString) subString = old) Then
-                    row("Source") = DirectCast(row("Source"), String).Replace(old, current)
+                    row("Source") = String.Join(":", items.Select(Function(subString) If(subString = old, current, subString)).ToArray())
                     cnt += 1
                 End If
             Next
@@ -998,6 +1006,7 @@ Public Class AdministrationCycle
     End Sub
 
     Private Sub AddPromptBeforeReprocessingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AddPromptBeforeReprocessingToolStripMenuItem.Click
+        If lvCycle.SelectedItems.Count = 0 Then Exit Sub
         Dim dr As DataRow
         dr = dsCycleDataset.Tables("WATCHDOGRULE").NewRow
         ' This needs a selected cycle. The first selected one is used.
@@ -1158,7 +1167,7 @@ Public Class AdministrationCycle
             End If
 
             ' The outcome of the remote write does not change the value returned.
-            If sDataPath.StartsWith("HTTP") Then
+            If sDataPath.ToUpper.StartsWith("HTTP") Then
                 Dim procURL As New Uri(sDataPath)
                 Dim remoteIP As String = procURL.Host
                 Dim remotePort As String = procURL.Port
