@@ -86,6 +86,7 @@ Public Class AdministrationEnvironment
             Dim Result As MsgBoxResult = MsgBox("Environment information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If Result = MsgBoxResult.Yes Then
                 SaveEnvironment()
+                If dsEnvironment.GetXml <> dsEnvironment_Original.GetXml Then e.Cancel = True
             ElseIf Result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
@@ -484,8 +485,8 @@ Public Class AdministrationEnvironment
                 Case "System.Int32", "System.Single"
 
                     Try
-                        Dim tcCONVERT As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(sDataTypes(si.Parent.SubItems(3).Text))
-                        Dim rTest As Integer = 0
+                        Dim tcCONVERT As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(Type.GetType(sDataTypes(si.Parent.SubItems(3).Text)))
+                        Dim rTest As Double = 0
                         If tcCONVERT.IsValid(si.Text) Then
                             Dim oMinValue As Object = tcCONVERT.ConvertFromString(si.Parent.SubItems(4).Text)
                             Dim oMaxValue As Object = tcCONVERT.ConvertFromString(si.Parent.SubItems(5).Text)
@@ -531,6 +532,7 @@ Public Class AdministrationEnvironment
             Dim tcCONVERT As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(Type.GetType(dr("DataType")))
             If tcCONVERT.IsValid(si.Text) Then
                 dr("RangeValidationMin") = si.Text
+                si.InError = False
             Else
                 si.InError = True
             End If
@@ -550,6 +552,7 @@ Public Class AdministrationEnvironment
             Dim tcCONVERT As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(Type.GetType(dr("DataType")))
             If tcCONVERT.IsValid(si.Text) Then
                 dr("RangeValidationMax") = si.Text
+                si.InError = False
             Else
                 si.InError = True
             End If
@@ -706,7 +709,7 @@ Public Class AdministrationEnvironment
             siviRES.SubItems(0).Text = dr("Display")
             siviRES.SubItems(1).Text = dr("Value")
             siviRES.SubItems(2).Text = dr("Name")
-            siviRES.SubItems(3).Text = dr("DataType")
+            siviRES.SubItems(3).Text = If(sDataTypes.Contains(dr("DataType").ToString), Array.IndexOf(sDataTypes, dr("DataType").ToString).ToString, dr("DataType").ToString)
 
         End If
 
