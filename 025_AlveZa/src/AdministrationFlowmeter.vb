@@ -45,10 +45,11 @@ Public Class AdministrationFlowmeter
 
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
-        ' This maps the focused list position straight to a table row index, so the list must keep
-        ' the same order as the FLOWMETER rows. Load, Add and Remove each change both together to
-        ' keep that true.
-        PopulateFields(aflowmeterDataSet.Tables("FLOWMETER").Rows(ListView1.FocusedItem.Index))
+        ' This shows the DataRow held in the first selected item's Tag, the same row that
+        ' updateCurrent edits.
+        If ListView1.SelectedItems.Count > 0 Then
+            PopulateFields(CType(ListView1.SelectedItems(0).Tag, DataRow))
+        End If
     End Sub
     Private Sub PopulateFields(ByVal dr As DataRow)
         ' The flag stops updateCurrent from running while the controls are filled. Without it,
@@ -76,6 +77,9 @@ Public Class AdministrationFlowmeter
             Dim result As MsgBoxResult = MsgBox("Flowmeter information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If result = MsgBoxResult.Yes Then
                 SaveData()
+                If Me.FlowMeterDataSet.GetXml <> flowmeterDataSet_original.GetXml Then
+                    e.Cancel = True
+                End If
             ElseIf result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
@@ -87,7 +91,6 @@ Public Class AdministrationFlowmeter
 
         ' An unchanged dataset writes nothing and raises no event.
         If Me.FlowMeterDataSet.GetXml <> flowmeterDataSet_original.GetXml Then
-            accepted = True
             If DataPath.ToUpper.StartsWith("HTTP") Then
                 Dim u As New Uri(DataPath)
                 Dim strHost As String = u.Host
@@ -97,7 +100,7 @@ Public Class AdministrationFlowmeter
                 Me.FlowMeterDataSet.WriteXml(filename)
                 Dim amFile = New BeltaDorFile(filename)
                 amFile.Name = "Flowmeter.xml"
-                Dim hREQ As String = "http://" + strHost + ":" + strPort + "/PutFile?File=" + Functions.SerializeToBase64(amFile)
+                Dim hREQ As String = u.Scheme + "://" + strHost + ":" + strPort + "/PutFile?File=" + Functions.SerializeToBase64(amFile)
                 Dim responseData As New DataSet
                 Try
                     responseData.ReadXml(hREQ)
@@ -105,6 +108,7 @@ Public Class AdministrationFlowmeter
                     ' failed upload still counts as unsaved on close.
                     If responseData.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         Me.flowmeterDataSet_original = Me.FlowMeterDataSet.Copy
+                        accepted = True
                     Else
                         MsgBox("Failed to write Flow Dataset: " & responseData.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                     End If
@@ -128,6 +132,7 @@ Public Class AdministrationFlowmeter
                     Return
                 End Try
                 Me.flowmeterDataSet_original = Me.FlowMeterDataSet.Copy
+                accepted = True
             End If
         End If
         If accepted Then
