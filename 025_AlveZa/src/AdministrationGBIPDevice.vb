@@ -85,6 +85,7 @@ Public Class AdministrationGBIPDevice
             Dim answer As MsgBoxResult = MsgBox("Device information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If answer = MsgBoxResult.Yes Then
                 SaveData()
+                If dsInficons.GetXml <> dsOriginal.GetXml() Then e.Cancel = True
             ElseIf answer = MsgBoxResult.Cancel Then
                 ' Cancel keeps the form open. No closes it and discards the edits.
                 e.Cancel = True
@@ -106,7 +107,7 @@ Public Class AdministrationGBIPDevice
                 dsf.Name = "Inficon.xml"
                 ' The whole file is Base64 encoded into the query string, so the URL grows with
                 ' the dataset.
-                Dim url As String = "http://" & host & ":" & port & "/PutFile?File=" & Functions.SerializeToBase64(dsf)
+                Dim url As String = u.Scheme & "://" & host & ":" & port & "/PutFile?File=" & Functions.SerializeToBase64(dsf)
                 ' Get status tables.
                 Dim dsResponse As DataSet = New DataSet()
                 Try
