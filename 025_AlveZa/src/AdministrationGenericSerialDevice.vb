@@ -60,14 +60,14 @@ Public Class AdministrationGenericSerialDevice
             _dsSerialDevices.Clear()
         End If
 
-        ' Only local paths fall back on a failed read: the empty set is written out so the file
+        ' Only a missing local file falls back: the empty set is written out so the file
         ' exists next time. A URL path that cannot be read throws to the caller.
         If Me.DataPath.StartsWith("HTTP", StringComparison.CurrentCultureIgnoreCase) Then
             _dsSerialDevices.ReadXml(Me.DataPath & "GenericSerialDevices.xml")
         Else
             Try
                 _dsSerialDevices.ReadXml(Me.DataPath & "GenericSerialDevices.xml")
-            Catch ex As Exception
+            Catch ex As Exception When Not IO.File.Exists(Me.DataPath & "GenericSerialDevices.xml")
                 _dsSerialDevices.WriteXml(Me.DataPath & "GenericSerialDevices.xml")
             End Try
         End If
@@ -148,33 +148,44 @@ Public Class AdministrationGenericSerialDevice
     End Sub
 
     Private Sub PopulateGenericInfo(dr As DataRow)
-        ' A missing or null column stops at that field, so later boxes keep the previous device's
-        ' values.
+        ' A missing or null column shows as an empty box.
         Try
-            DeviceNameTB.Text = dr("DeviceName")
-            PortNameTB.Text = dr("PortName")
-            BaudRateTB.Text = dr("BaudRate")
-            ParityTB.Text = dr("Parity")
-            DataBitsTB.Text = dr("DataBits")
-            StopBitsTB.Text = dr("StopBits")
-            HandshakeTB.Text = dr("Handshake")
-            DelimiterTB.Text = dr("Delimiter")
-            WipeTagTextBox.Text = dr("WipeTag")
-            WipeValueTB.Text = dr("WipeValue")
+            DeviceNameTB.Text = ColumnText(dr, "DeviceName")
+            PortNameTB.Text = ColumnText(dr, "PortName")
+            BaudRateTB.Text = ColumnText(dr, "BaudRate")
+            ParityTB.Text = ColumnText(dr, "Parity")
+            DataBitsTB.Text = ColumnText(dr, "DataBits")
+            StopBitsTB.Text = ColumnText(dr, "StopBits")
+            HandshakeTB.Text = ColumnText(dr, "Handshake")
+            DelimiterTB.Text = ColumnText(dr, "Delimiter")
+            WipeTagTextBox.Text = ColumnText(dr, "WipeTag")
+            WipeValueTB.Text = ColumnText(dr, "WipeValue")
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub PopulateAsciiInfo(dr As DataRow)
         Try
-            ' Convert.ToBoolean accepts only "True" or "False" text here. Anything else stops the
-            ' rest of the fields.
-            TrimTagCheck.Checked = Convert.ToBoolean(dr("TrimTag"))
-            TrimValueCheck.Checked = Convert.ToBoolean(dr("TrimValue"))
-            DefaultRegExTB.Text = dr("DefaultTagRegex")
+            ' Only "True" or "False" text is read as a flag. Anything else shows unchecked.
+            TrimTagCheck.Checked = ColumnFlag(dr, "TrimTag")
+            TrimValueCheck.Checked = ColumnFlag(dr, "TrimValue")
+            DefaultRegExTB.Text = ColumnText(dr, "DefaultTagRegex")
 
 
         Catch ex As Exception
         End Try
     End Sub
+
+    Private Function ColumnText(dr As DataRow, name As String) As String
+        If dr.Table.Columns.Contains(name) Then
+            Return dr(name).ToString()
+        End If
+        Return ""
+    End Function
+
+    Private Function ColumnFlag(dr As DataRow, name As String) As Boolean
+        Dim value As Boolean = False
+        Boolean.TryParse(ColumnText(dr, name), value)
+        Return value
+    End Function
 End Class
