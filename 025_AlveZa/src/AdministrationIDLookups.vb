@@ -104,6 +104,7 @@ Public Class AdministrationIDLookups
             Select Case MsgBox("Lookup information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsIDLookups.GetXml <> dsIDLookups_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.No
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
@@ -267,9 +268,13 @@ Public Class AdministrationIDLookups
         Dim value As String = e.Label
 
         'check to make sure doesn't exists 
-        Dim existing() As DataRow = dsIDLookups.Tables("ITEM").Select("LOOKUPLIST_Id=" & CType(lvItem.Items(e.Item).Tag, DataRow)("LOOKUPLIST_Id").ToString & " AND value=" & value)
-        ' The duplicate check only looks at items of the same list, and it runs before the integer
-        ' check.
+        Dim existing() As DataRow = New DataRow() {}
+        Dim parsedValue As Integer
+        If Int32.TryParse(value, parsedValue) Then
+            existing = dsIDLookups.Tables("ITEM").Select("LOOKUPLIST_Id=" & CType(lvItem.Items(e.Item).Tag, DataRow)("LOOKUPLIST_Id").ToString & " AND value=" & parsedValue.ToString)
+        End If
+        ' The duplicate check only looks at items of the same list, and only runs on a value that
+        ' parses as an integer.
         If existing.Length <> 0 Then
             MsgBox("Duplicate values are not permitted, value '" & value & "' is already in this list with a display of '" & existing(0)("Display").ToString & "'.", MsgBoxStyle.Exclamation, "Please Reconsider")
             lvItem.Items(e.Item).SubItems(0).Text = sLastItemValue
@@ -812,14 +817,16 @@ Public Class AdministrationIDLookups
             lookupliststring = drlookup("LOOKUPLIST_Id")
 
             'add unknownstate
-            Dim drunknown As DataRow = dsIDLookups.Tables("UNKNOWNSTATE").NewRow
-            drunknown("display") = "Default Unknown State"
-            drunknown("spanish") = "Estado Desconocido"
-            drunknown("forecolor") = Color.Black.ToArgb
-            drunknown("backcolor") = Color.FromKnownColor(KnownColor.Control).ToArgb
-            drunknown("LOOKUPLIST_Id") = lookupliststring
-            dsIDLookups.Tables("UNKNOWNSTATE").Rows.Add(drunknown)
-            dsIDLookups.AcceptChanges()
+            If dsIDLookups.Tables("UNKNOWNSTATE").Select("LOOKUPLIST_Id=" & lookupliststring).Length = 0 Then
+                Dim drunknown As DataRow = dsIDLookups.Tables("UNKNOWNSTATE").NewRow
+                drunknown("display") = "Default Unknown State"
+                drunknown("spanish") = "Estado Desconocido"
+                drunknown("forecolor") = Color.Black.ToArgb
+                drunknown("backcolor") = Color.FromKnownColor(KnownColor.Control).ToArgb
+                drunknown("LOOKUPLIST_Id") = lookupliststring
+                dsIDLookups.Tables("UNKNOWNSTATE").Rows.Add(drunknown)
+                dsIDLookups.AcceptChanges()
+            End If
 
             'loop items and add items
             For Each dr As DataRow In ds.Tables("ITEM").Select("LIST_Id = '" & listid.Replace("'", "''") & "'")
@@ -1146,8 +1153,8 @@ Public Class AdministrationIDLookups
             Dim x As Integer = 2 + lvItem.Left + h.SubItem.Bounds.Left
             Dim y As Integer = lvItem.Top + h.SubItem.Bounds.Top
 
-            ' The value column is excluded from inline editing.
-            If h.SubItem.Equals(h.Item.SubItems(0)) Then
+            ' Only the display column can be edited inline.
+            If Not h.SubItem.Equals(h.Item.SubItems(1)) Then
                 Console.WriteLine("HIT 0")
                 _selectedLsi = Nothing
                 Exit Sub
@@ -1186,7 +1193,9 @@ Public Class AdministrationIDLookups
             Dim icons As New ImageList
             icons.Images.Add(My.Resources.success)
             icons.Images.Add(My.Resources.warn_icon)
+            Dim oldIcons As ImageList = lvItem.SmallImageList
             lvItem.SmallImageList = icons
+            If oldIcons IsNot Nothing Then oldIcons.Dispose()
 
             For Each row As ListViewItem In lvItem.Items
                 Dim attention As String = row.SubItems(1).Text
