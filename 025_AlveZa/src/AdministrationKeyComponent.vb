@@ -14,6 +14,9 @@ Public Class AdministrationKeyComponent
 
     'Receive backwash ProcessEvent method
     Private Sub ProcessEvent(sender As Object, dsKeyComponent As DataSet, sDataPath As String)
+        If dsKeyComponent IsNot Me.dsKeyComponent Then
+            Me.dsKeyComponent_Original = dsKeyComponent.Copy()
+        End If
         Me.dsKeyComponent = dsKeyComponent
         Me.sDataPath = sDataPath
         Me.lvComponents.Items.Clear()
@@ -60,6 +63,9 @@ Public Class AdministrationKeyComponent
             Dim rMsg As MsgBoxResult = MsgBox("Key Component information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If rMsg = MsgBoxResult.Yes Then
                 SaveData()
+                If dsKeyComponent.GetXml <> dsKeyComponent_Original.GetXml Then
+                    e.Cancel = True
+                End If
             ElseIf rMsg = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
