@@ -132,13 +132,13 @@ Public Class AdministrationLeakPrompts
                         If CircuitCB.Text <> .Item("CIRCUIT") Then
                             ackSave = True
                         End If
-                        If TriggerTagTB.Text <> .Item("TRIGGERTAG") Then
+                        If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
                             ackSave = True
                         End If
                         If TriggerValueTB.Text <> .Item("TRIGGERVALUE") Then
                             ackSave = True
                         End If
-                        If ResponseTagTB.Text <> .Item("RESPONSETAG") Then
+                        If ResponseTagTB.Text <> .Item("RESPONSETAG").ToString.Trim Then
                             ackSave = True
                         End If
                         If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
@@ -155,9 +155,11 @@ Public Class AdministrationLeakPrompts
                         End If
                     End With
                     If ackSave AndAlso MessageBox.Show("Current Row Has Unsaved Changes. Would You Like To Save?", "Unsaved Changes", MessageBoxButtons.YesNo) = DialogResult.Yes Then
-                        ' SaveBtn_Click rebuilds the list, so the selection read below comes from
-                        ' the rebuilt list.
+                        ' SaveBtn_Click rebuilds the list, so it is rebuilt again with the clicked
+                        ' prompt selected, and the selection read below comes from that list.
+                        Dim clickedName As String = DirectCast(lvPrompts.SelectedItems(0).Tag, DataRow)("PROMPTNAME").ToString
                         Call SaveBtn_Click(Nothing, Nothing)
+                        RefreshListView(clickedName)
                     End If
                 End If
                 workingRow = lvPrompts.SelectedItems(0).Tag
@@ -185,19 +187,24 @@ Public Class AdministrationLeakPrompts
         ' Only text that is well-formed base64 is decoded: groups of four with valid padding.
         ' Empty text or " " does not match, so the panel keeps its previous image.
         If Regex.IsMatch(ImageTB.Text, "^([A-Za-z0-9+/]{4})*([A-Za-z0-9+/]{4}|[A-Za-z0-9+/]{3}=|[A-Za-z0-9+/]{2}==)$") Then
+            Dim oldImage As Image = ImagePanel.BackgroundImage
             Try
                 ImagePanel.BackgroundImage = DeserializeFromBase64(ImageTB.Text)
             Catch ex As Exception
                 ' If decoding fails, a red cross the size of the panel is shown instead.
                 Dim img As New Bitmap(ImagePanel.Width, ImagePanel.Height)
-                Dim g As Graphics = System.Drawing.Graphics.FromImage(img)
-                g.Clear(Color.White)
-                Using p As New Pen(Color.Red, 6)
-                    g.DrawLine(p, New Point(0, 0), New Point(ImagePanel.Width, ImagePanel.Height))
-                    g.DrawLine(p, New Point(0, ImagePanel.Height), New Point(ImagePanel.Width, 0))
+                Using g As Graphics = System.Drawing.Graphics.FromImage(img)
+                    g.Clear(Color.White)
+                    Using p As New Pen(Color.Red, 6)
+                        g.DrawLine(p, New Point(0, 0), New Point(ImagePanel.Width, ImagePanel.Height))
+                        g.DrawLine(p, New Point(0, ImagePanel.Height), New Point(ImagePanel.Width, 0))
+                    End Using
                 End Using
                 ImagePanel.BackgroundImage = img
             End Try
+            If oldImage IsNot Nothing AndAlso oldImage IsNot ImagePanel.BackgroundImage Then
+                oldImage.Dispose()
+            End If
         End If
     End Sub
 
@@ -283,13 +290,13 @@ Public Class AdministrationLeakPrompts
                 If CircuitCB.Text <> .Item("CIRCUIT") Then
                     ackSave = True
                 End If
-                If TriggerTagTB.Text <> .Item("TRIGGERTAG") Then
+                If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
                     ackSave = True
                 End If
                 If TriggerValueTB.Text <> .Item("TRIGGERVALUE") Then
                     ackSave = True
                 End If
-                If ResponseTagTB.Text <> .Item("RESPONSETAG") Then
+                If ResponseTagTB.Text <> .Item("RESPONSETAG").ToString.Trim Then
                     ackSave = True
                 End If
                 If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
@@ -365,8 +372,10 @@ Public Class AdministrationLeakPrompts
 
         If ofd.ShowDialog = DialogResult.OK Then
             Try
-                Dim s As String = SerializeToBase64(Image.FromFile(ofd.FileName))
-                ImageTB.Text = s
+                Using img As Image = Image.FromFile(ofd.FileName)
+                    Dim s As String = SerializeToBase64(img)
+                    ImageTB.Text = s
+                End Using
             Catch ex As Exception
                 MessageBox.Show(String.Format("Error Loading Image. Message: {0}", ex.Message))
             End Try
