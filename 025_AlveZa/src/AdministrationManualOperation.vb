@@ -139,6 +139,7 @@ Public Class AdministrationManualOperation
 
     Private Sub lvSequence_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvSequence.AfterLabelEdit
         ' The edited label goes straight into the sequence row's Name.
+        If e.Label Is Nothing Then Exit Sub
         DirectCast(Me.lvSequence.Items(e.Item).Tag, DataRow)("Name") = e.Label
     End Sub
 
@@ -922,6 +923,7 @@ Public Class AdministrationManualOperation
     End Sub
 
     Private Sub DesignParsePhrase(ByVal sender As Object, ByVal e As System.EventArgs)
+        If DirectCast(lvLastParent, ListView).SelectedItems.Count = 0 Then Exit Sub
         Dim dsTags As New DataSet
         dsTags.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""TAGS"">    <xs:complexType>      <xs:sequence>        <xs:element name=""TAG"">          <xs:complexType>            <xs:sequence>              <xs:element name=""Name"" type=""xs:string"" />              <xs:element name=""GroupName"" type=""xs:string"" />              <xs:element name=""Source"" type=""xs:string"" />              <xs:element name=""TagType"" type=""xs:int"" />              <xs:element name=""BitPos"" type=""xs:int"" />              <xs:element name=""Alias"" type=""xs:string"" minOccurs=""0"" />              <xs:element name=""InitialValue"" type=""xs:string"" minOccurs=""0"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
         ' Tag.xml is read afresh each time; the chosen text comes back through TextAccepted into
@@ -1274,6 +1276,8 @@ Public Class AdministrationManualOperation
         NewTagSelected(tag, "WriteTag")
     End Sub
     Private Sub NewTagSelected(ByVal tag As String, ByVal sTable As String)
+
+        If lvOperations.SelectedItems.Count = 0 Then Exit Sub
 
         Dim dr As DataRow
 
