@@ -232,6 +232,7 @@ Partial Public Class AdministrationOutputMapping
         Me.dsOutputMapping = dsOutputMapping
         Me.sDataPath = sDataPath
         SetMappings()
+        mnuTagBlock.DropDownItems.Clear()
         AddTagblockMenuItems()
     End Sub
 
@@ -246,10 +247,11 @@ Partial Public Class AdministrationOutputMapping
     End Sub
 
     Private Sub NameChanged(ByVal old As String, ByVal current As String)
-        ' The circuit data is written back as soon as the name differs on leaving the box, even
-        ' when no row matched and independent of the Save button.
+        ' The loaded circuit data is written back as soon as the name differs on leaving the box,
+        ' even when no row matched and independent of the Save button.
         If old <> current Then
             txtName.BackColor = SystemColors.Window
+            If circuit Is Nothing Then Exit Sub
 
             Dim i As Integer = 0
             For Each dr As DataRow In circuit.Tables("OUTPUTMAPPING").Rows
@@ -270,7 +272,7 @@ Partial Public Class AdministrationOutputMapping
     Private tempString As Object = ""
 
     Private Function HasCircuitMapping(arg As String)
-        If circuit.Tables("OUTPUTMAPPING") Is Nothing OrElse circuit.Tables("OUTPUTMAPPING").Rows Is Nothing Then
+        If circuit Is Nothing OrElse circuit.Tables("OUTPUTMAPPING") Is Nothing OrElse circuit.Tables("OUTPUTMAPPING").Rows Is Nothing Then
             Return False
         End If
 
@@ -802,11 +804,10 @@ Partial Public Class AdministrationOutputMapping
                 bChangingForm = False
             End If
         End If
-        ' The first SelectedIndexChanged after the form opens, usually the detail fill, only moves
-        ' previousIndex from -1 to 0 and does not record the real index. After that it follows
-        ' SelectedIndex, so Cancel can restore the table chosen before the prompt.
+        ' previousIndex follows SelectedIndex from the first SelectedIndexChanged on, usually the
+        ' detail fill, so Cancel can restore the table chosen before the prompt.
         If previousIndex < 0 Then
-            previousIndex += 1
+            previousIndex = cboTable.SelectedIndex
         Else
             previousIndex = cboTable.SelectedIndex
         End If
@@ -982,7 +983,7 @@ Partial Public Class AdministrationOutputMapping
                 writeSuccess = True
                 ' A path starting with "http" in any case is treated as the remote engine service;
                 ' anything else is a local folder.
-                If sDataPath.ToUpper.StartsWith("HTTP") Then
+                If sDataPath IsNot Nothing AndAlso sDataPath.ToUpper.StartsWith("HTTP") Then
                     Dim serviceUri As New Uri(sDataPath)
                     Dim hostname As String = serviceUri.Host
                     Dim port As String = serviceUri.Port
@@ -1001,9 +1002,11 @@ Partial Public Class AdministrationOutputMapping
                         If dsReturn.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                             dsOutputMapping_Original = dsOutputMapping.Copy
                         Else
+                            writeSuccess = False
                             MsgBox("Failed to write Output Mapping Dataset: " & dsReturn.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                         End If
                     Catch ex As Exception
+                        writeSuccess = False
                         MsgBox("Failed to write Output Mapping Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
                     End Try
                     Try
@@ -1013,13 +1016,14 @@ Partial Public Class AdministrationOutputMapping
 
                 Else
                     Try
-                        WriteDatasetWithBackup(sDataPath, "OutputMapping.xml", dsOutputMapping, dsOutputMapping_Original)
+                        WriteDatasetWithBackup(If(sDataPath, [Global].Configuration.ConfigurationDataPath), "OutputMapping.xml", dsOutputMapping, dsOutputMapping_Original)
+                        dsOutputMapping_Original = dsOutputMapping.Copy
                     Catch ex As Exception
+                        writeSuccess = False
                         MsgBox("Operation Aborted, Error saving Output Mapping Backup Data: " & ex.Message & vbCrLf & vbCrLf & ex.StackTrace)
                         returnVal = False
                     End Try
 
-                    dsOutputMapping_Original = dsOutputMapping.Copy
                 End If
             End If
         End If
@@ -1073,10 +1077,10 @@ Partial Public Class AdministrationOutputMapping
             Dim FindString As String = InputBox("Edit Tag Base to create Replace Search Pattern:", "Select What to Replace", Source)
 
             If FindString <> "" Then
-                ' InputBox returns "" on Cancel. Cancelling here therefore replaces every match
-                ' with nothing, while cancelling the first box aborts at the check above.
+                ' InputBox returns "" on Cancel. An empty answer here skips the copy, as
+                ' cancelling the first box aborts at the check above.
                 Dim ReplaceString As String = InputBox("Change Replacemnt Source to show New Value", "Replace With...", FindString)
-                Dim proceed As Boolean = True
+                Dim proceed As Boolean = (ReplaceString <> "")
                 If FindString = ReplaceString Then
                     If MsgBox("Replacement Pattern and Replacement Source are usually different.  Continue Anyway?", MsgBoxStyle.YesNo, "Duplicate Mapping Not Allowed") = MsgBoxResult.No Then
                         proceed = False
@@ -1142,10 +1146,10 @@ Partial Public Class AdministrationOutputMapping
 
             For Each lvi As ListViewItem In lvField.Items
                 Dim s() As String = Split(lvi.SubItems(0).Text, "::")
-                ' Sources with two or fewer parts, such as literals and environment items, are
+                ' Sources with three or fewer parts, such as literals and environment items, are
                 ' never flagged. Unlike ValidateMappingField_Source, SpecialStreams is not skipped
                 ' here.
-                If s Is Nothing OrElse s.Length <= 2 Then
+                If s Is Nothing OrElse s.Length <= 3 Then
                     lvi.Selected = False
                 Else
                     Dim dr() As DataRow = ds.Tables("TAG").Select("Name='" & s(3).Replace("'", "''") & "' AND GroupName='" & s(1).Replace("'", "''") & "'")
