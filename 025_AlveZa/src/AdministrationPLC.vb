@@ -223,7 +223,7 @@ Public Class AdministrationPLC
 
                 ' The whole file travels base64-encoded in the query string, and ReadXml performs
                 ' the request.
-                Dim strUrl As String = "http://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(df)
+                Dim strUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(df)
 
                 Dim dsResult As New DataSet
                 Try
@@ -333,6 +333,10 @@ Public Class AdministrationPLC
         Try
             ds.ReadXml([Global].Configuration.ConfigurationDataPath & "TagGroup.XML")
         Catch ex As Exception
+            If File.Exists([Global].Configuration.ConfigurationDataPath & "TagGroup.XML") Then
+                MsgBox("Failed to read Tag Group configuration: " & ex.Message, MsgBoxStyle.Exclamation, "Read Failure")
+                Exit Sub
+            End If
             ' if no file exists then write out the schema
             ds.WriteXml([Global].Configuration.ConfigurationDataPath & "TagGroup.XML")
         End Try
@@ -378,9 +382,11 @@ Public Class AdministrationPLC
         Try
             'Create our Plugin Script
             Dim script As String = [Global].Constants.ProcessSimulatorPluginTemplate
-            ' InputBox returns "" on Cancel. The placeholder then stays in the script, and rows
-            ' named "Cycle" and "Circuit" are still built.
+            ' InputBox returns "" on Cancel, which ends the operation without changes.
             Dim simulatorName As String = InputBox("Process Simulator Name", "")
+            If (String.IsNullOrEmpty(simulatorName)) Then
+                Exit Sub
+            End If
             If (Not String.IsNullOrEmpty(simulatorName)) Then
                 script = script.Replace("%%PluginNameReplace%%", simulatorName)
             End If
@@ -390,7 +396,7 @@ Public Class AdministrationPLC
             ' Copies taken before any change serve as the original side of the backup write.
             Dim originalCycleDataset As DataSet = cycleDataset.Copy
             ' An existing entry with the generated name is left untouched and no new row is added.
-            Dim existingCycleRows() As DataRow = cycleDataset.Tables("CYCLE").Select(String.Format("Name = '{0}Cycle'", simulatorName))
+            Dim existingCycleRows() As DataRow = cycleDataset.Tables("CYCLE").Select(String.Format("Name = '{0}Cycle'", simulatorName.Replace("'", "''")))
             If (Not existingCycleRows Is Nothing AndAlso existingCycleRows.Count > 0) Then
                 Dim cycleMessage As New MessageDisplay(String.Format("Cycle already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.Okay, Nothing)
             Else
@@ -404,7 +410,7 @@ Public Class AdministrationPLC
             End If
             Dim circuitDataset As DataSet = ReadDataSet(Files.CIRCUIT, GetSchema(Files.CIRCUIT), Me.DataPath)
             Dim originalCircuitDataset As DataSet = circuitDataset.Copy
-            Dim existingCircuitRows() As DataRow = circuitDataset.Tables("CIRCUIT").Select(String.Format("Name = '{0}Circuit'", simulatorName))
+            Dim existingCircuitRows() As DataRow = circuitDataset.Tables("CIRCUIT").Select(String.Format("Name = '{0}Circuit'", simulatorName.Replace("'", "''")))
             If (Not existingCircuitRows Is Nothing AndAlso existingCircuitRows.Count > 0) Then
                 Dim circuitMessage As New MessageDisplay(String.Format("Circuit already exists for '{0}', please update that manually.", simulatorName), Theme.Themes.Informative, ButtonType.Okay, Nothing)
             Else
@@ -420,6 +426,7 @@ Public Class AdministrationPLC
                 circuitDataset.Tables("CIRCUIT").Rows.Add(dr)
             End If
 
+            Dim fFailed As Boolean = False
             'Check the PITDatapath to figure out 1. File or 2. TCP
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
                 Dim u As Uri = New Uri(sDataPath)
@@ -439,15 +446,17 @@ Public Class AdministrationPLC
 
                 Dim dsResult As New DataSet
                 Try
-                    ' The three uploads are independent. A failure in one does not stop the others
-                    ' or the success message at the end.
+                    ' The three uploads are independent. A failure in one does not stop the others,
+                    ' but it withholds the success message at the end.
                     dsResult.ReadXml(strUrl)
                     If (dsResult.Tables(0).Rows(0).Item("ResponseStatus") = 1) Then
                     Else
                         MsgBox("Failed to write Plugin Script Dataset: " & dsResult.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        fFailed = True
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Plugin Script Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    fFailed = True
                 End Try
                 Try
                     File.Delete(tmpFileName)
@@ -468,9 +477,11 @@ Public Class AdministrationPLC
                     If (dsResultCycle.Tables(0).Rows(0).Item("ResponseStatus") = 1) Then
                     Else
                         MsgBox("Failed to write Cycle Dataset: " & dsResultCycle.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        fFailed = True
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Cycle Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    fFailed = True
                 End Try
                 Try
                     File.Delete(tmpFileName)
@@ -491,9 +502,11 @@ Public Class AdministrationPLC
                     If (dsResultCircuit.Tables(0).Rows(0).Item("ResponseStatus") = 1) Then
                     Else
                         MsgBox("Failed to write Circuit Dataset: " & dsResultCircuit.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        fFailed = True
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Circuit Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    fFailed = True
                 End Try
                 Try
                     File.Delete(tmpFileName)
@@ -510,6 +523,11 @@ Public Class AdministrationPLC
                     ' exception in any of these three writes skips the rest and the success
                     ' message, but earlier writes remain.
                     [Global].Functions.WriteFileWithBackup(Path.Combine(sDataPath, "SCRIPTS"), String.Format("ProcessSimulator-{0}.cs", simulatorName), df.FileBytes)
+                    Try
+                        File.Delete(tmpFileName)
+                    Catch ex As Exception
+                        'Ignore
+                    End Try
                     'Now write Cycle/Circuit
                     [Global].Functions.WriteDatasetWithBackup(sDataPath, Files.CYCLE, cycleDataset, originalCycleDataset)
                     [Global].Functions.WriteDatasetWithBackup(sDataPath, Files.CIRCUIT, circuitDataset, originalCircuitDataset)
@@ -519,7 +537,7 @@ Public Class AdministrationPLC
                     Return
                 End Try
             End If
-            MsgBox("Successfully Added Process Simulator Plugin")
+            If Not fFailed Then MsgBox("Successfully Added Process Simulator Plugin")
         Catch exp As Exception
             ' Catches anything above, such as a missing CYCLE or CIRCUIT table or column.
             Dim msgDisplay As New MessageDisplay("Could not create process simulator plugin and dependencies.", BeltadorMessaging.Theme.Themes.Error, ButtonType.Okay, Nothing)
