@@ -61,7 +61,9 @@ Public Class AdministrationPeriodicBackups
                 Me.DailyBackupEnabledCB.Checked = True
                 Me.DailyBackupPathTB.Text = aEnabledb.First.Item("BACKUP_STORAGE_PATH")
                 ' NumericUpDown throws when the stored value is outside its range (Minimum 1,
-                ' default Maximum 100). The Catch then skips the weekly and monthly sections.
+                ' default Maximum 100), so the range is widened to hold the stored value.
+                Me.DailyToKeepUD.Minimum = Math.Min(Me.DailyToKeepUD.Minimum, CDec(aEnabledb.First.Item("NUMBER_TO_KEEP")))
+                Me.DailyToKeepUD.Maximum = Math.Max(Me.DailyToKeepUD.Maximum, CDec(aEnabledb.First.Item("NUMBER_TO_KEEP")))
                 Me.DailyToKeepUD.Value = aEnabledb.First.Item("NUMBER_TO_KEEP")
             Else
                 Me.DailyBackupEnabledCB.Checked = False
@@ -71,6 +73,8 @@ Public Class AdministrationPeriodicBackups
             If aEnabled.Count = 1 Then
                 Me.WeeklyBackupEnabledCB.Checked = True
                 Me.WeeklyBackupPathTB.Text = aEnabled.First.Item("BACKUP_STORAGE_PATH")
+                Me.WeeklyToKeepUD.Minimum = Math.Min(Me.WeeklyToKeepUD.Minimum, CDec(aEnabled.First.Item("NUMBER_TO_KEEP")))
+                Me.WeeklyToKeepUD.Maximum = Math.Max(Me.WeeklyToKeepUD.Maximum, CDec(aEnabled.First.Item("NUMBER_TO_KEEP")))
                 Me.WeeklyToKeepUD.Value = aEnabled.First.Item("NUMBER_TO_KEEP")
             Else
                 Me.WeeklyBackupEnabledCB.Checked = False
@@ -79,6 +83,8 @@ Public Class AdministrationPeriodicBackups
             If aEnabledm.Count = 1 Then
                 Me.MonthlyBackupEnabledCB.Checked = True
                 Me.MonthlyBackupPathTB.Text = aEnabledm.First.Item("BACKUP_STORAGE_PATH")
+                Me.MonthlyToKeepUD.Minimum = Math.Min(Me.MonthlyToKeepUD.Minimum, CDec(aEnabledm.First.Item("NUMBER_TO_KEEP")))
+                Me.MonthlyToKeepUD.Maximum = Math.Max(Me.MonthlyToKeepUD.Maximum, CDec(aEnabledm.First.Item("NUMBER_TO_KEEP")))
                 Me.MonthlyToKeepUD.Value = aEnabledm.First.Item("NUMBER_TO_KEEP")
             Else
                 Me.MonthlyBackupEnabledCB.Checked = False
