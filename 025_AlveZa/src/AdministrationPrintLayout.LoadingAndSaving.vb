@@ -44,10 +44,12 @@ Partial Public Class AdministrationPrintLayout
 
                     Else
                         MsgBox("Failed to write Print Layout Dataset: " & dsResp.Tables(0).Rows(0).Item("ObjectData"), vbExclamation + vbOKOnly, "Write Failure")
+                        bChanged = False
                     End If
 
                 Catch ex As Exception
                     MsgBox("Failed to write Print Layout Dataset: " & ex.Message, vbExclamation + vbOKOnly, "Write Failure")
+                    bChanged = False
                 End Try
 
                 ' Cleanup has its own Try so that a failed delete does not affect the save result.
@@ -74,8 +76,8 @@ Partial Public Class AdministrationPrintLayout
             End If
         End If
 
-        ' On the web path the event is raised even when the upload failed; on the local path a
-        ' failed write returns before this point.
+        ' On the web path a failed upload clears bChanged, so the event is not raised; on the
+        ' local path a failed write returns before this point.
         If bChanged Then
             RaiseEvent PrintLayout_Dataset_Accepted(Me, dsPrintLayout, sDataPath)
         End If
@@ -124,7 +126,7 @@ Partial Public Class AdministrationPrintLayout
         dsPrintMapping.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""PRINTMAPPINGS"">    <xs:complexType>      <xs:sequence>        <xs:element name=""PRINTMAPPING"">          <xs:complexType>            <xs:sequence>              <xs:element maxOccurs=""unbounded"" name=""FIELD"">                <xs:complexType>                  <xs:attribute name=""source"" type=""xs:string"" use=""required"" />                  <xs:attribute name=""variable"" type=""xs:string"" use=""required"" />                </xs:complexType>              </xs:element>            </xs:sequence>            <xs:attribute name=""name"" type=""xs:string"" use=""required"" />          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
 
         sPrintMap = System.IO.Path.Combine(sDataPath, "PrintMapping.xml")
-        If Not sDataPath.ToUpper.StartsWith("HTTP://") AndAlso Not System.IO.File.Exists(sPrintMap) Then
+        If Not sDataPath.ToUpper.StartsWith("HTTP") AndAlso Not System.IO.File.Exists(sPrintMap) Then
             dsPrintMapping.WriteXml(sPrintMap)
         End If
 
@@ -160,6 +162,7 @@ Partial Public Class AdministrationPrintLayout
 
     Private Sub ImportPrintMappingVariables(sender As Object, e As EventArgs)
         ' A layout must be selected; the variables are attached to the first selected layout.
+        If lvLayouts.SelectedItems.Count = 0 Then Return
         Dim iLayoutId As Integer = lvLayouts.SelectedItems(0).Tag("LAYOUT_Id")
 
         Dim drMap As DataRow = sender.Tag
@@ -186,6 +189,7 @@ Partial Public Class AdministrationPrintLayout
         Next
 
         lvVariables.Items.Clear()
+        InsertToolStripMenuItem.DropDownItems.Clear()
         SetVariables()
 
 
