@@ -245,7 +245,7 @@ Partial Public Class AdministrationPrintLayout
             myObject.ContextMenuStrip = mnuImageObject
         End If
 
-        Dim fntFont As Font
+        Dim fntFont As Font = Nothing
         If dr.Table.TableName = "TEXT" OrElse dr.Table.TableName = "BARCODE" Then
             Dim sFontFamily As String = dr("fontfamily").ToString
             Dim sFontSize As Single = Single.Parse(dr("fontsize"))
@@ -292,6 +292,17 @@ Partial Public Class AdministrationPrintLayout
 
         End Select
 
+        If fntFont IsNot Nothing Then
+            fntFont.Dispose()
+        End If
+
+        If PrintRenderObject Is Nothing Then
+            If bCreated Then
+                myObject.Dispose()
+            End If
+            Return
+        End If
+
         ' Only barcodes are rotated here. Image rotation is passed to the bitmap loader, and
         ' shapes and texts get no rotation in this method. Values other than 90, 180 or 270 leave
         ' the bitmap as it is.
@@ -315,6 +326,7 @@ Partial Public Class AdministrationPrintLayout
         ' Adds 6 px of padding; for example, a 100×40 render gives a 106×46 control.
         myObject.Width = PrintRenderObject.Width + 6
         myObject.Height = PrintRenderObject.Height + 6
+        PrintRenderObject.Dispose()
 
         myObject.Editing = True
         myObject.Sizable = False
@@ -337,9 +349,13 @@ Partial Public Class AdministrationPrintLayout
 
         ' Measures with a throwaway 10×10 bitmap and pads each side by 6 after rounding up; for
         ' example, 37.2×14.1 gives 44×21.
-        With Graphics.FromImage(New Bitmap(10, 10)).MeasureString(sText, fntFont)
-            Return New Size(CType(Math.Ceiling(.Width) + 6, Integer), CType(Math.Ceiling(.Height) + 6, Integer))
-        End With
+        Using bmp As New Bitmap(10, 10)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                With g.MeasureString(sText, fntFont)
+                    Return New Size(CType(Math.Ceiling(.Width) + 6, Integer), CType(Math.Ceiling(.Height) + 6, Integer))
+                End With
+            End Using
+        End Using
 
 
     End Function
@@ -371,8 +387,8 @@ Partial Public Class AdministrationPrintLayout
                                                                                                  udLabelX.ValueChanged, _
                                                                                                   udLabelY.ValueChanged, _
                                                                                                    cboLabelRotation.SelectedIndexChanged, udForcedHeight.ValueChanged
-        ' Any failure ends the update silently. Columns already assigned before the failure stay
-        ' changed.
+        ' Any failure ends the update and is reported. Columns already assigned before the
+        ' failure stay changed.
         Try
             If bFormChanging = False Then
                 ' Only the first selected label is written, even when several are selected.
@@ -411,6 +427,7 @@ Partial Public Class AdministrationPrintLayout
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -482,7 +499,7 @@ Partial Public Class AdministrationPrintLayout
 
         cmdLabelFont.Enabled = True
         cmdLabelFont.BackColor = pnlLabelBack.BackColor
-        cmdLabelFont.ForeColor = pnlLabelFore.ForeColor
+        cmdLabelFont.ForeColor = pnlLabelFore.BackColor
 
         cboLabelRotation.Enabled = True
 
