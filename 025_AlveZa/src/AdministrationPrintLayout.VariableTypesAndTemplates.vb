@@ -89,7 +89,7 @@ Partial Public Class AdministrationPrintLayout
 
             Dim iGridSize As Integer = ControlHandler.GridSize
 
-            Dim pDark As New Pen(Brushes.DarkSlateBlue, 1)
+            Using pDark As New Pen(Brushes.DarkSlateBlue, 1)
 
             'draw the columns
             For i As Double = 0 To CType(doLayout.DisplayPanel.Width / iGridSize, Double)
@@ -100,6 +100,7 @@ Partial Public Class AdministrationPrintLayout
             For i As Double = 0 To CType(doLayout.DisplayPanel.Height / iGridSize, Double)
                 g.DrawLine(pDark, New Point(0, i * iGridSize), New Point(doLayout.DisplayPanel.Width, i * iGridSize))
             Next
+            End Using
         End If
     End Sub
 
@@ -270,6 +271,7 @@ Partial Public Class AdministrationPrintLayout
 
         frmPreview.Controls.Add(tabs)
         frmPreview.ShowDialog()
+        frmPreview.Dispose()
 
         If dResult Is Nothing Then Return
 
