@@ -106,9 +106,12 @@ Public Class AdministrationPrintMapping
         If dsPrintMapping.GetXml <> dsPrintMapping_Original.GetXml Then
             Select Case MsgBox("Mapping information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
-                    ' The form closes after Yes even if the save reports a failure. Only Cancel
-                    ' keeps it open.
+                    ' The form stays open after Yes if the save reports a failure, as it does
+                    ' after Cancel.
                     SaveData()
+                    If dsPrintMapping.GetXml <> dsPrintMapping_Original.GetXml Then
+                        e.Cancel = True
+                    End If
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
@@ -250,8 +253,8 @@ Public Class AdministrationPrintMapping
 
     ''' <summary>
     ''' The new field row is not added here. EditSource parks it in lastRow, and SourceChanged adds
-    ''' it only if the picker reports a selection while no field is selected. Otherwise the selected
-    ''' field's source is overwritten, and "Literal::1" is never stored.
+    ''' it only if the picker reports a selection. Otherwise the row is never added, and
+    ''' "Literal::1" is never stored.
     ''' </summary>
     Private Sub mnuAddVar_Click(sender As Object, e As System.EventArgs) Handles mnuAddVar.Click
         If lvEditing Is lvFields Then
@@ -300,7 +303,7 @@ Public Class AdministrationPrintMapping
     ''' The picker's event carries only the tag string, so the pending row has to come from lastRow.
     ''' </summary>
     Private Sub SourceChanged(ByVal tag As String)
-        If lvFields.SelectedItems.Count = 1 Then
+        If lastRow.RowState <> DataRowState.Detached AndAlso lvFields.SelectedItems.Count = 1 Then
             lvFields.SelectedItems(0).SubItems(1).Text = tag
             lvFields.SelectedItems(0).Tag("source") = tag
         Else
