@@ -40,14 +40,15 @@ Public Class AdministrationRecipe
 
     ''' <summary>
     ''' The dirty check compares serialized XML with the snapshot taken by RecipeDataset or by the
-    ''' last save. Yes saves and closes, No closes and drops the edits, and Cancel keeps the form
-    ''' open.
+    ''' last save. Yes saves and closes only when the save succeeds, No closes and drops the edits,
+    ''' and Cancel keeps the form open.
     ''' </summary>
     Private Sub AdministrationRecipe_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If dsRecipe.GetXml <> dsRecipe_Original.GetXml Then
             Dim result As MsgBoxResult = MsgBox("Recipe information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If result = MsgBoxResult.Yes Then
                 SaveData()
+                If dsRecipe.GetXml <> dsRecipe_Original.GetXml Then e.Cancel = True
             ElseIf result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
@@ -109,7 +110,7 @@ Public Class AdministrationRecipe
                     'check if alias
 
                     If drTag("Name").ToString.Contains("[") Then
-                        ' Names containing "[" are matched by Alias when it is non-blank,
+                        ' Names containing "[" are displayed by Alias when it is non-blank,
                         ' otherwise by Name.
                         If Not IsDBNull(drTag("Alias")) AndAlso Not String.IsNullOrWhiteSpace(drTag("Alias")) Then
                             sTag = drTag("Alias")
@@ -120,7 +121,7 @@ Public Class AdministrationRecipe
                         sTag = drTag("Name")
                     End If
                     'This is interesting.. basically matching on destination..
-                    drTags = dsRecipe.Tables("RecipeField").Select("Recipe_Id=" & CType(lvRecipe.SelectedItems.Item(0).Tag, DataRow)("Recipe_Id").ToString & " AND Destination='TAGGROUP::" & sTagGroup & "::TAG::" & sTag & "'")
+                    drTags = dsRecipe.Tables("RecipeField").Select("Recipe_Id=" & CType(lvRecipe.SelectedItems.Item(0).Tag, DataRow)("Recipe_Id").ToString & " AND Destination='TAGGROUP::" & sTagGroup & "::TAG::" & drTag("Name").ToString & "'")
                     Dim drField As DataRow = Nothing
                     ' A new row is left detached here. HandleFieldUpdate adds it to RecipeField
                     ' only if it is not already there.
@@ -530,8 +531,8 @@ Public Class AdministrationRecipe
     End Sub
 
     ''' <summary>
-    ''' Needs a table selected in cboTable and Tag.xml present. The dialog gets all tags, the fields
-    ''' of that table and all environment items. dr may be detached (from AddRecipeField), and
+    ''' Needs Tag.xml present. The dialog gets all tags, the fields of the table selected in
+    ''' cboTable (none when no table is selected or Table.xml lacks it) and all environment items. dr may be detached (from AddRecipeField), and
     ''' HandleFieldUpdate adds it when the dialog reports an update.
     ''' </summary>
     Private Sub EditRecipeField(dr As DataRow)
@@ -545,8 +546,8 @@ Public Class AdministrationRecipe
               <xs:field xpath=""Name"" />
               </xs:unique> </xs:element></xs:schema>"))
         dsTables.ReadXml(sDataPath & "Table.xml")
-        Dim drTable As DataRow() = dsTables.Tables("Table").Select("name='" & CType(cboTable.SelectedItem, ObjectComboItem).Value & "'")
-        Dim dr2 As DataRow() = dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id"))
+        Dim drTable As DataRow() = If(cboTable.SelectedItem Is Nothing, New DataRow() {}, dsTables.Tables("Table").Select("name='" & CType(cboTable.SelectedItem, ObjectComboItem).Value & "'"))
+        Dim dr2 As DataRow() = If(drTable.Length = 0, New DataRow() {}, dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id").ToString))
 
 
         Dim dsEnvironment As New DataSet
@@ -555,8 +556,7 @@ Public Class AdministrationRecipe
         Try
             dsEnvironment.ReadXml(sDataPath & "Environment.xml")
         Catch exCreateDefaultEnv As Exception
-            dsEnvironment = CalveVelItem.GetDefaultEnvironment
-            dsEnvironment.WriteXml(AlveZa.Global.Configuration.ConfigurationDataPath & "Environment.xml")
+            dsEnvironment = CType(LoadData(), DataSet)
         End Try
         Dim drEnv As DataRow() = dsEnvironment.Tables("ENVIRONMENTITEM").Select()
         Dim frmDetail As New DetailRecipeField
@@ -590,6 +590,7 @@ Public Class AdministrationRecipe
 
     Private Sub AddRecipeField()
         ' Needs one selected recipe. The row stays detached until HandleFieldUpdate adds it.
+        If lvRecipe.SelectedItems.Count <> 1 Then Exit Sub
         Dim dr As DataRow = dsRecipe.Tables("RecipeField").NewRow
         dr("Recipe_Id") = CType(lvRecipe.SelectedItems.Item(0).Tag, DataRow)("Recipe_Id")
         dr("Source") = ""
@@ -683,9 +684,11 @@ Public Class AdministrationRecipe
                             dsRecipe_Original = dsRecipe.Copy()
                         Else
                             MsgBox("Failed to write Recipe Dataset: " & dsResponse.Tables(0).Rows(0)("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                            bSend = False
                         End If
                     Catch ex As Exception
                         MsgBox("Failed to write Recipe Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                        bSend = False
                     End Try
                     Try
                         IO.File.Delete(sTempFile)
@@ -1110,10 +1113,9 @@ Public Class AdministrationRecipe
                 For Each lvi As ListViewItem In lvField.Items
                     ' A destination splits on "::" into TAGGROUP, group, TAG and name, and parts 1
                     ' and 3 are looked up in Tag.xml. A destination with fewer than four parts,
-                    ' such as a new empty field, raises, and the outer Try ends the check with no
-                    ' message.
+                    ' such as a new empty field, is selected as suspect.
                     Dim sPart() As String = Split(lvi.SubItems(1).Text, "::")
-                    If dsTags.Tables("TAG").Select("Name='" & sPart(3) & "' AND GroupName='" & sPart(1) & "'").Length = 0 Then
+                    If sPart.Length < 4 OrElse dsTags.Tables("TAG").Select("Name='" & sPart(3) & "' AND GroupName='" & sPart(1) & "'").Length = 0 Then
                         lvi.Selected = True
                     End If
                 Next
