@@ -12,6 +12,7 @@ Public Partial Class AdministrationScannerConfiguration
 
     Private sPreviousRuleText As String = ""
     Private cboAction As ComboBox = Nothing
+    Private stopToolTip As ToolTip = Nothing
 
     Public Property DataPath As String
         Get
@@ -82,7 +83,7 @@ Public Partial Class AdministrationScannerConfiguration
     ''' patterns.
     ''' </summary>
     Private Sub NumbersOnly(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtLength.KeyPress
-        e.Handled = Not Char.IsNumber(e.KeyChar)
+        e.Handled = Not Char.IsNumber(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar)
     End Sub
 
     Private Sub SetItemRow(ByVal dr As DataRow)
@@ -371,11 +372,11 @@ Public Partial Class AdministrationScannerConfiguration
     Private Sub lvValidation_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvValidation.AfterLabelEdit
         ' e.Label is Nothing when the edit is cancelled or the text is left unchanged; in that
         ' case the row is not touched.
-        If lvValidation.Items(e.Item).SubItems(0).Text = "" Then
+        If e.Label IsNot Nothing AndAlso e.Label = "" Then
             'empty rows get rejected
             lvValidation.Items(e.Item).SubItems(0).Text = sPreviousRuleText
         End If
-        If e.Label Is Nothing Then
+        If e.Label Is Nothing OrElse e.Label = "" Then
             e.CancelEdit = True
         Else
             Dim dr As DataRow = lvValidation.Items(e.Item).Tag
@@ -390,6 +391,10 @@ Public Partial Class AdministrationScannerConfiguration
 
     Private Sub AddTheCombo()
         ' The combo is overlaid on the Action cell of the selected rule.
+        If cboAction IsNot Nothing Then
+            RemoveHandler cboAction.SelectedIndexChanged, AddressOf SetCurrentAction
+            cboAction.Dispose()
+        End If
         cboAction = New ComboBox
         cboAction.DropDownStyle = ComboBoxStyle.DropDownList
         Call Functions.FillEnumCombo(cboAction, New ScanItemValidation.ValidationAction, CType(lvValidation.SelectedItems(0).Tag, DataRow).Item("Action"))
@@ -609,8 +614,15 @@ Public Partial Class AdministrationScannerConfiguration
     Private Sub txtStop_Enter(sender As Object, e As EventArgs) Handles txtStop.Enter
         Dim substringType As Integer = CType(cboSubstringType.SelectedItem, ComboItem).Value
         If substringType = 0 OrElse substringType = 1 Then
-            Dim toolTip As New ToolTip
-            toolTip.Show("TIP: Use 'END' to capture the rest of the string.", txtStop, 2000)
+            If stopToolTip Is Nothing Then stopToolTip = New ToolTip
+            stopToolTip.Show("TIP: Use 'END' to capture the rest of the string.", txtStop, 2000)
+        End If
+    End Sub
+
+    Private Sub AdministrationScannerConfiguration_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If stopToolTip IsNot Nothing Then
+            stopToolTip.Dispose()
+            stopToolTip = Nothing
         End If
     End Sub
 
@@ -634,8 +646,9 @@ Public Partial Class AdministrationScannerConfiguration
 
 
         Catch ex As Exception
-            ' Failures are only written to the console; the user sees nothing.
+            ' Failures are written to the console and shown to the user.
             Console.WriteLine(ex)
+            MsgBox("Failed to open validator: " & ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Validator")
         End Try
     End Sub
 
