@@ -66,9 +66,9 @@ Public Class AdministrationScheduledTask
                 dsScheduledTasks.WriteXml(sTempFile)
                 Dim nFile As New AlveZa.BeltaDorFile(sTempFile)
                 nFile.Name = "ScheduledTask.xml"
-                ' Only the host and port of the data path are kept, and the scheme is always http.
+                ' Only the scheme, host and port of the data path are kept.
                 ' The whole file travels Base64-encoded in the query string.
-                Dim sPutFileAddress As String = "http://" & sHost & ":" & sPort & "/" & "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(nFile)
+                Dim sPutFileAddress As String = uriDataPath.Scheme & "://" & sHost & ":" & sPort & "/" & "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(nFile)
 
                 Dim dsWriteResponse As New DataSet
                 Try
@@ -82,9 +82,11 @@ Public Class AdministrationScheduledTask
                     If dsWriteResponse.Tables(0).Rows(0)("ResponseStatus") = 1 Then
                         dsScheduledTasks_Original = dsScheduledTasks.Copy
                     Else
+                        bWriteData = False
                         MsgBox("Failed to write Scheduled Task Dataset: " & dsWriteResponse.Tables(0).Rows(0)("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                     End If
                 Catch exReg As Exception
+                    bWriteData = False
                     MsgBox("Failed to write Scheduled Task Dataset: " & exReg.Message, MsgBoxStyle.Exclamation, "Write Failure")
                 End Try
                 ' The temp file is removed whatever the outcome, and a failed delete is ignored.
@@ -110,8 +112,8 @@ Public Class AdministrationScheduledTask
 
         End If
 
-        ' The flag is set before the remote write, so listeners are notified even when the server
-        ' rejects it.
+        ' The flag is cleared when the remote write fails, so listeners are notified only when the
+        ' server accepts it.
         If bWriteData = True Then
             RaiseEvent ScheduledTask_Dataset_Accepted(Me, dsScheduledTasks, sDataPath)
         End If
