@@ -84,9 +84,10 @@ Public Class AdministrationStreamSample
     Private Sub AdministrationStreamSample_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Me.dsStreamSampleDataset.GetXml <> Me.dsStreamSampleDataset_Original.GetXml Then
             Select Case MsgBox("Stream Sample information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
-                ' The form still closes after Yes, even when SaveData reports a failure.
+                ' After Yes, the close is cancelled when SaveData leaves the changes unsaved.
                 Case MsgBoxResult.Yes
                     Me.SaveData()
+                    If Me.dsStreamSampleDataset.GetXml <> Me.dsStreamSampleDataset_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
@@ -244,7 +245,9 @@ Public Class AdministrationStreamSample
 
         ' A URL path cannot be tested with File.Exists, so any path beginning with HTTP (this
         ' includes HTTPS) is read directly. If the file is missing or the read fails, the tag
-        ' boxes keep the text they showed for the previous selection.
+        ' boxes still show the selected row's stored tags.
+        Me.TriggerTagTB.Text = dr.Item("TriggerTag").ToString
+        Me.IndexValueTagTB.Text = dr.Item("IndexingTag").ToString
         If System.IO.File.Exists(Me.sDataPath & "Tag.xml") OrElse Me.sDataPath.ToUpper.StartsWith("HTTP") Then
             Try
                 dsTagSchema.ReadXml(Me.sDataPath & "Tag.xml")
@@ -433,8 +436,8 @@ Public Class AdministrationStreamSample
             ' event, but a failed local write exits early and does not.
             bChanged = True
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
-                ' Only the host and port of the DataPath are used. The request is rebuilt as plain
-                ' http on the fixed PutFile path.
+                ' Only the scheme, host and port of the DataPath are used. The request is rebuilt
+                ' with that scheme on the fixed PutFile path.
                 Dim ui As New Uri(Me.sDataPath)
                 Dim host As String = ui.Host
                 Dim port As String = ui.Port
@@ -446,7 +449,7 @@ Public Class AdministrationStreamSample
 
                 ' The whole dataset, serialized to Base64, travels in the query string. ReadXml
                 ' issues the request and parses the reply as XML.
-                Dim sURL As String = "http://" & host & ":" & port & "/PutFile?File=" & Global.AlveZa.[Global].Functions.SerializeToBase64(datFile)
+                Dim sURL As String = ui.Scheme & "://" & host & ":" & port & "/PutFile?File=" & Global.AlveZa.[Global].Functions.SerializeToBase64(datFile)
                 Dim ds As New DataSet
                 Try
                     ds.ReadXml(sURL)
@@ -511,10 +514,10 @@ Public Class AdministrationStreamSample
     End Sub
 
     ''' <summary>
-    ''' Only these four controls write back to the row. The tag text boxes are not in the list, so a
-    ''' tag chosen in the picker reaches the row only when one of these controls changes next.
+    ''' Only these six controls write back to the row. The tag text boxes are in the list, so a
+    ''' tag chosen in the picker reaches the row at once.
     ''' </summary>
-    Private Sub SetDirty(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtName.TextChanged, cboSampleType.SelectedIndexChanged, txtTriggerValue.TextChanged, udSampleInterval.ValueChanged
+    Private Sub SetDirty(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtName.TextChanged, cboSampleType.SelectedIndexChanged, txtTriggerValue.TextChanged, udSampleInterval.ValueChanged, TriggerTagTB.TextChanged, IndexValueTagTB.TextChanged
 
         If bChangingForm = False Then
             If Me.lvSample.SelectedItems.Count = 1 Then
