@@ -380,6 +380,7 @@ Partial Public Class AdministrationTable
                             'It was loaded on the server, so in a way it's already accepted, but
                             'we will allow a "cancel" to reverse the server version.
                             RaiseEvent Table_Dataset_Accepted(Me, dsTableDataset, sDataPath)
+                            bUpdated = False
                             ' The snapshot is refreshed only on server success, so a failed write
                             ' is retried on the next save.
                             dsTableDataset_Original = dsTableDataset.Copy
@@ -540,6 +541,8 @@ Partial Public Class AdministrationTable
         ' Each call creates a new dialog, which is shown modally, and attaches the handler to it.
         AddHandler df.Field_Updated, AddressOf HandleFieldUpdate
         df.ShowDialog()
+        RemoveHandler df.Field_Updated, AddressOf HandleFieldUpdate
+        df.Dispose()
     End Sub
 
     Private Sub DeleteField(dr As DataRow)
