@@ -125,7 +125,9 @@ Public Class AdministrationTableAnnotations
                         End If
 
                         If bChanged AndAlso MessageBox.Show("Current Row Has Unsaved Changes. Would You Like To Save?", "Unsaved Changes", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
+                            Dim nextName As String = lvAnnotations.SelectedItems(0).Text
                             SaveBtn_Click(Nothing, Nothing)
+                            RefreshListView(nextName)
                         End If
                     End With
                 End If
@@ -313,7 +315,7 @@ Public Class AdministrationTableAnnotations
 
         ' This runs after the row check because saving the row already calls SaveData. A
         ' successful save resets the baseline, so this prompt appears only if changes remain.
-        If dsTableAnnotations.GetXml <> dsTableAnnotations_Original.GetXml Then
+        If dsTableAnnotations IsNot Nothing AndAlso dsTableAnnotations.GetXml <> dsTableAnnotations_Original.GetXml Then
             If MessageBox.Show("Current Annotations File Has Not Been Saved. Would You Like To Save?", "Unsaved Changes", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                 SaveData()
             End If
