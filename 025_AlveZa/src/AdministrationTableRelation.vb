@@ -170,11 +170,10 @@ DoneWithLookup:
 
         ' --- Relations. ---
         If dsRelations.GetXml <> dsRelations_Original.GetXml Then
-            bChanges = True
 
             If sDataPath.ToUpper.StartsWith("HTTP") Then
-                ' Only host and port are taken from the path. The file is always sent over plain
-                ' http to the PutFile endpoint, with the serialized file in the query string.
+                ' Only scheme, host and port are taken from the path. The file is sent to the
+                ' PutFile endpoint, with the serialized file in the query string.
                 Dim uri As New System.Uri(sDataPath)
                 Dim sHost As String = uri.Host
                 Dim sPort As String = uri.Port
@@ -185,7 +184,7 @@ DoneWithLookup:
                 Dim oBeltaDorFile As New BeltaDorFile(sTempFile)
                 oBeltaDorFile.Name = "TableRelation.xml"
 
-                Dim sURL As String = ("http://" & sHost & ":" & sPort & "/PutFile?File=" & Functions.SerializeToBase64(oBeltaDorFile))
+                Dim sURL As String = (uri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & Functions.SerializeToBase64(oBeltaDorFile))
                 Dim ds As New DataSet
                 Try
                     ds.ReadXml(sURL)
@@ -220,11 +219,12 @@ DoneWithLookup:
                     Exit Sub
                 End Try
                 dsRelations_Original = dsRelations.Copy
+                bChanges = True
             End If
         End If
 
 
-        ' On the remote path, bChanges is already true before the write result is known.
+        ' bChanges is set only after a successful local write; the remote path raises the event itself.
         If bChanges Then
             RaiseEvent TableRelation_Dataset_Accepted(Me, dsRelations, sDataPath)
         End If
