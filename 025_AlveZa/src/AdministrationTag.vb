@@ -71,6 +71,9 @@ Partial Public Class AdministrationTag
             Dim result As MsgBoxResult = MsgBox("Tag information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If result = MsgBoxResult.Yes Then
                 SaveData()
+                If dsTagGroupDataset.GetXml <> dsTagGroupDataset_Original.GetXml Or dsTaglistDataset.GetXml <> dsTaglistDataset_Original.GetXml Then
+                    e.Cancel = True
+                End If
             ElseIf result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
@@ -401,7 +404,7 @@ Partial Public Class AdministrationTag
             End If
         End If
 
-        If bChanged Then
+        If bChanged AndAlso dsTagGroupDataset.GetXml = dsTagGroupDataset_Original.GetXml AndAlso dsTaglistDataset.GetXml = dsTaglistDataset_Original.GetXml Then
             MsgBox("Tag Information Saved.", MsgBoxStyle.Information, "Success")
             RaiseEvent Taglist_Dataset_Accepted(Me, dsTagGroupDataset, dsTaglistDataset, sDataPath)
         End If
@@ -512,7 +515,7 @@ Partial Public Class AdministrationTag
                 ' row means the dialog renamed the group.
                 If Not dr("GroupName").ToString = itm.Text Then
                     'Tag Group Name changed
-                    If dsTaglistDataset.Tables("TAG").Select("GroupName='" & sOldGroupName & "'").Length > 0 Then
+                    If dsTaglistDataset.Tables("TAG").Select("GroupName='" & sOldGroupName.Replace("'", "''") & "'").Length > 0 Then
                         bGroupRenamed = True
                         If MsgBox("The Group Name of this tag group has changed.  Would you like to update all existing tags with the old Tag Group name of '" & sOldGroupName & "' to reflect the new Tag Group name of '" & dr("GroupName").ToString & "'?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Tag Group Name Change") = MsgBoxResult.Yes Then
                             'update the tags with this old name to be the new group name
@@ -540,6 +543,9 @@ Partial Public Class AdministrationTag
             ' itself and skips re-adding it, while the list item is still created.
             If dsTagGroupDataset.Tables("TAGGROUP").Select(String.Format("GroupName = '{0}'", dr("GroupName"))).Length = 0 Then
                 dsTagGroupDataset.Tables("TAGGROUP").Rows.Add(dr)
+            ElseIf dr.RowState = DataRowState.Detached Then
+                MsgBox("A Tag Group named '" & dr("GroupName").ToString & "' already exists.", MsgBoxStyle.Exclamation, "Duplicate Tag Group")
+                Exit Sub
             End If
             AddGroupListviewItem(dr)
         End If
@@ -625,7 +631,7 @@ Partial Public Class AdministrationTag
             'Bit dataset was update in its own form, just needs to be added
             dsTaglistDataset.Tables("TAG").Rows.Add(dr)
 
-            If chkFilter.Checked = False OrElse DirectCast(lvGroups.SelectedItems(0).Tag, DataRow)("GroupName") = dr("GroupName") Then
+            If chkFilter.Checked = False OrElse GroupSelected(dr("GroupName").ToString) Then
                 AddTagListviewItem(dr)
             End If
         Next
