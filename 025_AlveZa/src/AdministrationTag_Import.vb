@@ -151,7 +151,11 @@ Public Class AdministrationTag_Import
     ''' here.
     ''' </summary>
     Private Sub ImportDescriptions()
-        Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(Me.txtFile.Text)
+        If Not File.Exists(txtFile.Text) Then
+            MsgBox("Pick a valid file.", MsgBoxStyle.Exclamation, "Act like you've been here.")
+            Exit Sub
+        End If
+        Using parser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(Me.txtFile.Text)
         Dim currentRow As String()
         parser.TextFieldType = FileIO.FieldType.Delimited
         parser.SetDelimiters(",")
@@ -167,6 +171,7 @@ Public Class AdministrationTag_Import
                 End If
             End If
         End While
+        End Using
     End Sub
     Private Sub ImportTags(ByVal PLCType As PLC.PLC_Type)
         If Not File.Exists(txtFile.Text) Then
@@ -215,6 +220,7 @@ Public Class AdministrationTag_Import
     Private Sub ImportLogixTags(ByVal sLines() As String)
         For iLoop As Integer = 0 To sLines.Length - 1
             Dim sSplit() As String = ParseCSVLine(sLines(iLoop))
+            If sSplit Is Nothing Then Continue For
             ' Only records whose first field is TAG, in any case, are imported; all others are
             ' skipped.
             If sSplit(LOGIX_CSV_COLUMNS.Type).ToUpper = "TAG" Then
@@ -224,7 +230,7 @@ Public Class AdministrationTag_Import
                     ' checked groups is written once per group.
                     If lvItem.Checked AndAlso sSplit(LOGIX_CSV_COLUMNS.Name).ToUpper.StartsWith(lvItem.SubItems(3).Text.ToUpper) Then
                         Dim dr As DataRow = Nothing
-                        Dim drList() As DataRow = dsTagList.Tables("TAG").Select("Name='" & Replace(sSplit(LOGIX_CSV_COLUMNS.Name), "'", "''") & "'")
+                        Dim drList() As DataRow = dsTagList.Tables("TAG").Select("Name='" & Replace(If(sSplit(LOGIX_CSV_COLUMNS.Scope) = "", sSplit(LOGIX_CSV_COLUMNS.Name), "Program:" & sSplit(LOGIX_CSV_COLUMNS.Scope) & "." & sSplit(LOGIX_CSV_COLUMNS.Name)), "'", "''") & "'")
                         If drList.Length = 0 Then
                             dr = dsTagList.Tables("TAG").NewRow
                         Else
