@@ -290,7 +290,7 @@ Public Module Extensions
 		sServer = urlParam.Host
 		sPort = urlParam.Port
 
-		Dim sHeader As String = "GET " & urlParam.AbsoluteUri.Substring(urlParam.AbsoluteUri.IndexOf(urlParam.LocalPath)) & vbCrLf & vbCrLf
+		Dim sHeader As String = "GET " & urlParam.PathAndQuery & urlParam.Fragment & vbCrLf & vbCrLf
 
 		Dim clientSocket As New System.Net.Sockets.Socket(System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
 		clientSocket.Connect(sServer, sPort)
