@@ -43,6 +43,7 @@ Public Module Extensions
 
 		While clientSocket.Available <= 0
 			System.Threading.Thread.Sleep(10)
+			If clientSocket.Poll(0, System.Net.Sockets.SelectMode.SelectRead) AndAlso clientSocket.Available <= 0 Then Exit While
 			If RecieveTimeout > 0 Then
 				If sTimer.ElapsedMilliseconds > RecieveTimeout Then
 					sError = "Initial Timeout, no data."
@@ -72,6 +73,8 @@ Public Module Extensions
 							End If
 						End If
 					End If
+				Case Else
+					If clientSocket.Poll(10000, System.Net.Sockets.SelectMode.SelectRead) AndAlso clientSocket.Available <= 0 Then Exit While
 			End Select
 			If RecieveTimeout > 0 Then
 				If sTimer.ElapsedMilliseconds > RecieveTimeout Then
