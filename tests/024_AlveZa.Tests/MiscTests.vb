@@ -39,6 +39,13 @@ Public Class MiscTests
     End Sub
 
     <Fact>
+    Public Sub AlphaNumericSort_OrdersLongSerialNumbersByValue()
+        Dim serials As New List(Of String) From {"SN123456789012", "SN99999999999", "SN2"}
+        serials.Sort(New AlphaNumericSort)
+        Assert.Equal({"SN2", "SN99999999999", "SN123456789012"}, serials.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub ExcelExport_WritesOneSheetPerListWithHeaders()
         Dim dt As DataTable = Runs()
         Dim sFile As String = OpenXMLFileGeneration.OutputSheetDocument(Path.Combine(Path.GetTempPath(), "spc" & Guid.NewGuid.ToString("N")),
