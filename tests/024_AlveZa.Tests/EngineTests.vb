@@ -16,6 +16,17 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub RawRequest_OnTimeout_FillsATypedResponse()
+        ' Callers such as 003's UnitReport read the response schema first, so ResponseStatus is an Integer.
+        Using engine As New TestEngine(Function(req) TestEngine.Response(1, "ok")) With {.HoldMs = 1500}
+            Dim ds As New DataSet("DataServ_Response")
+            ds.Tables.Add("Response").Columns.Add("ResponseStatus", GetType(Integer))
+            ds.ReadBeltadorEngineXML("127.0.0.1", engine.Port, "Status?", 300)
+            Assert.Equal(1, ds.Tables("Response").Rows(0)("ResponseStatus"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EngineAssemblyVersion_IsReadFromStatusUntilCrLfCrLf()
         Using engine As New TestEngine(Function(req) TestEngine.Response(1, "StatusMessageResponse?Name:DSE&AssemblyVersion:3.2.1") & vbCrLf & vbCrLf)
             Assert.Equal("3.2.1", Functions.GetEngineAssemblyVersionByDataPath($"http://127.0.0.1:{engine.Port}/Config/"))
