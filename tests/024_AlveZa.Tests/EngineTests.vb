@@ -27,6 +27,16 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub PathRequest_EndsWhenTheEngineClosesWithoutABlankLine()
+        Using engine As New TestEngine(Function(req) TestEngine.Response(1, "ok"))
+            Dim ds As New DataSet
+            Dim t As Task = Task.Run(Sub() ds.ReadBeltadorEngineXML($"http://127.0.0.1:{engine.Port}/Status"))
+            Assert.True(t.Wait(5000))
+            Assert.Equal("ok", ds.Tables("Response").Rows(0)("ObjectData"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EngineAssemblyVersion_IsReadFromStatusUntilCrLfCrLf()
         Using engine As New TestEngine(Function(req) TestEngine.Response(1, "StatusMessageResponse?Name:DSE&AssemblyVersion:3.2.1") & vbCrLf & vbCrLf)
             Assert.Equal("3.2.1", Functions.GetEngineAssemblyVersionByDataPath($"http://127.0.0.1:{engine.Port}/Config/"))
