@@ -366,10 +366,11 @@ Public Class WorkOrderHandler
                 Try
                     ' With shell execute, an http URL as FileName opens in whatever browser is
                     ' registered for it.
-                    Process.Start(New ProcessStartInfo() With {
+                    Using Process.Start(New ProcessStartInfo() With {
                                         .FileName = workOrderUrl,
                                         .UseShellExecute = True
                                     })
+                    End Using
 
 
                     _workOrderShellFallbackBlockUntilUtc = DateTime.UtcNow.Add(WorkOrderShellFallbackBlock)
