@@ -243,6 +243,10 @@ Public Class BeltadorTabPanel
             Next
         End If
 
+        RemoveTab(tabpage1)
+    End Sub
+
+    Public Sub RemoveTab(ByVal tabpage1 As TabPage)
         If Not tabpage1 Is Nothing Then
             If tabpage1.Controls.Count > 0 Then
                 If TypeOf tabpage1.Controls(0) Is DisplayObject Then

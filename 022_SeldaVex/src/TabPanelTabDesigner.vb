@@ -45,7 +45,7 @@ Public Class TabPanelTabDesigner
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If TabListView.SelectedItems.Count = 1 Then
-            WorkingTabControl.RemoveTab(TabListView.SelectedItems(0).Text)
+            WorkingTabControl.RemoveTab(WorkingTabControl.DisplayTabControl.TabPages(TabListView.SelectedIndices(0)))
             ' Cleared so RefreshData falls back to selecting the first tab.
             CurrentSelectedItemText = ""
             CurrentSelectedIndex = -1
