@@ -120,6 +120,21 @@ Public Class PanelDesignerTests
     End Sub
 
     <Fact>
+    Public Sub StepPanelDesigner_RemovePressedPastTheLastRow_KeepsTheEmptyRow()
+        Before()
+        Click("CreateStepPanelsToolStripMenuItem")
+        Dim f = Shown(Of SeldaVex.StepPanelDesigner)()
+        Try
+            For i = 1 To 3
+                Find(Of Button)(f, "Button2").PerformClick()
+            Next
+            Assert.Equal(1, Find(Of TableLayoutPanel)(f, "TableLayoutPanel1").RowCount)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CircuitPanel_FollowsTheCircuitStateTag()
         Dim was = Before()
         Using WhenShown(Of SeldaVex.CircuitPanelDesigner)(Sub(f)
