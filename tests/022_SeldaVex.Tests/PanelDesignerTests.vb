@@ -135,6 +135,26 @@ Public Class PanelDesignerTests
     End Sub
 
     <Fact>
+    Public Sub WireTest_RemovesAllTheSelectedPresetTags()
+        Before()
+        Click("CreateWireTestToolStripMenuItem")
+        Dim f = Shown(Of SeldaVex.WireTestDesigner)()
+        Try
+            Find(Of TabControl)(f, "TabControl1").SelectedTab = Find(Of TabPage)(f, "TabPage2")
+            Dim presets = Find(Of ListView)(f, "lvPresetTags")
+            For Each t In {"A", "B", "C"}
+                presets.Items.Add(t)
+            Next
+            presets.Items(0).Selected = True
+            presets.Items(1).Selected = True
+            Find(Of Button)(f, "btnRemoveTagPreset").PerformClick()
+            Assert.Equal({"C"}, presets.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CircuitPanel_FollowsTheCircuitStateTag()
         Dim was = Before()
         Using WhenShown(Of SeldaVex.CircuitPanelDesigner)(Sub(f)
