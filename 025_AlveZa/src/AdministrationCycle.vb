@@ -638,9 +638,11 @@ Public Class AdministrationCycle
                             dsCycleDataset_Original = dsCycleDataset.Copy
                         Else
                             MsgBox("Failed to write Cycle Dataset: " & ds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                            bChanged = False
                         End If
                     Catch ex As Exception
                         MsgBox("Failed to write Cycle Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                        bChanged = False
                     End Try
                     ' The temp file is deleted whatever the outcome. Delete errors are ignored.
                     Try
