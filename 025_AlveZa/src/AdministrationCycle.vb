@@ -114,11 +114,12 @@ Public Class AdministrationCycle
     Private Sub AdministrationCycle_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         'ask to save changes 
         If dsCycleDataset.GetXml <> dsCycleDataset_Original.GetXml Then
-            ' Yes saves, then lets the form close. No closes without saving. Cancel keeps the form
-            ' open.
+            ' Yes saves, then lets the form close unless the save failed. No closes without
+            ' saving. Cancel keeps the form open.
             Select Case MsgBox("Circuit information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsCycleDataset.GetXml <> dsCycleDataset_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
