@@ -267,7 +267,7 @@ Public Class AdministrationUniversalTagPicker
             tnCycle.Tag = CompileCycleSpecialTags(dr.Item("Name"))
             Dim tnCycleScanItems As TreeNode = tnCycle.Nodes.Add("Scan Items")
             tnCycleScanItems.Tag = CompileScanItems(dr.Item("Name"))
-            Dim drCircuits() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & dr.Item("Name") & "'")
+            Dim drCircuits() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & dr.Item("Name").ToString.Replace("'", "''") & "'")
             For Each dr1 As DataRow In drCircuits
                 Dim tnCircuit As TreeNode = tnCycle.Nodes.Add("Circuit: '" & dr1.Item("Name") & "'")
                 tnCircuit.Tag = CompileCircuitItems(dr1)
@@ -386,7 +386,7 @@ Public Class AdministrationUniversalTagPicker
     ''' </summary>
     Private Function CompileRecipeItems(ByVal sCycleName As String, ByVal circuitRow As DataRow) As List(Of String)
         Dim returnValue As New List(Of String)
-        Dim circuitRows() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName & "'")
+        Dim circuitRows() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName.Replace("'", "''") & "'")
         For Each dr As DataRow In circuitRows
             ' Compared by reference, so only the row passed in contributes. A row whose Cycle
             ' differs from sCycleName yields an empty list.
@@ -414,7 +414,7 @@ Public Class AdministrationUniversalTagPicker
     ''' </summary>
     Private Function CompileRecipeTableItems(ByVal sCycleName As String, ByVal circuitRow As DataRow) As List(Of String)
         Dim returnValue As New List(Of String)
-        Dim circuitRows() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName & "'")
+        Dim circuitRows() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName.Replace("'", "''") & "'")
         For Each dr As DataRow In circuitRows
             If circuitRow Is dr Then
                 Dim sPrefix As String = "RUNNINGCIRCUIT::" & dr.Item("NAME") & "::ACTIVERECIPETABLEVALUE::"
@@ -453,7 +453,7 @@ Public Class AdministrationUniversalTagPicker
     ''' </summary>
     Private Function CompileScanItems(ByVal sCycleName As String) As List(Of String)
         Dim l As New List(Of String)
-        Dim CircuitRows = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName & "'")
+        Dim CircuitRows = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName.Replace("'", "''") & "'")
 
         For Each circuitRow In CircuitRows
             Dim sPrefix = "TAGGROUP::SpecialStreams::TAG::RunningCycle." & sCycleName & ".SCANITEM."
