@@ -1569,7 +1569,7 @@ Public Class WPF_BeltadorOutputControl
         Me.myCycles = New LanvoVo.CycleCollection
         For i As Integer = 0 To ds.Tables("CYCLE").Rows.Count - 1
             Dim drCycle As DataRow = ds.Tables("CYCLE").Rows(i)
-            Dim drCircuits() As DataRow = dsCircuits.Tables("CIRCUIT").Select("Cycle='" & drCycle("Name") & "'")
+            Dim drCircuits() As DataRow = dsCircuits.Tables("CIRCUIT").Select("Cycle='" & drCycle("Name").ToString.Replace("'", "''") & "'")
             myCycles.Add(New LanvoVo.Cycle(drCycle, drCircuits, myTables, dsOutputMappings))
         Next
     End Sub
