@@ -209,6 +209,22 @@ Public Class EditorsGroupATests
     End Sub
 
     ''' <summary>
+    ''' An auto start added to the selected cycle is saved and leaves the auto start combo.
+    ''' </summary>
+    <Fact>
+    Public Sub CycleAutoStartAddedIsSavedAndLeavesTheCombo()
+        Dim editor As Form = Open("AdministrationCycle")
+        Item(Of ListView)(editor, "lvCycle").Items(0).Selected = True
+        Dim cbo As ComboBox = Item(Of ComboBox)(editor, "cboAutoStart")
+        cbo.SelectedIndex = 0
+        Item(Of Button)(editor, "cmdAddAutoStart").PerformClick()
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal(1, Saved("Cycle.xml").Tables("AUTOSTART").Rows.Count)
+        Assert.Empty(cbo.Items)
+    End Sub
+
+    ''' <summary>
     ''' A cycle renamed on the sample Config renames it in the screen file too.
     ''' </summary>
     <Fact>
