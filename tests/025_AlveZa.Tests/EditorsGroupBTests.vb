@@ -321,6 +321,22 @@ Public Class EditorsGroupBTests
     End Sub
 
     ''' <summary>
+    ''' An analog calibration file that cannot be read is left as it is when the editor opens.
+    ''' </summary>
+    <Fact>
+    Public Sub UnreadableAnalogCalibrationFileIsNotOverwritten()
+        Dim sFile As String = Path.Combine(folder, "AnalogCalibration.xml")
+        File.WriteAllText(sFile, "<AnalogCalibrations><Calibration><Name>Flow</Name>")
+        ' Where an earlier test left the HMI's thread-exception handler installed, it shows the error.
+        Using t As New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
+            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType.Name = "MessageDisplay").ToList.ForEach(Sub(m) Press(m, "Okay"))
+            Record.Exception(Sub() Open("AdministrationAnalogCalibration"))
+        End Using
+
+        Assert.Equal("<AnalogCalibrations><Calibration><Name>Flow</Name>", File.ReadAllText(sFile))
+    End Sub
+
+    ''' <summary>
     ''' The auto start source's write-back and scan item mappings added through their dialogs are
     ''' written to AutoStart.xml when the editor closes.
     ''' </summary>
