@@ -1306,6 +1306,8 @@ Public Class AdministrationManualOperation
     End Sub
 
     Private Sub NewTagGroupSelected(ByVal dr As DataRow, ByVal sTable As String)
+        If lvOperations.SelectedItems.Count = 0 Then Exit Sub
+
         ' Group rows are stored with a prefix, so group Pumps becomes TAGGROUP::Pumps.
         Dim tag As String = "TAGGROUP::" & dr("GroupName")
 
