@@ -129,7 +129,7 @@ Public Class AdministrationLeakPrompts
                         If PromptNameTB.Text <> .Item("PROMPTNAME") Then
                             ackSave = True
                         End If
-                        If CircuitCB.Text <> .Item("CIRCUIT") Then
+                        If CircuitCB.Text <> .Item("CIRCUIT").ToString.Trim Then
                             ackSave = True
                         End If
                         If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
@@ -144,10 +144,10 @@ Public Class AdministrationLeakPrompts
                         If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
                             ackSave = True
                         End If
-                        If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST") Then
+                        If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST").ToString.Trim Then
                             ackSave = True
                         End If
-                        If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST") Then
+                        If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST").ToString.Trim Then
                             ackSave = True
                         End If
                         If ImageTB.Text <> .Item("Base64Image") Then
@@ -287,7 +287,7 @@ Public Class AdministrationLeakPrompts
                 If PromptNameTB.Text <> .Item("PROMPTNAME") Then
                     ackSave = True
                 End If
-                If CircuitCB.Text <> .Item("CIRCUIT") Then
+                If CircuitCB.Text <> .Item("CIRCUIT").ToString.Trim Then
                     ackSave = True
                 End If
                 If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
@@ -302,10 +302,10 @@ Public Class AdministrationLeakPrompts
                 If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
                     ackSave = True
                 End If
-                If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST") Then
+                If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST").ToString.Trim Then
                     ackSave = True
                 End If
-                If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST") Then
+                If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST").ToString.Trim Then
                     ackSave = True
                 End If
                 If ImageTB.Text <> .Item("Base64Image") Then
