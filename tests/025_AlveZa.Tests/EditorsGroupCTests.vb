@@ -186,6 +186,23 @@ Public Class EditorsGroupCTests
     End Sub
 
     ''' <summary>
+    ''' Generic serial devices: a device stored without a delimiter, picked after another device,
+    ''' shows its own wipe tag, not the one of the device shown before.
+    ''' </summary>
+    <Fact>
+    Public Sub GenericSerialDeviceWithoutADelimiterShowsItsOwnFields()
+        Dim folder As String = NewFolder()
+        Dim sFile As String = Path.Combine(folder, "GenericSerialDevices.xml")
+        File.WriteAllText(sFile, File.ReadAllText(sFile).Replace("</GenericSerialDevices>", "<GenericSerialDevice><DeviceName>Printer</DeviceName><PortName>COM5</PortName><WipeTag>PrinterWipe</WipeTag></GenericSerialDevice></GenericSerialDevices>"))
+        Dim editor As Form = Open("AdministrationGenericSerialDevice", folder)
+        Dim devices As ListView = Find(Of ListView)(editor, "ListView1")
+        devices.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Scale").Selected = True
+        devices.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Printer").Selected = True
+        Assert.Equal("PrinterWipe", Find(Of TextBox)(editor, "WipeTagTextBox").Text)
+        editor.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' ID lookups: an item's text built in the insert builder (a tag double-clicked into it, the
     ''' caret calls passed on focus changes) is saved to IDLookups.xml.
     ''' </summary>
