@@ -300,6 +300,27 @@ Public Class EditorsGroupCTests
     End Sub
 
     ''' <summary>
+    ''' Periodic backups: a daily keep count above the spinner's 100 does not stop the weekly backup
+    ''' from loading, so OK keeps both rows as stored.
+    ''' </summary>
+    <Fact>
+    Public Sub PeriodicKeepCountAbove100KeepsTheStoredBackupsOnOk()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "PeriodicSystemBackups.xml"), "<PERIODICSYSTEMBACKUPS>" &
+            "<BACKUP><BACKUP_GUID>d</BACKUP_GUID><BACKUP_NAME>SystemDefinedDaily</BACKUP_NAME><BACKUP_STORAGE_PATH>D</BACKUP_STORAGE_PATH><NUMBER_TO_KEEP>150</NUMBER_TO_KEEP><PERIOD_DAYS>1</PERIOD_DAYS></BACKUP>" &
+            "<BACKUP><BACKUP_GUID>w</BACKUP_GUID><BACKUP_NAME>SystemDefinedWeekly</BACKUP_NAME><BACKUP_STORAGE_PATH>W</BACKUP_STORAGE_PATH><NUMBER_TO_KEEP>4</NUMBER_TO_KEEP><PERIOD_DAYS>7</PERIOD_DAYS></BACKUP></PERIODICSYSTEMBACKUPS>")
+        ' A load error shows a modal message; it is closed so the test ends instead of waiting.
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "MessageDisplay")?.Close()
+        tmr.Start()
+        Dim editor As Form = Open("AdministrationPeriodicBackups", folder)
+        tmr.Stop()
+        Find(Of Button)(editor, "OkButton").PerformClick()
+        Dim backups As DataTable = ReadXml(Path.Combine(folder, "PeriodicSystemBackups.xml")).Tables(0)
+        Assert.Equal({"SystemDefinedDaily:150", "SystemDefinedWeekly:4"}, backups.AsEnumerable.Select(Function(r) r("BACKUP_NAME") & ":" & r("NUMBER_TO_KEEP")))
+    End Sub
+
+    ''' <summary>
     ''' Flowmeters: a tag prefix changed for the flowmeter picked is written to Flowmeter.xml when
     ''' the editor closes and its save prompt is answered Yes.
     ''' </summary>
