@@ -122,8 +122,8 @@ Public Class AdministrationPrintMapping
         Dim bChange As Boolean = False
 
         If dsPrintMapping.GetXml <> dsPrintMapping_Original.GetXml Then
-            ' bChange is set before writing. A local write failure exits before the event, but a
-            ' remote result does not affect whether the event is raised.
+            ' bChange is set before writing. A local write failure exits before the event, and a
+            ' failed remote write clears it.
             bChange = True
 
             If sDataPath.ToUpper.StartsWith("HTTP") Then
@@ -136,7 +136,7 @@ Public Class AdministrationPrintMapping
 
                 Dim f As New BeltaDorFile(sFile)
                 f.Name = "PrintMapping.xml"
-                Dim sURL As String = "http://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(f)
+                Dim sURL As String = uri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(f)
                 Dim dsStatus As New DataSet
                 Try
                     dsStatus.ReadXml(sURL)
@@ -147,9 +147,11 @@ Public Class AdministrationPrintMapping
                         dsPrintMapping_Original = dsPrintMapping.Copy
                     Else
                         MsgBox("Failed to write Print Mapping Dataset: " & dsStatus.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        bChange = False
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Print Mapping Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    bChange = False
                 End Try
 
                 Try
