@@ -671,7 +671,7 @@ Public Class AdministrationRecipe
                     oPS.Name = "Recipe.xml"
                     ' The whole dataset travels in the query string as Base64 of the wrapped file,
                     ' so the request grows with the recipe file.
-                    Dim sCommand As String = "http://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(oPS)
+                    Dim sCommand As String = oUri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(oPS)
                     Dim dsResponse As New DataSet
                     Try
                         ' ReadXml on the URL performs the request. The first row of the first
