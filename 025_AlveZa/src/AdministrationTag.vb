@@ -372,7 +372,7 @@ Partial Public Class AdministrationTag
 
                 df.Name = "Tag.xml"
 
-                Dim sURL As String = "http://" & sAddress & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(df)
+                Dim sURL As String = uri.Scheme & "://" & sAddress & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(df)
                 Dim dsResponse As New DataSet
                 Try
                     dsResponse.ReadXml(sURL)
