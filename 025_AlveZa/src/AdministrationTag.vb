@@ -541,7 +541,7 @@ Partial Public Class AdministrationTag
         If Not bGroupRenamed Then
             ' Rows from TagGroupsUpdated are already in the table, so this check finds the row
             ' itself and skips re-adding it, while the list item is still created.
-            If dsTagGroupDataset.Tables("TAGGROUP").Select(String.Format("GroupName = '{0}'", dr("GroupName"))).Length = 0 Then
+            If dsTagGroupDataset.Tables("TAGGROUP").Select(String.Format("GroupName = '{0}'", dr("GroupName").ToString.Replace("'", "''"))).Length = 0 Then
                 dsTagGroupDataset.Tables("TAGGROUP").Rows.Add(dr)
             ElseIf dr.RowState = DataRowState.Detached Then
                 MsgBox("A Tag Group named '" & dr("GroupName").ToString & "' already exists.", MsgBoxStyle.Exclamation, "Duplicate Tag Group")
