@@ -542,7 +542,7 @@ Public Partial Class AdministrationScannerConfiguration
 
                 ' The whole file travels Base64-encoded in the query string of a single GET, read
                 ' through ReadXml.
-                Dim sRequest As String = "http://" & sHostAddress & ":" & sPort & "/" & "PutFile" & "?File=" & Functions.SerializeToBase64(dsf)
+                Dim sRequest As String = oUri.Scheme & "://" & sHostAddress & ":" & sPort & "/" & "PutFile" & "?File=" & Functions.SerializeToBase64(dsf)
 
                 Dim dsResponse As New DataSet
                 Try
@@ -553,9 +553,11 @@ Public Partial Class AdministrationScannerConfiguration
                         dsScannerDataset_Original = dsScannerDataset.Copy
                     Else
                         MsgBox("Failed to write Scanner Configuration Dataset: " & dsResponse.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Write Failure")
+                        bDatasetHasChanged = False
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Scannner Configuration Dataset: " & ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Write Failure")
+                    bDatasetHasChanged = False
                 End Try
 
                 Try
