@@ -61,6 +61,7 @@ Public Partial Class AdministrationScannerConfiguration
             Select Case lvtResult
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsScannerDataset.GetXml <> dsScannerDataset_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
