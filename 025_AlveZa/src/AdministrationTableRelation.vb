@@ -232,12 +232,13 @@ DoneWithLookup:
 
     Private Sub AdministrationTableRelation_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Cancel keeps the form open. No closes and drops the edits. Yes saves and then closes
-        ' whatever the save outcome.
+        ' only when the save succeeds.
         If dsRelations.GetXml <> dsRelations_Original.GetXml Then
             Dim Result As MsgBoxResult
             Result = MsgBox("Table Relation information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If Result = MsgBoxResult.Yes Then
                 SaveData()
+                If dsRelations.GetXml <> dsRelations_Original.GetXml Then e.Cancel = True
             ElseIf Result = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
