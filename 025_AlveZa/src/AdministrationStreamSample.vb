@@ -432,8 +432,8 @@ Public Class AdministrationStreamSample
         ' Changes are detected by comparing serialized XML. When nothing differs, nothing is
         ' written and no event is raised.
         If Me.dsStreamSampleDataset.GetXml <> Me.dsStreamSampleDataset_Original.GetXml Then
-            ' This is set before the write is attempted. A failed remote write still raises the
-            ' event, but a failed local write exits early and does not.
+            ' This is set before the write is attempted. A failed remote write clears it, and a
+            ' failed local write exits early, so neither raises the event.
             bChanged = True
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
                 ' Only the scheme, host and port of the DataPath are used. The request is rebuilt
@@ -459,9 +459,11 @@ Public Class AdministrationStreamSample
                         Me.dsStreamSampleDataset_Original = Me.dsStreamSampleDataset.Copy
                     Else
                         MsgBox("Failed to write Stream Sampling Dataset: " & ds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        bChanged = False
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Stream Sampling Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
+                    bChanged = False
                 End Try
                 ' Removing the temp file is best effort, and a failure here does not affect the
                 ' save result.
