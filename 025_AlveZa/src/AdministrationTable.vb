@@ -551,6 +551,8 @@ Partial Public Class AdministrationTable
         frmDet.Field = dr
         AddHandler frmDet.Field_Updated, AddressOf HandleFieldUpdate
         frmDet.ShowDialog()
+        RemoveHandler frmDet.Field_Updated, AddressOf HandleFieldUpdate
+        frmDet.Dispose()
         Exit Sub
     End Sub
 
