@@ -110,6 +110,17 @@ Public Class EditorsGroupATests
     End Sub
 
     ''' <summary>
+    ''' Add Field with no recipe selected adds nothing and does not throw.
+    ''' </summary>
+    <Fact>
+    Public Sub RecipeAddFieldWithNoRecipeSelectedAddsNothing()
+        Dim editor As Form = Open("AdministrationRecipe")
+        Item(Of Button)(editor, "cmdAddField").PerformClick()
+
+        Assert.Empty(Application.OpenForms.OfType(Of AlveZa.DetailRecipeField))
+    End Sub
+
+    ''' <summary>
     ''' From Scratch opens the generator on the mapping's table; its Accept replaces the mapping's
     ''' fields with one per table field but the identity column.
     ''' </summary>
