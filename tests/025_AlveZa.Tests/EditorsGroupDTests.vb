@@ -132,6 +132,21 @@ Public Class EditorsGroupDTests
     End Sub
 
     ''' <summary>
+    ''' Stream samples: a trigger tag put in the tag box, as the tag picker does, is written to
+    ''' StreamSampling.xml by Save.
+    ''' </summary>
+    <Fact>
+    Public Sub StreamSampleTriggerTagIsSaved()
+        Dim folder As String = C.NewFolder()
+        Dim editor As Form = C.Open("AdministrationStreamSample", folder)
+        C.Find(Of ListView)(editor, "lvSample").Items(0).Selected = True
+        C.Find(Of TextBox)(editor, "TriggerTagTB").Text = "TAGGROUP::Line1 Tags::TAG::Pump_Run"
+        C.Find(Of Button)(editor, "cmdSave").PerformClick()
+        editor.Dispose()
+        Assert.Equal("TAGGROUP::Line1 Tags::TAG::Pump_Run", Rows(folder, "StreamSampling.xml", "SAMPLING")(0)("TriggerTag"))
+    End Sub
+
+    ''' <summary>
     ''' ID lookups saved on close go to the one file the engine and the other editors read
     ''' (IDLookups.xml), not to a second file whose name differs in letter case.
     ''' </summary>
