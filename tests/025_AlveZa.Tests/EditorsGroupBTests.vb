@@ -110,6 +110,30 @@ Public Class EditorsGroupBTests
     End Sub
 
     ''' <summary>
+    ''' A program-scoped Logix tag imported twice with Replace is kept once, under its "Program:"
+    ''' name.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgramScopedLogixTagImportedTwiceIsSavedOnce()
+        Open("AdministrationTag")
+        Dim sCsv As String = Path.Combine(folder, "export.csv")
+        File.WriteAllText(sCsv, "TAG,Demo,Pump_Run,,BOOL," & vbCrLf)
+        WhenShown("AdministrationTag_Import", Sub(dlg)
+                                                   Part(Of TextBox)(dlg, "txtFile").Text = sCsv
+                                                   Part(Of RadioButton)(dlg, "radReplaceCreate").Checked = True
+                                                   Part(Of ListView)(dlg, "lvGroups").Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Line1 Tags").Checked = True
+                                                   Part(Of Button)(dlg, "cmdImport").PerformClick()
+                                                   Part(Of Button)(dlg, "cmdImport").PerformClick()
+                                                   dlg.Close()
+                                               End Sub)
+        Part(Of Button)(editor, "cmdImport").PerformClick()
+        AnswerMessage("OK")
+        Part(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Single(Saved("Tag.xml").Tables("TAG").Select("Name='Program:Demo.Pump_Run'"))
+    End Sub
+
+    ''' <summary>
     ''' The alias import files a designated Logix tag under a group of its designator, made on the
     ''' checked PLC; Save writes both the new group and the tag.
     ''' </summary>
