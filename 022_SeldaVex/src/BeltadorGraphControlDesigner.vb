@@ -61,6 +61,7 @@ Public Class BeltadorGraphControlDesigner
             workinggraph.RemoveSeries(SeriesLV.SelectedItems(0).Tag)
             workinggraph.AddSeries(d.workingseries)
         End If
+        d.Dispose()
         Call LoadSeries()
     End Sub
 
