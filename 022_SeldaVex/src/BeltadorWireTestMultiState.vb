@@ -138,6 +138,8 @@ Public Class BeltadorWireTestMultiState
                 ' window.
                 lastdrawtime = Now
             Catch
+                ' The cached values were already updated, so they are reset to let the next call draw.
+                _previousWidth = Integer.MinValue
             Finally
                 ' Pulse must run while the lock is still held, so it comes before Exit.
                 Monitor.Pulse(drawLock)
