@@ -286,12 +286,12 @@ Public Class BeltadorWorkOrderDisplay
 
         ' With no definition, or page -1, the page URL is sent without a Page parameter.
         If activeWorkOrderDefinition Is Nothing OrElse pageNumber = -1 Then
-            SetWebViewSource(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=PAGE&WorkOrder={activeWorkOrder}&Style=hmi-display"))
+            SetWebViewSource(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=PAGE&WorkOrder={Uri.EscapeDataString(activeWorkOrder)}&Style=hmi-display"))
         Else
             ' Loads only when exactly one page has this number. On zero or duplicate matches
             ' nothing loads, but activePage still changes and the buttons are recomputed.
             If activeWorkOrderDefinition.Pages.Where(Function(p) p.Number = pageNumber).Count = 1 Then
-                SetWebViewSource(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=PAGE&WorkOrder={activeWorkOrder}&Page={activePage}&Style=hmi-display"))
+                SetWebViewSource(New Uri($"http://{DSEConnectionHandler.getInstance("localhost", 19336).Host}:{DSEConnectionHandler.getInstance("localhost", 19336).Port}/WorkOrder?ACTION=PAGE&WorkOrder={Uri.EscapeDataString(activeWorkOrder)}&Page={activePage}&Style=hmi-display"))
             End If
         End If
 
