@@ -49,6 +49,15 @@ Public Class SnifferCaptureTests
     End Sub
 
     <Fact>
+    Public Sub CaptureWithoutFrames_OpensTheReplay_WithItsHours()
+        ' A capture whose header was written but that holds no frame, lasting 1 h 2 min 3 s.
+        Dim bytes As New MemoryStream()
+        MeldeNor.Capture.CaptureHeader.WriteHeader(New BinaryWriter(bytes), 0, 3723000)
+        Dim replay As New SeldaVex.Controls.Capture.CaptureReplay(bytes.ToArray())
+        Assert.Equal("1:02:03", Member(Of Label)(replay, "MaxTimeLabel").Text)
+    End Sub
+
+    <Fact>
     Public Sub SnifferTestsSwitchedOn_LoadTheEnginesTests_AndTheirScreensStopAtWpf()
         Dim screen = MainScreen()
         ' The tests as the editor saves them to the engine.
