@@ -104,6 +104,17 @@ Public Class ProcessScreenTests
         form.Close()
     End Sub
 
+    <Fact>
+    Public Sub CoilScanDetails_KeepEachDefectOnItsOwnLine_WhenDoneIsScanned()
+        Using form As New SeldaVex.Customizations.CoilScanForm()
+            Dim details = Member(Of TextBox)(form, "txtDetails1")
+            details.Text = "DENT" & vbCrLf & "SCRATCH" & vbCrLf & "BURR" & vbCrLf & "CRACK" & vbCrLf & "DONE"
+            Raise(details, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+            ' The lines are sent joined at their CR LF breaks.
+            Assert.Equal({"DENT", "SCRATCH", "BURR", "CRACK"}, details.Text.Split({vbCrLf}, StringSplitOptions.None).Select(Function(l) l.Trim()))
+        End Using
+    End Sub
+
     Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
