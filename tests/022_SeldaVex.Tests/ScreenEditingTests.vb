@@ -71,6 +71,19 @@ Public Class ScreenEditingTests
     End Sub
 
     <Fact>
+    Public Sub StatusBarFont_KeepsItsFractionalSize_UnderACommaCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using f As New Font("Arial", 9.75F)
+                Assert.Equal(9.75F, SeldaVex.ControlHandler.DeserializeFont(SeldaVex.ControlHandler.SerializeFont(f)).Size)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FitToGrid_SnapsTheControls_AndUndoRestoresThem()
         Dim made = MadeLabels(New Rectangle(53, 300, 47, 17))(0)
         Click("FitToGridToolStripMenuItem")
