@@ -291,7 +291,7 @@ Public Class AdministrationAnalogCalibration
                 dsAnalogCalibs.WriteXml(sTempFile)
                 Dim objFile As New BeltaDorFile(sTempFile)
                 objFile.Name = "AnalogCalibration.xml"
-                Dim sPutRequest As String = "http://" & sHostIP & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(objFile)
+                Dim sPutRequest As String = uri.Scheme & "://" & sHostIP & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(objFile)
 
                 Dim dsResponse As New DataSet
                 Try

@@ -321,7 +321,7 @@ Public Class AdministrationAutoStart
                 webFile.Name = "AutoStart.xml"
 
                 'open web request and send serialized file object
-                Dim url As String = "http://" & serverName & ":" & serverPort & "/PutFile?File=" & [Global].Functions.SerializeToBase64(webFile)
+                Dim url As String = myURI.Scheme & "://" & serverName & ":" & serverPort & "/PutFile?File=" & [Global].Functions.SerializeToBase64(webFile)
                 Dim ds As New DataSet
                 Try
                     ds.ReadXml(url)

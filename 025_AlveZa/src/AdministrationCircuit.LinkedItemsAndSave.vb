@@ -392,7 +392,7 @@ Partial Public Class AdministrationCircuit
 
                 ' Only the host and port of sDataPath are kept. The file is serialized to Base64
                 ' and sent in the query string of a PutFile request under the name Circuit.xml.
-                Dim url As String = "http://" & Host & ":" & Port & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(dsf)
+                Dim url As String = uriPath.Scheme & "://" & Host & ":" & Port & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(dsf)
 
                 Dim dsResponse As New DataSet()
 

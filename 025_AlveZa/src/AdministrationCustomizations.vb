@@ -204,7 +204,7 @@ Public Class AdministrationCustomizations
             Dim FileSerial As String = SerializeToBase64(oFile)
 
             ' The whole file is sent Base64-encoded in the query string.
-            Dim url As String = "http://" & sHost & ":" & iPort & "/PutFile?File=" & FileSerial
+            Dim url As String = Uri.Scheme & "://" & sHost & ":" & iPort & "/PutFile?File=" & FileSerial
 
             Dim ds As New DataSet
             Try

@@ -628,7 +628,7 @@ Public Class AdministrationCycle
                     cycleFile.Name = "Cycle.xml"
                     ' The whole serialized file goes into the URL, so the request grows with the
                     ' size of the cycle file.
-                    Dim serializedFile As String = "http://" & remoteIP & ":" & remotePort & "/PutFile?File=" & SerializeToBase64(cycleFile)
+                    Dim serializedFile As String = procURL.Scheme & "://" & remoteIP & ":" & remotePort & "/PutFile?File=" & SerializeToBase64(cycleFile)
                     Dim ds As New DataSet
                     Try
                         ds.ReadXml(serializedFile)
@@ -1178,7 +1178,7 @@ Public Class AdministrationCycle
                 dsWatchdog.WriteXml(temp)
                 Dim watchdogFile As New BeltaDorFile(temp)
                 watchdogFile.Name = Files.WATCHDOG
-                Dim serializedFile As String = "http://" & remoteIP & ":" & remotePort & "/PutFile?File=" & SerializeToBase64(watchdogFile)
+                Dim serializedFile As String = procURL.Scheme & "://" & remoteIP & ":" & remotePort & "/PutFile?File=" & SerializeToBase64(watchdogFile)
                 Dim ds As New DataSet
                 Try
                     ds.ReadXml(serializedFile)

@@ -726,7 +726,7 @@ Public Class AdministrationFileTemplate
 
                     ' The remote file comes back as a Base64 serialized file object inside
                     ' ObjectData.
-                    dsReturn.ReadXml("http://" & sHost & ":" & sPort & "/GetFile?Path=" & Me.txtTemplateFilePath.Text)
+                    dsReturn.ReadXml(u.Scheme & "://" & sHost & ":" & sPort & "/GetFile?Path=" & Me.txtTemplateFilePath.Text)
 
                     Dim dsfFile As BeltaDorFile = [Global].Functions.DeserializeFromBase64(dsReturn.Tables(0).Rows(0).Item("ObjectData"))
 

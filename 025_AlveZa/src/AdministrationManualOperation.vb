@@ -1526,7 +1526,7 @@ Public Class AdministrationManualOperation
             Dim dsFile As New BeltaDorFile(sTempFilePath)
             dsFile.Name = "ManualOperation.xml"
 
-            Dim sUrl As String = "http://" & sHost & ":" & sPort & "/PutFile?File=" & Functions.SerializeToBase64(dsFile)
+            Dim sUrl As String = uri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & Functions.SerializeToBase64(dsFile)
             Dim dsResponse As New DataSet
             Try
                 dsResponse.ReadXml(sUrl)

@@ -442,7 +442,7 @@ Public Class AdministrationPLC
                 df.Name = String.Format("ProcessSimulator-{0}.cs", simulatorName)
                 ' The script goes to /CONFIG/SCRIPTS/ through the PATH argument. Cycle and circuit
                 ' uploads below carry no PATH.
-                Dim strUrl As String = "http://" & strHostname & ":" & strHostport & "/PutFile?PATH=/CONFIG/SCRIPTS/&File=" & [Global].Functions.SerializeToBase64(df)
+                Dim strUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?PATH=/CONFIG/SCRIPTS/&File=" & [Global].Functions.SerializeToBase64(df)
 
                 Dim dsResult As New DataSet
                 Try
@@ -469,7 +469,7 @@ Public Class AdministrationPLC
                 cycleDataset.WriteXml(tmpFileName)
                 Dim dfCycle As New BeltaDorFile(tmpFileName)
                 dfCycle.Name = CYCLE
-                Dim strCycleUrl As String = "http://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCycle)
+                Dim strCycleUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCycle)
 
                 Dim dsResultCycle As New DataSet
                 Try
@@ -494,7 +494,7 @@ Public Class AdministrationPLC
                 circuitDataset.WriteXml(tmpFileName)
                 Dim dfCircuit As New BeltaDorFile(tmpFileName)
                 dfCircuit.Name = CIRCUIT
-                Dim strCircuitUrl As String = "http://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCircuit)
+                Dim strCircuitUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCircuit)
 
                 Dim dsResultCircuit As New DataSet
                 Try

@@ -96,7 +96,7 @@ Partial Public Class AdministrationTable
                             dsRecipe.WriteXml(sTempFile)
                             oTempData = New BeltaDorFile(sTempFile)
                             oTempData.Name = "Recipe.xml"
-                            sURL = "http://" & sHost & ":" & nPort & "/PutFile?File=" & SerializeToBase64(oTempData)
+                            sURL = oUri.Scheme & "://" & sHost & ":" & nPort & "/PutFile?File=" & SerializeToBase64(oTempData)
                             dsReturn = New DataSet
                             Try
                                 dsReturn.ReadXml(sURL)

@@ -67,7 +67,7 @@ Public Class AdministrationTask
                 serverFile.Name = "ScheduledTask.xml"
                 ' The file travels Base64-serialized in the query string. ReadXml on this URL both
                 ' sends the request and parses the reply.
-                Dim ServerPath As String = "http://" & host & ":" & port & "/PutFile?File=" & [Global].Functions.SerializeToBase64(serverFile)
+                Dim ServerPath As String = serverUri.Scheme & "://" & host & ":" & port & "/PutFile?File=" & [Global].Functions.SerializeToBase64(serverFile)
                 Dim returnData As New DataSet
                 Try
                     returnData.ReadXml(ServerPath)
