@@ -170,7 +170,7 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
 
         Public ReadOnly Property CycleString As String
             Get
-                Return EntryPanelScanItem.Name & "=" & tbText.Text
+                Return EntryPanelScanItem.Name & "=" & Uri.EscapeDataString(tbText.Text)
             End Get
         End Property
 
