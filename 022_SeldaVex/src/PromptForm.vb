@@ -227,7 +227,9 @@ Public Class PromptForm
 
                 ' The permission check runs on a pool thread so the UI keeps painting while it
                 ' waits.
-                Dim v As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissiosn_NoPersistence(UserText.Text, PasswordText.Text, "CanAcceptPasswordPrompts"))
+                Dim uname As String = UserText.Text
+                Dim pwd As String = PasswordText.Text
+                Dim v As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissiosn_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
                 ' The buttons are hidden during the check so a second click cannot start another
                 ' check.
                 ButtonPanel.Visible = False
