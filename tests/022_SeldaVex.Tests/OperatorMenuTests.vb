@@ -97,4 +97,22 @@ Public Class OperatorMenuTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TagMonitor_ShowsATagAddedAgainAfterItsRemoval()
+        Dim monitor As New SeldaVex.frmTagViewer
+        monitor.ShowAsMonitor(MainScreen())
+        Try
+            monitor.AddToMonitorList("TAGGROUP::Demo::TAG::Counter")
+            Dim list = Member(Of ListView)(monitor, "_lvTagList")
+            Assert.True(WaitFor(Function() list.Items.Count = 1, 10))
+            list.Items(0).Selected = True
+            Member(Of ToolStripItem)(monitor, "RemoveFromMonitorToolStripMenuItem").PerformClick()
+            Assert.Equal(0, list.Items.Count)
+            monitor.AddToMonitorList("TAGGROUP::Demo::TAG::Counter")
+            Assert.True(WaitFor(Function() list.Items.Count = 1, 5), "The tag added again was not shown.")
+        Finally
+            monitor.Close()
+        End Try
+    End Sub
+
 End Class
