@@ -154,6 +154,18 @@ Public Class ProcessScreenTests
     End Sub
 
     <Fact>
+    Public Sub UnreadableScreenFile_LeavesTheDisplayShown()
+        Dim main = MainScreen()
+        Dim display = Member(Of Control)(main, "doMainScreen")
+        Dim shownAt As Point = display.Location
+        File.WriteAllText(Path.Combine(SeldaVex.FileHandler.getInstance.ACTIVE_FILE_PATH, "BROKEN.xml"), "not a screen")
+        Using WhenShown(Of SeldaVex.PromptForm)(Sub(p) AllControls(p).OfType(Of Button).First(Function(b) b.Text = "No").PerformClick())
+            main.CurrentScreen = "BROKEN.xml"
+        End Using
+        Assert.Equal(shownAt, display.Location)
+    End Sub
+
+    <Fact>
     Public Sub OperatorIdCheck_ByTheEnginesRegex()
         MainScreen()
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Beltador Environment Items::TAG::EnableOPIDValidation=True")
