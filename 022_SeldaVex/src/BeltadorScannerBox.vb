@@ -933,7 +933,7 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
 
         If CustomizationHandler.GetInstance.IsEnabled("MELREMEX_LAX_SALESORDERLOAD") Then
             Dim customCommand As System.Text.StringBuilder = HMICustomizations.GetLacrosseStartCycleCommand(sb)
-            If customCommand.ToString() = "CANCEL" Then
+            If customCommand Is Nothing OrElse customCommand.ToString() = "CANCEL" Then
                 Return
             End If
             sb.Append(customCommand.ToString())
