@@ -72,12 +72,15 @@ Public Class OutputMultistateButtonDesigner
 
         lvTagList.SelectedItems.Clear()
         lvTagList.FullRowSelect = True
-        ' At least one tag must exist, or Items(0) throws.
-        lvTagList.Items(0).Selected = True
+        If lvTagList.Items.Count > 0 Then
+            lvTagList.Items(0).Selected = True
+        End If
 
         lvTagList2.SelectedItems.Clear()
         lvTagList2.FullRowSelect = True
-        lvTagList2.Items(0).Selected = True
+        If lvTagList2.Items.Count > 0 Then
+            lvTagList2.Items(0).Selected = True
+        End If
 
         lvTagList.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
         lvTagList2.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)

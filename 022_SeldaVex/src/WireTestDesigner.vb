@@ -46,11 +46,14 @@ Public Class WireTestDesigner
 
         lvTagList.SelectedItems.Clear()
         lvTagList.FullRowSelect = True
-        ' Needs at least one tag. With an empty tag list, Items(0) throws.
-        lvTagList.Items(0).Selected = True
+        If lvTagList.Items.Count > 0 Then
+            lvTagList.Items(0).Selected = True
+        End If
         lvTagList2.SelectedItems.Clear()
         lvTagList2.FullRowSelect = True
-        lvTagList2.Items(0).Selected = True
+        If lvTagList2.Items.Count > 0 Then
+            lvTagList2.Items(0).Selected = True
+        End If
 
 
     End Sub
