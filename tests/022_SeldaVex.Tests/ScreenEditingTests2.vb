@@ -168,6 +168,13 @@ Public Class ScreenEditingTests2
     End Sub
 
     <Fact>
+    Public Sub SavedIOSwitch_LoadsBackAsAnIOSwitch()
+        Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
+        Load(SeldaVex.IOSwitch.CreationFields(), {"sw_" & key, "doMainScreen", 300, 300})
+        Assert.IsType(Of SeldaVex.IOSwitch)(ScreenEditingTests.Handler.GetDisplayObject("sw_" & key))
+    End Sub
+
+    <Fact>
     Public Sub ImageSourceText_SetAgain_ShowsTheNewEmbeddedImage()
         MainScreen()
         Dim image As New SeldaVex.BeltadorImage With {.SourceType = TorveTro.GraphicsGlobal.ImageSourceTypes.Encapsulated}
