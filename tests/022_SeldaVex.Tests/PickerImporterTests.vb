@@ -105,6 +105,13 @@ Public Class PickerImporterTests
         Assert.Equal("Count %%TAGGROUP::Demo::TAG::Counter%%", label.BaseText)
     End Sub
 
+    <Fact>
+    Public Sub LabelComparison_OfAnOperandFoundInTheOther_ShowsItsResult()
+        Dim label = CType(ScreenEditingTests.MadeLabels(New Rectangle(100, 560, 240, 40))(0), SeldaVex.BeltadorLabel)
+        label.BaseText = "%%1=10%%"
+        Assert.Equal("False", Find(Of Control)(label, "DisplayLabel").Text)
+    End Sub
+
     ''' <summary>
     ''' Runs an importer from its Form Editor menu on pasted rows, as the user fills and generates it, and returns the
     ''' panel it put on the screen. The importers list the tag groups of TagGroup.xml, which the HMI fetches as it starts.
