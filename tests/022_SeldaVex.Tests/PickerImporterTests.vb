@@ -159,6 +159,16 @@ Public Class PickerImporterTests
     End Sub
 
     <Fact>
+    Public Sub ProcessSwitchGenerator_KeepsAFullColumnInsideItsPanel()
+        Dim panel = Imported(Of SeldaVex.ProcessSwitchImporter)("ProcessSwitchGeneratorToolStripMenuItem", 200, 500,
+            "ON TEXT,OFF TEXT,TAG" & String.Concat(Enumerable.Range(1, 6).Select(Function(i) $"{vbLf}On {i},Off {i},Counter")))
+        Dim column = panel.DisplayControls.OfType(Of SeldaVex.DisplayObject).Single()
+        Dim buttons = column.DisplayControls.OfType(Of SeldaVex.BeltadorMultistateButton).ToArray()
+        Assert.Equal(6, buttons.Length)
+        Assert.InRange(buttons.Max(Function(b) b.Bottom), 0, column.Height)
+    End Sub
+
+    <Fact>
     Public Sub NumberFormat_ContentAlignment_AndAllStyle_FollowTheLeader()
         Dim made = ScreenEditingTests.MadeLabels(New Rectangle(100, 300, 60, 30), New Rectangle(200, 300, 80, 40)).Cast(Of SeldaVex.BeltadorLabel).ToArray()
         made(0).BaseText = "A %%TAGGROUP::Demo::TAG::Counter%%"
