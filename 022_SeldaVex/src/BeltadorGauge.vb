@@ -222,9 +222,9 @@ Partial Public Class BeltadorGauge
             Return tagMaxValue
         End Get
         Set(ByVal Value As String)
-            ' The old tag is removed from dTagMap before the new one is added, so only the current
-            ' tag stays mapped.
-            dTagMap.Remove(tagMaxValue)
+            ' The old tag is removed from dTagMap before the new one is added, unless another tag
+            ' property still uses it, so only the current tags stay mapped.
+            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagMaxValue = Value
             AddTag(tagMaxValue)
             calcValues()
@@ -237,7 +237,7 @@ Partial Public Class BeltadorGauge
             Return tagMinValue
         End Get
         Set(ByVal Value As String)
-            dTagMap.Remove(tagMinValue)
+            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagMinValue = Value
             AddTag(tagMinValue)
             calcValues()
@@ -250,7 +250,7 @@ Partial Public Class BeltadorGauge
             Return tagValue
         End Get
         Set(ByVal Value As String)
-            dTagMap.Remove(tagValue)
+            RemoveUnsharedTag(tagValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagValue = Value
             AddTag(tagValue)
             DrawBackground()
@@ -262,7 +262,7 @@ Partial Public Class BeltadorGauge
             Return tagGoodMin
         End Get
         Set(ByVal Value As String)
-            dTagMap.Remove(tagGoodMin)
+            RemoveUnsharedTag(tagGoodMin, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagGoodMin = Value
             AddTag(tagGoodMin)
             DrawBackground()
@@ -274,7 +274,7 @@ Partial Public Class BeltadorGauge
             Return tagGoodMax
         End Get
         Set(ByVal Value As String)
-            dTagMap.Remove(tagGoodMax)
+            RemoveUnsharedTag(tagGoodMax, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagGoodMax = Value
             AddTag(tagGoodMax)
             DrawBackground()

@@ -931,27 +931,29 @@ Partial Public Class BeltadorGraphControl
         End Get
     End Property
     ''' <summary>
-    ''' Setting a new trigger tag unregisters the old one from dTagMap and registers the new one.
+    ''' Setting a new trigger tag unregisters the old one from dTagMap (unless the clear tag is
+    ''' the same) and registers the new one.
     ''' </summary>
     Public Property ActiveTag As String
         Get
             Return sActiveTag
         End Get
         Set(value As String)
-            dTagMap.Remove(sActiveTag)
+            RemoveUnsharedTag(sActiveTag, sActiveTag, sClearTag)
             sActiveTag = value
             AddTag(sActiveTag)
         End Set
     End Property
     ''' <summary>
-    ''' Setting a new clear tag unregisters the old one from dTagMap and registers the new one.
+    ''' Setting a new clear tag unregisters the old one from dTagMap (unless the trigger tag is
+    ''' the same) and registers the new one.
     ''' </summary>
     Public Property ClearTag As String
         Get
             Return sClearTag
         End Get
         Set(value As String)
-            dTagMap.Remove(sClearTag)
+            RemoveUnsharedTag(sClearTag, sActiveTag, sClearTag)
             sClearTag = value
             AddTag(sClearTag)
         End Set

@@ -20,8 +20,8 @@ Public Class BeltadorMessage
         End Get
         Set(ByVal val As String)
             ' The old tag key is removed before the new one is added, so a changed tag does not
-            ' leave its old name in the map.
-            dTagMap.Remove(sMessageTag)
+            ' leave its old name in the map, unless another tag property still uses it.
+            RemoveUnsharedTag(sMessageTag, sMessageTag, sBackgroundTag, sForegroundTag)
             sMessageTag = val
             AddTag(sMessageTag)
         End Set
@@ -33,7 +33,7 @@ Public Class BeltadorMessage
             Return sBackgroundTag
         End Get
         Set(ByVal val As String)
-            dTagMap.Remove(sBackgroundTag)
+            RemoveUnsharedTag(sBackgroundTag, sMessageTag, sBackgroundTag, sForegroundTag)
             sBackgroundTag = val
             AddTag(sBackgroundTag)
         End Set
@@ -45,7 +45,7 @@ Public Class BeltadorMessage
             Return sForegroundTag
         End Get
         Set(ByVal val As String)
-            dTagMap.Remove(sForegroundTag)
+            RemoveUnsharedTag(sForegroundTag, sMessageTag, sBackgroundTag, sForegroundTag)
             sForegroundTag = val
             AddTag(sForegroundTag)
         End Set

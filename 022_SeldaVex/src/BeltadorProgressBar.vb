@@ -41,10 +41,10 @@ Partial Public Class BeltadorProgressBar
             Return tagMaxValue
         End Get
         Set(ByVal value As String)
-            ' The old name is removed from dTagMap before the field is overwritten, since
-            ' afterwards it is no longer known here. The redraw is not forced, so the 100 ms
-            ' throttle can drop it.
-            dTagMap.Remove(tagMaxValue)
+            ' The old name is removed from dTagMap (unless another tag property still uses it)
+            ' before the field is overwritten, since afterwards it is no longer known here. The
+            ' redraw is not forced, so the 100 ms throttle can drop it.
+            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
             DrawBackground2()
@@ -55,7 +55,7 @@ Partial Public Class BeltadorProgressBar
             Return tagMinValue
         End Get
         Set(ByVal value As String)
-            dTagMap.Remove(tagMinValue)
+            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMinValue = value
             AddTag(tagMinValue)
             DrawBackground2()
@@ -66,7 +66,7 @@ Partial Public Class BeltadorProgressBar
             Return tagCurrentValue
         End Get
         Set(ByVal value As String)
-            dTagMap.Remove(tagCurrentValue)
+            RemoveUnsharedTag(tagCurrentValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
             DrawBackground2()

@@ -41,9 +41,10 @@ Public Class BeltadorProgressCircle
             Return tagMaxValue
         End Get
         Set(value As String)
-            ' The old tag name is dropped from dTagMap before the new one is registered. A tag
-            ' that is no longer used then stops being tracked.
-            dTagMap.Remove(tagMaxValue)
+            ' The old tag name is dropped from dTagMap before the new one is registered, unless
+            ' another tag property still uses it. A tag that is no longer used then stops being
+            ' tracked.
+            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
         End Set
@@ -54,7 +55,7 @@ Public Class BeltadorProgressCircle
             Return tagMinValue
         End Get
         Set(value As String)
-            dTagMap.Remove(tagMinValue)
+            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagMinValue = value
             AddTag(tagMinValue)
         End Set
@@ -65,7 +66,7 @@ Public Class BeltadorProgressCircle
             Return tagCurrentValue
         End Get
         Set(value As String)
-            dTagMap.Remove(tagCurrentValue)
+            RemoveUnsharedTag(tagCurrentValue, tagMaxValue, tagMinValue, tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
         End Set
@@ -214,14 +215,11 @@ Public Class BeltadorProgressCircle
     Public Overrides Sub UpdateTagFields(values As System.Data.DataTable)
         ' Row 0 must contain all three tag columns. All three tags are replaced before a forced
         ' render shows them.
-        dTagMap.Remove(MaxTag)
         MaxTag = values.Rows(0).Item(TagforTagmaxvalueStr)
         AddTag(MaxTag)
 
-        dTagMap.Remove(MinTag)
         MinTag = values.Rows(0).Item(TagforTagminvalueStr)
         AddTag(MinTag)
-        dTagMap.Remove(ValueTag)
         ValueTag = values.Rows(0).Item(TagforTagcurrentvalueStr)
         AddTag(ValueTag)
         RenderAndSet(True)

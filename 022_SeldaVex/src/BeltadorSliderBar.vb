@@ -202,9 +202,9 @@ Public Class BeltadorSliderBar
             Return tagMaxValue
         End Get
         Set(value As String)
-            ' The old tag is removed from dTagMap before the field is overwritten, since its key
-            ' is lost afterwards.
-            dTagMap.Remove(tagMaxValue)
+            ' The old tag is removed from dTagMap (unless another tag property still uses it)
+            ' before the field is overwritten, since its key is lost afterwards.
+            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagMaxValue = value
             AddTag(tagMaxValue)
             drawBackgroundSlider()
@@ -215,7 +215,7 @@ Public Class BeltadorSliderBar
             Return tagMinValue
         End Get
         Set(value As String)
-            dTagMap.Remove(tagMinValue)
+            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagMinValue = value
             AddTag(tagMinValue)
             drawBackgroundSlider()
@@ -227,7 +227,7 @@ Public Class BeltadorSliderBar
 
         End Get
         Set(value As String)
-            dTagMap.Remove(tagValue)
+            RemoveUnsharedTag(tagValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagValue = value
 
             AddTag(tagValue)
@@ -239,7 +239,7 @@ Public Class BeltadorSliderBar
             Return tagGoodMin
         End Get
         Set(value As String)
-            dTagMap.Remove(tagGoodMin)
+            RemoveUnsharedTag(tagGoodMin, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagGoodMin = value
             AddTag(tagGoodMin)
             drawBackgroundSlider()
@@ -250,7 +250,7 @@ Public Class BeltadorSliderBar
             Return tagGoodMax
         End Get
         Set(value As String)
-            dTagMap.Remove(tagGoodMax)
+            RemoveUnsharedTag(tagGoodMax, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
             tagGoodMax = value
             AddTag(tagGoodMax)
             drawBackgroundSlider()

@@ -60,8 +60,8 @@ Public Class BeltadorStepPanel
         End Get
         Set(value As String)
             ' Drop the old tag before registering the new one so the map holds only current tags.
-            ' If another property uses the same tag, its entry goes too until it is added again.
-            dTagMap.Remove(tStepTag)
+            ' If another property uses the same tag, its entry stays.
+            RemoveUnsharedTag(tStepTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
             tStepTag = value
             AddTag(tStepTag)
         End Set
@@ -71,7 +71,7 @@ Public Class BeltadorStepPanel
             Return tErrStepTag
         End Get
         Set(value As String)
-            dTagMap.Remove(tErrStepTag)
+            RemoveUnsharedTag(tErrStepTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
             tErrStepTag = value
             AddTag(tErrStepTag)
         End Set
@@ -81,7 +81,7 @@ Public Class BeltadorStepPanel
             Return tClearTag
         End Get
         Set(value As String)
-            dTagMap.Remove(tClearTag)
+            RemoveUnsharedTag(tClearTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
             tClearTag = value
             AddTag(tClearTag)
         End Set
@@ -91,7 +91,7 @@ Public Class BeltadorStepPanel
             Return tDisabledTag
         End Get
         Set(value As String)
-            dTagMap.Remove(tDisabledTag)
+            RemoveUnsharedTag(tDisabledTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
             tDisabledTag = value
             AddTag(tDisabledTag)
         End Set
@@ -101,7 +101,7 @@ Public Class BeltadorStepPanel
             Return tStepNumberTag
         End Get
         Set(value As String)
-            dTagMap.Remove(tStepNumberTag)
+            RemoveUnsharedTag(tStepNumberTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
             tStepNumberTag = value
             AddTag(tStepNumberTag)
         End Set
