@@ -96,6 +96,24 @@ Public Class PanelDesignerTests
     End Sub
 
     <Fact>
+    Public Sub StepPanel_ErrorTagChanged_ClearTagOnTheSameTagStillClears()
+        If Handler.EditMode Then Handler.EditMode = False
+        Dim table = SeldaVex.BeltadorStepPanel.CreationFields()
+        Dim name As String = "stp_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("tagfor_StepTag") = "LITERAL::3" : table.Rows(0)("tagfor_StepNumber") = "LITERAL::3"
+        table.Rows(0)("tagfor_ErrorTag") = "LITERAL::1" : table.Rows(0)("tagfor_ClearTag") = "LITERAL::1"
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        Handler.LoadScreenFromDataSet(ds, False, False, False)
+        Dim panel = CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorStepPanel)
+        ' The clear tag keeps its value, so the active step still reads as cleared.
+        panel.ErrorTag = "LITERAL::2"
+        panel.ForceUpdateDisplay()
+        Assert.Equal("InActive", Member(Of Object)(panel, "sState").ToString())
+    End Sub
+
+    <Fact>
     Public Sub WireTest_PutsAStateForEachCheckedWire()
         Dim was = Before()
         Click("CreateWireTestToolStripMenuItem")
