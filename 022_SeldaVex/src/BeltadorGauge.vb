@@ -224,7 +224,7 @@ Partial Public Class BeltadorGauge
         Set(ByVal Value As String)
             ' The old tag is removed from dTagMap before the new one is added, unless another tag
             ' property still uses it, so only the current tags stay mapped.
-            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = Value
             AddTag(tagMaxValue)
             calcValues()
@@ -237,7 +237,7 @@ Partial Public Class BeltadorGauge
             Return tagMinValue
         End Get
         Set(ByVal Value As String)
-            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagMinValue)
             tagMinValue = Value
             AddTag(tagMinValue)
             calcValues()
@@ -250,7 +250,7 @@ Partial Public Class BeltadorGauge
             Return tagValue
         End Get
         Set(ByVal Value As String)
-            RemoveUnsharedTag(tagValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagValue)
             tagValue = Value
             AddTag(tagValue)
             DrawBackground()
@@ -262,7 +262,7 @@ Partial Public Class BeltadorGauge
             Return tagGoodMin
         End Get
         Set(ByVal Value As String)
-            RemoveUnsharedTag(tagGoodMin, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagGoodMin)
             tagGoodMin = Value
             AddTag(tagGoodMin)
             DrawBackground()
@@ -274,11 +274,16 @@ Partial Public Class BeltadorGauge
             Return tagGoodMax
         End Get
         Set(ByVal Value As String)
-            RemoveUnsharedTag(tagGoodMax, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagGoodMax)
             tagGoodMax = Value
             AddTag(tagGoodMax)
             DrawBackground()
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax}
+        End Get
     End Property
 
     Public Property GoodColor() As System.Drawing.Color

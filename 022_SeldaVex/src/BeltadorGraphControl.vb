@@ -939,7 +939,7 @@ Partial Public Class BeltadorGraphControl
             Return sActiveTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(sActiveTag, sActiveTag, sClearTag)
+            RemoveUnsharedTag(sActiveTag)
             sActiveTag = value
             AddTag(sActiveTag)
         End Set
@@ -953,10 +953,15 @@ Partial Public Class BeltadorGraphControl
             Return sClearTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(sClearTag, sActiveTag, sClearTag)
+            RemoveUnsharedTag(sClearTag)
             sClearTag = value
             AddTag(sClearTag)
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {sActiveTag, sClearTag}
+        End Get
     End Property
     Public Property ActiveValue As String
         Get

@@ -21,7 +21,7 @@ Public Class BeltadorMessage
         Set(ByVal val As String)
             ' The old tag key is removed before the new one is added, so a changed tag does not
             ' leave its old name in the map, unless another tag property still uses it.
-            RemoveUnsharedTag(sMessageTag, sMessageTag, sBackgroundTag, sForegroundTag)
+            RemoveUnsharedTag(sMessageTag)
             sMessageTag = val
             AddTag(sMessageTag)
         End Set
@@ -33,7 +33,7 @@ Public Class BeltadorMessage
             Return sBackgroundTag
         End Get
         Set(ByVal val As String)
-            RemoveUnsharedTag(sBackgroundTag, sMessageTag, sBackgroundTag, sForegroundTag)
+            RemoveUnsharedTag(sBackgroundTag)
             sBackgroundTag = val
             AddTag(sBackgroundTag)
         End Set
@@ -45,10 +45,15 @@ Public Class BeltadorMessage
             Return sForegroundTag
         End Get
         Set(ByVal val As String)
-            RemoveUnsharedTag(sForegroundTag, sMessageTag, sBackgroundTag, sForegroundTag)
+            RemoveUnsharedTag(sForegroundTag)
             sForegroundTag = val
             AddTag(sForegroundTag)
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {sMessageTag, sBackgroundTag, sForegroundTag}
+        End Get
     End Property
     '********************************************************************************
 

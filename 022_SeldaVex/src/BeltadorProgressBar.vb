@@ -44,7 +44,7 @@ Partial Public Class BeltadorProgressBar
             ' The old name is removed from dTagMap (unless another tag property still uses it)
             ' before the field is overwritten, since afterwards it is no longer known here. The
             ' redraw is not forced, so the 100 ms throttle can drop it.
-            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
             DrawBackground2()
@@ -55,7 +55,7 @@ Partial Public Class BeltadorProgressBar
             Return tagMinValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMinValue)
             tagMinValue = value
             AddTag(tagMinValue)
             DrawBackground2()
@@ -66,11 +66,16 @@ Partial Public Class BeltadorProgressBar
             Return tagCurrentValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagCurrentValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
             DrawBackground2()
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tagMaxValue, tagMinValue, tagCurrentValue}
+        End Get
     End Property
     Public Property Orientation() As ProgressBarOrientation
         Get

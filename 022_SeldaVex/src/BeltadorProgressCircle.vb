@@ -44,7 +44,7 @@ Public Class BeltadorProgressCircle
             ' The old tag name is dropped from dTagMap before the new one is registered, unless
             ' another tag property still uses it. A tag that is no longer used then stops being
             ' tracked.
-            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
         End Set
@@ -55,7 +55,7 @@ Public Class BeltadorProgressCircle
             Return tagMinValue
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMinValue)
             tagMinValue = value
             AddTag(tagMinValue)
         End Set
@@ -66,10 +66,15 @@ Public Class BeltadorProgressCircle
             Return tagCurrentValue
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagCurrentValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tagMaxValue, tagMinValue, tagCurrentValue}
+        End Get
     End Property
 
     Protected dlgFont As New System.Windows.Forms.FontDialog

@@ -204,7 +204,7 @@ Public Class BeltadorSliderBar
         Set(value As String)
             ' The old tag is removed from dTagMap (unless another tag property still uses it)
             ' before the field is overwritten, since its key is lost afterwards.
-            RemoveUnsharedTag(tagMaxValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
             drawBackgroundSlider()
@@ -215,7 +215,7 @@ Public Class BeltadorSliderBar
             Return tagMinValue
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagMinValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagMinValue)
             tagMinValue = value
             AddTag(tagMinValue)
             drawBackgroundSlider()
@@ -227,7 +227,7 @@ Public Class BeltadorSliderBar
 
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagValue, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagValue)
             tagValue = value
 
             AddTag(tagValue)
@@ -239,7 +239,7 @@ Public Class BeltadorSliderBar
             Return tagGoodMin
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagGoodMin, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagGoodMin)
             tagGoodMin = value
             AddTag(tagGoodMin)
             drawBackgroundSlider()
@@ -250,12 +250,17 @@ Public Class BeltadorSliderBar
             Return tagGoodMax
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tagGoodMax, tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax)
+            RemoveUnsharedTag(tagGoodMax)
             tagGoodMax = value
             AddTag(tagGoodMax)
             drawBackgroundSlider()
 
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tagMaxValue, tagMinValue, tagValue, tagGoodMin, tagGoodMax}
+        End Get
     End Property
 
 #End Region

@@ -61,7 +61,7 @@ Public Class BeltadorStepPanel
         Set(value As String)
             ' Drop the old tag before registering the new one so the map holds only current tags.
             ' If another property uses the same tag, its entry stays.
-            RemoveUnsharedTag(tStepTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
+            RemoveUnsharedTag(tStepTag)
             tStepTag = value
             AddTag(tStepTag)
         End Set
@@ -71,7 +71,7 @@ Public Class BeltadorStepPanel
             Return tErrStepTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tErrStepTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
+            RemoveUnsharedTag(tErrStepTag)
             tErrStepTag = value
             AddTag(tErrStepTag)
         End Set
@@ -81,7 +81,7 @@ Public Class BeltadorStepPanel
             Return tClearTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tClearTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
+            RemoveUnsharedTag(tClearTag)
             tClearTag = value
             AddTag(tClearTag)
         End Set
@@ -91,7 +91,7 @@ Public Class BeltadorStepPanel
             Return tDisabledTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tDisabledTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
+            RemoveUnsharedTag(tDisabledTag)
             tDisabledTag = value
             AddTag(tDisabledTag)
         End Set
@@ -101,10 +101,15 @@ Public Class BeltadorStepPanel
             Return tStepNumberTag
         End Get
         Set(value As String)
-            RemoveUnsharedTag(tStepNumberTag, tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag)
+            RemoveUnsharedTag(tStepNumberTag)
             tStepNumberTag = value
             AddTag(tStepNumberTag)
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tStepTag, tErrStepTag, tClearTag, tDisabledTag, tStepNumberTag}
+        End Get
     End Property
     Public Property InactiveForegroundColor As Color
         Get

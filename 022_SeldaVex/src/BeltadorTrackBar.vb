@@ -57,7 +57,7 @@ Partial Public Class BeltadorTrackBar
         Set(ByVal value As String)
             ' Drops the old binding from dTagMap before storing the new one, so the previous tag
             ' is no longer tracked for this element unless another binding still uses it.
-            RemoveUnsharedTag(tagValidMaxValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagValidMaxValue)
             tagValidMaxValue = value
             AddTag(tagValidMaxValue)
         End Set
@@ -68,7 +68,7 @@ Partial Public Class BeltadorTrackBar
             Return tagValidMinValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagValidMinValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagValidMinValue)
             tagValidMinValue = value
             AddTag(tagValidMinValue)
         End Set
@@ -79,7 +79,7 @@ Partial Public Class BeltadorTrackBar
             Return tagMaxValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagMaxValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
         End Set
@@ -90,7 +90,7 @@ Partial Public Class BeltadorTrackBar
             Return tagMinValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagMinValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagMinValue)
             tagMinValue = value
             AddTag(tagMinValue)
         End Set
@@ -101,10 +101,15 @@ Partial Public Class BeltadorTrackBar
             Return tagCurrentValue
         End Get
         Set(ByVal value As String)
-            RemoveUnsharedTag(tagCurrentValue, tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue)
+            RemoveUnsharedTag(tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
         End Set
+    End Property
+    Protected Overrides ReadOnly Property TagFields As String()
+        Get
+            Return {tagValidMaxValue, tagValidMinValue, tagMaxValue, tagMinValue, tagCurrentValue}
+        End Get
     End Property
 
 

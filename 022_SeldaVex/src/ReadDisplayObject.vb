@@ -282,12 +282,19 @@ Public Class ReadDisplayObject
         End SyncLock
     End Sub
 
+    ''' <summary>The control's own tag fields, which RemoveUnsharedTag counts.</summary>
+    Protected Overridable ReadOnly Property TagFields As String()
+        Get
+            Return {}
+        End Get
+    End Property
+
     ''' <summary>
     ''' For a tag property's setter: drops its old tag from dTagMap unless another of the
-    ''' control's tag fields (tagFields, the changing one included) still holds that tag.
+    ''' control's TagFields (the changing one included) still holds that tag.
     ''' </summary>
-    Protected Sub RemoveUnsharedTag(ByVal tag As String, ByVal ParamArray tagFields() As String)
-        If tagFields.Count(Function(t) t = tag) < 2 Then dTagMap.Remove(tag)
+    Protected Sub RemoveUnsharedTag(ByVal tag As String)
+        If TagFields.Count(Function(t) t = tag) < 2 Then dTagMap.Remove(tag)
     End Sub
 
     Protected Overridable Sub UpdateDisplay()
