@@ -14,6 +14,13 @@ Module Helpers
         Try : LockWindowUpdate(IntPtr.Zero) : Catch ex As EntryPointNotFoundException : End Try
     End Sub
 
+    ''' <summary>Disposes every child control; a disposed control leaves its parent's collection.</summary>
+    Public Sub DisposeChildren(control As System.Windows.Forms.Control)
+        Do While control.Controls.Count > 0
+            control.Controls(0).Dispose()
+        Loop
+    End Sub
+
     ''' <summary>
     ''' Find/Replace of the screen editor: replaces the text in the base texts and tags of the controls
     ''' on the panel and reloads the screen from them.

@@ -97,10 +97,7 @@ Public Class WireTestDesigner
     Private Sub UpdateTableView()
         ' Layout is suspended so the grid is laid out once, not after every added control.
         DesignTabPanel.SuspendLayout()
-        While DesignTabPanel.Controls.Count > 0
-            DesignTabPanel.Controls(0).Dispose()
-        End While
-        DesignTabPanel.Controls.Clear()
+        DisposeChildren(DesignTabPanel)
         'place controls for wirecolumn and tablerow values
         DesignTabPanel.ColumnCount = XWiresUD.Value + 1
         DesignTabPanel.RowCount = YWiresUD.Value + 1

@@ -206,7 +206,7 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        ClearEditBoxes()
+        DisposeChildren(lvHMISettings)
         If lvHMISettings.SelectedItems.Count = 1 Then
             Dim HMISettingChangeBox As New TextBox
             HMISettingChangeBox.Name = "HMISettingChangeBox"
@@ -230,7 +230,7 @@ Public Class frmHMISetting
             If e.KeyCode = Keys.Enter Then
                 Dim TextBox As TextBox = sender
                 AcceptTextBoxValue(TextBox)
-                ClearEditBoxes()
+                DisposeChildren(lvHMISettings)
             End If
         End If
     End Sub
@@ -253,7 +253,7 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        ClearEditBoxes()
+        DisposeChildren(lvHMISettings)
         HMISettings.Rows(0).BeginEdit()
         Try
             For Each lvitem As ListViewItem In lvHMISettings.Items
@@ -293,12 +293,6 @@ Public Class frmHMISetting
             AcceptTextBoxValue(lvHMISettings.Controls("HMISettingChangeBox"))
         End If
 
-        ClearEditBoxes()
-    End Sub
-
-    Private Sub ClearEditBoxes()
-        Do While lvHMISettings.Controls.Count > 0
-            lvHMISettings.Controls(0).Dispose()
-        Loop
+        DisposeChildren(lvHMISettings)
     End Sub
 End Class

@@ -45,10 +45,7 @@ Public Class frmStateDialog
 
     Private Sub PopulateStateListView()
 
-        For i As Integer = StatePanel.Controls.Count - 1 To 0 Step -1
-            StatePanel.Controls(i).Dispose()
-        Next
-        StatePanel.Controls.Clear()
+        DisposeChildren(StatePanel)
 
         For Each d As DisplayState In cStateCollection
             Dim t As New MatteTile
