@@ -71,10 +71,6 @@ Public Class BeltadorWireTestMultiState
                 'if none of the values change, then don't redraw the tag
                 If _previousPresetValue.Equals(presetvalue) AndAlso _previousResultValue.Equals(resultvalue) AndAlso _previousWidth = DisplayPanel.ClientRectangle.Width AndAlso _previousHeight = DisplayPanel.ClientRectangle.Height Then Exit Sub
 
-                _previousResultValue = resultvalue
-                _previousPresetValue = presetvalue
-                _previousWidth = DisplayPanel.ClientRectangle.Width
-                _previousHeight = DisplayPanel.ClientRectangle.Height
                 Dim MonitorWidth As Integer = DisplayPanel.ClientRectangle.Width
                 Dim MonitorHeight As Integer = DisplayPanel.ClientRectangle.Height
                 Dim oBitmapBase As New Bitmap(MonitorWidth, MonitorHeight)
@@ -137,9 +133,12 @@ Public Class BeltadorWireTestMultiState
                 ' Set only after a full draw, so the early exits above never restart the 100 ms
                 ' window.
                 lastdrawtime = Now
+                ' Cached only after a full draw, so a failed draw is tried again with the same values.
+                _previousResultValue = resultvalue
+                _previousPresetValue = presetvalue
+                _previousWidth = MonitorWidth
+                _previousHeight = MonitorHeight
             Catch
-                ' The cached values were already updated, so they are reset to let the next call draw.
-                _previousWidth = Integer.MinValue
             Finally
                 ' Pulse must run while the lock is still held, so it comes before Exit.
                 Monitor.Pulse(drawLock)

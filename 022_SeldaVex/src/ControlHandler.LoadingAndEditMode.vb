@@ -165,13 +165,12 @@ Partial Public Class ControlHandler
                 Application.DoEvents()
             Catch ex As Exception
             End Try
+        Catch ex As Exception
+            ErrorConsumer.Consume(New DirectedError($"Failure Loading HMI Screen - {ex.Message} @ {ex.StackTrace}.", Nothing, Nothing))
+        Finally
             If Me.EditMode <> em Then
                 Me.EditMode = em
             End If
-        Catch ex As Exception
-            ErrorConsumer.Consume(New DirectedError($"Failure Loading HMI Screen - {ex.Message} @ {ex.StackTrace}.", Nothing, Nothing))
-            If Me.EditMode <> em Then Me.EditMode = em
-        Finally
             ' The Finally may run off the UI thread, so resuming is marshalled there with a
             ' blocking Invoke.
             If frmMasterForm.InvokeRequired Then

@@ -383,20 +383,20 @@ Public Class DisplayObject
         ' Kept as PreviousZOrder, as the ZOrder getter did; ControlHandler's group move restores it.
         disobj.iPreviousZOrder = z
 
+        Dim place As Action =
+            Sub()
+                DisplayPanel.Controls.Add(disobj)
+
+                disobj.Location = New Point(x, y)
+                ' SetChildIndex throws for a control that is not in the collection, so this must follow
+                ' the Add.
+                DisplayPanel.Controls.SetChildIndex(disobj, z)
+            End Sub
         ' Adding to the panel is marshalled to the UI thread when called from another thread.
         If DisplayPanel.InvokeRequired Then
-            DisplayPanel.Invoke(Sub()
-                                    DisplayPanel.Controls.Add(disobj)
-                                    disobj.Location = New Point(x, y)
-                                    DisplayPanel.Controls.SetChildIndex(disobj, z)
-                                End Sub)
+            DisplayPanel.Invoke(place)
         Else
-            DisplayPanel.Controls.Add(disobj)
-
-            disobj.Location = New Point(x, y)
-            ' SetChildIndex throws for a control that is not in the collection, so this must follow
-            ' the Add.
-            DisplayPanel.Controls.SetChildIndex(disobj, z)
+            place()
         End If
     End Sub
 

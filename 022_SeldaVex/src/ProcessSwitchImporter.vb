@@ -72,7 +72,6 @@ Public Class ProcessSwitchImporter
             End If
 
             ' Create layout
-            previousGridSize = ControlHandler.GetInstance().GridSize
             ' Grid size 1 keeps the computed positions from snapping to the grid. It is set back
             ' after the switches are added.
             ControlHandler.GetInstance().GridSize = 1

@@ -147,7 +147,6 @@ Public Class frmPrompt
             Dim bgr As New System.Drawing.Bitmap(Me.LoginPanel.Width, Me.LoginPanel.Height)
             Me.LoginPanel.DrawToBitmap(bgr, Me.LoginPanel.ClientRectangle)
 
-            Dim g As Graphics
             GraphicsGlobal.MakeGrayScale(bgr)
             Dim gauss As GaussianBlur
 
@@ -155,8 +154,6 @@ Public Class frmPrompt
             Dim src As System.Drawing.Bitmap = bgr
             bgr = gauss.Process(5)
             If src IsNot bgr Then src.Dispose()
-            g = Graphics.FromImage(bgr)
-            g.Dispose()
 
             For Each temp As Control In Me.LoginPanel.Controls
                 temp.Visible = False

@@ -183,15 +183,11 @@ Public Class CoilScanForm
 
 
 	Private Sub WriteTags()
-		Try
-			For i As Integer = 0 To TagNames.Length - 1
-				Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag(TagNames(i))
-				t.Value = TagValues(i)
-				WriteTag(t)
-			Next
-		Catch ex As Exception
-			Throw
-		End Try
+		For i As Integer = 0 To TagNames.Length - 1
+			Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag(TagNames(i))
+			t.Value = TagValues(i)
+			WriteTag(t)
+		Next
 	End Sub
 
 	Private Sub WriteTag(t As Tags.Tag)
@@ -199,17 +195,12 @@ Public Class CoilScanForm
 		Dim schema As New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>")
 		dsreply.ReadXmlSchema(schema)
 
-		Try
-			' Each tag is a separate HTTP request. Host and Port must be set before the scan
-			' finishes.
-			dsreply.ReadXml(String.Format("http://{0}:{1}/WRITE?WRITESTYLE=KEYPAIR&{2}={3}", Host, Port, t.FullName, Uri.EscapeDataString(t.Value)))
-			If dsreply.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
-			Else
-				Throw New Exception("Tag write failed: " & t.FullName)
-			End If
-		Catch ex As Exception
-			Throw
-		End Try
+		' Each tag is a separate HTTP request. Host and Port must be set before the scan
+		' finishes.
+		dsreply.ReadXml(String.Format("http://{0}:{1}/WRITE?WRITESTYLE=KEYPAIR&{2}={3}", Host, Port, t.FullName, Uri.EscapeDataString(t.Value)))
+		If dsreply.Tables(0).Rows(0).Item("ResponseStatus") <> 1 Then
+			Throw New Exception("Tag write failed: " & t.FullName)
+		End If
 	End Sub
 
 	Private Sub CoilScanForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
