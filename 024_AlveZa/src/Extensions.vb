@@ -96,16 +96,11 @@ Public Module Extensions
 			Throw New TimeoutException(String.Format("Recieving Data Took Longer Than Expected. {0}", sError))
 		Else
 			If lBufferData.Count > 0 AndAlso stringReceived Then
-				Dim dset As DataSet = Nothing
 				Try
-					dset = ds
-					dset.ReadXml(New MemoryStream(lBufferData.ToArray()))
+					ds.ReadXml(New MemoryStream(lBufferData.ToArray()))
 				Catch ex As Exception
 					Throw New ArgumentException(String.Format("Response from DSE Malformed. {0}", sError))
 				End Try
-				If dset IsNot Nothing Then
-					ds.Merge(dset)
-				End If
 			Else
 				ds.ReadXml(New MemoryStream(lBufferData.ToArray()))
 
