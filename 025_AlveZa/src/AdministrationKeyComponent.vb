@@ -14,10 +14,8 @@ Public Class AdministrationKeyComponent
 
     'Receive backwash ProcessEvent method
     Private Sub ProcessEvent(sender As Object, dsKeyComponent As DataSet, sDataPath As String)
-        If dsKeyComponent IsNot Me.dsKeyComponent Then
-            Me.dsKeyComponent_Original = dsKeyComponent.Copy()
-        End If
-        Me.dsKeyComponent = dsKeyComponent
+        ' A dataset pushed in becomes the new baseline, as the KeyComponentDataset setter does.
+        If dsKeyComponent IsNot Me.dsKeyComponent Then KeyComponentDataset = dsKeyComponent
         Me.sDataPath = sDataPath
         Me.lvComponents.Items.Clear()
         For Each dr As DataRow In dsKeyComponent.Tables("COMPONENT").Rows

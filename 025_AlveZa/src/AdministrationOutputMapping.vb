@@ -806,11 +806,7 @@ Partial Public Class AdministrationOutputMapping
         End If
         ' previousIndex follows SelectedIndex from the first SelectedIndexChanged on, usually the
         ' detail fill, so Cancel can restore the table chosen before the prompt.
-        If previousIndex < 0 Then
-            previousIndex = cboTable.SelectedIndex
-        Else
-            previousIndex = cboTable.SelectedIndex
-        End If
+        previousIndex = cboTable.SelectedIndex
         ' SetFields reads the selected output item, so this also requires exactly one selected
         ' mapping. It runs after every branch, including Cancel.
         SetFields()

@@ -387,9 +387,7 @@ Public Class AdministrationPLC
             If (String.IsNullOrEmpty(simulatorName)) Then
                 Exit Sub
             End If
-            If (Not String.IsNullOrEmpty(simulatorName)) Then
-                script = script.Replace("%%PluginNameReplace%%", simulatorName)
-            End If
+            script = script.Replace("%%PluginNameReplace%%", simulatorName)
 
             'Update our Circuit and Cycle file
             Dim cycleDataset As DataSet = ReadDataSet(Files.CYCLE, GetSchema(Files.CYCLE), Me.DataPath)

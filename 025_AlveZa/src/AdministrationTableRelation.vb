@@ -166,8 +166,6 @@ DoneWithLookup:
     ''' successful write, so a failed save stays pending.
     ''' </summary>
     Private Sub SaveData()
-        Dim bChanges As Boolean = False
-
         ' --- Relations. ---
         If dsRelations.GetXml <> dsRelations_Original.GetXml Then
 
@@ -219,14 +217,9 @@ DoneWithLookup:
                     Exit Sub
                 End Try
                 dsRelations_Original = dsRelations.Copy
-                bChanges = True
+                ' Raised only after a successful local write; the remote path raises it itself.
+                RaiseEvent TableRelation_Dataset_Accepted(Me, dsRelations, sDataPath)
             End If
-        End If
-
-
-        ' bChanges is set only after a successful local write; the remote path raises the event itself.
-        If bChanges Then
-            RaiseEvent TableRelation_Dataset_Accepted(Me, dsRelations, sDataPath)
         End If
     End Sub
 
