@@ -126,6 +126,9 @@ Public Class ManualOperationTests
         MainScreen()
         ProcessScreenTests.DeliverFile("ManualOperation.xml", Operations(inspect, fields))
         Assert.NotNull(MenuItem(inspect))
+        ' The file can be read twice, and each read rebuilds the operations 3 s later; a rebuild
+        ' after the prompt shows would leave it without the tag watch that closes it.
+        WaitFor(Function() False, 4)
         Dim answered As Boolean
         ' The prompt is modal: it is answered, and the tag cleared, while it shows.
         Using WhenPrompted("Refill", Sub(manop)
