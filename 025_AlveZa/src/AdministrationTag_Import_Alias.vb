@@ -901,17 +901,16 @@ Public Class AdministrationTag_Import_Alias
                                     End If
                             End Select
 
-                            Dim newLine As String() = ParseCSVLine(lines(LineCount))
+                            Dim newLine As String() = If(LineCount < lines.Length, ParseCSVLine(lines(LineCount)), Nothing)
                             ' Only the part before the first colon, such as "Local", is required.
                             ' COMMENT rows for this tag must have specifiers starting with it.
                             Dim newLineArrayName As String = localIOComponents(0)
 
                             'Burn the comments until we hit the end of this UDT definition.
                             Dim descCount As Integer = 0
-                            ' This branch has no Try of its own. Any error here, including reading
-                            ' past the last line, goes to the outer Catch and ends the import, and
-                            ' the changes made so far are kept.
-                            While ((newLine(LOGIX_CSV_COLUMNS.Type).Equals("COMMENT", StringComparison.CurrentCultureIgnoreCase) AndAlso newLine(LOGIX_CSV_COLUMNS.Name).Equals(tagPrefixName, StringComparison.CurrentCultureIgnoreCase)) AndAlso newLine(LOGIX_CSV_COLUMNS.Specifier).StartsWith(newLineArrayName, StringComparison.CurrentCultureIgnoreCase))
+                            ' This branch has no Try of its own. Any error here goes to the outer
+                            ' Catch and ends the import, and the changes made so far are kept.
+                            While (newLine IsNot Nothing AndAlso (newLine(LOGIX_CSV_COLUMNS.Type).Equals("COMMENT", StringComparison.CurrentCultureIgnoreCase) AndAlso newLine(LOGIX_CSV_COLUMNS.Name).Equals(tagPrefixName, StringComparison.CurrentCultureIgnoreCase)) AndAlso newLine(LOGIX_CSV_COLUMNS.Specifier).StartsWith(newLineArrayName, StringComparison.CurrentCultureIgnoreCase))
                                 ' descCount counts the described points, not their highest index.
                                 descCount += 1
 
@@ -941,7 +940,7 @@ Public Class AdministrationTag_Import_Alias
                                     dsTagList.Tables("TAG").Rows.Add(tagItem)
                                 End If
                                 LineCount = LineCount + 1
-                                newLine = ParseCSVLine(lines(LineCount))
+                                newLine = If(LineCount < lines.Length, ParseCSVLine(lines(LineCount)), Nothing)
                             End While
 
                             ' When fewer points are described than the type holds, every point
@@ -1541,6 +1540,7 @@ Public Class AdministrationTag_Import_Alias
                                             tagItemAdd = True
                                         Else
                                             bitTagItem = bitTagRows(0)
+                                            tagItemAdd = False
                                         End If
                                         With bitTagItem
                                             .SetField("Name", String.Format("{0}.{1}", FullTagName, i))
@@ -1693,6 +1693,7 @@ Public Class AdministrationTag_Import_Alias
                             failedDesignators.Add(lines(ln))
                         End If
                 End Select
+            Next
 
                 'Apply the aliases that could not be parsed directly.
                 For Each failedLine As String In failedDesignators
@@ -1752,7 +1753,6 @@ Public Class AdministrationTag_Import_Alias
                         MessageBox.Show(String.Format("Alias Processing Failed on line '{0}' - {1} - {2}", failedLine, ex.Message, ex.StackTrace))
                     End Try
                 Next
-            Next
 
 
             'Collapse down to only those groups that exist in tags.
@@ -1878,10 +1878,10 @@ Public Class AdministrationTag_Import_Alias
         diffTable.Columns.Add("Old Alias")
 
         ''For Name Tracking Against the Tag DataTable
-        Dim oldNameRowDict As New Dictionary(Of String, DataRow)
-        ' Keys use the default case-sensitive ordinal comparer, so names that differ only in case
-        ' are different keys. When a name appears twice, the last row wins.
-        Dim newNameRowDict As New Dictionary(Of String, DataRow)
+        Dim oldNameRowDict As New Dictionary(Of String, DataRow)(StringComparer.OrdinalIgnoreCase)
+        ' Keys ignore case, so names that differ only in case share one key. When a name appears
+        ' twice, the last row wins.
+        Dim newNameRowDict As New Dictionary(Of String, DataRow)(StringComparer.OrdinalIgnoreCase)
 
         Try
             ''Load the Old Name Tracking Dictionary...
@@ -1992,13 +1992,13 @@ Public Class AdministrationTag_Import_Alias
 
             Doc_Timespan = TotalTimer.ElapsedMilliseconds.ToString
         Catch ex As Exception
-
+            Throw
         End Try
 
 
         TotalTimer.Stop()
 
-        ' path stays empty when the document could not be written, because that Catch is empty.
+        ' path holds the written document, because a failure to write it is passed to the caller.
         MsgBox(String.Format("Diff Document Generated @ {0} {1} New Rows = {2}ms {3} Remove Rows = {4}ms {5} Doc Generation = {6}ms",
                 path,
                 vbNewLine,
@@ -2180,9 +2180,11 @@ Public Class AdministrationTag_Import_Alias
 
         ' ImportTags runs on a thread-pool task, and its String parameter receives the file path
         ' as the task state.
+        cmdImport.Enabled = False
         Dim importTagsTask As New Task(AddressOf ImportTags, txtFile.Text)
         importTagsTask.Start()
         Await importTagsTask
+        cmdImport.Enabled = True
         ' ImportTags catches its own errors and returns early on an unreadable file. In those
         ' cases the task still completes normally, and both events fire with whatever was changed.
         If importTagsTask.Status = TaskStatus.RanToCompletion Then
