@@ -60,7 +60,7 @@ Public Class AdministrationUniversalTagPicker
         ' One top-level node per INFICON row. A node's Tag holds the list of full references that
         ' SetInficonTags shows when the node is selected.
         For Each dr As DataRow In dsInficons.Tables("INFICON").Rows
-            If dr.Item("DeviceName").Equals("3") Then
+            If dr.Item("DeviceName").ToString = "3" Then
                 tvInficons.Nodes.Add("Inficon: '" & dr.Item("Name") & "'").Tag = CompileGBIPHypotTags(dr)
             Else
                 ' These devices get the basic tag list on the device node and two child nodes for
@@ -594,7 +594,7 @@ Public Class AdministrationUniversalTagPicker
 
     Private Sub CopyToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem2.Click
         If Me.lvInficonTags.SelectedItems.Count = 1 Then
-            Clipboard.SetText(DirectCast(lvInficonTags.SelectedItems(0).Tag, String))
+            Clipboard.SetText("TAGGROUP::" & DirectCast(lvInficonTags.SelectedItems(0).Tag, String))
         End If
     End Sub
 
