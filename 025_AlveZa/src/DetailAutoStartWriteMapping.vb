@@ -13,6 +13,10 @@ Public Class DetailAutoStartWriteMapping
         sDataPath = datapath
         ' Blocks until closed; read the result fields only when result is OK.
         result = Me.ShowDialog()
+        If _picker IsNot Nothing Then
+            _picker.Dispose()
+            _picker = Nothing
+        End If
     End Sub
 
     Private Sub SelectButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectButton.Click
