@@ -136,7 +136,7 @@ Public Class DetailEnvironmentItem
         If txtValue.Visible = True Then
             drEnvironment("Value") = txtValue.Text
         Else
-            drEnvironment("Value") = CType(cboDataType.SelectedItem, EnvironmentTypeComboItem).Value
+            drEnvironment("Value") = CType(cboValue.SelectedItem, EnvironmentTypeComboItem).Display
         End If
 
 
