@@ -99,6 +99,7 @@ Public Class DetailTag
             FillObjectCombo(cboNew, drTag.Table.DataSet.Tables("TAG").Select(), txtSource.Text)
 
             ' Walk backwards so RemoveAt does not shift entries not yet checked.
+            If bFilterLookupSources AndAlso dsIDLookups IsNot Nothing Then
             For I As Integer = cboNew.Items.Count - 1 To 0 Step -1
                 Dim sPath As String = CType(DirectCast(cboNew.Items(I), ObjectComboItem).Value, String)
 
@@ -108,6 +109,7 @@ Public Class DetailTag
                     cboNew.Items.RemoveAt(I)
                 End If
             Next
+            End If
             cboNew.Location = txtSource.Location
             cboNew.Size = txtSource.Size
             ' Attached after filling, so preselecting the current source does not fire SetSource.
@@ -117,7 +119,12 @@ Public Class DetailTag
         Else
             cmdTools.Text = "-->"
             Try
-                Me.Controls.Remove(Me.Controls("cboTest"))
+                Dim cboOld As ComboBox = CType(Me.Controls("cboTest"), ComboBox)
+                If cboOld IsNot Nothing Then
+                    RemoveHandler cboOld.SelectedIndexChanged, AddressOf SetSource
+                    Me.Controls.Remove(cboOld)
+                    cboOld.Dispose()
+                End If
             Catch ex As Exception
             End Try
         End If
@@ -126,7 +133,10 @@ Public Class DetailTag
         If CType(sender, System.Windows.Forms.ComboBox).SelectedIndex > -1 Then
             ' Removing the combo and resetting the arrow means the next click rebuilds the list.
             txtSource.Text = Trim(CType(CType(sender, System.Windows.Forms.ComboBox).SelectedItem, ObjectComboItem).Value.ToString())
+            Dim cboDone As ComboBox = CType(sender, System.Windows.Forms.ComboBox)
+            RemoveHandler cboDone.SelectedIndexChanged, AddressOf SetSource
             Me.Controls.Remove(sender)
+            Me.BeginInvoke(New MethodInvoker(AddressOf cboDone.Dispose))
             cmdTools.Text = "-->"
         End If
     End Sub
