@@ -116,7 +116,7 @@ Public Class ManualFunction
             If Not lvi Is Nothing Then
                 Dim row As DataRow
                 row = CType(lvi.Tag, DataRow)
-                If Not row Is Nothing Then
+                If Not row Is Nothing AndAlso Not e.Label Is Nothing Then
                     row.Item("Name") = e.Label
                 End If
             End If
