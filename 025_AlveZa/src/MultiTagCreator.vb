@@ -68,7 +68,11 @@ Public Class MultiTagCreator
         ' udStart keeps the default maximum of 100, while udStop allows up to 10000.
         newargs.StartIndex = CType(Me.udStart.Value, Integer)
         newargs.StopIndex = CType(Me.udStop.Value, Integer)
-        ' Throws if no array group is selected; nothing here catches it.
+        ' An array group must be selected before the array is added.
+        If Me.cboArrayGroups.SelectedItem Is Nothing Then
+            MsgBox("Select an array group first.")
+            Exit Sub
+        End If
         newargs.TagGroup = CType(Me.cboArrayGroups.SelectedItem, ObjectComboItem).Value.ToString
         newargs.TagType = Me.tagtypes.SelectedIndex
         RaiseEvent TagArrayAccepted(Me, newargs)
