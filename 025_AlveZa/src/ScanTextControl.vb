@@ -137,17 +137,15 @@ Public Class ScanTextControl : Inherits FastColoredTextBox
                      If String.IsNullOrEmpty(branchItem.Value) Then
                         Continue For
                      End If
-                     ' GetRanges takes a regex pattern, so metacharacters in the value are not
-                     ' matched literally.
-                     Dim itemRanges As List(Of Range) = textRange.GetRanges(branchItem.Value).ToList
+                     ' GetRanges takes a regex pattern, so the value is escaped to match literally.
+                     Dim itemRanges As List(Of Range) = textRange.GetRanges(Regex.Escape(branchItem.Value)).ToList
                      ' Check if there were any matches
                      If itemRanges.Any() Then
                         ' Highlight only the first instance of item result.
                         Dim itemRange = itemRanges.First
                         itemRange.SetStyle(outputBrushes(bcount))
-                        ' The tooltip splits this on ':', so a name or value containing ':' is
-                        ' shown cut short.
-                        rangeMap(itemRange) = $"Branch - {branchItem.Name}:{branchItem.Value}"
+                        ' The tooltip splits this on a null character between name and value.
+                        rangeMap(itemRange) = $"Branch - {branchItem.Name}{ControlChars.NullChar}{branchItem.Value}"
                         bcount = bcount - 1
                      End If
                   End If
@@ -175,13 +173,13 @@ Public Class ScanTextControl : Inherits FastColoredTextBox
                   Continue For
                End If
 
-               Dim itemRanges As List(Of Range) = textRange.GetRanges(itemValue).ToList
+               Dim itemRanges As List(Of Range) = textRange.GetRanges(Regex.Escape(itemValue)).ToList
                ' Check if there were any matches
                If itemRanges.Any() Then
                   ' Highlight only the first instance of item result.
                   Dim itemRange = itemRanges.First
                   itemRange.SetStyle(outputBrushes(count))
-                  rangeMap(itemRange) = $"Output - {outputItem.Name}:{itemValue}"
+                  rangeMap(itemRange) = $"Output - {outputItem.Name}{ControlChars.NullChar}{itemValue}"
                   count = count + 1
                End If
             Catch ex As Exception
@@ -204,8 +202,8 @@ Public Class ScanTextControl : Inherits FastColoredTextBox
             Dim findId As Range = rangeMap.Keys.FirstOrDefault(Function(key As Range) key.Contains(e.Place))
             If findId IsNot Nothing Then
                Dim msg As String = rangeMap(findId)
-               ' Expects "Kind - Name:Value": part 0 becomes the title and part 1 the value.
-               Dim msgParts = msg.Split(":"c)
+               ' Expects "Kind - Name", a null character, then the value: part 0 becomes the title and part 1 the value.
+               Dim msgParts = msg.Split(New Char() {ControlChars.NullChar}, 2)
                e.ToolTipTitle = $"{msgParts(0)}"
                e.ToolTipText = $"Value: {msgParts(1)}"
                e.ToolTipIcon = ToolTipIcon.Info
