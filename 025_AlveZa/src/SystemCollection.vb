@@ -17,6 +17,7 @@ Public Class SystemCollection
     Public Event System_Collection_Accepted(sender As Object, dsSystems As DataSet, sDataPath As String, sFileName As String)
     Private Property SystemList As New List(Of DataservSystem)
     Private Property LastSelected As MatteTile
+    Private HookedSystems As New HashSet(Of DataservSystem)
     Public Property MnuAddSystemProperty As ToolStripMenuItem
         Get
             Return _mnuAddSystem
@@ -54,11 +55,13 @@ Public Class SystemCollection
 
         'If something has changed on the form, ask the user if he/she would like to save
         If Not dsSystems.GetXml = dsSystems_Original.GetXml Then
-            ' Yes saves and closes, No closes without saving, and Cancel keeps the form open.
+            ' Yes saves and closes (a failed save keeps the form open), No closes without saving, and
+            ' Cancel keeps the form open.
             Dim response As MsgBoxResult = MsgBox("System information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             'Save the changes and close the form
             If response = MsgBoxResult.Yes Then
                 SaveSystems()
+                If Not dsSystems.GetXml = dsSystems_Original.GetXml Then e.Cancel = True
             ElseIf response = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
@@ -126,11 +129,9 @@ Public Class SystemCollection
                 Row("Line") = ""
 
                 Dim System As DataservSystem = LastSelected.Tag
-                If System.HostName IsNot Row("HostName") OrElse System.IP IsNot Row("IP") OrElse System.ListenPort IsNot Row("ListenPort") Then
-                    'we need to update the connection
-                    System.HaltPolling()
-                    System.BeginPolling()
-                End If
+                ' HostName reads back the IP when it is empty, so the connection is compared as the
+                ' system reads it, before and after the new values are set.
+                Dim sOldConnection() As String = {System.HostName, System.IP, System.ListenPort}
 
 
                 'Set properties
@@ -138,6 +139,12 @@ Public Class SystemCollection
                 System.HostName = Row("HostName")
                 System.IP = Row("IP")
                 System.ListenPort = Row("ListenPort")
+
+                If Not sOldConnection.SequenceEqual({System.HostName, System.IP, System.ListenPort}) Then
+                    'we need to update the connection
+                    System.HaltPolling()
+                    System.BeginPolling()
+                End If
 
                 ' Rebuilding the tiles makes the edited display text show on the selected tile
                 ' straight away.
@@ -225,8 +232,15 @@ Public Class SystemCollection
         'Remember the scroll bar's position
         Dim i As Integer = systemsPanel.VerticalScroll.Value
 
+        Dim selectedSystem As Object = If(LastSelected Is Nothing, Nothing, LastSelected.Tag)
+
         'Clear the systems panel
+        Dim oldTiles(systemsPanel.Controls.Count - 1) As Control
+        systemsPanel.Controls.CopyTo(oldTiles, 0)
         systemsPanel.Controls.Clear()
+        For Each oldTile As Control In oldTiles
+            oldTile.Dispose()
+        Next
 
         For Each System As DataservSystem In SystemList
             Dim Tile As New MatteTile With {.InnerText = System.Display}
@@ -242,16 +256,30 @@ Public Class SystemCollection
                 .ContextMenuStrip = mnuSystem
             End With
             AddHandler Tile.Click, AddressOf Tile_Click
-            AddHandler System.OnlineStateChanged, Sub(sender As Object, e As OnlineStateChangedEventArgs)
-                                                      Tile.BackColor = If(e.NewState, Color.SeaGreen, Color.IndianRed)
-                                                      ' A black outline marks the selected tile and is
-                                                      ' kept. Other tiles take a darker shade of their new
-                                                      ' state colour.
-                                                      Tile.OutlineColor = If(Tile.OutlineColor = Color.Black, Color.Black, If(e.NewState, Color.SeaGreen.Darken(0.1F), Color.IndianRed.Darken(0.1F)))
-                                                      Tile.Text = If(e.NewState, $"V{System.AssemblyVersion}", "Offline")
-                                                  End Sub
+            If HookedSystems.Add(System) Then
+                AddHandler System.OnlineStateChanged, Sub(sender As Object, e As OnlineStateChangedEventArgs)
+                                                          For Each ctl As Control In systemsPanel.Controls
+                                                              If ctl.Tag Is System Then
+                                                                  Dim shownTile As MatteTile = CType(ctl, MatteTile)
+                                                                  shownTile.BackColor = If(e.NewState, Color.SeaGreen, Color.IndianRed)
+                                                                  ' A black outline marks the selected tile and is
+                                                                  ' kept. Other tiles take a darker shade of their new
+                                                                  ' state colour.
+                                                                  shownTile.OutlineColor = If(shownTile.OutlineColor = Color.Black, Color.Black, If(e.NewState, Color.SeaGreen.Darken(0.1F), Color.IndianRed.Darken(0.1F)))
+                                                                  shownTile.Text = If(e.NewState, $"V{System.AssemblyVersion}", "Offline")
+                                                              End If
+                                                          Next
+                                                      End Sub
+            End If
             systemsPanel.Controls.Add(Tile)
         Next
+
+        LastSelected = Nothing
+        If selectedSystem IsNot Nothing Then
+            For Each ctl As Control In systemsPanel.Controls
+                If ctl.Tag Is selectedSystem Then LastSelected = CType(ctl, MatteTile)
+            Next
+        End If
 
         If LastSelected IsNot Nothing Then
             LastSelected.OutlineColor = Color.Black
@@ -293,12 +321,12 @@ Public Class SystemCollection
             ' The tile that was right-clicked is the one deleted, which may not be the tile being
             ' edited.
             Dim ctl = CType(mnu.Owner, ContextMenuStrip).SourceControl
-            LastSelected = CType(ctl, MatteTile)
-            Dim Row As DataRow = LastSelected.Tag.DataRow
+            Dim deletedTile As MatteTile = CType(ctl, MatteTile)
+            Dim Row As DataRow = deletedTile.Tag.DataRow
             dsSystems.Tables("SYSTEM").Rows.Remove(Row)
             ' Tiles are added in SystemList order, so a tile's index in the panel is also its
             ' index in SystemList.
-            Dim selectIndex As Integer = systemsPanel.Controls.IndexOf(LastSelected)
+            Dim selectIndex As Integer = systemsPanel.Controls.IndexOf(deletedTile)
             If selectIndex >= 0 AndAlso selectIndex < SystemList.Count Then
                 systemsPanel.Controls.RemoveAt(selectIndex)
                 SystemList.RemoveAt(selectIndex)
