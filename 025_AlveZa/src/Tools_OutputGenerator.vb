@@ -89,11 +89,13 @@ Public Class Tools_OutputGenerator
         ' This local list is separate from the dictionary field of the same name. Each stage below
         ' runs only while SourceTag is still empty, so earlier stages take precedence.
         Dim multitag As New List(Of String)
+        ' Quotes are doubled for the row filters below.
+        Dim sFilterName As String = Replace(sName, "'", "''")
         Try
             If String.IsNullOrEmpty(SourceTag) Then
                 ' Only a single outgoing scan item with this exact name qualifies, and only when a
                 ' cycle was given.
-                If dsScanItems.Tables("ScanItem").Select(String.Format("Name = '{0}' AND Type = 'Outgoing'", sName)).Count = 1 Then
+                If dsScanItems IsNot Nothing AndAlso dsScanItems.Tables.Contains("ScanItem") AndAlso dsScanItems.Tables("ScanItem").Select(String.Format("Name = '{0}' AND Type = 'Outgoing'", sFilterName)).Count = 1 Then
                     If Not String.IsNullOrEmpty(sReleventCycle) Then
                         SourceTag = String.Format("RunningCycle::{0}::SCANITEM::{1}::SPECIAL::VALUE", sReleventCycle, sName)
                         multitag.Add(SourceTag)
@@ -151,13 +153,13 @@ Public Class Tools_OutputGenerator
                 ' The fallback reads the TAG table directly rather than drTags. It tries name
                 ' prefix, then alias prefix, then name suffix, stopping at the first pattern with
                 ' any match.
-                Dim matches() = dsTaglist.Tables("TAG").Select(($"Name like '{sName}%'"))
+                Dim matches() = dsTaglist.Tables("TAG").Select(($"Name like '{sFilterName}%'"))
                 If matches.Count = 0 Then
-                    matches = dsTaglist.Tables("TAG").Select(($"Alias like '{sName}%'"))
+                    matches = dsTaglist.Tables("TAG").Select(($"Alias like '{sFilterName}%'"))
                 End If
 
                 If matches.Count = 0 Then
-                    matches = dsTaglist.Tables("TAG").Select(($"Name like '%{sName}'"))
+                    matches = dsTaglist.Tables("TAG").Select(($"Name like '%{sFilterName}'"))
                 End If
                 If matches.Count > 0 Then
                     SourceTag = "TAGGROUP::" & matches(0)("GroupName") & "::TAG::" & matches(0)("Name")
@@ -194,7 +196,7 @@ Public Class Tools_OutputGenerator
 
     Private Sub LvField_DoubleClick(sender As Object, e As EventArgs) Handles lvField.DoubleClick
         If lvField.SelectedItems.Count > 0 AndAlso multitag.ContainsKey(lvField.SelectedItems(0)) Then
-            Dim dlg As New Form With {.Width = 500, .Height = 125}
+            Using dlg As New Form With {.Width = 500, .Height = 125}
             Dim picker As New TableLayoutPanel With {.Dock = DockStyle.Fill}
             dlg.Controls.Add(picker)
 
@@ -219,6 +221,7 @@ Public Class Tools_OutputGenerator
                 lvField.SelectedItems(0).Text = cb.SelectedItem
                 lvField.SelectedItems(0).BackColor = Color.White
             End If
+            End Using
         End If
     End Sub
 End Class
