@@ -145,9 +145,9 @@ Partial Public Class AdministrationTable
 
                     ' A recipe field with Source "Serial" is looked up as the element whose x:Name
                     ' is "lblSerial".
-                    lblNode = FindMyNode(xmlDoc.FirstChild, "x:Name", "lbl" & drField("Source"))
+                    lblNode = FindMyNode(xmlDoc.DocumentElement, "x:Name", "lbl" & drField("Source"))
                     If lblNode IsNot Nothing Then
-                        lblNode.Attributes("Content").Value = sNewDisplay
+                        DirectCast(lblNode, XmlAttribute).OwnerElement.Attributes("Content").Value = sNewDisplay
                         xmlDoc.Save(sXAMLFile)
                     Else
                         MsgBox("Bupkis")
@@ -309,6 +309,7 @@ Partial Public Class AdministrationTable
     Private Sub mnuGenericRecipeFields_Click(sender As Object, e As EventArgs) Handles mnuGenericRecipeFields.Click
         Dim newRow As DataRow
         newRow = Nothing
+        If lvTable.SelectedItems.Count <> 1 Then Return
 
         newRow = dsTableDataset.Tables("Field").NewRow
         newRow("Table_Id") = CType(lvTable.SelectedItems(0).Tag, DataRow).Item("Table_Id")
@@ -379,7 +380,7 @@ Partial Public Class AdministrationTable
         dsEnvironment.ReadXmlSchema(New StringReader(sXSD))
         dsRecipe = New DataSet
         dsRecipe.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""RECIPES"">    <xs:complexType>      <xs:sequence>        <xs:element name=""RECIPE"">          <xs:complexType>            <xs:sequence>              <xs:element name=""Name"" type=""xs:string"" />              <xs:element name=""Display"" type=""xs:string"" />              <xs:element name=""ShowToUser"" type=""xs:boolean"" />              <xs:element name=""SourceTable"" type=""xs:string"" />              <xs:element name=""KeyComponentMaster"" minOccurs=""0"" type=""xs:string"" />              <xs:element name=""LookupField"" type=""xs:string"" />              <xs:element name=""XAMLFile"" type=""xs:string"" />              <xs:element name=""TriggerField"" type=""xs:string"" />              <xs:element name=""RequiresRevisionLogs"" minOccurs=""0"" type=""xs:boolean"" />              <xs:element name=""RecipeField"">                <xs:complexType>                  <xs:sequence>                    <xs:element name=""Source"" type=""xs:string"" />                    <xs:element name=""Destination"" type=""xs:string"" />                    <xs:element name=""Display"" type=""xs:string"" minOccurs=""0"" />                  </xs:sequence>                </xs:complexType>              </xs:element>            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType> <xs:unique name=""Constraint2"">" & vbCrLf & "            <xs:selector xpath="".//RECIPE"" />" & vbCrLf & "            <xs:field xpath=""Name"" />" & vbCrLf & "            </xs:unique>  </xs:element></xs:schema>"))
-        If Not sDataPath.StartsWith("http") Then
+        If Not sDataPath.ToUpper.StartsWith("HTTP") Then
             If File.Exists(sDataPath & "Environment.xml") Then
                 dsEnvironment.ReadXml(sDataPath & "Environment.xml")
             Else
