@@ -205,8 +205,8 @@ Public Class SerialScanner
                 Me.spBehavior = CStr(.Item("Behavior"))
             End With
         End If
-        ' The port is built only here, from the field values at this point. Setting properties
-        ' later does not change the port. The parameterless constructor never calls this.
+        ' The port is built here from the field values at this point. Open rebuilds it from the
+        ' current values while it is closed, so properties set later still apply.
         Me.InitPort()
     End Sub
 
@@ -218,6 +218,7 @@ Public Class SerialScanner
         ' For example, port number 3 gives "COM3". The enum values are the actual baud rates, so
         ' they pass through as integers.
         Me.spSerialPort = New System.IO.Ports.SerialPort("COM" & CStr(Me.spPortNumber), Me.spBaudRate, Me.spParity, Me.spDataBits, Me.spStopBits)
+        Me.spSerialPort.Handshake = Me.spHandshake
     End Sub
 
 #End Region
@@ -234,6 +235,7 @@ Public Class SerialScanner
 
     Public Sub Open()
         If Me.spSerialPort IsNot Nothing Then
+            If Not Me.spSerialPort.IsOpen Then Me.InitPort()
             Me.spSerialPort.Open()
             ' Set and start up the timer
             Me.bOpen = True
