@@ -198,7 +198,7 @@ Public Class ScanItemValidation
                             Validate = False
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = Asc(Mid(sValue, s(1), s(2)))
+                        Dim a As Integer = If(Mid(sValue, s(1), s(2)) = "", 0, Asc(Mid(sValue, s(1), s(2))))
                         If Not (a >= 65 And a <= 90) Then
                             Validate = False
                         End If
@@ -339,7 +339,7 @@ Public Class ScanItemValidation
                             Return String.Format("Value: '{0}' is not numeric", (Mid(sValue, s(1), s(2))))
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = Asc(Mid(sValue, s(1), s(2)))
+                        Dim a As Integer = If(Mid(sValue, s(1), s(2)) = "", 0, Asc(Mid(sValue, s(1), s(2))))
                         If Not (a >= 65 And a <= 90) Then
                             Return String.Format("Value: '{0}' is not an alpha character", (Mid(sValue, s(1), s(2))))
                         End If
