@@ -38,7 +38,7 @@ Public Class BeltadorODBCInterface
     Private Shared ODBC_TO_IBM_DB2_TYPES As New Dictionary(Of OdbcType, String) From {
         {OdbcType.BigInt, "BIGINT"},
         {OdbcType.Int, "INTEGER"},
-        {OdbcType.DateTime, "DATE"},
+        {OdbcType.DateTime, "TIMESTAMP"},
         {OdbcType.Timestamp, "TimestampWithTimeZone"},
         {OdbcType.VarChar, "VARCHAR"},
         {OdbcType.Text, "CLOB"},
@@ -276,7 +276,7 @@ Public Class BeltadorODBCInterface
         For i As Integer = 0 To colCriteria.Count - 1
             Try
                 If colCriteria(i).Operator = Criterion.CompareType.Between Then
-                    cmd.CommandText &= colCriteria(i).Field.Name & " BETWEEN " &
+                    cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " BETWEEN " &
                         "? AND ?"
                     Dim Param1 As New OdbcParameter
                     Dim Param2 As New OdbcParameter
@@ -329,7 +329,7 @@ Public Class BeltadorODBCInterface
                         End If
                     Next
 
-                    cmd.CommandText &= " " & colCriteria(i).Field.Name & " IN (" & NewOperands & ")"
+                    cmd.CommandText &= " " & GetEscapedColumn(colCriteria(i).Field.Name) & " IN (" & NewOperands & ")"
                 Else
                     Select Case colCriteria(i).Operator
                         Case Criterion.CompareType.Equal
@@ -351,15 +351,17 @@ Public Class BeltadorODBCInterface
                         Case Criterion.CompareType.Contains
                             cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ? + '%'"
                     End Select
-                    Dim theParam As New OdbcParameter
-                    theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
-                    theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
-                    theParam.Value = colCriteria(i).Operand
-                    theParam.Direction = ParameterDirection.Input
-                    cmd.Parameters.Add(theParam)
+                    If Not (colCriteria(i).Operator = Criterion.CompareType.Equal AndAlso colCriteria(i).Operand Is DBNull.Value) Then
+                        Dim theParam As New OdbcParameter
+                        theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
+                        theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                        theParam.Value = colCriteria(i).Operand
+                        theParam.Direction = ParameterDirection.Input
+                        cmd.Parameters.Add(theParam)
+                    End If
                 End If
             Catch ex As Exception
-                RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
+                Throw
             End Try
             If i <> colCriteria.Count - 1 Then
                 cmd.CommandText &= " AND "
@@ -497,7 +499,7 @@ Public Class BeltadorODBCInterface
         For i As Integer = 0 To dtTable.Fields.Count - 1
             CreateTableClause.AppendLine()
             Dim CurrentField As Field = dtTable.Fields(i)
-            CreateTableClause.Append($"{CurrentField.Name} ")
+            CreateTableClause.Append($"{GetEscapedColumn(CurrentField.Name)} ")
             Dim CurrentFieldDefinition = GetDriverTypeFromSystemType(cn, CurrentField.DataType)
             If Not CurrentFieldDefinition Is Nothing Then CreateTableClause.Append($"{CurrentFieldDefinition} ")
             If dtTable.IdentityColumn = CurrentField.Name Then
