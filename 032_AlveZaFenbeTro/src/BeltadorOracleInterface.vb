@@ -54,7 +54,7 @@ Public Class BeltadorOracleInterface
                 sMessage = ex.Message & vbCrLf & ex.StackTrace
                 bSuccess = False
             Finally
-                cn.Close()
+                If cn IsNot Nothing Then cn.Close()
             End Try
         End SyncLock
         Return bSuccess
@@ -88,21 +88,29 @@ Public Class BeltadorOracleInterface
             End If
             ' The file is overwritten on every call, so it only ever holds the most recent query
             ' text.
-            File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cmd.CommandText)
+            WriteQueryLog("c:\rensanor\dse 3.0\OraQuery.txt", cmd.CommandText)
             GetData = New System.Data.DataTable(dtTable.DatabaseName)
 
             Dim da As New OleDbDataAdapter(cmd)
             da.Fill(GetData)
             ' Written only after Fill has completed without an exception.
-            File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Success")
+            WriteQueryLog("c:\rensanor\dse 3.0\OraQueryResult.txt", "Success")
         Catch ex As Exception
             RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
-            File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
+            WriteQueryLog("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
             GetData = Nothing
         Finally
             cn.Close()
         End Try
     End Function
+
+    Private Sub WriteQueryLog(ByVal sPath As String, ByVal sText As String)
+        Try
+            File.WriteAllText(sPath, sText)
+        Catch ex As IOException
+        Catch ex As UnauthorizedAccessException
+        End Try
+    End Sub
 
     Private Function GetCommandFieldList(ByVal dtTable As Table, ByVal bIncludeIdentity As Boolean) As String
         Return GetFieldList(dtTable, "", False, bIncludeIdentity)
@@ -161,6 +169,7 @@ Public Class BeltadorOracleInterface
         Dim bDoInsert As Boolean = drOld Is Nothing
         Dim cmd As OleDbCommand
         Dim cn As OleDbConnection = GetConnection()
+        If cn Is Nothing Then Return False
         cmd = cn.CreateCommand()
         Try
             If bDoInsert Then
@@ -168,7 +177,7 @@ Public Class BeltadorOracleInterface
                 cn.Close()
                 Return True
             Else
-                UpdateRow(drNew, dtTable)
+                UpdateRow(drOld, drNew, dtTable, cmd, IgnoreSearchColumns)
                 cn.Close()
                 Return True
             End If
@@ -189,33 +198,27 @@ Public Class BeltadorOracleInterface
         Throw New NotImplementedException("Batch Data Insert Not Implemented for Oracle Yet.")
     End Function
 
-    Private Sub UpdateRow(dataRow As DataRow, dtTable As Table)
-        Dim ls As New List(Of String)
-        ls.Add(dtTable.DatabaseName)
-
-        Dim lsFields As List(Of String) = GetFieldList(dtTable)
-        Dim lsValues As New List(Of String)
-
-        Dim sFieldSpec As String = ""
-        Dim sCommand As String
-
-        For i As Integer = 0 To lsFields.Count - 1
-            sFieldSpec &= "?=?,"
+    ''' <summary>
+    ''' Sets every field but the identity column to drNew's values on the rows matching drOld's
+    ''' values (IgnoreSearchColumns left out of the match; a null matches IS NULL).
+    ''' </summary>
+    Private Sub UpdateRow(drOld As DataRow, drNew As DataRow, dtTable As Table, cmd As OleDbCommand, IgnoreSearchColumns As List(Of String))
+        Dim lsSet As New List(Of String)
+        Dim lsWhere As New List(Of String)
+        AddInputParameters(drNew, dtTable, cmd, "", False)
+        For i As Integer = 0 To dtTable.Fields.Count - 1
+            Dim sName As String = dtTable.Fields(i).Name
+            If sName <> dtTable.IdentityColumn Then lsSet.Add(sName & "=?")
+            If IgnoreSearchColumns IsNot Nothing AndAlso IgnoreSearchColumns.Contains(sName) Then Continue For
+            If drOld(sName) Is DBNull.Value Then
+                lsWhere.Add(sName & " IS NULL")
+            Else
+                lsWhere.Add(sName & "=?")
+                cmd.Parameters.Add(New OleDbParameter("?", GetDBType(dtTable.Fields(i).DataType)) With {.Value = drOld(sName)})
+            End If
         Next
-
-        For i = 0 To dataRow.ItemArray.Length - 1
-            lsValues.Add(dataRow(i).ToString)
-        Next
-
-        sFieldSpec = sFieldSpec.Substring(0, sFieldSpec.Length - 1)
-        sCommand = String.Format("UPDATE ? SET {0})", sFieldSpec)
-
-        For i As Integer = 0 To lsFields.Count
-            ls.Add(lsFields(i))
-            ls.Add(lsValues(i))
-        Next
-
-        ParameterizedQuery(sCommand, lsFields.ToArray)
+        cmd.CommandText = "UPDATE " & dtTable.DatabaseName & " SET " & String.Join(", ", lsSet) & " WHERE " & String.Join(" AND ", lsWhere)
+        cmd.ExecuteNonQuery()
     End Sub
 
     Private Sub InsertRow(drInsert As DataRow, dtTable As Table, cmd As System.Data.OleDb.OleDbCommand)
@@ -240,9 +243,8 @@ Public Class BeltadorOracleInterface
         Dim sFieldList As String = GetCommandFieldList(dtTable, False)
         Dim sParameterList As String = ""
         For i As Integer = 0 To dtTable.Fields.Count - 1
-            sParameterList &= "?"
-            If i <> dtTable.Fields.Count - 1 Then
-                sParameterList &= ","
+            If dtTable.Fields(i).Name <> dtTable.IdentityColumn Then
+                sParameterList &= If(sParameterList = "", "?", ",?")
             End If
         Next
         cmd.CommandText = "INSERT INTO " & dtTable.DatabaseName & " (" & sFieldList & ") VALUES (" & sParameterList & ")"
@@ -331,8 +333,10 @@ Public Class BeltadorOracleInterface
         Select Case theType
             Case "VARCHAR", "VARCHAR2"
                 Return GetType(String)
-            Case "INT32", "INT64"
-                Return GetType(String)
+            Case "INT32"
+                Return GetType(Integer)
+            Case "INT64"
+                Return GetType(Long)
             Case "DATE"
                 Return GetType(System.DateTime)
             Case "SINGLE"
@@ -384,18 +388,18 @@ Public Class BeltadorOracleInterface
     ''' is reported and the loop continues with the next.
     ''' </summary>
     Private Sub AddCriteriaFromCriterionCollection(cmd As OleDbCommand, colCriteria As CriterionCollection)
-        cmd.CommandText &= " WHERE "
+        If colCriteria.Count > 0 Then cmd.CommandText &= " WHERE "
         For icr As Integer = 0 To colCriteria.Count - 1
             Try
                 If colCriteria(icr).Operator = Criterion.CompareType.Between Then
                     'Structure Between
-                    cmd.CommandText &= colCriteria(icr).Field.Name & " BETWEEN @" & colCriteria(icr).Field.Name & "_Min AND @" & colCriteria(icr).Field.Name & "_Max"
-                    Dim paramMin As New SqlParameter
-                    Dim paramMax As New SqlParameter
+                    cmd.CommandText &= colCriteria(icr).Field.Name & " BETWEEN ? AND ?"
+                    Dim paramMin As New OleDbParameter
+                    Dim paramMax As New OleDbParameter
                     paramMin.ParameterName = "@" & colCriteria(icr).Field.Name & "_Min"
                     paramMax.ParameterName = "@" & colCriteria(icr).Field.Name & "_Max"
-                    paramMin.SqlDbType = GetDBType(colCriteria(icr).Field.DataType)
-                    paramMax.SqlDbType = GetDBType(colCriteria(icr).Field.DataType)
+                    paramMin.OleDbType = GetDBType(colCriteria(icr).Field.DataType)
+                    paramMax.OleDbType = GetDBType(colCriteria(icr).Field.DataType)
                     paramMin.Value = colCriteria(icr).Operand
                     paramMax.Value = colCriteria(icr).Operand2
                     paramMin.Direction = ParameterDirection.Input
@@ -440,17 +444,23 @@ Public Class BeltadorOracleInterface
                                 cmd.Parameters.Add(New OleDbParameter("?", colCriteria(icr).Operand.ToString))
                             End If
                         Case Criterion.CompareType.LessThan
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " < " & "@" & colCriteria(icr).Field.Name
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " < ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", colCriteria(icr).Operand.ToString))
                         Case Criterion.CompareType.GreaterThan
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " > " & "@" & colCriteria(icr).Field.Name
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " > ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", colCriteria(icr).Operand.ToString))
                         Case Criterion.CompareType.NotEqual
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " <> " & "@" & colCriteria(icr).Field.Name
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " <> ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", colCriteria(icr).Operand.ToString))
                         Case Criterion.CompareType.StartsWith
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE " & "@" & colCriteria(icr).Field.Name & " + '%'"
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", colCriteria(icr).Operand.ToString & "%"))
                         Case Criterion.CompareType.EndsWith
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE " & "'%' + " & "@" & colCriteria(icr).Field.Name
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", "%" & colCriteria(icr).Operand.ToString))
                         Case Criterion.CompareType.Contains
-                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE " & "'%' + " & "@" & colCriteria(icr).Field.Name & " + '%'"
+                            cmd.CommandText &= colCriteria(icr).Field.Name & " LIKE ? "
+                            cmd.Parameters.Add(New OleDbParameter("?", "%" & colCriteria(icr).Operand.ToString & "%"))
                         Case Else
                     End Select
                 End If
@@ -521,8 +531,12 @@ Public Class BeltadorOracleInterface
         Dim cn As OleDbConnection = GetConnection()
         ' Does nothing when no connection can be opened.
         If cn IsNot Nothing Then
-            Dim cmd As New OleDbCommand(sQuery, cn)
-            cmd.ExecuteNonQuery()
+            Try
+                Dim cmd As New OleDbCommand(sQuery, cn)
+                cmd.ExecuteNonQuery()
+            Finally
+                cn.Close()
+            End Try
         End If
     End Sub
 
@@ -607,15 +621,18 @@ Public Class BeltadorOracleInterface
         ' Stays -1 only if an exception escapes before the count is read.
         RowsInTable = -1
         Dim cn As OleDbConnection = GetConnection()
-        Dim cmd As OleDbCommand = cn.CreateCommand
-        cmd.CommandType = CommandType.Text
-        cmd.CommandText = "SELECT count(*) FROM " & sTableName
-        Dim da As New OleDbDataAdapter(cmd)
-        Dim ds As New DataSet
-        da.Fill(ds)
-        ' The count comes back as a single row with a single column, converted to Long.
-        RowsInTable = CLng(ds.Tables(0).Rows(0).Item(0))
-        cn.Close()
+        Try
+            Dim cmd As OleDbCommand = cn.CreateCommand
+            cmd.CommandType = CommandType.Text
+            cmd.CommandText = "SELECT count(*) FROM " & sTableName
+            Dim da As New OleDbDataAdapter(cmd)
+            Dim ds As New DataSet
+            da.Fill(ds)
+            ' The count comes back as a single row with a single column, converted to Long.
+            RowsInTable = CLng(ds.Tables(0).Rows(0).Item(0))
+        Finally
+            cn.Close()
+        End Try
     End Function
 
     Public Overrides Function RowsInTable(sTableName As String, colCriteria As CriterionCollection) As Long
