@@ -26,7 +26,7 @@ Public Module Normalization
                 Dim drNew As DataRow = dtCopy.NewRow
                 drNew("SerialNumber") = drRawData(Table.SerialField)
                 drNew("ModelNumber") = drRawData(Table.ModelField)
-                If dtOffsetDate Then
+                If dtOffsetDate AndAlso Not IsDBNull(drRawData(Table.DateField)) Then
                     drNew("RunDate") = DirectCast(drRawData(Table.DateField), DateTimeOffset).LocalDateTime
                 Else
                     drNew("RunDate") = drRawData(Table.DateField)
