@@ -100,6 +100,7 @@ Public Class CacheAgent
                     ' add error reports. A file is deleted only after a successful insert and
                     ' otherwise stays in Failures for the next call.
                     For Each file As FileInfo In files
+                        Try
                         Dim dsOutput As New DataSet()
                         dsOutput.ReadXml(file.FullName, XmlReadMode.ReadSchema)
 
@@ -133,12 +134,15 @@ Public Class CacheAgent
                                 End If
                             End If
                         End If
+                        Catch exFile As Exception
+                            myLog.AddLogItem($"Failed to retry failure file '{file.FullName}'.", LogItem.BeltadorEvents.DataservEngine, exFile.Message, exFile.StackTrace, LogLevel.Critical)
+                        End Try
                     Next
                 End If
             Next
 
         Catch ex As Exception
-
+            myLog.AddLogItem("Issue retrying write failures.", LogItem.BeltadorEvents.DataservEngine, ex.Message, ex.StackTrace, LogLevel.Critical)
         End Try
     End Sub
 
