@@ -48,7 +48,7 @@ Public Module DataGlobals
                         Select Case myCriteria.Item(iCount).Field.DataType
                             Case GetType(String), GetType(DateTime)
                                 If stStorageType = Table.DataStoreType.Access And myCriteria.Item(iCount).Field.DataType = GetType(DateTime) Then
-                                    oSqlToReturn.Append("= #" & myCriteria.Item(iCount).Operand.ToString & "#")
+                                    oSqlToReturn.Append("= #" & CType(myCriteria.Item(iCount).Operand, DateTime).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#")
                                 ElseIf stStorageType = Table.DataStoreType.Oracle And myCriteria.Item(iCount).Field.DataType = GetType(DateTime) Then
                                     'This should be a date
                                     Throw New Exception("Time to implement that oracle date thingie.")
@@ -62,11 +62,11 @@ Public Module DataGlobals
                         End Select
                     End If
                 Case Criterion.CompareType.GreaterThan
-                    oSqlToReturn.Append("> " & myCriteria.Item(iCount).Operand.ToString)
+                    oSqlToReturn.Append("> " & FormatOperand(myCriteria.Item(iCount).Operand, stStorageType))
                 Case Criterion.CompareType.LessThan
-                    oSqlToReturn.Append("< " & myCriteria.Item(iCount).Operand.ToString)
+                    oSqlToReturn.Append("< " & FormatOperand(myCriteria.Item(iCount).Operand, stStorageType))
                 Case Criterion.CompareType.NotEqual
-                    oSqlToReturn.Append("<> " & myCriteria.Item(iCount).Operand.ToString)
+                    oSqlToReturn.Append("<> " & FormatOperand(myCriteria.Item(iCount).Operand, stStorageType))
                 Case Criterion.CompareType.Between
                     If myCriteria.Item(iCount).Operand Is DBNull.Value Then
                         oSqlToReturn.Append(" IS NOT NULL")
@@ -74,18 +74,18 @@ Public Module DataGlobals
                         Dim operand1 As String = "NULL"
                         Dim operand2 As String = "NULL"
                         If TypeOf myCriteria.Item(iCount).Operand Is DateTime Then
-                            operand1 = CType(myCriteria.Item(iCount).Operand, DateTime).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                            operand1 = FormatOperand(myCriteria.Item(iCount).Operand, stStorageType)
                         ElseIf TypeOf myCriteria.Item(iCount).Operand Is DateTimeOffset Then
-                            operand1 = CType(myCriteria.Item(iCount).Operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                            operand1 = Chr(39) & CType(myCriteria.Item(iCount).Operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
                         Else
-                            operand1 = myCriteria.Item(iCount).Operand.ToString
+                            operand1 = FormatOperand(myCriteria.Item(iCount).Operand, stStorageType)
                         End If
                         If TypeOf myCriteria.Item(iCount).Operand2 Is DateTime Then
-                            operand2 = CType(myCriteria.Item(iCount).Operand2, DateTime).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                            operand2 = FormatOperand(myCriteria.Item(iCount).Operand2, stStorageType)
                         ElseIf TypeOf myCriteria.Item(iCount).Operand2 Is DateTimeOffset Then
-                            operand2 = CType(myCriteria.Item(iCount).Operand2, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                            operand2 = Chr(39) & CType(myCriteria.Item(iCount).Operand2, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
                         Else
-                            operand2 = myCriteria.Item(iCount).Operand2.ToString
+                            operand2 = FormatOperand(myCriteria.Item(iCount).Operand2, stStorageType)
                         End If
                         oSqlToReturn.Append("BETWEEN " & operand1 & " AND " & operand2)
                     End If
@@ -98,6 +98,24 @@ Public Module DataGlobals
         Next
 
         Return oSqlToReturn.ToString
+    End Function
+
+    'Formats a single operand as a literal for a where-clause.
+    Private Function FormatOperand(ByVal operand As Object, ByVal stStorageType As Table.DataStoreType) As String
+        If TypeOf operand Is DateTime Then
+            If stStorageType = Table.DataStoreType.Access Then
+                Return "#" & CType(operand, DateTime).ToString("MM/dd/yyyy HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & "#"
+            ElseIf stStorageType = Table.DataStoreType.SQL Then
+                ' SQL Server's datetime takes at most three fractional digits.
+                Return Chr(39) & CType(operand, DateTime).ToString("yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
+            End If
+            Return Chr(39) & CType(operand, DateTime).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
+        ElseIf TypeOf operand Is DateTimeOffset Then
+            Return Chr(39) & CType(operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
+        ElseIf TypeOf operand Is String Then
+            Return Chr(39) & operand.ToString.Replace("'", "''") & Chr(39)
+        End If
+        Return operand.ToString
     End Function
 
     Public Function CreateCSVStringFromTable(ByVal dtTable As DataTable) As String
@@ -126,7 +144,7 @@ Public Module DataGlobals
                         Case GetType(String)
                             Dim sData As String = dr.Item(dc.ColumnName).ToString
                             If sData.Contains(",") Then
-                                sData = String.Format("""{0}""", sData.Replace("""", ""))
+                                sData = String.Format("""{0}""", sData.Replace("""", """"""))
                             End If
                             oSB.Append(sData)
                         Case Else
