@@ -74,6 +74,8 @@ Public Class Serv_I_View
                 ' grip because no column lies to its left.
                 Me.Cursor = Cursors.SizeWE
 
+                RemoveHandler ctrl.MouseDown, AddressOf SetSizeColumn
+                RemoveHandler ctrl.MouseUp, AddressOf StopSizingColumn
                 AddHandler ctrl.MouseDown, AddressOf SetSizeColumn
                 AddHandler ctrl.MouseUp, AddressOf StopSizingColumn
 
@@ -569,7 +571,7 @@ Public Class Serv_I_View
             SpaceTillNext = New Button
             SpaceTillNext.Name = "ColumnHeader_" + Columns.Count.ToString
             SpaceTillNext.Location = New System.Drawing.Point(xPos, 0)
-            SpaceTillNext.Size = New System.Drawing.Size(Width - xPos, myColumns(0).Height)
+            SpaceTillNext.Size = New System.Drawing.Size(Width - xPos, If(myColumns.Count > 0, myColumns(0).Height, SpaceTillNext.Height))
             SpaceTillNext.Text = ""
             SpaceTillNext.Tag = "Holder"
 
@@ -577,7 +579,7 @@ Public Class Serv_I_View
 
             FillVerticalSpace(CType(SpaceTillNext, System.Windows.Forms.Button), Mid(SpaceTillNext.Name, SpaceTillNext.Name.IndexOf("_") + 2, SpaceTillNext.Name.Length - SpaceTillNext.Name.IndexOf("_")))
         Else
-            SpaceTillNext.Size = New System.Drawing.Size(Width - xPos, myColumns(0).Height)
+            SpaceTillNext.Size = New System.Drawing.Size(Width - xPos, If(myColumns.Count > 0, myColumns(0).Height, SpaceTillNext.Height))
             SpaceTillNext.Location = New System.Drawing.Point(xPos, 0)
 
         End If
@@ -717,7 +719,7 @@ Public Class Serv_I_View
     Public Sub UpdateSubItem(ByVal si As Serv_I_View_Subitem, ByVal sCellName As String)
 
         Dim ctrl As Control = pnlMe.Controls(sCellName)
-        ConfigureCell(si.Text, si.DisplayType, sCellName, ctrl.Width, ctrl.Location, ctrl.ForeColor, ctrl.BackColor)
+        ConfigureCell(si.Text, si.DisplayType, sCellName, ctrl.Width, ctrl.Location, ctrl.ForeColor, ctrl.BackColor, si.ComboItems)
 
     End Sub
     ''' <summary>
@@ -744,7 +746,7 @@ Public Class Serv_I_View
             End Try
             sCellName = "Cell_" + (myItems.Count - 1).ToString + "_" + iCell.ToString
 
-            iWidth = myColumns(iCell).Width
+            iWidth = pnlMe.Controls("ColumnHeader_" + iCell.ToString).Width
             pntLocation = New System.Drawing.Point(pnlMe.Controls("ColumnHeader_" + iCell.ToString).Left, iSubItemTop)
             iSubItemRight = pntLocation.X + iWidth
             Dim iDisplayType As Serv_I_View_Subitem.Serv_I_View_DisplayType
@@ -803,7 +805,9 @@ Public Class Serv_I_View
     ByVal Width As Integer, ByVal Location As Point, ByVal ForeColor As Color, ByVal BackColor As Color, ByVal ComboItems() As DataComboItem)
 
         If TypeOf pnlMe.Controls(Name) Is Serv_I_View_TextBox Then
-            pnlMe.Controls.Remove(pnlMe.Controls(Name))
+            Dim oldCell As Control = pnlMe.Controls(Name)
+            pnlMe.Controls.Remove(oldCell)
+            oldCell.Dispose()
         End If
 
         Dim ctrl As Serv_I_View_ComboBox = CType(pnlMe.Controls(Name), Serv_I_View_ComboBox)
@@ -849,6 +853,7 @@ Public Class Serv_I_View
 
         If TypeOf ctrl Is Serv_I_View_ComboBox Then
             pnlMe.Controls.Remove(ctrl)
+            ctrl.Dispose()
             ctrl = Nothing
         End If
 
@@ -862,10 +867,10 @@ Public Class Serv_I_View
 
         End If
 
-        ' This is where a placeholder becomes a real cell. Clearing the tag means the handlers are
-        ' attached only once. A text box created fresh here, or one still marked as a holder, gets
-        ' no handlers.
-        If ctrl.Tag = "Holder" AndAlso bHolder = False Then
+        ' This is where a placeholder, or a text box created fresh here, becomes a real cell.
+        ' Clearing the tag means the handlers are attached only once. A text box still marked as a
+        ' holder gets no handlers.
+        If (ctrl.Tag = "Holder" OrElse Fresh) AndAlso bHolder = False Then
             'set the event handler
             ctrl.Tag = ""
             AddHandler ctrl.TextChanged, AddressOf ValidateField
@@ -910,7 +915,7 @@ Public Class Serv_I_View
             For z As Integer = 0 To myItems(iRow).SubItems.Count - 1
                 If myItems(iRow).SubItems(z).DisplayType = Serv_I_View_Subitem.Serv_I_View_DisplayType.PlainText Then
                     CType(pnlMe.Controls("Cell_" + iRow.ToString + "_" + z.ToString), Serv_I_View_TextBox).Selected = True
-                Else
+                ElseIf TypeOf pnlMe.Controls("Cell_" + iRow.ToString + "_" + z.ToString) Is Serv_I_View_ComboBox Then
                     CType(pnlMe.Controls("Cell_" + iRow.ToString + "_" + z.ToString), Serv_I_View_ComboBox).Selected = True
                 End If
 
@@ -933,7 +938,7 @@ Public Class Serv_I_View
                         For z As Integer = 0 To myItems(hRow).SubItems.Count - 1
                             If myItems(hRow).SubItems(z).DisplayType = Serv_I_View_Subitem.Serv_I_View_DisplayType.PlainText Then
                                 CType(pnlMe.Controls("Cell_" + hRow.ToString + "_" + z.ToString), Serv_I_View_TextBox).Selected = False
-                            Else
+                            ElseIf TypeOf pnlMe.Controls("Cell_" + hRow.ToString + "_" + z.ToString) Is Serv_I_View_ComboBox Then
                                 CType(pnlMe.Controls("Cell_" + hRow.ToString + "_" + z.ToString), Serv_I_View_ComboBox).Selected = False
                             End If
                         Next
@@ -1051,9 +1056,11 @@ Public Class Serv_I_View
 
         ElseIf mItem.DisplayType = Serv_I_View_Subitem.Serv_I_View_DisplayType.PlainText Then
 
-            ' When ValidationType is System.Object, edited text is not copied back to the subitem.
+            ' When ValidationType is System.Object, edited text is copied back without validation.
             If mItem.ValidationType Is GetType(System.Object) Then
-                'do nothing
+                If mItem.Text <> sender.Text Then
+                    mItem.Text = sender.Text
+                End If
             Else
 
                 If Me.Items.Item(Integer.Parse(sParts(1))).SubItems.Item(Integer.Parse(sParts(2))).Text <> sender.Text Then
@@ -1134,6 +1141,7 @@ Public Class Serv_I_View
                 Dim ctrlItem As Control = pnlMe.Controls("Cell_" + iRow.ToString + "_" + iCell.ToString)
                 pnlMe.Controls.Remove(ctrlItem)
                 ConfigurePlainTextCell("", ctrlItem.Name, ctrlItem.Width, ctrlItem.Location, Color.Black, Color.SeaShell, True)
+                ctrlItem.Dispose()
             Next
         Next
     End Sub
@@ -1151,7 +1159,7 @@ Public Class Serv_I_View
         ' matters because the name for row iRow must already be free, either removed or renamed,
         ' before it is reused.
         For iRow As Integer = iIndex To myItems.Count - 1
-            For iCell As Integer = 0 To myItems(iRow).SubItems.Count - 1
+            For iCell As Integer = 0 To myColumns.Count - 1
                 With pnlMe
                     RemoveHandler Me.pnlMe.Controls("Cell_" + (iRow + 1).ToString + "_" + iCell.ToString).MouseUp, AddressOf CellSelected
                     .Controls("Cell_" + (iRow + 1).ToString + "_" + iCell.ToString).Top = iLocation
@@ -1192,6 +1200,7 @@ Public Class Serv_I_View
             If bInsertSpace Then
                 ConfigurePlainTextCell("", ctrlItem.Name, ctrlItem.Width, ctrlItem.Location, Color.Black, Color.SeaShell, True)
             End If
+            ctrlItem.Dispose()
         Next
     End Sub
 
