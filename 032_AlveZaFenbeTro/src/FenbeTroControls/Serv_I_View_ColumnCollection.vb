@@ -10,8 +10,9 @@ Public Class Serv_I_View_ColumnCollection
 
     Public Overridable Function Add(ByVal value As Serv_I_View_Column) As Integer
 
-        List.Add(value)
+        Dim index As Integer = List.Add(value)
         RaiseEvent ColumnsChanged()
+        Return index
 
     End Function
 
