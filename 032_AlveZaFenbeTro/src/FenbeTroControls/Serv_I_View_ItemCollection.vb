@@ -56,6 +56,7 @@ Public Class Serv_I_View_ItemCollection
             Dim itm As Serv_I_View_Item = Nothing
             Dim bFound As Boolean = False
             For Each itm In Me.List
+                If itm.Tag Is Nothing Then Continue For
                 Select Case itm.Tag.GetType
                     Case GetType(String)
                         If itm.Tag.ToString = Tag.ToString Then bFound = True
