@@ -98,14 +98,14 @@ Imports Oracle.ManagedDataAccess.Client
                 End If
                 ' The file is written before the query runs, so it still holds the query when Fill
                 ' fails. WriteAllText replaces the file, so only the last query is kept.
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 ' The result table is named after the table's DatabaseName.
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
                 cAdapter.Fill(dtData)
             Catch ex As Exception
                 RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
                 dtData = Nothing
             Finally
                 ' Every connection from GetConnection is closed here, whether or not Fill
@@ -132,13 +132,13 @@ Imports Oracle.ManagedDataAccess.Client
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
                 End If
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
                 cAdapter.Fill(dtData)
             Catch ex As Exception
                 RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
                 dtData = Nothing
             Finally
                 cConnection.Close()
@@ -161,13 +161,13 @@ Imports Oracle.ManagedDataAccess.Client
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
                 End If
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
                 cAdapter.Fill(dtData)
             Catch ex As Exception
                 RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
                 dtData = Nothing
             Finally
                 cConnection.Close()
@@ -190,13 +190,13 @@ Imports Oracle.ManagedDataAccess.Client
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
                 End If
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
                 cAdapter.Fill(dtData)
             Catch ex As Exception
                 RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
-                IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
+                If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQueryResult.txt", "Failure: " & ex.Message & vbCrLf & ex.StackTrace)
                 dtData = Nothing
             Finally
                 cConnection.Close()
@@ -296,7 +296,6 @@ Imports Oracle.ManagedDataAccess.Client
                     ErrorConsumer.Consume(New DirectedError("Error in setting Oracle DB Type", ex))
                 End Try
 
-                pValue.OracleDbType = GetDBType(dtTable.Fields(iColumnindex).DataType)
                 cmd.Parameters.Add(pValue)
             End If
         Next
