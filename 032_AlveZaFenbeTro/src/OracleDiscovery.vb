@@ -73,16 +73,22 @@ Public Class OracleDiscovery
     Public Event TableSelected(name As String, dtFields As DataTable, sConnectionString As String)
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        Try
         Dim sTable As String = CStr(Tables.SelectedItem)
         Dim o As New BeltadorOracleInterface(CStr(connectionString))
 
         ' Columns are queried again rather than read from the Fields list, so Import works without
-        ' Load Fields. If this query throws, the handler exits before RaiseEvent.
+        ' Load Fields. A failed query (Nothing) is reported below and TableSelected is not raised.
         Dim dt As DataTable = o.ParameterizedQuery("select column_name,data_type from user_tab_columns where table_name = ?",
                         {sTable})
+        If dt Is Nothing Then Throw New Exception("no columns could be read for '" & sTable & "'")
 
         ' Handlers receive the full connection string, including the password typed into TextBox3.
         RaiseEvent TableSelected(sTable, dt, CStr(connectionString))
+        Catch ex As Exception
+            Dim dMsg As New MessageDisplay("Could not read", "Error reading: " & ex.Message,
+                                           Theme.Themes.Caution, ButtonType.Okay, Nothing)
+        End Try
     End Sub
 
 End Class
