@@ -70,7 +70,7 @@ Public Class OutputMapping
 
                 If drMapping Is Nothing Then
                     Log.GetInstance.AddLogItem(String.Format("Output Mapping at index {0} is null", i), LogItem.BeltadorEvents.BeltadorError, LogLevel.Emergency)
-                ElseIf drMapping("Source") Is Nothing OrElse drMapping("Destination") Is Nothing Then
+                ElseIf drMapping.IsNull("Source") OrElse drMapping.IsNull("Destination") Then
                     Log.GetInstance.AddLogItem(String.Format("Output Mapping at index {0} has null internal values", i), LogItem.BeltadorEvents.BeltadorError, LogLevel.Emergency)
                 Else
                     If Not tDestinationTable Is Nothing Then
