@@ -26,11 +26,17 @@ Public Class SQLDiscovery
             AddHandler oMNU.Click, AddressOf SetServerName
             ' Menu items must be added on the UI thread, so the worker marshals each add through
             ' Invoke.
-            If mnuServers.InvokeRequired Then
-                mnuServers.Invoke(Sub() mnuServers.Items.Add(oMNU))
-            Else
-                mnuServers.Items.Add(oMNU)
-            End If
+            Try
+                If Me.InvokeRequired Then
+                    Me.Invoke(Sub() mnuServers.Items.Add(oMNU))
+                ElseIf Not Me.IsDisposed Then
+                    mnuServers.Items.Add(oMNU)
+                End If
+            Catch ex As ObjectDisposedException
+                Exit Sub
+            Catch ex As InvalidOperationException
+                Exit Sub
+            End Try
         Next
     End Sub
 
@@ -105,6 +111,7 @@ Public Class SQLDiscovery
             oCN = SQLUtilities.GetConnection("server=" & txtServer.Text & ";Pwd=" & txtPassword.Text & ";User ID=" & txtUser.Text)
         Catch ex As Exception
             MsgBox("Failure Retrieving Tables: " & ex.Message, vbExclamation)
+            Exit Sub
         End Try
         Try
 
@@ -196,13 +203,17 @@ Public Class SQLDiscovery
         ' A failed connection has already been reported above.
         If oCN Is Nothing Then Exit Sub
 
-        If lvTable.SelectedItems.Count = 1 Then
+        Try
+            If lvTable.SelectedItems.Count = 1 Then
 
-            Dim dt As DataTable = SQLUtilities.CloneSQLTable(oCN, lvDatabases.SelectedItems(0).Text, lvTable.SelectedItems(0).Text)
+                Dim dt As DataTable = SQLUtilities.CloneSQLTable(oCN, lvDatabases.SelectedItems(0).Text, lvTable.SelectedItems(0).Text)
+                oCN.Close()
+
+                RaiseEvent TableSelected(dt, lvTable.SelectedItems(0).SubItems(1).Text, sConnection, Table.DataStoreType.SQL, IIf(radProc.Checked, CommandType.StoredProcedure, CommandType.Text))
+            End If
+        Finally
             oCN.Close()
-
-            RaiseEvent TableSelected(dt, lvTable.SelectedItems(0).SubItems(1).Text, sConnection, Table.DataStoreType.SQL, IIf(radProc.Checked, CommandType.StoredProcedure, CommandType.Text))
-        End If
+        End Try
 
     End Sub
 
