@@ -73,7 +73,7 @@ Public Class SQLUtilities
         ds.Tables.Add(dt)
 
         ' fill the cloned table
-        Dim cmd As New SqlCommand(" SELECT * FROM " & QuoteIdentifier(sDatabase) & ".." & QuoteIdentifier(sTable), cn)
+        Dim cmd As New SqlCommand(" SELECT * FROM " & If(sDatabase = "", "", QuoteIdentifier(sDatabase) & "..") & QuoteIdentifier(sTable), cn)
         cmd.Connection = cn
         Dim da As New SqlDataAdapter(cmd)
         da.Fill(ds, sTable)
