@@ -67,6 +67,7 @@ Public Module modGenerateExcelReport
             End Get
             Set(ByVal Value As System.Drawing.Size)
 
+                szSize = Value
                 ' Re-render our control after changing our size.
                 If fgFlexGraph Is Nothing = False Then
                     fgFlexGraph.Size = Value
@@ -318,7 +319,7 @@ Public Module modGenerateExcelReport
                 ' Gives 20% headroom above the tallest bar. For example, a maximum count of 10
                 ' gives an axis top of 12.
                 dBoost = dtK.Tables(0).Compute("Max(YCOL)", String.Empty) * 1.2
-                dStep = Math.Abs((gsCounts.YMaxValue - gsCounts.YMinValue) / 10)
+                dStep = Math.Abs(dBoost / 10)
             End If
             gsCounts.DataSource = dtK
             gsCounts.DrawLines = False
@@ -420,7 +421,10 @@ Public Module modGenerateExcelReport
                                            Throw New Exception("Excel is not installed on this computer, Report CANNOT be generated.")
                                        End If
 
-                                       Dim xlWb As Excel._Workbook = xlapp.Workbooks.Add()
+                                       Dim xlWb As Excel._Workbook = Nothing
+                                       Dim sfile As String = Nothing
+                                       Try
+                                       xlWb = xlapp.Workbooks.Add()
                                        ' Sheets.Add inserts a new sheet and activates it, so
                                        ' ActiveSheet below is the new sheet.
                                        xlWb.Sheets.Add()
@@ -429,17 +433,19 @@ Public Module modGenerateExcelReport
                                        AddDataTableToSheet(sheet, data.Tables(0), sourceTable)
 
                                        ' save the file under a temp file name.
-                                       Dim sfile As String = System.IO.Path.GetTempFileName()
+                                       sfile = System.IO.Path.GetTempFileName()
                                        ' GetTempFileName creates an empty file. Deleting it lets
                                        ' SaveAs write a new file at that exact path, and that path
                                        ' is what gets returned.
                                        File.Delete(sfile)
                                        xlWb.SaveAs(sfile)
-                                       xlWb.Close()
-                                       ' Alerts are turned off before Quit so Excel does not stop
-                                       ' on a prompt.
-                                       xlapp.DisplayAlerts = False
-                                       xlapp.Quit()
+                                       Finally
+                                           If xlWb IsNot Nothing Then xlWb.Close(False)
+                                           ' Alerts are turned off before Quit so Excel does not stop
+                                           ' on a prompt.
+                                           xlapp.DisplayAlerts = False
+                                           xlapp.Quit()
+                                       End Try
 
                                        Return sfile
                                    End Function)
@@ -510,7 +516,8 @@ Public Module modGenerateExcelReport
             ByVal caller As Form, ByVal SourceTable As Table) As String
 
         Dim xlapp As Excel.Application = Nothing
-        Dim xlWb As Excel.Workbook
+        Dim xlWb As Excel.Workbook = Nothing
+        Dim sfile As String = Nothing
         Dim msg As String = ""
         Dim ws As Excel.Worksheet
 
@@ -525,6 +532,7 @@ Public Module modGenerateExcelReport
             Throw New Exception(String.Format("Excel is not installed on this computer, or cannot be run. Report not generated. Message: {0}", msg))
         End If
 
+        Try
         'Add a new workbook and get access to the workbook object
         xlWb = xlapp.Workbooks.Add()
 
@@ -605,12 +613,14 @@ Public Module modGenerateExcelReport
         activesheet.Select()
 
         ' save the file under a temp file name.
-        Dim sfile As String = System.IO.Path.GetTempFileName()
+        sfile = System.IO.Path.GetTempFileName()
         File.Delete(sfile)
         xlWb.SaveAs(sfile)
-        xlWb.Close()
-        xlapp.DisplayAlerts = False
-        xlapp.Quit()
+        Finally
+            If xlWb IsNot Nothing Then xlWb.Close(False)
+            xlapp.DisplayAlerts = False
+            xlapp.Quit()
+        End Try
 
         Return sfile
 
