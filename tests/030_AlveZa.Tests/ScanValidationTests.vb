@@ -8,6 +8,7 @@ Public Class ScanValidationTests
     <InlineData("STARTSWITH:AB,CD", "CD9", "XY9", "Value: 'XY9', does not start with one of the following: 'AB,CD'")>
     <InlineData("ENDSWITH:NUMERIC", "AB1", "1AB", "Value: 'B', does not end with a number")>
     <InlineData("SUBSTRING:3:2:NUMERIC", "AB12CD", "ABC1D", "Value: 'C1' is not numeric")>
+    <InlineData("SUBSTRING:3:1:ALPHA", "ABCD", "AB", "Value: '' is not an alpha character")>
     <InlineData("REGEX:^\d{2}:\d{2}$", "12:34", "1234", "Value: '1234' has no match in: '^\d{2}:\d{2}$'")>
     Public Sub Rule_PassesGoodValue_FailsBadWithReason(sRule As String, sGood As String, sBad As String, sReason As String)
         Dim v As New ScanItemValidation(sRule)

@@ -55,4 +55,18 @@ Public Class SerialScannerTests
         Assert.Equal({"ABC", "123"}, scans.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Settings given after construction are the ones Open opens with. No device COM48 exists, so
+    ''' Open fails here after building the port.
+    ''' </summary>
+    <Fact>
+    Public Sub Open_UsesSettingsGivenAfterConstruction()
+        Dim scanner As New SerialScanner With {.PortNumber = 48, .BaudRate = SerialScanner.SerialBaudRates.Serial_19200, .HandShake = IO.Ports.Handshake.RequestToSend}
+        Assert.ThrowsAny(Of Exception)(Sub() scanner.Open())
+        Dim port As IO.Ports.SerialPort = GetType(SerialScanner).GetField("spSerialPort", Hidden).GetValue(scanner)
+        Assert.Equal("COM48", port.PortName)
+        Assert.Equal(19200, port.BaudRate)
+        Assert.Equal(IO.Ports.Handshake.RequestToSend, port.Handshake)
+    End Sub
+
 End Class
