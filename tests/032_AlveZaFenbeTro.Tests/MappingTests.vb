@@ -19,6 +19,19 @@ Public Class MappingTests
     End Sub
 
     <Fact>
+    Public Sub OutputMapping_SkipsARowWithANullColumnAndLoadsTheRest()
+        Dim t As Table = PartTable(Table.DataStoreType.XML, "")
+        Dim rows As New DataTable
+        rows.Columns.Add("Source")
+        rows.Columns.Add("Destination")
+        rows.Rows.Add("TAG::SerialTag", "Serial")
+        rows.Rows.Add("TAG::ModelTag", DBNull.Value)
+        rows.Rows.Add("TAG::CodeTag", "Code")
+        Dim om As New OutputMapping(t, "PartOut", rows.Select())
+        Assert.Equal({"TAG::SerialTag", "TAG::CodeTag"}, om.FieldMappings.Cast(Of FieldMapping).Select(Function(m) m.Source))
+    End Sub
+
+    <Fact>
     Public Sub CrossReference_RenamesRogueColumnsToTheStandard()
         Dim standard As New DataTable
         standard.Columns.Add("Serial")
