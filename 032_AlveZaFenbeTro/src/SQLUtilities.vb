@@ -34,8 +34,8 @@ Public Class SQLUtilities
             Dim cmd As New SqlCommand
             cmd.CommandType = CommandType.Text
             ' USE changes the database for the rest of the session on cn, not only for this
-            ' command. Only dbo tables are searched.
-            cmd.CommandText = "USE " & QuoteIdentifier(sDatabase) & " SELECT COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = 'dbo' AND COLUMNPROPERTY(object_id(TABLE_NAME), COLUMN_NAME, 'IsIdentity') = 1 AND TABLE_NAME = @TableName"
+            ' command. An empty name searches the current database. Only dbo tables are searched.
+            cmd.CommandText = If(sDatabase = "", "", "USE " & QuoteIdentifier(sDatabase) & " ") & "SELECT COLUMN_NAME FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_SCHEMA = 'dbo' AND COLUMNPROPERTY(object_id(TABLE_NAME), COLUMN_NAME, 'IsIdentity') = 1 AND TABLE_NAME = @TableName"
             ' A Nothing table name becomes an empty string, which matches no table.
             cmd.Parameters.AddWithValue("@TableName", If(sTable, ""))
             cmd.Connection = cn
