@@ -411,7 +411,7 @@ Public Class BeltadorOracleInterface
                     Dim arrValues As String() = Split(colCriteria(icr).Operand, ",")
                     Dim sValues As String = ""
                     For i As Integer = 0 To arrValues.Count - 1
-                        Dim param As New SqlParameter
+                        Dim param As New OleDbParameter
                         ' The name carries both the criterion index and the value index. Two IN
                         ' criteria on the same field therefore get distinct names. For example,
                         ' field Code, criterion 2, operand "A,B" gives @Code_IN_2_0 and
@@ -421,7 +421,7 @@ Public Class BeltadorOracleInterface
                         param.Value = arrValues(i)
                         param.Direction = ParameterDirection.Input
                         cmd.Parameters.Add(param)
-                        sValues &= sParam
+                        sValues &= "?"
                         If i <> arrValues.Count - 1 Then
                             sValues &= ","
                         End If
