@@ -38,10 +38,10 @@ Public Class CacheAgentTests
         Assert.False(File.Exists(Path.Combine(cache, "one.xml")))
         Assert.True(File.Exists(Path.Combine(cache, "Failures", "broken.xml")))
 
-        ' An unreadable file left in Failures ends a retry pass, so it is cleared first.
-        File.Delete(Path.Combine(cache, "Failures", "broken.xml"))
+        ' The unreadable file left in Failures stays there; the retry pass goes on to the others.
         CacheAgent.GetInstance.AttemptFailureRetry(Log.GetInstance, tables)
         Assert.Equal({"S1", "S2"}, Stored(t).AsEnumerable.Select(Function(r) r("Serial")))
         Assert.False(File.Exists(Path.Combine(cache, "Failures", "two.xml")))
+        Assert.True(File.Exists(Path.Combine(cache, "Failures", "broken.xml")))
     End Sub
 End Class

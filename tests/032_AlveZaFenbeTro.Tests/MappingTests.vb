@@ -59,5 +59,12 @@ Public Class MappingTests
         Dim normal As DataTable = GetNormalizedDataTable(t, raw)
         Assert.Equal("Part_Normalized", normal.TableName)
         Assert.Equal({"S1", "M1", #2024-01-02#, 7, ""}, normal.Rows(0).ItemArray)
+
+        ' A row without a date in a date-with-offset column keeps the table.
+        Dim offsets As DataTable = raw.Clone()
+        offsets.Columns("Made").DataType = GetType(DateTimeOffset)
+        offsets.Rows.Add(Nothing, "S2", "M2", 1, 8, DBNull.Value)
+        Assert.Empty(AnswerDialogs(Sub() normal = GetNormalizedDataTable(t, offsets)))
+        Assert.Equal({"S2", "M2", DBNull.Value, 8, ""}, normal.Rows(0).ItemArray)
     End Sub
 End Class

@@ -17,7 +17,7 @@ Public Class SqlBuildingTests
         Assert.Throws(Of Exception)(Function() BuildWhereClause(dates, Table.DataStoreType.Oracle))
         dates(0) = New Criterion(t.Fields("Made"), Criterion.CompareType.Between, #2024-01-01#, #2024-02-01#)
         dates.Add(New Criterion(t.Fields("Serial"), Criterion.CompareType.Contains, "50%"))
-        Assert.Equal("Made BETWEEN 2024-01-01T00:00:00.0000000 AND 2024-02-01T00:00:00.0000000 AND Serial LIKE '%50[%]%'",
+        Assert.Equal("Made BETWEEN '2024-01-01T00:00:00.000' AND '2024-02-01T00:00:00.000' AND Serial LIKE '%50[%]%'",
                      BuildWhereClause(dates, Table.DataStoreType.SQL))
 
         row("Model") = DBNull.Value

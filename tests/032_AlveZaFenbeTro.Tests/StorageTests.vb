@@ -24,6 +24,7 @@ Public Class StorageTests
         Next
         Assert.Equal(3L, db.RowsInTable(t))
         Assert.Equal(2L, db.RowsInTable(t, Criteria(t, "Model", Criterion.CompareType.Equal, "M1")))
+        Assert.Equal(1L, db.RowsInTable(t, Criteria(t, "Model", Criterion.CompareType.NotEqual, "M1")))
         Dim all As DataTable = db.GetData(t, "Weight", ListSortDirection.Descending)
         Assert.Equal({"S3", "S2", "S1"}, all.AsEnumerable.Select(Function(r) r("Serial").ToString))
         Dim page2 As DataTable = db.GetData(t, Criteria(t, "Code", Criterion.CompareType.GreaterThan, 0), 2, 2, "Serial", ListSortDirection.Ascending)
