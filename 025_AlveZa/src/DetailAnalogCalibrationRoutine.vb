@@ -45,6 +45,10 @@ Public Class DetailAnalogCalibrationRoutine
                 drCurrent.SetField(Of Boolean)("PasswordProtected", .PasswordCB.Checked)
             End With
         End If
+        If _picker IsNot Nothing Then
+            _picker.Dispose()
+            _picker = Nothing
+        End If
 
         Return drCurrent
     End Function

@@ -23,6 +23,10 @@ Public Class DetailAutoStartScanMapping
 
         ' Blocks until the dialog closes.
         result = Me.ShowDialog()
+        If _picker IsNot Nothing Then
+            _picker.Dispose()
+            _picker = Nothing
+        End If
     End Sub
 
     Private Sub SelectButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectButton.Click
