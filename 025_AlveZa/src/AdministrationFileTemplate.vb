@@ -134,6 +134,7 @@ Public Class AdministrationFileTemplate
 
     Private Sub lvTemplates_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvTemplates.AfterLabelEdit
 
+        If e.Label Is Nothing Then Exit Sub
         CType(lvTemplates.Items(e.Item).Tag, DataRow).Item("Description") = e.Label
 
     End Sub

@@ -414,6 +414,7 @@ Public Class AdministrationWatchdog
 
     Private Sub lvCriteria_AfterLabelEdit(sender As Object, e As LabelEditEventArgs) Handles lvCriteria.AfterLabelEdit
         ' Writes the edited label straight into the Criterion column of the row held in Tag.
+        If e.Label Is Nothing Then Exit Sub
         CType(lvCriteria.Items(e.Item).Tag, DataRow)("Criterion") = e.Label
     End Sub
 
