@@ -179,6 +179,24 @@ Public Class EditorsGroupBTests
         Assert.Equal({"Data[0]", "Data[1]", "Data[2]"}, names.Where(Function(n) n.StartsWith("Data[")))
     End Sub
 
+    ''' <summary>Add Many's array with no group chosen asks for a group.</summary>
+    <Fact>
+    Public Sub MultiTagCreatorArrayWithoutAGroupAsksForOne()
+        Open("AdministrationTag")
+        Part(Of Button)(editor, "Button1").PerformClick()
+        Dim creator As Form = Application.OpenForms.OfType(Of AlveZa.MultiTagCreator).Single
+        Part(Of TextBox)(creator, "txtBase").Text = "Data"
+        Dim bAsked As Boolean = False
+        WhenShown("MessageBoxForm", Sub(f)
+                                        bAsked = True
+                                        Press(f, "OK")
+                                    End Sub)
+        Part(Of Button)(creator, "cmdAddArray").PerformClick()
+        creator.Dispose()
+
+        Assert.True(bAsked)
+    End Sub
+
     ''' <summary>The tag dialog's name and source edits reach Tag.xml on Save.</summary>
     <Fact>
     Public Sub DetailTagEditIsSaved()
@@ -195,6 +213,27 @@ Public Class EditorsGroupBTests
         Part(Of Button)(editor, "cmdSave").PerformClick()
 
         Assert.Equal("N7:0", Saved("Tag.xml").Tables("TAG").Select("Name='PartCounter'").Single()("Source"))
+    End Sub
+
+    ''' <summary>
+    ''' A tag that is not a lookup picks its source from the list of every tag; the pick is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub DetailTagSourcePickedFromTheTagListIsSaved()
+        Open("AdministrationTag")
+        Part(Of ListView)(editor, "lvGroups").Items(0).Selected = True
+        Part(Of ListView)(editor, "lvTags").Items(0).Selected = True
+        WhenShown("DetailTag", Sub(dlg)
+                                   Part(Of Button)(dlg, "cmdTools").PerformClick()
+                                   Dim cbo As ComboBox = Part(Of ComboBox)(dlg, "cboTest")
+                                   cbo.SelectedIndex = cbo.FindStringExact("Demo-Message")
+                                   Part(Of Button)(dlg, "cmdOK").PerformClick()
+                               End Sub)
+        Part(Of Button)(editor, "cmdEditTag").PerformClick()
+        AnswerMessage("OK")
+        Part(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("TAGGROUP::Demo::TAG::Message", Saved("Tag.xml").Tables("TAG").Select("Name='Counter'").Single()("Source"))
     End Sub
 
     ''' <summary>A controller added through the PLC dialog is written to PLC.xml by Save.</summary>
@@ -274,6 +313,18 @@ Public Class EditorsGroupBTests
         Raise(txt, "OnKeyUp", New KeyEventArgs(Keys.Enter))
 
         Assert.Equal("TAG:PurgeTime", CloseTaskEditor().Tables("ManualFunctionParameter").Rows(0)("ManualFunctionValueSource"))
+    End Sub
+
+    ''' <summary>A parameter name edit left unchanged or cancelled keeps the saved name.</summary>
+    <Fact>
+    Public Sub ManualFunctionParameterNameEditCancelledKeepsTheName()
+        Dim panel As Control = OpenTask("Purge")
+        Part(Of ListView)(panel, "fname").Items(0).Selected = True
+        Dim fparam As ListView = Part(Of ListView)(panel, "fparam")
+        ' A cancelled or unchanged label edit ends with no label.
+        GetType(ListView).GetMethod("OnAfterLabelEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(fparam, {New LabelEditEventArgs(0)})
+
+        Assert.Equal("Seconds", CloseTaskEditor().Tables("ManualFunctionParameter").Rows(0)("Name"))
     End Sub
 
     ''' <summary>Raises a control's event as its input would (OnMouseDoubleClick, OnKeyUp...).</summary>
@@ -387,6 +438,22 @@ Public Class EditorsGroupBTests
     End Sub
 
     ''' <summary>
+    ''' A tag picker opened from a mapping dialog (Select) closes with that dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub TagPickerClosesWithItsMappingDialog()
+        Open("AdministrationAutoStart")
+        Dim earlier = Application.OpenForms.OfType(Of AlveZa.AdministrationUniversalTagPicker).ToList
+        WhenShown("DetailAutoStartWriteMapping", Sub(dlg)
+                                                     Part(Of Button)(dlg, "SelectButton").PerformClick()
+                                                     Part(Of Button)(dlg, "AcceptButton").PerformClick()
+                                                 End Sub)
+        Part(Of ListView)(editor, "WriteBack").ContextMenuStrip.Items("AddItemToolStripMenuItem").PerformClick()
+
+        Assert.Empty(Application.OpenForms.OfType(Of AlveZa.AdministrationUniversalTagPicker).Except(earlier))
+    End Sub
+
+    ''' <summary>
     ''' An environment item made in the New dialog joins Environment.xml on Save with the type
     ''' chosen there.
     ''' </summary>
@@ -406,5 +473,24 @@ Public Class EditorsGroupBTests
         Dim dr As DataRow = Saved("Environment.xml").Tables("ENVIRONMENTITEM").Select("Name='LineNumber'").Single
         Assert.Equal("3", dr("Value"))
         Assert.Equal("System.Int32", dr("DataType"))
+    End Sub
+
+    ''' <summary>
+    ''' An item whose value is chosen from its lookup list saves the chosen state's value.
+    ''' </summary>
+    <Fact>
+    Public Sub EnvironmentValueChosenFromItsListIsSaved()
+        Dim sLookups As String = Path.Combine(folder, "IDLookups.xml")
+        File.WriteAllText(sLookups, File.ReadAllText(sLookups).Replace("ENV::ControlHMI", "ENV::NewEnvItem"))
+        Open("AdministrationEnvironment")
+        WhenShown("DetailEnvironmentItem", Sub(dlg)
+                                               Dim cbo As ComboBox = Part(Of ComboBox)(dlg, "cboValue")
+                                               cbo.SelectedIndex = cbo.FindStringExact("1")
+                                               Part(Of Button)(dlg, "cmdSave").PerformClick()
+                                           End Sub)
+        Part(Of Button)(editor, "cmdNew").PerformClick()
+        Part(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("1", Saved("Environment.xml").Tables("ENVIRONMENTITEM").Select("Name='NewEnvItem'").Single()("Value"))
     End Sub
 End Class
