@@ -53,7 +53,7 @@ Public Class Tools_OutputGenerator
         End If
         iTableID = drTable(0)("Table_Id")
         ' The table's identity column is left out, so it never gets a mapping row.
-        Dim drFields() As DataRow = dsTable.Tables("Field").Select("Table_Id = " & iTableID.ToString & " AND Name <> '" & drTable(0)("IdentityColumn") & "'")
+        Dim drFields() As DataRow = dsTable.Tables("Field").Select("Table_Id = " & iTableID.ToString & " AND Name <> '" & Replace(drTable(0)("IdentityColumn").ToString, "'", "''") & "'")
         For i As Integer = 0 To drFields.Length - 1
             InferField(drFields(i))
         Next
