@@ -136,6 +136,23 @@ Public Class EditorsGroupATests
     End Sub
 
     ''' <summary>
+    ''' The generator takes a tag of the same name as the source of a field whose name holds an
+    ''' apostrophe.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneratorFindsTheTagOfAFieldNamedWithAnApostrophe()
+        File.WriteAllText(Path.Combine(folder, "Table.xml"), File.ReadAllText(Path.Combine(folder, "Table.xml")).Replace("<Name>FillVolume</Name>", "<Name>O'RingCount</Name>"))
+        File.WriteAllText(Path.Combine(folder, "Tag.xml"), File.ReadAllText(Path.Combine(folder, "Tag.xml")).Replace("<Name>Counter</Name>", "<Name>O'RingCount</Name>"))
+        Dim editor As Form = Open("AdministrationOutputMapping")
+        Item(Of ListView)(editor, "lvOutput").Items(0).Selected = True
+        WithDialog(Sub() Item(Of Button)(OpenForm(Of AlveZa.Tools_OutputGenerator)(), "cmdAccept").PerformClick(),
+                   Sub() Item(Of Button)(editor, "cmdFromScratch").PerformClick())
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("TAGGROUP::Demo::TAG::O'RingCount", Saved("OutputMapping.xml").Tables("Mapping").Select("Destination = 'O''RingCount'").Single()("Source"))
+    End Sub
+
+    ''' <summary>
     ''' Parse Mappings reads the %%placeholders%% of the DOCX template (one split across runs) into
     ''' the template's mappings.
     ''' </summary>

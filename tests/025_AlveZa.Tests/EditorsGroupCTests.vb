@@ -157,6 +157,49 @@ Public Class EditorsGroupCTests
     End Sub
 
     ''' <summary>
+    ''' Sister systems: the selected system deleted from its tile's menu leaves the first system
+    ''' selected and shown in the details.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectedSystemDeletedFromItsTileLeavesTheFirstSelected()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "System.xml"), File.ReadAllText(Path.Combine(folder, "System.xml")).Replace("19336", "9"))
+        Dim editor As Form = Open("SystemCollection", folder)
+        CType(Member(editor, "_mnuAddSystem"), ToolStripMenuItem).PerformClick()
+        Dim tiles As Panel = Find(Of Panel)(editor, "systemsPanel")
+        Raise(tiles.Controls(1), "OnClick")
+        ' A right-click on the new tile makes it the menu's source control (Mono's internal setter).
+        Dim menu As ContextMenuStrip = CType(Member(editor, "_mnuSystem"), ContextMenuStrip)
+        GetType(ContextMenuStrip).GetMethod("SetSourceControl", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(menu, {tiles.Controls(1)})
+        CType(Member(editor, "_mnuDeleteSystem"), ToolStripMenuItem).PerformClick()
+        Assert.Equal(1, tiles.Controls.Count)
+        Assert.Equal("Fill Station 1", Find(Of TextBox)(editor, "txtDisplay").Text)
+        editor.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Sister systems: when the save on close fails, the editor stays open with the edit.
+    ''' </summary>
+    <Fact>
+    Public Sub SystemEditorStaysOpenWhenItsSaveOnCloseFails()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "System.xml"), File.ReadAllText(Path.Combine(folder, "System.xml")).Replace("19336", "9"))
+        ' A file where the backup folder goes makes the save fail.
+        Directory.Delete(Path.Combine(folder, "Backup"), True)
+        File.WriteAllText(Path.Combine(folder, "Backup"), "")
+        Dim editor As Form = Open("SystemCollection", folder)
+        Raise(Find(Of Panel)(editor, "systemsPanel").Controls(0), "OnClick")
+        Find(Of TextBox)(editor, "txtDisplay").Text = "Line 2 Filler"
+        Answer("Yes")
+        WhenShown(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Controls.OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = "OK"),
+                  Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick())
+        editor.Close()
+        Assert.False(editor.IsDisposed)
+        Assert.Equal("Line 2 Filler", Find(Of TextBox)(editor, "txtDisplay").Text)
+        editor.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' GPIB devices: the device type picked for a device is written to Inficon.xml when the editor
     ''' closes and its save prompt is answered Yes.
     ''' </summary>
@@ -364,6 +407,34 @@ Public Class EditorsGroupCTests
         Dim scans As AlveZa.ScanTextControl = validator.Controls.OfType(Of AlveZa.ScanTextControl).Single
         scans.Text = "SN-1001"
         Assert.Equal("Serial", scans.CurrentScanItem.Name)
+        validator.Dispose()
+        editor.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' The scan validator marks an outgoing item's value where it stands in the scan, taken as
+    ''' plain text (a dot in it matches only a dot), and its tooltip shows the whole value, colon
+    ''' included.
+    ''' </summary>
+    <Fact>
+    Public Sub ScanValidatorMarksAnOutgoingValueAsPlainText()
+        Dim folder As String = NewFolder()
+        ' Lot takes the six characters of the serial from index 7.
+        Dim sConfig As String = File.ReadAllText(Path.Combine(folder, "ScannerConfig.xml"))
+        Dim iLot As Integer = sConfig.IndexOf("<Name>Lot</Name>")
+        sConfig = sConfig.Substring(0, iLot) & sConfig.Substring(iLot).Replace("<Source></Source>", "<Source>Serial</Source>").Replace("<Start></Start>", "<Start>7</Start>").Replace("<Length></Length>", "<Length>6</Length>")
+        File.WriteAllText(Path.Combine(folder, "ScannerConfig.xml"), sConfig)
+        Dim editor As Form = Open("AdministrationScannerConfiguration", folder)
+        Find(Of ListView)(editor, "lvItem").Items(0).Selected = True
+        CType(Member(editor, "_OpenInValidatorToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Dim validator As Form = Application.OpenForms.OfType(Of AlveZa.Tools_ScanValidator).Last
+        Dim scans As AlveZa.ScanTextControl = validator.Controls.OfType(Of AlveZa.ScanTextControl).Single
+        scans.Text = "105:30 1.5:30"
+        ' The mouse rests on the "5" of "1.5:30".
+        Dim hover As New FastColoredTextBoxNS.ToolTipNeededEventArgs(New FastColoredTextBoxNS.Place(9, 0), "5")
+        scans.GetType.GetMethod("CheckTooltip", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(scans, {scans, hover})
+        Assert.Equal("Output - Lot", hover.ToolTipTitle)
+        Assert.Equal("Value: 1.5:30", hover.ToolTipText)
         validator.Dispose()
         editor.Dispose()
     End Sub
