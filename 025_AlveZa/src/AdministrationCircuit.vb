@@ -123,10 +123,12 @@ Partial Public Class AdministrationCircuit
         ' CircuitDataset must be assigned before the form closes. Any difference in the generated
         ' XML, including row order, counts as a change.
         If dsCircuitDataset.GetXml <> dsCircuitDataset_Original.GetXml Then
-            ' Yes saves and then closes, No closes without saving, and Cancel keeps the form open.
+            ' Yes saves and then closes (an unsaved edit keeps the form open), No closes without
+            ' saving, and Cancel keeps the form open.
             Select Case MsgBox("Circuit information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsCircuitDataset.GetXml <> dsCircuitDataset_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
