@@ -85,6 +85,7 @@ Public Class AdministrationFileTemplate
             Select Case MsgBox("File Template information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsFileTemplates.GetXml <> dsFileTemplates_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
 
