@@ -97,12 +97,13 @@ Public Class AdministrationManualOperation
         End Set
     End Property
     Private Sub AdministrationManualOperation_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' Yes saves and lets the form close whether or not SaveData wrote anything. Cancel keeps
+        ' Yes saves and closes, or keeps the form open when SaveData wrote nothing. Cancel keeps
         ' the form open, and No closes it and discards the edits.
         If dsManualOperationDataset.GetXml() <> dsManualOperationDataset_Original.GetXml Then
             Dim msgRes As Microsoft.VisualBasic.MsgBoxResult = MsgBox("Manual Operation information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If msgRes = MsgBoxResult.Yes Then
                 SaveData()
+                If dsManualOperationDataset.GetXml() <> dsManualOperationDataset_Original.GetXml Then e.Cancel = True
             ElseIf msgRes = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
