@@ -122,10 +122,12 @@ Partial Public Class AdministrationPrintLayout
         ' Changes are detected by comparing the full XML of both datasets. Both must be set before
         ' the form closes.
         If dsPrintLayout.GetXml <> dsPrintLayout_Original.GetXml Then
-            ' Yes saves and then closes. No closes without saving. Cancel keeps the form open.
+            ' Yes saves and then closes (a failed save keeps the form open). No closes without
+            ' saving. Cancel keeps the form open.
             Select Case MsgBox("Layout information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case = MsgBoxResult.Yes
                     SaveData()
+                    If dsPrintLayout.GetXml <> dsPrintLayout_Original.GetXml Then e.Cancel = True
                 Case = MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
