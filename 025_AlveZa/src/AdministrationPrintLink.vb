@@ -192,6 +192,7 @@ Public Class AdministrationPrintLink
             Dim ReturnValue As MsgBoxResult = MsgBox("Print Link information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If ReturnValue = MsgBoxResult.Yes Then
                 SaveData()
+                If Not Me.dsPrintLink.GetXml = Me.dsPrintLink_Original.GetXml Then e.Cancel = True
             ElseIf ReturnValue = MsgBoxResult.Cancel Then
                 e.Cancel = True
             End If
