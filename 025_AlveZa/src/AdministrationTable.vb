@@ -588,6 +588,7 @@ Partial Public Class AdministrationTable
             Select Case MsgBox("Table information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dsTableDataset.GetXml <> dsTableDataset_Original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
