@@ -41,6 +41,7 @@ Public Class AdministrationTask
             Select Case MsgBox("Task information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
                 Case MsgBoxResult.Yes
                     SaveData()
+                    If dataSet.GetXml <> dataSet_original.GetXml Then e.Cancel = True
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
             End Select
@@ -51,8 +52,8 @@ Public Class AdministrationTask
     Private Sub SaveData()
         Dim bSuccessful As Boolean = False
         If dataSet.GetXml <> dataSet_original.GetXml Then
-            ' This is set before any write is tried. The event below is raised whenever there were
-            ' changes, unless the local write throws and exits early.
+            ' This is set before any write is tried and cleared if the server save fails. The event
+            ' below is raised only when the save succeeded.
             bSuccessful = True
 
             ' A DataPath starting with HTTP in any letter case is treated as a server. Any other
@@ -76,9 +77,11 @@ Public Class AdministrationTask
                     If returnData.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         dataSet_original = dataSet.Copy
                     Else
+                        bSuccessful = False
                         MsgBox("Failed to write ScheduledTask Dataset: " & returnData.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                     End If
                 Catch ex As Exception
+                    bSuccessful = False
                     MsgBox("Failed to write ScheduledTask Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
                 End Try
 
@@ -177,8 +180,10 @@ Public Class AdministrationTask
         ' This also runs when the action changes, so it needs a selected item whose Tag can be
         ' bound.
         If ListView1.SelectedItems Is Nothing Or ListView1.SelectedItems.Count < 1 Then Exit Sub
-        For i = 0 To Panel1.Controls.Count - 1
+        For i = Panel1.Controls.Count - 1 To 0 Step -1
+            Dim oldControl As Control = Panel1.Controls(i)
             Panel1.Controls.RemoveAt(i)
+            oldControl.Dispose()
         Next i
 
         Try
