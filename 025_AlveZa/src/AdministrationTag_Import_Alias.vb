@@ -1615,12 +1615,12 @@ Public Class AdministrationTag_Import_Alias
                                 End If
                             End If
 
-                            Dim newLine As String() = ParseCSVLine(lines(LineCount))
+                            Dim newLine As String() = If(LineCount < lines.Length, ParseCSVLine(lines(LineCount)), Nothing)
                             Dim newLineArrayName As String = localIOComponents(0)
 
                             'Burn the comments until we hit the end of this UDT definition.
                             Dim descCount As Integer = 0
-                            While ((newLine(LOGIX_CSV_COLUMNS.Type).Equals("COMMENT", StringComparison.CurrentCultureIgnoreCase) AndAlso newLine(LOGIX_CSV_COLUMNS.Name).Equals(tagPrefixName, StringComparison.CurrentCultureIgnoreCase)) AndAlso newLine(LOGIX_CSV_COLUMNS.Specifier).StartsWith(newLineArrayName, StringComparison.CurrentCultureIgnoreCase))
+                            While (newLine IsNot Nothing AndAlso (newLine(LOGIX_CSV_COLUMNS.Type).Equals("COMMENT", StringComparison.CurrentCultureIgnoreCase) AndAlso newLine(LOGIX_CSV_COLUMNS.Name).Equals(tagPrefixName, StringComparison.CurrentCultureIgnoreCase)) AndAlso newLine(LOGIX_CSV_COLUMNS.Specifier).StartsWith(newLineArrayName, StringComparison.CurrentCultureIgnoreCase))
                                 descCount += 1
 
                                 Dim programName As String = newLine(LOGIX_CSV_COLUMNS.Scope)
@@ -1649,7 +1649,7 @@ Public Class AdministrationTag_Import_Alias
                                     dsTagList.Tables("TAG").Rows.Add(tagItem)
                                 End If
                                 LineCount = LineCount + 1
-                                newLine = ParseCSVLine(lines(LineCount))
+                                newLine = If(LineCount < lines.Length, ParseCSVLine(lines(LineCount)), Nothing)
                             End While
 
                             'descCount is the current last bit in the I/O Card Declared.
