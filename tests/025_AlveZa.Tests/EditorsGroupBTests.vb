@@ -160,6 +160,36 @@ Public Class EditorsGroupBTests
         Assert.Equal("Preset", Saved("Tag.xml").Tables("TAG").Select("Name='Preset_Speed'").Single()("GroupName"))
     End Sub
 
+    ''' <summary>
+    ''' The alias import reads a file to its end: a local I/O card whose described point is the
+    ''' last row gets its other points filled in, and a force word whose bit tag came earlier in the
+    ''' file gets all its bit tags.
+    ''' </summary>
+    <Theory>
+    <InlineData("TAG,,Local:3:I,,INT," & vbCrLf & "COMMENT,,Local:3:I,Start,,Local:3:I.Data.0", "Local:3:I.DATA.15")>
+    <InlineData("TAG,,DSForce1.3,,BOOL," & vbCrLf & "TAG,,DSForce1,,INT,", "DSForce1.15")>
+    Public Sub AliasImportReadsTheFileToItsEnd(sLines As String, sLastTag As String)
+        Open("AdministrationTag")
+        Dim sCsv As String = Path.Combine(folder, "alias.csv")
+        File.WriteAllText(sCsv, sLines & vbCrLf)
+        WhenShown("AdministrationTag_Import_Alias", Sub(dlg)
+                                                         Part(Of TextBox)(dlg, "txtFile").Text = sCsv
+                                                         Part(Of CheckBox)(dlg, "GenerateDiffCB").Checked = False
+                                                         Part(Of ListView)(dlg, "lvPLCs").Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Line1").Checked = True
+                                                         AnswerMessage("OK")
+                                                         WhenShown("MessageDisplay", Sub(m)
+                                                                                         Press(m, "Okay")
+                                                                                         dlg.Close()
+                                                                                     End Sub)
+                                                         Part(Of Button)(dlg, "cmdImport").PerformClick()
+                                                     End Sub)
+        Part(Of Button)(editor, "AliasImportBtn").PerformClick()
+        AnswerMessage("OK")
+        Part(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Single(Saved("Tag.xml").Tables("TAG").Select("Name='" & sLastTag & "'"))
+    End Sub
+
     ''' <summary>Add Many's array adds Data[0] to Data[2] to the chosen group, saved to Tag.xml.</summary>
     <Fact>
     Public Sub MultiTagCreatorArrayIsSaved()
@@ -281,6 +311,24 @@ Public Class EditorsGroupBTests
         Part(Of Button)(editor, "Button1").PerformClick()
         Part(Of ListView)(editor, "ListView1").Items.Cast(Of ListViewItem).Last.Selected = True
         Assert.Equal("Weekly", Part(Of ComboBox)(editor, "mode").Text)
+    End Sub
+
+    ''' <summary>
+    ''' Yes to the close prompt whose save fails (a folder holds the file's name) keeps the task
+    ''' editor open with its change.
+    ''' </summary>
+    <Fact>
+    Public Sub TaskEditorStaysOpenWhenItsSaveOnCloseFails()
+        OpenTask("Reset counters")
+        Part(Of TextBox)(editor, "display").Text = "Reset all"
+        File.Delete(Path.Combine(folder, "ScheduledTask.xml"))
+        Directory.CreateDirectory(Path.Combine(folder, "ScheduledTask.xml"))
+        AnswerMessage("Yes", "Save Changes?")
+        AnswerMessage("OK", "025_AlveZa")
+        editor.Close()
+
+        Assert.True(editor.Visible)
+        Assert.Equal("Reset all", Part(Of ListView)(editor, "ListView1").SelectedItems(0).Text)
     End Sub
 
     ''' <summary>A PLC write task's panel writes the value source typed for its tag.</summary>

@@ -181,6 +181,25 @@ Public Class TableDesignerTests
     End Sub
 
     ''' <summary>
+    ''' Generic recipe fields add ModelNumber; Yes to updating the recipe's caption for it ("Model
+    ''' No.") also sets the caption of its label in the recipe's layout, a XAML file that starts
+    ''' with an XML declaration.
+    ''' </summary>
+    <Fact>
+    Public Sub RecipeCaptionUpdateReachesTheLayoutLabel()
+        OpenEditor()
+        Dim sRecipe As String = Path.Combine(folder, "Recipe.xml")
+        File.WriteAllText(sRecipe, File.ReadAllText(sRecipe).Replace("<XAMLFile>", "<XAMLFile>%%SPECIAL::CONFIGURATIONDATAPATH%%").Replace("</RECIPE>",
+            "<RecipeField><Source>ModelNumber</Source><Destination>TAGGROUP::Demo::TAG::Counter</Destination><Display>Model No.</Display></RecipeField></RECIPE>"))
+        Dim sLayout As String = Path.Combine(folder, "MODELSLAYOUT.XAML")
+        File.WriteAllText(sLayout, "<?xml version=""1.0"" encoding=""utf-8""?>" & vbCrLf & "<Grid xmlns=""http://schemas.microsoft.com/winfx/2006/xaml/presentation"" " &
+            "xmlns:x=""http://schemas.microsoft.com/winfx/2006/xaml""><Label x:Name=""lblModelNumber"" Content=""Model No."" /></Grid>")
+        Click("mnuGenericRecipeFields")
+
+        Assert.Contains("Content=""Model Number""", File.ReadAllText(sLayout))
+    End Sub
+
+    ''' <summary>
     ''' Move to Environment makes FillVolume an environment item and points the recipe at it.
     ''' </summary>
     <Fact>
