@@ -159,4 +159,51 @@ Public Class ScreenTests
         Assert.Equal(DataFolder & "Part.xml", pickedFile)
         discovery.Close()
     End Sub
+
+    ''' <summary>An item view of two columns in a shown form.</summary>
+    Private Shared Function ItemView(host As Form) As Serv_I_View
+        Dim siv As New Serv_I_View With {.Size = New Size(500, 300)}
+        host.Controls.Add(siv)
+        host.Show()
+        siv.Columns.Add(New Serv_I_View_Column With {.Width = 200, .Height = 20, .Text = "Description"})
+        siv.Columns.Add(New Serv_I_View_Column With {.Width = 150, .Height = 20, .Text = "Value"})
+        Return siv
+    End Function
+
+    Private Shared Function ItemCell(siv As Serv_I_View, row As Integer, col As Integer) As Control
+        Return Part(Of Panel)(siv, "pnlMe").Controls("Cell_" & row & "_" & col)
+    End Function
+
+    <Fact>
+    Public Sub ItemView_KeepsTheEditsOfEveryRow()
+        Using host As New Form With {.Size = New Size(600, 400)}
+            Dim siv As Serv_I_View = ItemView(host)
+            For i As Integer = 0 To 19
+                Dim itm As Serv_I_View_Item = siv.Items.Add("Field " & i)
+                itm.SubItems.Add("v" & i, itm).ReadOnly = False
+                If i > 0 Then itm.SubItems(1).ValidationType = GetType(String)
+            Next
+            ' Row 0 has no validation type; row 18 lies below the placeholder rows, so its cells are made new.
+            ItemCell(siv, 0, 1).Text = "edited 0"
+            ItemCell(siv, 18, 1).Text = "edited 18"
+            Assert.Equal({"edited 0", "edited 18"}, {0, 18}.Select(Function(r) siv.Items(r).SubItems(1).Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ItemView_FindsAndRemovesRowsMadeFromText()
+        Using host As New Form With {.Size = New Size(600, 400)}
+            Dim siv As Serv_I_View = ItemView(host)
+            ' An item made from text has one subitem and no tag.
+            For i As Integer = 0 To 3
+                siv.Items.Add("Field " & i)
+            Next
+            siv.Items(3).Tag = "Last"
+            Assert.Same(siv.Items(3), siv.Items("Last"))
+            siv.Items.RemoveAt(0)
+            siv.Items.RemoveAt(0)
+            Assert.Equal({"Field 2", "Field 3"}, {0, 1}.Select(Function(r) ItemCell(siv, r, 0).Text))
+            Assert.Equal({0, 1}.Select(Function(r) ItemCell(siv, r, 0).Top), {0, 1}.Select(Function(r) ItemCell(siv, r, 1).Top))
+        End Using
+    End Sub
 End Class
