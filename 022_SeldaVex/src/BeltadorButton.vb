@@ -764,35 +764,19 @@ Public Class BeltadorButton
     End Sub
 
     Private Sub ColorToolStrip_Click(ByVal sender As ToolStripMenuItem, ByVal e As System.EventArgs)
-        Dim dlgColor As Object
-        Dim ColorSelected As Color
-
         If Not sender Is Nothing AndAlso sender.Tag IsNot Nothing Then
             Select Case sender.Tag
                 Case "OnBackgroundColor"
                     ' The selector opens on the current colour. Any result other than OK leaves
                     ' the colour unchanged.
-                    dlgColor = New MeldeNor.HMI.ColorSelector(Me.OnBackGroundColor)
-                    If dlgColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-                        Me.OnBackGroundColor = CType(dlgColor.Color, Color)
-                    End If
+                    PickColor(Me.OnBackGroundColor, Sub(c) Me.OnBackGroundColor = c)
                 Case "OnForegroundColor"
-                    dlgColor = New MeldeNor.HMI.ColorSelector(Me.OnForeGroundColor)
-                    If dlgColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-                        Me.OnForeGroundColor = CType(dlgColor.Color, Color)
-                    End If
+                    PickColor(Me.OnForeGroundColor, Sub(c) Me.OnForeGroundColor = c)
                 Case "OffBackgroundColor"
-                    dlgColor = New MeldeNor.HMI.ColorSelector(Me.OffBackGroundColor)
-                    If dlgColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-                        Me.OffBackGroundColor = CType(dlgColor.Color, Color)
-                    End If
+                    PickColor(Me.OffBackGroundColor, Sub(c) Me.OffBackGroundColor = c)
                 Case "OffForegroundColor"
-                    dlgColor = New MeldeNor.HMI.ColorSelector(Me.OffForeGroundColor)
-                    If dlgColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-                        Me.OffForeGroundColor = CType(dlgColor.Color, Color)
-                    End If
+                    PickColor(Me.OffForeGroundColor, Sub(c) Me.OffForeGroundColor = c)
             End Select
-            If dlgColor IsNot Nothing Then dlgColor.Dispose()
         End If
     End Sub
 

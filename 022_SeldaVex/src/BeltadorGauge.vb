@@ -453,35 +453,19 @@ Partial Public Class BeltadorGauge
     End Sub
 
     Private Sub GaugeFieldColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GaugeFieldColorToolStripMenuItem.Click
-        Dim csel As New ColorSelector(GaugeFieldColor)
-        If csel.ShowDialog() = DialogResult.OK Then
-            GaugeFieldColor = csel.Color
-        End If
-        csel.Dispose()
+        PickColor(GaugeFieldColor, Sub(c) GaugeFieldColor = c)
     End Sub
 
     Private Sub GaugeNeedleColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GaugeNeedleColorToolStripMenuItem.Click
-        Dim csel As New ColorSelector(GaugeNeedleColor)
-        If csel.ShowDialog() = DialogResult.OK Then
-            GaugeNeedleColor = csel.Color
-        End If
-        csel.Dispose()
+        PickColor(GaugeNeedleColor, Sub(c) GaugeNeedleColor = c)
     End Sub
 
     Private Sub GaugeLineColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GaugeLineColorToolStripMenuItem.Click
-        Dim csel As New ColorSelector(GaugeLineColor)
-        If csel.ShowDialog() = DialogResult.OK Then
-            GaugeLineColor = csel.Color
-        End If
-        csel.Dispose()
+        PickColor(GaugeLineColor, Sub(c) GaugeLineColor = c)
     End Sub
 
     Private Sub GoodColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles GoodColorToolStripMenuItem.Click
-        Dim csel As New ColorSelector(GoodColor)
-        If csel.ShowDialog() = DialogResult.OK Then
-            GoodColor = csel.Color
-        End If
-        csel.Dispose()
+        PickColor(GoodColor, Sub(c) GoodColor = c)
     End Sub
 
     Private Sub mnuFontToolStripMenuItem_Clicked(sender As Object, e As EventArgs) Handles mnuFontToolStripMenuItem.Click

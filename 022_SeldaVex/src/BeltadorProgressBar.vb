@@ -231,11 +231,7 @@ Partial Public Class BeltadorProgressBar
         End If
     End Sub
     Protected Sub VacuumColorToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles VacuumColorToolStripMenuItem.Click
-        Dim csMain As New HMI.ColorSelector(Me.VacuumColor)
-        If csMain.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Me.VacuumColor = csMain.Color
-        End If
-        csMain.Dispose()
+        PickColor(Me.VacuumColor, Sub(c) Me.VacuumColor = c)
     End Sub
     Protected Sub PullStreamsMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PullStreamsMenuItem.Click
         Dim ctrlList As New List(Of DisplayObject)(ControlHandler.GetInstance().GetCaptureControlList().ToArray)

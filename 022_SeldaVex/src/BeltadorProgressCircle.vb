@@ -452,30 +452,24 @@ Public Class BeltadorProgressCircle
 
     End Sub
     Private Sub InnerColorChanged()
-        Dim frmColor As New MeldeNor.HMI.ColorSelector(InColor)
-        If frmColor.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            InColor = frmColor.Color
-            RenderAndSet(True)
-        End If
-        frmColor.Dispose()
+        PickColor(InColor, Sub(c)
+                               InColor = c
+                               RenderAndSet(True)
+                           End Sub)
 
     End Sub
     Private Sub ArcColorChanged()
-        Dim frmColor As New MeldeNor.HMI.ColorSelector(ArcColor)
-        If frmColor.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            ArcColor = frmColor.Color
-            RenderAndSet(True)
-        End If
-        frmColor.Dispose()
+        PickColor(ArcColor, Sub(c)
+                                ArcColor = c
+                                RenderAndSet(True)
+                            End Sub)
 
     End Sub
     Private Sub TextColorChanged()
-        Dim frmColor As New MeldeNor.HMI.ColorSelector(TextColor)
-        If frmColor.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TextColor = frmColor.Color
-            RenderAndSet(True)
-        End If
-        frmColor.Dispose()
+        PickColor(TextColor, Sub(c)
+                                 TextColor = c
+                                 RenderAndSet(True)
+                             End Sub)
     End Sub
     ''' <summary>
     ''' A sender that matches none of the items leaves the mode unchanged but still forces a redraw.

@@ -1594,22 +1594,11 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
     End Sub
 
     Protected Overridable Sub mnuColorSelection_Clicked(sender As ToolStripMenuItem, e As EventArgs)
-        Dim picker As Object
-
         If sender.Text.Contains("Foreground") Then
-            picker = New MeldeNor.HMI.ColorSelector(StateForegroundColors(sender.Tag))
+            PickColor(StateForegroundColors(sender.Tag), Sub(c) SetStateForeGroundColor(sender.Tag, c))
         ElseIf sender.Text.Contains("Background") Then
-            picker = New MeldeNor.HMI.ColorSelector(StateBackgroundColors(sender.Tag))
+            PickColor(StateBackgroundColors(sender.Tag), Sub(c) SetStateBackGroundColor(sender.Tag, c))
         End If
-        If CType(picker.ShowDialog(), DialogResult) = DialogResult.OK Then
-            If sender.Text.Contains("Foreground") Then
-                SetStateForeGroundColor(sender.Tag, picker.Color)
-
-            ElseIf sender.Text.Contains("Background") Then
-                SetStateBackGroundColor(sender.Tag, picker.Color)
-            End If
-        End If
-        picker.Dispose()
 
     End Sub
 

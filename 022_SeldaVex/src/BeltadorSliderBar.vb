@@ -454,28 +454,13 @@ Public Class BeltadorSliderBar
     End Sub
 
     Private Sub OkColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OkColorToolStripMenuItem.Click
-        Dim cClrPick As New ColorSelector(OkColor)
-        If cClrPick.ShowDialog = DialogResult.OK Then
-            'ok from the button dialog
-            OkColor = cClrPick.Color
-        End If
-        cClrPick.Dispose()
+        PickColor(OkColor, Sub(c) OkColor = c)
     End Sub
     Private Sub GoodColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles GoodColorToolStripMenuItem.Click
-        Dim cClrPick As New ColorSelector(GoodColor)
-        If cClrPick.ShowDialog = DialogResult.OK Then
-            'ok from the button dialog
-            GoodColor = cClrPick.Color
-        End If
-        cClrPick.Dispose()
+        PickColor(GoodColor, Sub(c) GoodColor = c)
     End Sub
     Private Sub BadColorToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles BadColorToolStripMenuItem.Click
-        Dim cClrPick As New ColorSelector(BadColor)
-        If cClrPick.ShowDialog = DialogResult.OK Then
-            'ok from the button dialog
-            BadColor = cClrPick.Color
-        End If
-        cClrPick.Dispose()
+        PickColor(BadColor, Sub(c) BadColor = c)
     End Sub
     Private Sub HorizontalMenuItem_Click(sender As Object, e As EventArgs) Handles HorizontalMenuItem.Click
         Horizontal = True

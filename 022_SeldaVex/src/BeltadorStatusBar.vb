@@ -183,49 +183,25 @@ Public Class BeltadorStatusBar
     ''' written only on OK, and its setter then repaints the bar.
     ''' </summary>
     Private Sub OpenColorMenu_Click(sender As ToolStripMenuItem, e As EventArgs)
-        Dim myColorSelector As MeldeNor.HMI.ColorSelector = New MeldeNor.HMI.ColorSelector
         If sender.Text.Contains("Notice") Then
             If sender.Text.Contains("Background") Then
-                myColorSelector.Color = NoticeBackGroundColor
+                PickColor(NoticeBackGroundColor, Sub(c) NoticeBackGroundColor = c)
             ElseIf sender.Text.Contains("Foreground") Then
-                myColorSelector.Color = NoticeForeGroundColor
+                PickColor(NoticeForeGroundColor, Sub(c) NoticeForeGroundColor = c)
             End If
         ElseIf sender.Text.Contains("Prompt") Then
             If sender.Text.Contains("Background") Then
-                myColorSelector.Color = PromptBackGroundColor
+                PickColor(PromptBackGroundColor, Sub(c) PromptBackGroundColor = c)
             ElseIf sender.Text.Contains("Foreground") Then
-                myColorSelector.Color = PromptForeGroundColor
+                PickColor(PromptForeGroundColor, Sub(c) PromptForeGroundColor = c)
             End If
         ElseIf sender.Text.Contains("Error") Then
             If sender.Text.Contains("Background") Then
-                myColorSelector.Color = ErrorBackGroundColor
+                PickColor(ErrorBackGroundColor, Sub(c) ErrorBackGroundColor = c)
             ElseIf sender.Text.Contains("Foreground") Then
-                myColorSelector.Color = ErrorForeGroundColor
+                PickColor(ErrorForeGroundColor, Sub(c) ErrorForeGroundColor = c)
             End If
         End If
-
-        If myColorSelector.ShowDialog = DialogResult.OK Then
-            If sender.Text.Contains("Notice") Then
-                If sender.Text.Contains("Background") Then
-                    NoticeBackGroundColor = myColorSelector.Color
-                ElseIf sender.Text.Contains("Foreground") Then
-                    NoticeForeGroundColor = myColorSelector.Color
-                End If
-            ElseIf sender.Text.Contains("Prompt") Then
-                If sender.Text.Contains("Background") Then
-                    PromptBackGroundColor = myColorSelector.Color
-                ElseIf sender.Text.Contains("Foreground") Then
-                    PromptForeGroundColor = myColorSelector.Color
-                End If
-            ElseIf sender.Text.Contains("Error") Then
-                If sender.Text.Contains("Background") Then
-                    ErrorBackGroundColor = myColorSelector.Color
-                ElseIf sender.Text.Contains("Foreground") Then
-                    ErrorForeGroundColor = myColorSelector.Color
-                End If
-            End If
-        End If
-        myColorSelector.Dispose()
     End Sub
 
     Public Sub New()

@@ -805,68 +805,28 @@ Public Class BeltadorStepPanel
         End If
     End Sub
     Protected Sub mnuInactiveBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuInactiveBackColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.InactiveBackgroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.InactiveBackgroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.InactiveBackgroundColor, Sub(c) Me.InactiveBackgroundColor = c)
     End Sub
     Protected Sub mnuInactiveForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuInactiveForeColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.InactiveForegroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.InactiveForegroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.InactiveForegroundColor, Sub(c) Me.InactiveForegroundColor = c)
     End Sub
     Protected Sub mnuActiveBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuActiveBackColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.ActiveBackgroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.ActiveBackgroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.ActiveBackgroundColor, Sub(c) Me.ActiveBackgroundColor = c)
     End Sub
     Protected Sub mnuActiveForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuActiveForeColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.ActiveForegroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.ActiveForegroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.ActiveForegroundColor, Sub(c) Me.ActiveForegroundColor = c)
     End Sub
     Protected Sub mnuDoneBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDoneBackColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.DoneBackgroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.DoneBackgroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.DoneBackgroundColor, Sub(c) Me.DoneBackgroundColor = c)
     End Sub
     Protected Sub mnuDoneForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDoneForeColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.DoneForegroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.DoneForegroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.DoneForegroundColor, Sub(c) Me.DoneForegroundColor = c)
     End Sub
     Protected Sub mnuErrorBackColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuErrorBackColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.ErrorBackgroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.ErrorBackgroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.ErrorBackgroundColor, Sub(c) Me.ErrorBackgroundColor = c)
     End Sub
     Protected Sub mnuErrorForeColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuErrorForeColorMenuItem.Click
-        Dim cSelect As New MeldeNor.HMI.ColorSelector()
-        cSelect.Color = Me.ErrorForegroundColor
-        If (cSelect.ShowDialog() = DialogResult.OK) Then
-            Me.ErrorForegroundColor = cSelect.Color
-        End If
-        cSelect.Dispose()
+        PickColor(Me.ErrorForegroundColor, Sub(c) Me.ErrorForegroundColor = c)
     End Sub
 
     Protected Sub mnuDefaultColorMenuItem_Click(sender As Object, e As EventArgs) Handles mnuDefaultColorsMenuItem.Click

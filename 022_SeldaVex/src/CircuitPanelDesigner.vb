@@ -71,14 +71,15 @@ Public Class CircuitPanelDesigner
     End Sub
 
     Private Sub browseColor(displayState As DisplayState, previewLabel As Label, browseForegroundColor As Boolean, colorTextbox As TextBox)
-        Dim tempColorSelector As New ColorSelector()
-        If tempColorSelector.ShowDialog() = DialogResult.OK Then
-            updateStatusDislayStateColor(displayState, previewLabel, browseForegroundColor, tempColorSelector.Color)
-            ' Setting the text fires TextChanged, which parses the value and applies the same
-            ' color once more.
-            colorTextbox.Text = colorToString(tempColorSelector.Color)
-        End If
-        tempColorSelector.Dispose()
+        ' The selector opens without a start colour, so PickColor does not fit here.
+        Using tempColorSelector As New ColorSelector()
+            If tempColorSelector.ShowDialog() = DialogResult.OK Then
+                updateStatusDislayStateColor(displayState, previewLabel, browseForegroundColor, tempColorSelector.Color)
+                ' Setting the text fires TextChanged, which parses the value and applies the same
+                ' color once more.
+                colorTextbox.Text = colorToString(tempColorSelector.Color)
+            End If
+        End Using
     End Sub
 
     Private Function colorToString(color As Color) As String

@@ -770,19 +770,11 @@ Public Class DisplayObject
     End Sub
 
     Private Sub BackgroundColorToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackgroundColorToolStripMenuItem1.Click
-        Dim frmColor As New MeldeNor.HMI.ColorSelector(BackgroundColor)
-        If frmColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-            BackgroundColor = frmColor.Color
-        End If
-        frmColor.Dispose()
+        PickColor(BackgroundColor, Sub(c) BackgroundColor = c)
     End Sub
 
     Private Sub ForegroundColorToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForegroundColorToolStripMenuItem1.Click
-        Dim frmColor As New ColorSelector(ForegroundColor)
-        If frmColor.ShowDialog = Windows.Forms.DialogResult.OK Then
-            ForegroundColor = frmColor.Color
-        End If
-        frmColor.Dispose()
+        PickColor(ForegroundColor, Sub(c) ForegroundColor = c)
     End Sub
 
     ''' <summary>

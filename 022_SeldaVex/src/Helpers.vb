@@ -22,6 +22,16 @@ Module Helpers
     End Sub
 
     ''' <summary>
+    ''' Opens the colour selector on start and passes the chosen colour to apply on OK; the selector
+    ''' is disposed either way.
+    ''' </summary>
+    Public Sub PickColor(start As Color, apply As Action(Of Color))
+        Using selector As New MeldeNor.HMI.ColorSelector(start)
+            If selector.ShowDialog() = DialogResult.OK Then apply(selector.Color)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Find/Replace of the screen editor: replaces the text in the base texts and tags of the controls
     ''' on the panel and reloads the screen from them.
     ''' </summary>
