@@ -75,11 +75,7 @@ Public Class BeltadorMultiStatePanel
                     End If
                 End If
 
-                ' Compared by ARGB value, so the same colour given as a named colour and as a raw
-                ' value counts as unchanged.
-                If currentState Is Nothing OrElse currentState IsNot dStateFromTag OrElse Not currentState.DisplayText = dStateFromTag.DisplayText OrElse currentState.Foreground.ToArgb <> dStateFromTag.Foreground.ToArgb OrElse currentState.Background.ToArgb <> dStateFromTag.Background.ToArgb Then
-                    currentState = dStateFromTag
-                End If
+                currentState = dStateFromTag
 
                 If Not DisplayPanel Is Nothing Then
                     If Not BackgroundColor.Equals(dStateFromTag.Background) OrElse Not ForegroundColor.Equals(dStateFromTag.Foreground) Then

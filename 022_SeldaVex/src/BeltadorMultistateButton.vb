@@ -66,9 +66,7 @@ Public Class BeltadorMultistateButton
         End If
 
         'Set current state
-        If currentState Is Nothing OrElse currentState IsNot newState OrElse currentState.DisplayText <> newState.DisplayText OrElse (currentState.Foreground.ToArgb <> newState.Foreground.ToArgb OrElse currentState.Background.ToArgb <> newState.Background.ToArgb) Then
-            currentState = newState
-        End If
+        currentState = newState
 
         If btnDisplayButton.Text <> newState.DisplayText Then
             changeText(RegularExpression.ParseDisplayText(newState.DisplayText))

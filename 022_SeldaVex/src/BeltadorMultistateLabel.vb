@@ -59,11 +59,7 @@ Partial Public Class BeltadorMultistateLabel
                         sState.DisplayText = "No State for Value: %%" & sWatchTag & "%%"
                     End If
                 End If
-                ' A different state object always becomes currentState, so the style lookup below
-                ' uses the new state's name even when its text and colours match the old one.
-                If currentState Is Nothing OrElse currentState IsNot sState OrElse currentState.DisplayText <> sState.DisplayText OrElse currentState.Foreground.ToArgb <> sState.Foreground.ToArgb OrElse currentState.Background.ToArgb <> sState.Background.ToArgb Then
-                    currentState = sState
-                End If
+                currentState = sState
                 ' Returning here still runs the Finally block, so the lock is released; an
                 ' unchanged state skips the text, colour and visibility work.
                 If sState.Equals(cachedState) Then Return

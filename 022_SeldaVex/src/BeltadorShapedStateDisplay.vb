@@ -165,12 +165,7 @@ Partial Public Class BeltadorShapedStateDisplay
                     End If
                 End If
 
-                If Me.currentState Is Nothing OrElse Me.currentState IsNot newState OrElse _
-                    Not Me.currentState.DisplayText = newState.DisplayText OrElse _
-                    (Not Me.currentState.Foreground.ToArgb = newState.Foreground.ToArgb OrElse _
-                    Not Me.currentState.Background.ToArgb = newState.Background.ToArgb) Then
-                    Me.currentState = newState
-                End If
+                Me.currentState = newState
 
                 ' Text, colours and visibility are pushed only when the state differs from the
                 ' last one applied.
