@@ -852,63 +852,9 @@ Public Class BeltadorSliderBar
                             bmpBack = DirectCast(bmpBackgroundNotPassing.Clone(), Bitmap)
                             markerColor = Color.Red
                         End If
-                        'draw the marker
-                        Dim iMarkerGraphics As Graphics = Graphics.FromImage(bmpBack)
-                        iMarkerGraphics.SmoothingMode = SmoothingMode.AntiAlias
-                        iMarkerGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
-
-                        ' The marker is 6 px wider than the bar and drawn from iLabelWidth - 3, so
-                        ' it overhangs the bar by 3 px on each side. Magenta is made transparent
-                        ' afterwards, leaving only the outline, the inward-pointing end triangles
-                        ' and the center line.
-                        Using bmpMarker As Bitmap = New Drawing.Bitmap(iBarWidth + 6, 20)
-                            Dim markerGraphics As Graphics = Graphics.FromImage(bmpMarker)
-                            Dim markerPen As New Pen(markerColor, 5.0F)
-                            Dim markerBrush As New SolidBrush(markerColor)
-                            Dim markerLinePen As New Pen(markerColor, 1.0F)
-                            markerGraphics.FillRectangle(Brushes.Magenta, New Rectangle(0, 0, iBarWidth, 20))
-                            markerGraphics.DrawPolygon(markerPen,
-                                                       New Point() {New Point(0, 0), New Point(bmpMarker.Width, 0),
-                                                                    New Point(bmpMarker.Width, bmpMarker.Height),
-                                                                    New Point(0, bmpMarker.Height)})
-                            markerGraphics.FillPolygon(markerBrush,
-                                                       New Point() {New Point(0, bmpMarker.Height / 4),
-                                                                    New Point(bmpMarker.Width / 4, bmpMarker.Height / 2),
-                                                                    New Point(0, 3 * bmpMarker.Height / 4)})
-                            markerGraphics.FillPolygon(markerBrush,
-                                                       New Point() {New Point(bmpMarker.Width, bmpMarker.Height / 4),
-                                                                    New Point(3 * bmpMarker.Width / 4,
-                                                                          bmpMarker.Height / 2),
-                                                                    New Point(bmpMarker.Width,
-                                                                          3 * bmpMarker.Height / 4)})
-                            markerGraphics.DrawLine(markerLinePen,
-                                                    New Point(0, bmpMarker.Height / 2),
-                                                    New Point(bmpMarker.Width, bmpMarker.Height / 2))
-                            markerLinePen.Dispose()
-                            markerBrush.Dispose()
-                            markerPen.Dispose()
-                            markerGraphics.Dispose()
-
-                            bmpMarker.MakeTransparent(Color.Magenta)
-                            ' Subtracting half the 20 px marker height centers the marker on the
-                            ' current value.
-                            iMarkerGraphics.DrawImage(bmpMarker, iLabelWidth - 3, CType(YTrans(dCurrentValue) - (bmpMarker.Height / 2), Integer))
-                        End Using
-                        iMarkerGraphics.Dispose()
+                        DrawMarker(bmpBack, markerColor, dCurrentValue)
                         If Me.IsHandleCreated Then
-                            Dim oldImage As Image = Me.DisplayPanel.BackgroundImage
-                            If bEnable Then
-                                If bHorizontal Then
-                                    bmpBack.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                                    Me.DisplayPanel.BackgroundImage = New Bitmap(bmpBack)
-                                Else
-                                    Me.DisplayPanel.BackgroundImage = New Bitmap(bmpBack)
-                                End If
-
-                            ElseIf bEnable = False Then
-                                DisplayPanel.BackgroundImage = MakeGrayScale(bmpBack)
-                            End If
-                            DisposeReplacedImage(oldImage, Me.DisplayPanel.BackgroundImage)
+                            ShowSliderImage(bmpBack)
                         End If
                         bmpBack.Dispose()
                         bFirstPass = False
@@ -955,42 +901,9 @@ Public Class BeltadorSliderBar
                     markerColor = Color.Red
                 End If
 
-                Dim gBackground As Graphics = Graphics.FromImage(bmpEditor)
-                gBackground.SmoothingMode = SmoothingMode.AntiAlias
-                gBackground.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
-
-                Dim bmpMarker As New Bitmap(iBarWidth + 6, 20)
-                Dim markerGraphics As Graphics = Graphics.FromImage(bmpMarker)
-                markerGraphics.FillRectangle(Brushes.Magenta, New Rectangle(0, 0, iBarWidth, 20))
-                markerGraphics.DrawPolygon(New Pen(markerColor, 5.0F),
-                                       New Point() {New Point(0, 0), New Point(bmpMarker.Width, 0),
-                                                    New Point(bmpMarker.Width, bmpMarker.Height),
-                                                    New Point(0, bmpMarker.Height)})
-                markerGraphics.FillPolygon(New SolidBrush(markerColor),
-                                           New Point() {New Point(0, bmpMarker.Height / 4),
-                                                        New Point(bmpMarker.Width / 4, bmpMarker.Height / 2),
-                                                        New Point(0, 3 * bmpMarker.Height / 4)})
-                markerGraphics.FillPolygon(New SolidBrush(markerColor),
-                                           New Point() {New Point(bmpMarker.Width, bmpMarker.Height / 4),
-                                                        New Point(3 * bmpMarker.Width / 4, bmpMarker.Height / 2),
-                                                        New Point(bmpMarker.Width, 3 * bmpMarker.Height / 4)})
-                markerGraphics.DrawLine(New Pen(markerColor, 1.0F),
-                                        New Point(0, bmpMarker.Height / 2),
-                                        New Point(bmpMarker.Width, bmpMarker.Height / 2))
-
-                bmpMarker.MakeTransparent(Color.Magenta)
-                gBackground.DrawImage(bmpMarker, iLabelWidth - 3, CType(YTrans(value) - (bmpMarker.Height / 2), Integer))
-
-                If bEnable Then
-                    If bHorizontal Then
-                        bmpEditor.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                        DisplayPanel.BackgroundImage = bmpEditor
-                    Else
-                        DisplayPanel.BackgroundImage = bmpEditor
-                    End If
-                ElseIf bEnable = False Then
-                    DisplayPanel.BackgroundImage = MakeGrayScale(New Bitmap(bmpEditor))
-                End If
+                DrawMarker(bmpEditor, markerColor, value)
+                ShowSliderImage(bmpEditor)
+                bmpEditor.Dispose()
 
                 bFirstPass = False
                 Threading.Monitor.Pulse(drawLock)
@@ -998,6 +911,74 @@ Public Class BeltadorSliderBar
                 LastDrawTime = Now
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Draws the value marker onto a background bitmap, centered on value.
+    ''' </summary>
+    Private Sub DrawMarker(bmp As Bitmap, markerColor As Color, value As Decimal)
+        Dim iMarkerGraphics As Graphics = Graphics.FromImage(bmp)
+        iMarkerGraphics.SmoothingMode = SmoothingMode.AntiAlias
+        iMarkerGraphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAliasGridFit
+
+        ' The marker is 6 px wider than the bar and drawn from iLabelWidth - 3, so
+        ' it overhangs the bar by 3 px on each side. Magenta is made transparent
+        ' afterwards, leaving only the outline, the inward-pointing end triangles
+        ' and the center line.
+        Using bmpMarker As Bitmap = New Drawing.Bitmap(iBarWidth + 6, 20)
+            Dim markerGraphics As Graphics = Graphics.FromImage(bmpMarker)
+            Dim markerPen As New Pen(markerColor, 5.0F)
+            Dim markerBrush As New SolidBrush(markerColor)
+            Dim markerLinePen As New Pen(markerColor, 1.0F)
+            markerGraphics.FillRectangle(Brushes.Magenta, New Rectangle(0, 0, iBarWidth, 20))
+            markerGraphics.DrawPolygon(markerPen,
+                                       New Point() {New Point(0, 0), New Point(bmpMarker.Width, 0),
+                                                    New Point(bmpMarker.Width, bmpMarker.Height),
+                                                    New Point(0, bmpMarker.Height)})
+            markerGraphics.FillPolygon(markerBrush,
+                                       New Point() {New Point(0, bmpMarker.Height / 4),
+                                                    New Point(bmpMarker.Width / 4, bmpMarker.Height / 2),
+                                                    New Point(0, 3 * bmpMarker.Height / 4)})
+            markerGraphics.FillPolygon(markerBrush,
+                                       New Point() {New Point(bmpMarker.Width, bmpMarker.Height / 4),
+                                                    New Point(3 * bmpMarker.Width / 4,
+                                                          bmpMarker.Height / 2),
+                                                    New Point(bmpMarker.Width,
+                                                          3 * bmpMarker.Height / 4)})
+            markerGraphics.DrawLine(markerLinePen,
+                                    New Point(0, bmpMarker.Height / 2),
+                                    New Point(bmpMarker.Width, bmpMarker.Height / 2))
+            markerLinePen.Dispose()
+            markerBrush.Dispose()
+            markerPen.Dispose()
+            markerGraphics.Dispose()
+
+            bmpMarker.MakeTransparent(Color.Magenta)
+            ' Subtracting half the 20 px marker height centers the marker on the
+            ' current value.
+            iMarkerGraphics.DrawImage(bmpMarker, iLabelWidth - 3, CType(YTrans(value) - (bmpMarker.Height / 2), Integer))
+        End Using
+        iMarkerGraphics.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Shows a copy of the drawn bitmap on the panel, rotated for horizontal, or gray when
+    ''' disabled (not rotated). The caller keeps and disposes bmp.
+    ''' </summary>
+    Private Sub ShowSliderImage(bmp As Bitmap)
+        Dim oldImage As Image = Me.DisplayPanel.BackgroundImage
+        If bEnable Then
+            If bHorizontal Then
+                bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                Me.DisplayPanel.BackgroundImage = New Bitmap(bmp)
+            Else
+                Me.DisplayPanel.BackgroundImage = New Bitmap(bmp)
+            End If
+
+        ElseIf bEnable = False Then
+            DisplayPanel.BackgroundImage = MakeGrayScale(bmp)
+        End If
+        DisposeReplacedImage(oldImage, Me.DisplayPanel.BackgroundImage)
     End Sub
 
     Private Function YTrans(value As Decimal) As Decimal
