@@ -1006,9 +1006,7 @@ Partial Public Class BeltadorGauge
                     framePath.Dispose()
                     ' The panel gets a clone because bmpBackgroundPassing is disposed at the start
                     ' of the next draw.
-                    Dim oldImage As Image = DisplayPanel.BackgroundImage
-                    DisplayPanel.BackgroundImage = bmpBackgroundPassing.Clone()
-                    DisposeReplacedImage(oldImage, DisplayPanel.BackgroundImage)
+                    SetBackgroundImage(bmpBackgroundPassing.Clone())
                     ' This line is reached only when no exception was thrown, so a failed draw
                     ' does not start the 16 ms window.
                     LastDrawTime = Now

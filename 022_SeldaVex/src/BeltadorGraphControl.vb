@@ -366,9 +366,7 @@ Partial Public Class BeltadorGraphControl
                                                              If ggraph.HasChanged Then
                                                                  Dim newimage As New Bitmap(graphimage)
                                                                  DisplayPanel.BeginInvoke(New MethodInvoker(Sub()
-                                                                                                                Dim oldimage As Image = DisplayPanel.BackgroundImage
-                                                                                                                DisplayPanel.BackgroundImage = newimage
-                                                                                                                If oldimage IsNot Nothing Then oldimage.Dispose()
+                                                                                                                SetBackgroundImage(newimage)
                                                                                                             End Sub))
                                                              End If
 

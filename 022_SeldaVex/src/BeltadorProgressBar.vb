@@ -600,9 +600,7 @@ Partial Public Class BeltadorProgressBar
                                                End If
                                            End If
                                            graph.Dispose()
-                                           Dim oldImage As Image = DisplayPanel.BackgroundImage
-                                           DisplayPanel.BackgroundImage = bmp
-                                           If oldImage IsNot Nothing Then oldImage.Dispose()
+                                           SetBackgroundImage(bmp)
                                            PreviousCurrentValue = dCurrentValue
                                            PreviousMaxValue = dMaxValue
                                            PreviousMinValue = dMinValue
@@ -654,9 +652,7 @@ Partial Public Class BeltadorProgressBar
                                     FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
                                 End If
                             End If
-                            Dim oldImage As Image = DisplayPanel.BackgroundImage
-                            DisplayPanel.BackgroundImage = bmp
-                            If oldImage IsNot Nothing Then oldImage.Dispose()
+                            SetBackgroundImage(bmp)
                             PreviousCurrentValue = dCurrentValue
                             PreviousMaxValue = dMaxValue
                             PreviousMinValue = dMinValue

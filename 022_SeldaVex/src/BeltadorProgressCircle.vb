@@ -175,9 +175,7 @@ Public Class BeltadorProgressCircle
 
                 ' The image and timestamp are only replaced when GetRender returns a bitmap.
                 If b IsNot Nothing Then
-                    Dim oldImage As Image = DisplayPanel.BackgroundImage
-                    DisplayPanel.BackgroundImage = b
-                    DisposeReplacedImage(oldImage, b)
+                    SetBackgroundImage(b)
                     LastDrawTime = DateAndTime.Now
                 End If
 

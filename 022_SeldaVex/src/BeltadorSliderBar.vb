@@ -966,19 +966,17 @@ Public Class BeltadorSliderBar
     ''' disabled (not rotated). The caller keeps and disposes bmp.
     ''' </summary>
     Private Sub ShowSliderImage(bmp As Bitmap)
-        Dim oldImage As Image = Me.DisplayPanel.BackgroundImage
         If bEnable Then
             If bHorizontal Then
                 bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                Me.DisplayPanel.BackgroundImage = New Bitmap(bmp)
+                SetBackgroundImage(New Bitmap(bmp))
             Else
-                Me.DisplayPanel.BackgroundImage = New Bitmap(bmp)
+                SetBackgroundImage(New Bitmap(bmp))
             End If
 
         ElseIf bEnable = False Then
-            DisplayPanel.BackgroundImage = MakeGrayScale(bmp)
+            SetBackgroundImage(MakeGrayScale(bmp))
         End If
-        DisposeReplacedImage(oldImage, Me.DisplayPanel.BackgroundImage)
     End Sub
 
     Private Function YTrans(value As Decimal) As Decimal

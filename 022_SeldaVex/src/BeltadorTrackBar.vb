@@ -152,9 +152,7 @@ Partial Public Class BeltadorTrackBar
         If trackBar.ReDraw OrElse ControlHandler.GetInstance().EditMode Then
             Rendering = trackBar.GetRender()
             If Rendering IsNot Nothing Then
-                Dim oldImage As Image = DisplayPanel.BackgroundImage
-                DisplayPanel.BackgroundImage = Rendering
-                DisposeReplacedImage(oldImage, Rendering)
+                SetBackgroundImage(Rendering)
                 trackBar.ReDraw = False
             End If
         End If

@@ -127,9 +127,7 @@ Public Class BeltadorWireTestMultiState
                 DrawNormal.Dispose()
                 g.Dispose()
 
-                Dim oldImage As Image = DisplayPanel.BackgroundImage
-                DisplayPanel.BackgroundImage = oBitmapBase
-                DisposeReplacedImage(oldImage, oBitmapBase)
+                SetBackgroundImage(oBitmapBase)
                 ' Set only after a full draw, so the early exits above never restart the 100 ms
                 ' window.
                 lastdrawtime = Now

@@ -244,6 +244,15 @@ Public Class DisplayObject
         If DisplayPanel.InvokeRequired Then DisplayPanel.BeginInvoke(New MethodInvoker(AddressOf oldImage.Dispose)) Else oldImage.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Shows img as the panel's background image and disposes the image it replaces.
+    ''' </summary>
+    Protected Sub SetBackgroundImage(ByVal img As Image)
+        Dim oldImage As Image = DisplayPanel.BackgroundImage
+        DisplayPanel.BackgroundImage = img
+        DisposeReplacedImage(oldImage, img)
+    End Sub
+
     Protected Sub CleanUpToolStripSeparators()
         Dim starterSeparators As New List(Of ToolStripSeparator)
         Dim index As Integer
