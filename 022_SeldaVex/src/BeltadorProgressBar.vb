@@ -525,80 +525,7 @@ Partial Public Class BeltadorProgressBar
                         Me.BeginInvoke(Sub()
                                            Dim bmp As New Bitmap(tempWidth, tempHeight)
                                            Dim graph As Graphics = Graphics.FromImage(bmp)
-                                           Try
-                                               ' The parent colour shows only where BackgroundColor
-                                               ' is not opaque, since the next fill covers the
-                                               ' whole bitmap. Without a parent, the system Control
-                                               ' colour is used.
-                                               graph.Clear(ParentDisplayObject.BackgroundColor)
-                                           Catch ex As Exception
-                                               graph.Clear(Color.FromName("Control"))
-                                           End Try
-                                           FillWithBrush(graph, BackgroundColor, 0, 0, tempWidth, tempHeight)
-                                           If DisplayMode = ProgressBarDisplayMode.Vacuum Then
-                                               Dim LogCurrent As Single = ConvertLog(dCurrentValue)
-                                               Dim LogMax As Single = ConvertLog(dMaxValue)
-                                               Dim LogMin As Single = ConvertLog(dMinValue)
-                                               ' The scale is log10 of the value minus log10 of the
-                                               ' minimum, divided by (6 - log10 of the minimum),
-                                               ' with 1,000,000 as a fixed
-                                               ' top. With min 0 (ConvertLog gives 0) and current
-                                               ' 1000, this is 3 / 6 = 0.5. dMaxValue does not set
-                                               ' the top; it only sizes the vacuum-colour strip.
-                                               Dim LogPercentage As Single = (LogCurrent - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
-                                               ' A minimum of 1,000,000 makes the span zero. Single
-                                               ' division then gives Infinity or NaN without
-                                               ' throwing, and this check replaces the result with
-                                               ' 0.
-                                               If ConvertLog(1000 * 1000) - LogMin = 0 Then
-                                                   LogPercentage = 0
-                                               End If
-                                               Dim maxLogPercentage As Single = (LogMax - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
-                                               If ConvertLog(1000 * 1000) - LogMin = 0 Then
-                                                   maxLogPercentage = 0
-                                               End If
-                                               If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                                   ' The vacuum-colour strip takes the first third of
-                                                   ' the width (PresetScalingFactor) and the value bar
-                                                   ' takes the other two thirds. Both grow from the
-                                                   ' bottom. For a panel 30 wide, the strip covers 0-10
-                                                   ' and the bar 10-30.
-                                                   FillWithBrush(graph, VacuumColor, 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
-                                                   FillWithBrush(graph, ForegroundColor, CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
-                                               ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                                   ' In the horizontal layout the strip takes the top
-                                                   ' third of the height and the bar the lower two
-                                                   ' thirds, both growing from the left. A height of 30
-                                                   ' gives 10 and 20 pixels.
-                                                   FillWithBrush(graph, VacuumColor, 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
-                                                   FillWithBrush(graph, ForegroundColor, 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
-                                               End If
-                                           ElseIf DisplayMode = ProgressBarDisplayMode.Progress Then
-                                               ' The ratio is the current value above the minimum
-                                               ' over the span. Max 100, min 0 and current 75 give
-                                               ' 0.75.
-                                               Dim percentage As Single = (dCurrentValue - dMinValue) / (dMaxValue - dMinValue)
-                                               ' Only ratios above 1.5 are clamped, to 1. A value
-                                               ' of 120 against 100 gives 1.2 and is drawn as is.
-                                               If percentage > 1.5 Then
-                                                   percentage = 1
-                                               End If
-
-                                               ' Equal max and min divide by zero. Single gives
-                                               ' Infinity or NaN rather than an exception, and the
-                                               ' ratio is replaced with 0 here.
-                                               If dMaxValue - dMinValue = 0 Then
-                                                   percentage = 0
-                                               End If
-
-                                               If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                                   ' Vertical bars grow upward, with the top edge at
-                                                   ' height times (1 - ratio).
-                                                   FillWithBrush(graph, ForegroundColor, 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
-                                               ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                                   FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
-                                               End If
-                                           End If
+                                           DrawBar(graph, tempWidth, tempHeight)
                                            graph.Dispose()
                                            SetBackgroundImage(bmp)
                                            PreviousCurrentValue = dCurrentValue
@@ -612,46 +539,7 @@ Partial Public Class BeltadorProgressBar
                         Dim bmp As New Bitmap(tempWidth, tempHeight)
                         Dim graph As Graphics = Graphics.FromImage(bmp)
                         Try
-                            graph.Clear(ParentDisplayObject.BackgroundColor)
-                        Catch ex As Exception
-                            graph.Clear(Color.FromName("Control"))
-                        End Try
-                        Try
-                            FillWithBrush(graph, BackgroundColor, 0, 0, tempWidth, tempHeight)
-                            If DisplayMode = ProgressBarDisplayMode.Vacuum Then
-                                Dim LogCurrent As Single = ConvertLog(dCurrentValue)
-                                Dim LogMax As Single = ConvertLog(dMaxValue)
-                                Dim LogMin As Single = ConvertLog(dMinValue)
-                                Dim LogPercentage As Single = (LogCurrent - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
-                                If ConvertLog(1000 * 1000) - LogMin = 0 Then
-                                    LogPercentage = 0
-                                End If
-                                Dim maxLogPercentage As Single = (LogMax - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
-                                If ConvertLog(1000 * 1000) - LogMin = 0 Then
-                                    maxLogPercentage = 0
-                                End If
-                                If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                    FillWithBrush(graph, VacuumColor, 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
-                                    FillWithBrush(graph, ForegroundColor, CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
-                                ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                    FillWithBrush(graph, VacuumColor, 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
-                                    FillWithBrush(graph, ForegroundColor, 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
-                                End If
-                            ElseIf DisplayMode = ProgressBarDisplayMode.Progress Then
-                                Dim percentage As Single = (dCurrentValue - dMinValue) / (dMaxValue - dMinValue)
-                                If percentage > 1.5 Then
-                                    percentage = 1
-                                End If
-
-                                If dMaxValue - dMinValue = 0 Then
-                                    percentage = 0
-                                End If
-                                If Me.Orientation = ProgressBarOrientation.Vertical Then
-                                    FillWithBrush(graph, ForegroundColor, 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
-                                ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
-                                    FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
-                                End If
-                            End If
+                            DrawBar(graph, tempWidth, tempHeight)
                             SetBackgroundImage(bmp)
                             PreviousCurrentValue = dCurrentValue
                             PreviousMaxValue = dMaxValue
@@ -710,6 +598,86 @@ Partial Public Class BeltadorProgressBar
             End Try
         End If
     End Function
+    ''' <summary>
+    ''' Draws the bar for the given size onto graph: the parent's colour, the background, then the
+    ''' vacuum strip and value bar or the progress bar.
+    ''' </summary>
+    Private Sub DrawBar(ByVal graph As Graphics, ByVal tempWidth As Integer, ByVal tempHeight As Integer)
+        Try
+            ' The parent colour shows only where BackgroundColor
+            ' is not opaque, since the next fill covers the
+            ' whole bitmap. Without a parent, the system Control
+            ' colour is used.
+            graph.Clear(ParentDisplayObject.BackgroundColor)
+        Catch ex As Exception
+            graph.Clear(Color.FromName("Control"))
+        End Try
+        FillWithBrush(graph, BackgroundColor, 0, 0, tempWidth, tempHeight)
+        If DisplayMode = ProgressBarDisplayMode.Vacuum Then
+            Dim LogCurrent As Single = ConvertLog(dCurrentValue)
+            Dim LogMax As Single = ConvertLog(dMaxValue)
+            Dim LogMin As Single = ConvertLog(dMinValue)
+            ' The scale is log10 of the value minus log10 of the
+            ' minimum, divided by (6 - log10 of the minimum),
+            ' with 1,000,000 as a fixed
+            ' top. With min 0 (ConvertLog gives 0) and current
+            ' 1000, this is 3 / 6 = 0.5. dMaxValue does not set
+            ' the top; it only sizes the vacuum-colour strip.
+            Dim LogPercentage As Single = (LogCurrent - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
+            ' A minimum of 1,000,000 makes the span zero. Single
+            ' division then gives Infinity or NaN without
+            ' throwing, and this check replaces the result with
+            ' 0.
+            If ConvertLog(1000 * 1000) - LogMin = 0 Then
+                LogPercentage = 0
+            End If
+            Dim maxLogPercentage As Single = (LogMax - LogMin) / (ConvertLog(1000 * 1000) - LogMin)
+            If ConvertLog(1000 * 1000) - LogMin = 0 Then
+                maxLogPercentage = 0
+            End If
+            If Me.Orientation = ProgressBarOrientation.Vertical Then
+                ' The vacuum-colour strip takes the first third of
+                ' the width (PresetScalingFactor) and the value bar
+                ' takes the other two thirds. Both grow from the
+                ' bottom. For a panel 30 wide, the strip covers 0-10
+                ' and the bar 10-30.
+                FillWithBrush(graph, VacuumColor, 0, tempHeight - tempHeight * maxLogPercentage, CType(tempWidth * PresetScalingFactor, Single), tempHeight * maxLogPercentage)
+                FillWithBrush(graph, ForegroundColor, CType(tempWidth * PresetScalingFactor, Single), tempHeight - tempHeight * LogPercentage, tempWidth - tempWidth * PresetScalingFactor, tempHeight * LogPercentage)
+            ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
+                ' In the horizontal layout the strip takes the top
+                ' third of the height and the bar the lower two
+                ' thirds, both growing from the left. A height of 30
+                ' gives 10 and 20 pixels.
+                FillWithBrush(graph, VacuumColor, 0, 0, tempWidth * maxLogPercentage, CType(tempHeight * PresetScalingFactor, Single))
+                FillWithBrush(graph, ForegroundColor, 0, CType(tempHeight * PresetScalingFactor, Single), tempWidth * LogPercentage, tempHeight - tempHeight * PresetScalingFactor)
+            End If
+        ElseIf DisplayMode = ProgressBarDisplayMode.Progress Then
+            ' The ratio is the current value above the minimum
+            ' over the span. Max 100, min 0 and current 75 give
+            ' 0.75.
+            Dim percentage As Single = (dCurrentValue - dMinValue) / (dMaxValue - dMinValue)
+            ' Only ratios above 1.5 are clamped, to 1. A value
+            ' of 120 against 100 gives 1.2 and is drawn as is.
+            If percentage > 1.5 Then
+                percentage = 1
+            End If
+
+            ' Equal max and min divide by zero. Single gives
+            ' Infinity or NaN rather than an exception, and the
+            ' ratio is replaced with 0 here.
+            If dMaxValue - dMinValue = 0 Then
+                percentage = 0
+            End If
+
+            If Me.Orientation = ProgressBarOrientation.Vertical Then
+                ' Vertical bars grow upward, with the top edge at
+                ' height times (1 - ratio).
+                FillWithBrush(graph, ForegroundColor, 0, tempHeight - tempHeight * percentage, tempWidth, tempHeight * percentage)
+            ElseIf Me.Orientation = ProgressBarOrientation.Horizontal Then
+                FillWithBrush(graph, ForegroundColor, 0, 0, tempWidth * percentage, tempHeight)
+            End If
+        End If
+    End Sub
     Private Sub FillWithBrush(ByVal graph As Graphics, ByVal c As Color, ByVal x As Single, ByVal y As Single, ByVal w As Single, ByVal h As Single)
         Using brush As New SolidBrush(c)
             graph.FillRectangle(brush, x, y, w, h)
