@@ -292,7 +292,7 @@ Public Class BeltadorStepPanel
     ''' </summary>
     Private Function GetStepPanelState(currentState As StepPanelState)
         'TAG handling
-        If CheckDisabledState(currentState) Then Return StepPanelState.Disabled
+        If CheckDisabledState() Then Return StepPanelState.Disabled
         ' If the step panel's clearTag was set, then set state to InActive
         If IsTagHigh(tClearTag) Then Return StepPanelState.InActive
         ' A step tag equal to the reset step number shows InActive, ahead of the error and active
@@ -307,7 +307,7 @@ Public Class BeltadorStepPanel
         If currentState = StepPanelState.Disabled Then Return StepPanelState.InActive
         Return currentState
     End Function
-    Private Function CheckDisabledState(currentState As StepPanelState)
+    Private Function CheckDisabledState()
         ' Stays False while editing or with no disabled tag, so the panel is never disabled in
         ' edit mode. Either a high tag value or a parsed Boolean True disables it.
         Dim disabled As Boolean = False
