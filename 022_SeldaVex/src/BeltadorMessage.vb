@@ -197,11 +197,6 @@ Public Class BeltadorMessage
     End Function
 
 	Public Overrides Sub UpdateTagFields(ByVal values As DataTable)
-		' These keys are removed here and again inside the setters. The second removal finds
-		' nothing.
-		dTagMap.Remove(MessageTag)
-		dTagMap.Remove(BackgroundTag)
-		dTagMap.Remove(ForegroundTag)
         MessageTag = values.Rows(0)("tagfor_MessageTag")
         BackgroundTag = values.Rows(0)("tagfor_MessageBackgroundTag")
         ForegroundTag = values.Rows(0)("tagfor_MessageForegroundTag")

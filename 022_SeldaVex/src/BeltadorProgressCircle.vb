@@ -219,12 +219,9 @@ Public Class BeltadorProgressCircle
         ' Row 0 must contain all three tag columns. All three tags are replaced before a forced
         ' render shows them.
         MaxTag = values.Rows(0).Item(TagforTagmaxvalueStr)
-        AddTag(MaxTag)
 
         MinTag = values.Rows(0).Item(TagforTagminvalueStr)
-        AddTag(MinTag)
         ValueTag = values.Rows(0).Item(TagforTagcurrentvalueStr)
-        AddTag(ValueTag)
         RenderAndSet(True)
     End Sub
     Public Overrides Function Save() As System.Data.DataTable

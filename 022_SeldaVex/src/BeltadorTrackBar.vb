@@ -205,19 +205,14 @@ Partial Public Class BeltadorTrackBar
     ''' </summary>
     Public Overrides Sub UpdateTagFields(ByVal values As DataTable)
         MaxTag = CStr(values.Rows(0)(TagforTagmaxvalueStr))
-        AddTag(MaxTag)
 
         MinTag = CStr(values.Rows(0)(TagforTagminvalueStr))
-        AddTag(MinTag)
 
         ValueTag = CStr(values.Rows(0)(TagforTagcurrentvalueStr))
-        AddTag(ValueTag)
 
         ValidMinTag = CStr(values.Rows(0)(TagforTagValidminvalueStr))
-        AddTag(ValidMinTag)
 
         ValidMaxTag = CStr(values.Rows(0)(TagforTagValidmaxvalueStr))
-        AddTag(ValidMaxTag)
 
         UpdateDisplay()
 
