@@ -245,19 +245,8 @@ Public Class WireTestDesigner
                         Dim t As CheckBox = TryCast(DesignTabPanel.GetControlFromPosition(y, x), CheckBox)
 
                         ' Tags are used in reading order: the nth checked cell, row by row, gets
-                        ' the nth preset and the nth result tag. Unchecked cells use none. Exit
-                        ' For ends only the column loop, and the row loop goes on.
-                        If t.Checked = True AndAlso iTagCount >= lvPresetTags.Items.Count Then
-                            MessageBox.Show("There are not enough preset tags for all of the checked states.")
-                            Exit For
-                        End If
-
-                        If t.Checked = True AndAlso iTagCount >= lvResultTags.Items.Count Then
-                            MessageBox.Show("There are not enough result tags for all of the checked states.")
-                            Exit For
-                        End If
-
-                        If t.Checked = True AndAlso iTagCount < lvPresetTags.Items.Count AndAlso iTagCount < lvResultTags.Items.Count Then
+                        ' the nth preset and the nth result tag. Unchecked cells use none.
+                        If t.Checked Then
                             Dim multistate = BeltadorWireTestMultiState.CreationFields()
                             multistate.Rows(0).SetField("Name", "WireTestMultiState_" & x & "_" & y & "_" & ControlHandler.GetInstance().NextNameNumber)
                             'Set parent block name to new generated
