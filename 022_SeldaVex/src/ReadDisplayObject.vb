@@ -42,116 +42,100 @@ Public Class ReadDisplayObject
         ' and the style are then run on the UI thread through BeginInvoke.
         Dim t As New Task(New Action(
                           Sub()
-                              ' TryEnter with an infinite timeout waits while another update (or
-                              ' Dispose) holds the lock, so this update is queued rather than
-                              ' dropped.
-                              If Monitor.TryEnter(updateLock, Timeout.Infinite) Then
-                                  Try
-                                      If Me.IsHandleCreated = False Then
-                                          Exit Sub
-                                      End If
-                                      If tUpdate Is Nothing Then 'update all tags according to taghandler
-                                          If dTagMap IsNot Nothing Then
-                                              ' The loop indexes the keys instead of using For
-                                              ' Each over them, because assigning a value below
-                                              ' changes the dictionary and would break a live
-                                              ' enumerator.
-                                              For tagCounter As Integer = 0 To dTagMap.Keys.Count - 1
-                                                  Dim k As String = dTagMap.Keys(tagCounter)
-                                                  Dim currentTag = TagHandler.GetInstance.Taglist.Tag(k)
-                                                  ' Keys that the tag list doesn't know, such as
-                                                  ' literals, keep the value they already have.
-                                                  If currentTag IsNot Nothing Then
-                                                      dTagMap(k) = currentTag.Value
-                                                  End If
-                                              Next
-                                              If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
-                                                  ' Refreshes are throttled to one per 100 ms and
-                                                  ' skipped ones are not replayed. For example, with
-                                                  ' updates at 0, 50 and 120 ms, the map takes all
-                                                  ' three values, but the display redraws only at 0
-                                                  ' and 120.
-                                                  If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
-                                                      lastUpdateTime = Date.Now
-                                                      Me.BeginInvoke(New Action(Sub()
-                                                      UpdateDisplay()
-
-                                                      Dim s As Styling.Style = Styling.StyleManager.GetStyle(StyleName)
-                                                      ' Exact type checks: the three multi-state types get
-                                                      ' the child style for their current state name.
-                                                      ' Subclasses of them get only the plain style.
-                                                      If Me.GetType Is GetType(BeltadorMultistateButton) Then
-                                                          Dim mb = CType(Me, BeltadorMultistateButton)
-                                                          s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                      ElseIf Me.GetType Is GetType(BeltadorMultiStatePanel) Then
-                                                          Dim mb = CType(Me, BeltadorMultiStatePanel)
-                                                          s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                      ElseIf Me.GetType Is GetType(BeltadorMultistateLabel) Then
-                                                          Dim mb = CType(Me, BeltadorMultistateLabel)
-                                                          s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                      End If
-                                                      If s IsNot Nothing Then
-                                                          s.Apply(Me)
-                                                      End If
-                                                      End Sub))
-                                                  End If
+                              ' Enter waits while another update (or Dispose) holds the lock, so
+                              ' this update is queued rather than dropped.
+                              Monitor.Enter(updateLock)
+                              Try
+                                  If Me.IsHandleCreated = False Then
+                                      Exit Sub
+                                  End If
+                                  If tUpdate Is Nothing Then 'update all tags according to taghandler
+                                      If dTagMap IsNot Nothing Then
+                                          ' The loop indexes the keys instead of using For
+                                          ' Each over them, because assigning a value below
+                                          ' changes the dictionary and would break a live
+                                          ' enumerator.
+                                          For tagCounter As Integer = 0 To dTagMap.Keys.Count - 1
+                                              Dim k As String = dTagMap.Keys(tagCounter)
+                                              Dim currentTag = TagHandler.GetInstance.Taglist.Tag(k)
+                                              ' Keys that the tag list doesn't know, such as
+                                              ' literals, keep the value they already have.
+                                              If currentTag IsNot Nothing Then
+                                                  dTagMap(k) = currentTag.Value
+                                              End If
+                                          Next
+                                          If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
+                                              ' Refreshes are throttled to one per 100 ms and
+                                              ' skipped ones are not replayed. For example, with
+                                              ' updates at 0, 50 and 120 ms, the map takes all
+                                              ' three values, but the display redraws only at 0
+                                              ' and 120.
+                                              If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
+                                                  lastUpdateTime = Date.Now
+                                                  Me.BeginInvoke(New Action(AddressOf RefreshOnUI))
                                               End If
                                           End If
-                                      ElseIf dTagMap IsNot Nothing Then 'an update has been given
-                                          ' Any non-Nothing argument that isn't a Tag throws here,
-                                          ' and the Catch below swallows it, so the update is
-                                          ' ignored.
-                                          Dim updatedTag As Tag = DirectCast(tUpdate, Tag) 'ASSUME tag
-                                          ' This key format must match AddTag(Tag). Otherwise the
-                                          ' ContainsKey check never matches and updates for that
-                                          ' tag are lost.
-                                          Dim s As String = "TAGGROUP::" & updatedTag.GroupName & "::TAG::" & updatedTag.Name
-                                          If dTagMap Is Nothing Then 'condition added based on crash log
-                                              Exit Sub
-                                          End If
-                                          If dTagMap.ContainsKey(s) Then
-                                              dTagMap(s) = updatedTag.Value
-                                              ' This inner task can run after updateLock has been
-                                              ' released, so the lock doesn't guard this refresh.
-                                              Dim t2 As New Task(Sub()
-                                                                     If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
-                                                                         If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
-                                                                             lastUpdateTime = Date.Now
-                                                                             Me.BeginInvoke(New Action(Sub()
-                                                                             UpdateDisplay()
-                                                                             Dim st As Styling.Style = Styling.StyleManager.GetStyle(StyleName)
-                                                                             If Me.GetType Is GetType(BeltadorMultistateButton) Then
-                                                                                 Dim mb = CType(Me, BeltadorMultistateButton)
-                                                                                 st = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                                             ElseIf Me.GetType Is GetType(BeltadorMultiStatePanel) Then
-                                                                                 Dim mb = CType(Me, BeltadorMultiStatePanel)
-                                                                                 st = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                                             ElseIf Me.GetType Is GetType(BeltadorMultistateLabel) Then
-                                                                                 Dim mb = CType(Me, BeltadorMultistateLabel)
-                                                                                 st = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
-                                                                             End If
-                                                                             If st IsNot Nothing Then
-                                                                                 st.Apply(Me)
-                                                                             End If
-                                                                             End Sub))
-                                                                         End If
-                                                                     End If
-                                                                 End Sub)
-                                              t2.Start()
-
-                                          End If
                                       End If
-                                  Catch ex As Exception
+                                  ElseIf dTagMap IsNot Nothing Then 'an update has been given
+                                      ' Any non-Nothing argument that isn't a Tag throws here,
+                                      ' and the Catch below swallows it, so the update is
+                                      ' ignored.
+                                      Dim updatedTag As Tag = DirectCast(tUpdate, Tag) 'ASSUME tag
+                                      ' This key format must match AddTag(Tag). Otherwise the
+                                      ' ContainsKey check never matches and updates for that
+                                      ' tag are lost.
+                                      Dim s As String = "TAGGROUP::" & updatedTag.GroupName & "::TAG::" & updatedTag.Name
+                                      If dTagMap Is Nothing Then 'condition added based on crash log
+                                          Exit Sub
+                                      End If
+                                      If dTagMap.ContainsKey(s) Then
+                                          dTagMap(s) = updatedTag.Value
+                                          ' This inner task can run after updateLock has been
+                                          ' released, so the lock doesn't guard this refresh.
+                                          Dim t2 As New Task(Sub()
+                                                                 If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
+                                                                     If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
+                                                                         lastUpdateTime = Date.Now
+                                                                         Me.BeginInvoke(New Action(AddressOf RefreshOnUI))
+                                                                     End If
+                                                                 End If
+                                                             End Sub)
+                                          t2.Start()
 
-                                  Finally
-                                      ' Finally also runs on the early Exit Sub paths, so the lock
-                                      ' is always released.
-                                      Monitor.Exit(updateLock)
-                                  End Try
-                              End If
+                                      End If
+                                  End If
+                              Catch ex As Exception
+
+                              Finally
+                                  ' Finally also runs on the early Exit Sub paths, so the lock
+                                  ' is always released.
+                                  Monitor.Exit(updateLock)
+                              End Try
                           End Sub))
         t.Start()
 
+    End Sub
+    ''' <summary>UpdateValues' refresh, run on the UI thread through BeginInvoke.</summary>
+    Private Sub RefreshOnUI()
+        UpdateDisplay()
+
+        Dim s As Styling.Style = Styling.StyleManager.GetStyle(StyleName)
+        ' Exact type checks: the three multi-state types get
+        ' the child style for their current state name.
+        ' Subclasses of them get only the plain style.
+        If Me.GetType Is GetType(BeltadorMultistateButton) Then
+            Dim mb = CType(Me, BeltadorMultistateButton)
+            s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
+        ElseIf Me.GetType Is GetType(BeltadorMultiStatePanel) Then
+            Dim mb = CType(Me, BeltadorMultiStatePanel)
+            s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
+        ElseIf Me.GetType Is GetType(BeltadorMultistateLabel) Then
+            Dim mb = CType(Me, BeltadorMultistateLabel)
+            s = Styling.StyleManager.GetChildStyle(StyleName, mb.CurrentState.StateName)
+        End If
+        If s IsNot Nothing Then
+            s.Apply(Me)
+        End If
     End Sub
     Public Overrides Function Save() As DataTable
         ' Fills the single template row from CreationFields. The columns are untyped, so numbers
