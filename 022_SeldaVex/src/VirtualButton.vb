@@ -140,21 +140,13 @@ Public Class VirtualButton
         Dim pc As PictureBox
         ' The picture box is created once and then found again by its "Picture" key, so repeated
         ' refreshes never stack extra boxes.
-        Dim setupPicture As Action =
-            Sub()
-                If Not DisplayPanel.Controls.ContainsKey("Picture") Then
-                    Dim np As New PictureBox With {.Dock = DockStyle.Fill, .Name = "Picture"}
-                    DisplayPanel.Controls.Add(np)
-                End If
-                pc = DisplayPanel.Controls("Picture")
-                If Not pc Is Nothing Then
-                    pc.SizeMode = Me.lsLayoutStyle
-                End If
-            End Sub
-        If DisplayPanel.InvokeRequired Then
-            DisplayPanel.Invoke(setupPicture)
-        Else
-            setupPicture()
+        If Not DisplayPanel.Controls.ContainsKey("Picture") Then
+            Dim np As New PictureBox With {.Dock = DockStyle.Fill, .Name = "Picture"}
+            DisplayPanel.Controls.Add(np)
+        End If
+        pc = DisplayPanel.Controls("Picture")
+        If Not pc Is Nothing Then
+            pc.SizeMode = Me.lsLayoutStyle
         End If
         ' With no read tag, the state stays False and the off image is shown.
         Dim rawReadTagValue As Object = False
