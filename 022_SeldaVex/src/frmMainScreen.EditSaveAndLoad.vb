@@ -551,9 +551,7 @@ Partial Public Class frmMainScreen
             Dim SScreen As AlveZa.BeltaDorFile = FileHandler.GetFile(screenpath)
 
             If SScreen Is Nothing Then
-                doMainScreen.Location = _currentscreenlocation
                 bScreenLoaded = False
-                _isLoadingScreen = False
                 Exit Sub
             Else
                 Try
@@ -576,15 +574,12 @@ Partial Public Class frmMainScreen
             ' A screen with no tables, or with no rows in its first table, counts as loaded with
             ' nothing built.
             If screendata.Tables.Count < 1 Then
-                _isLoadingScreen = False
                 ExitSub = True
             ElseIf screendata.Tables(0).Rows.Count < 1 Then
-                _isLoadingScreen = False
                 ExitSub = True
             End If
 
             If ExitSub Then
-                doMainScreen.Location = _currentscreenlocation
                 bScreenLoaded = True
                 Exit Sub
             End If
