@@ -199,12 +199,10 @@ Public Class frmStateDialog
             Dim mi As ToolStripMenuItem = sender
             If TypeOf mi.Owner Is ContextMenuStrip AndAlso TypeOf CType(mi.Owner, ContextMenuStrip).SourceControl Is MatteTile Then
                 Dim c = CType(mi.Owner, ContextMenuStrip).SourceControl
-                lastTile = c
                 Dim ds As DisplayState = c.Tag
                 ' This removes by reference, so the state must be the same object that is in the
                 ' collection.
                 cStateCollection.Remove(ds)
-                StatePanel.Controls.Remove(c)
                 PopulateStateListView()
             End If
         End If
@@ -245,7 +243,6 @@ Public Class frmStateDialog
             If TypeOf mi.Owner Is ContextMenuStrip Then
                 Dim c = CType(mi.Owner, ContextMenuStrip).SourceControl
                 If TypeOf c Is MatteTile Then
-                    lastTile = CType(c, MatteTile)
                     Dim ds As DisplayState = c.Tag
                     ds.HidesElement = HideElementToolStripMenuItem.Checked
                     PopulateStateListView()
