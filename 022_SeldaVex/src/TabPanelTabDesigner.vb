@@ -56,17 +56,15 @@ Public Class TabPanelTabDesigner
     Private Sub TabListView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabListView.SelectedIndexChanged
         If TabListView.SelectedItems.Count = 1 Then
             Dim TabPage As TabPage = WorkingTabControl.DisplayTabControl.TabPages(TabListView.SelectedIndices(0))
-            If Not TabPage Is Nothing Then
-                CurrentTabDisplayTextTB.Text = TabPage.Text
-                If TabPage.Tag Is Nothing Then
-                    CurrentTabReadValueTB.Text = ""
-                Else
-                    CurrentTabReadValueTB.Text = TabPage.Tag.ToString()
-                End If
-                CurrentSelectedItemText = TabPage.Text
-                CurrentSelectedIndex = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
-                IndexLabel.Text = CStr(WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage))
+            CurrentTabDisplayTextTB.Text = TabPage.Text
+            If TabPage.Tag Is Nothing Then
+                CurrentTabReadValueTB.Text = ""
+            Else
+                CurrentTabReadValueTB.Text = TabPage.Tag.ToString()
             End If
+            CurrentSelectedItemText = TabPage.Text
+            CurrentSelectedIndex = TabListView.SelectedIndices(0)
+            IndexLabel.Text = CStr(CurrentSelectedIndex)
         End If
     End Sub
 
@@ -84,8 +82,7 @@ Public Class TabPanelTabDesigner
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
-        Dim TabPage As TabPage = If(CurrentSelectedIndex >= 0, WorkingTabControl.DisplayTabControl.TabPages(CurrentSelectedIndex), Nothing)
-        Dim index As Integer = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
+        Dim index As Integer = CurrentSelectedIndex
         ' The first tab cannot move up, but the list is still refreshed.
         If index - 1 >= 0 Then
             SwapTabs(index, index - 1)
@@ -95,8 +92,7 @@ Public Class TabPanelTabDesigner
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        Dim TabPage As TabPage = If(CurrentSelectedIndex >= 0, WorkingTabControl.DisplayTabControl.TabPages(CurrentSelectedIndex), Nothing)
-        Dim index As Integer = WorkingTabControl.DisplayTabControl.TabPages.IndexOf(TabPage)
+        Dim index As Integer = CurrentSelectedIndex
         If index + 1 < WorkingTabControl.DisplayTabControl.TabPages.Count Then
             SwapTabs(index, index + 1)
             CurrentSelectedIndex = index + 1
