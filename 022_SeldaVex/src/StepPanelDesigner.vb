@@ -11,9 +11,8 @@ Public Class StepPanelDesigner
     Private SelectedRow As Integer
 
     Public Sub DisplayForm(ByVal parentForm As Form)
-        ' Any earlier subscription to TagValueUpdatedEvent is removed first, so each call leaves
-        ' exactly one.
-        Disable_Handler()
+        ' FormHandler hands out a new designer for each use, so this is its only subscription to
+        ' TagValueUpdatedEvent. FormClosed removes it.
         Enable_Handler()
         ' One step row exists before the form is shown.
         CreateRow()
@@ -248,7 +247,6 @@ Public Class StepPanelDesigner
         ' Remove the controls from the row
         For y As Integer = 0 To TableLayoutPanel1.ColumnCount
             Dim ctrl As Control = TableLayoutPanel1.GetControlFromPosition(y, row)
-            TableLayoutPanel1.Controls.Remove(ctrl)
             If ctrl IsNot Nothing Then ctrl.Dispose()
         Next
 
