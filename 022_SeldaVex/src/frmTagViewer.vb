@@ -54,16 +54,11 @@ Public Class frmTagViewer
         If MonitorList.Contains(s) = True Then
             ' The visible row and its lviMap entry are both removed here.
             MonitorList.Remove(s)
+            Dim lvi As ListViewItem = Nothing
             SyncLock lviMap
+                lviMap.TryGetValue(s, lvi)
                 lviMap.Remove(s)
             End SyncLock
-            Dim lvi As ListViewItem
-            For Each l As ListViewItem In lvTagList.Items
-                If l.Tag = s Then
-                    lvi = l
-                    Exit For
-                End If
-            Next
             lvTagList.Items.Remove(lvi)
         End If
     End Sub
@@ -427,23 +422,23 @@ Public Class frmTagViewer
 
         Dim f As String = FilterBox.Text.ToLower
 
+        Dim rows As List(Of ListViewItem) = SnapshotMap()
+        For Each l As ListViewItem In rows
+            For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
+                lvsi.BackColor = Color.White
+                lvsi.ForeColor = Color.Black
+            Next
+        Next
+
         If String.IsNullOrWhiteSpace(f) = True Then
-            For Each l As ListViewItem In SnapshotMap()
-                For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
-                    lvsi.BackColor = Color.White
-                    lvsi.ForeColor = Color.Black
-                Next
+            For Each l As ListViewItem In rows
                 AddLVIToListView(l)
             Next
             ResultsLabel.Text = ""
 
         Else
             Dim int As Integer = 0
-            For Each l As ListViewItem In SnapshotMap()
-                For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
-                    lvsi.BackColor = Color.White
-                    lvsi.ForeColor = Color.Black
-                Next
+            For Each l As ListViewItem In rows
                 For i As Integer = 0 To l.SubItems.Count - 1
                     ' Per-cell colours are shown only when this is False. Only the first matching
                     ' cell is highlighted, and each row is added and counted once, so "3 items
@@ -494,17 +489,8 @@ Public Class frmTagViewer
     End Sub
 
     Private Sub ClearFilter()
-        ClearListView()
         FilterBox.Text = ""
-        For Each l As ListViewItem In SnapshotMap()
-            For Each lvsi As ListViewItem.ListViewSubItem In l.SubItems
-                lvsi.BackColor = Color.White
-                lvsi.ForeColor = Color.Black
-            Next
-            AddLVIToListView(l)
-        Next
-        ResultsLabel.Text = ""
-        InvalidateAndResize()
+        DoFilter()
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
