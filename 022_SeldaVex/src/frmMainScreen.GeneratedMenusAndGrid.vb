@@ -600,7 +600,7 @@ Partial Public Class frmMainScreen
             Dim TotalX As Double = doMainScreen.DisplayPanel.Width / grid
             Dim TotalY As Double = doMainScreen.DisplayPanel.Height / grid
             Dim i As Double = 0.0
-            Dim drawpen As New Pen(Brushes.DarkSlateBlue, 1)
+            Dim drawpen As Pen = Pens.DarkSlateBlue
             While i <= TotalX
 
                 g.DrawLine(drawpen, New Point(i * grid, 0), New Point(i * grid, doMainScreen.DisplayPanel.Height))
@@ -612,7 +612,6 @@ Partial Public Class frmMainScreen
                 g.DrawLine(drawpen, New Point(0, j * grid), New Point(doMainScreen.DisplayPanel.Width, j * grid))
                 j += 1.0
             End While
-            drawpen.Dispose()
 
         End If
 
