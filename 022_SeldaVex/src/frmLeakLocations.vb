@@ -347,24 +347,20 @@ Public Class frmLeakLocations
     ''' the UI thread ShowDialog blocks until the form closes.
     ''' </summary>
     Public Shared Sub ShowLeakPromptForm(ByVal host As String, ByVal port As String, ByVal lp As LeakPrompt)
+        Dim showForm As New MethodInvoker(Sub()
+                                              Dim OpenForm As New frmLeakLocations(host, port)
+                                              OpenForm.DataParameter = lp
+                                              OpenForm.TopMost = True
+                                              OpenForm.StartPosition = FormStartPosition.CenterParent
+                                              OpenForm.ShowDialog(frmMainScreen.getInstance)
+                                              OpenForm.Dispose()
+                                          End Sub)
         If frmMainScreen.getInstance.InvokeRequired Then
             'we are running on a non main thread, perform an Invoke
-            frmMainScreen.getInstance.BeginInvoke(New MethodInvoker(Sub()
-                                                                        Dim OpenForm As New frmLeakLocations(host, port)
-                                                                        OpenForm.DataParameter = lp
-                                                                        OpenForm.TopMost = True
-                                                                        OpenForm.StartPosition = FormStartPosition.CenterParent
-                                                                        OpenForm.ShowDialog(frmMainScreen.getInstance)
-                                                                        OpenForm.Dispose()
-                                                                    End Sub))
+            frmMainScreen.getInstance.BeginInvoke(showForm)
         Else
             'we are already running on the main thread
-            Dim OpenForm As New frmLeakLocations(host, port)
-            OpenForm.DataParameter = lp
-            OpenForm.TopMost = True
-            OpenForm.StartPosition = FormStartPosition.CenterParent
-            OpenForm.ShowDialog(frmMainScreen.getInstance)
-            OpenForm.Dispose()
+            showForm()
         End If
 
     End Sub
@@ -556,89 +552,46 @@ Public Class frmLeakLocations
 
 
         ' One insert is sent per listed circuit, each awaited before the next starts, so rows are
-        ' written in list order.
-        If Me.DataParameter.CircuitID.Contains(",") Then
-            Dim strCircuitID = Me.DataParameter.CircuitID.Split(","c)
-            For Each Ciruit In strCircuitID
-                Dim tsCircuit As String = Ciruit
-                Dim WriteBackNewLeak As Task = New Task(Sub()
-                                                            Dim writeBackPath = "http://" & Me.Host & ":" & Me.Port & "/SetData?" & "Table=LeakLocations&" & "Insert=True"
-                                                            ' Location and description are URL-escaped because
-                                                            ' they may hold free text typed by the operator.
-                                                            writeBackPath = writeBackPath & "&" & "Circuit_ID_NEW=" & tsCircuit & "&" & "LeakLocation_NEW=" & Uri.EscapeDataString(LocationSubmit) & "&" & "LeakDescription_NEW=" & Uri.EscapeDataString(DescriptionSubmit)
-
-                                                            Dim objectResponse As DataSet = New DataSet
-                                                            objectResponse.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" &
-                                                                    "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" &
-                                                                    "  <xs:element name=""BeltaDor_Response"">" &
-                                                                    "    <xs:complexType>" &
-                                                                    "      <xs:sequence>" &
-                                                                    "        <xs:element name=""Response"">" &
-                                                                    "          <xs:complexType>" &
-                                                                    "            <xs:sequence>" &
-                                                                    "              <xs:element name=""OriginalRequest"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""RequestGUID"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""ResponseStatus"" type=""xs:int"" />" &
-                                                                    "              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />" &
-                                                                    "              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />" &
-                                                                    "              <xs:element name=""ObjectData"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />" &
-                                                                    "            </xs:sequence>" &
-                                                                    "          </xs:complexType>" &
-                                                                    "        </xs:element>" &
-                                                                    "      </xs:sequence>" &
-                                                                    "    </xs:complexType>" &
-                                                                    "  </xs:element>" &
-                                                                    "</xs:schema>"))
-                                                            ReadBeltadorEngineXML(objectResponse, writeBackPath)
-
-                                                            If Not objectResponse.Tables(0).Rows(0)("ResponseStatus") = 1 Then
-
-                                                                Dim ErrorGettingDialog As New MessageDisplay("Failed to Write Data", objectResponse.Tables(0).Rows(0)("ObjectData"), Theme.Themes.Error, ButtonType.Okay)
-                                                            End If
-
-                                                        End Sub)
-                WriteBackNewLeak.Start()
-                Try
-                    Await WriteBackNewLeak
-                Catch ex As Exception
-                    UpdateNoticeText("Failed to get response from engine: " & ex.Message, True)
-                End Try
-            Next
-        Else
+        ' written in list order. A CircuitID without a comma is a single circuit.
+        Dim strCircuitID = Me.DataParameter.CircuitID.Split(","c)
+        For Each Ciruit In strCircuitID
+            Dim tsCircuit As String = Ciruit
             Dim WriteBackNewLeak As Task = New Task(Sub()
                                                         Dim writeBackPath = "http://" & Me.Host & ":" & Me.Port & "/SetData?" & "Table=LeakLocations&" & "Insert=True"
-                                                        writeBackPath = writeBackPath & "&" & "Circuit_ID_NEW=" & Me.DataParameter.CircuitID & "&" & "LeakLocation_NEW=" & Uri.EscapeDataString(LocationSubmit) & "&" & "LeakDescription_NEW=" & Uri.EscapeDataString(DescriptionSubmit)
+                                                        ' Location and description are URL-escaped because
+                                                        ' they may hold free text typed by the operator.
+                                                        writeBackPath = writeBackPath & "&" & "Circuit_ID_NEW=" & tsCircuit & "&" & "LeakLocation_NEW=" & Uri.EscapeDataString(LocationSubmit) & "&" & "LeakDescription_NEW=" & Uri.EscapeDataString(DescriptionSubmit)
 
                                                         Dim objectResponse As DataSet = New DataSet
                                                         objectResponse.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" &
-                                                                    "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" &
-                                                                    "  <xs:element name=""BeltaDor_Response"">" &
-                                                                    "    <xs:complexType>" &
-                                                                    "      <xs:sequence>" &
-                                                                    "        <xs:element name=""Response"">" &
-                                                                    "          <xs:complexType>" &
-                                                                    "            <xs:sequence>" &
-                                                                    "              <xs:element name=""OriginalRequest"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""RequestGUID"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""ResponseStatus"" type=""xs:int"" />" &
-                                                                    "              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />" &
-                                                                    "              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />" &
-                                                                    "              <xs:element name=""ObjectData"" type=""xs:string"" />" &
-                                                                    "              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />" &
-                                                                    "            </xs:sequence>" &
-                                                                    "          </xs:complexType>" &
-                                                                    "        </xs:element>" &
-                                                                    "      </xs:sequence>" &
-                                                                    "    </xs:complexType>" &
-                                                                    "  </xs:element>" &
-                                                                    "</xs:schema>"))
+                                                                "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" &
+                                                                "  <xs:element name=""BeltaDor_Response"">" &
+                                                                "    <xs:complexType>" &
+                                                                "      <xs:sequence>" &
+                                                                "        <xs:element name=""Response"">" &
+                                                                "          <xs:complexType>" &
+                                                                "            <xs:sequence>" &
+                                                                "              <xs:element name=""OriginalRequest"" type=""xs:string"" />" &
+                                                                "              <xs:element name=""RequestGUID"" type=""xs:string"" />" &
+                                                                "              <xs:element name=""ResponseStatus"" type=""xs:int"" />" &
+                                                                "              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />" &
+                                                                "              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />" &
+                                                                "              <xs:element name=""ObjectData"" type=""xs:string"" />" &
+                                                                "              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />" &
+                                                                "            </xs:sequence>" &
+                                                                "          </xs:complexType>" &
+                                                                "        </xs:element>" &
+                                                                "      </xs:sequence>" &
+                                                                "    </xs:complexType>" &
+                                                                "  </xs:element>" &
+                                                                "</xs:schema>"))
                                                         ReadBeltadorEngineXML(objectResponse, writeBackPath)
 
-                                                        If objectResponse.Tables(0).Rows(0)("ResponseStatus") <> 1 Then
+                                                        If Not objectResponse.Tables(0).Rows(0)("ResponseStatus") = 1 Then
 
                                                             Dim ErrorGettingDialog As New MessageDisplay("Failed to Write Data", objectResponse.Tables(0).Rows(0)("ObjectData"), Theme.Themes.Error, ButtonType.Okay)
                                                         End If
+
                                                     End Sub)
             WriteBackNewLeak.Start()
             Try
@@ -646,8 +599,7 @@ Public Class frmLeakLocations
             Catch ex As Exception
                 UpdateNoticeText("Failed to get response from engine: " & ex.Message, True)
             End Try
-
-        End If
+        Next
 
         ' Reloads from the engine so the list shows the stored rows rather than what was just
         ' typed.
