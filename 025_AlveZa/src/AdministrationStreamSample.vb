@@ -218,50 +218,9 @@ Public Class AdministrationStreamSample
         Else
             Me.udSampleInterval.Enabled = True
         End If
-        Dim dsTagSchema As New DataSet
-        dsTagSchema.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" & _
-    "  <xs:element name=""TAGS"">" & _
-    "    <xs:complexType>" & _
-    "      <xs:sequence>" & _
-    "        <xs:element name=""TAG"">" & _
-    "          <xs:complexType>" & _
-    "            <xs:sequence>" & _
-    "              <xs:element name=""Name"" type=""xs:string"" />" & _
-    "              <xs:element name=""GroupName"" type=""xs:string"" />" & _
-    "              <xs:element name=""Source"" type=""xs:string"" />" & _
-    "              <xs:element name=""TagType"" type=""xs:int"" />" & _
-    "              <xs:element name=""BitPos"" type=""xs:int"" />" & _
-    "              <xs:element name=""Alias"" type=""xs:string"" minOccurs=""0"" />" & _
-    "              <xs:element name=""InitialValue"" type=""xs:string"" minOccurs=""0"" />" & _
-    "            </xs:sequence>" & _
-    "          </xs:complexType>" & _
-    "        </xs:element>" & _
-    "      </xs:sequence>" & _
-    "    </xs:complexType>" & _
-    "  </xs:element>" & _
-"</xs:schema>"))
-
-        Dim drfTrg As DataRow()
-
-        ' A URL path cannot be tested with File.Exists, so any path beginning with HTTP (this
-        ' includes HTTPS) is read directly. If the file is missing or the read fails, the tag
-        ' boxes still show the selected row's stored tags.
+        ' The tag boxes show the selected row's stored tags.
         Me.TriggerTagTB.Text = dr.Item("TriggerTag").ToString
         Me.IndexValueTagTB.Text = dr.Item("IndexingTag").ToString
-        If System.IO.File.Exists(Me.sDataPath & "Tag.xml") OrElse Me.sDataPath.ToUpper.StartsWith("HTTP") Then
-            Try
-                dsTagSchema.ReadXml(Me.sDataPath & "Tag.xml")
-                ' The table is named TAG. The DataSet lookup falls back to a case-insensitive
-                ' match when only one table fits, so "Tag" finds it.
-                drfTrg = dsTagSchema.Tables("Tag").Select()
-
-                Me.TriggerTagTB.Text = dr.Item("TriggerTag")
-                Me.IndexValueTagTB.Text = dr.Item("IndexingTag")
-
-            Catch ex As Exception
-
-            End Try
-        End If
 
 
         ' Runs while bChangingForm is set, so selecting the stored type does not write back to the
