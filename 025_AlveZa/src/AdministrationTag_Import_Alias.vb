@@ -1984,16 +1984,12 @@ Public Class AdministrationTag_Import_Alias
         ' -The changed rows are recorded, and still exist in the tagList we have not removed them as the newTagList was copied from this tagList and these new rows are undone.
         Dim path As String = ""
         'Generate the document
-        Try
-            path = OutputTaglistDiffDocument(newRows:=newRows,
-                                             removedRows:=removedRows,
-                                             caseChangedRows:=caseChangedRows,
-                                             aliasChangedRows:=aliasChangedRows)
+        path = OutputTaglistDiffDocument(newRows:=newRows,
+                                         removedRows:=removedRows,
+                                         caseChangedRows:=caseChangedRows,
+                                         aliasChangedRows:=aliasChangedRows)
 
-            Doc_Timespan = TotalTimer.ElapsedMilliseconds.ToString
-        Catch ex As Exception
-            Throw
-        End Try
+        Doc_Timespan = TotalTimer.ElapsedMilliseconds.ToString
 
 
         TotalTimer.Stop()
