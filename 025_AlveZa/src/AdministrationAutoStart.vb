@@ -305,7 +305,7 @@ Public Class AdministrationAutoStart
 
         If Data.GetXml <> Data_Copy.GetXml Then
 
-            ' Only the host and port of DataPath are used to build the request.
+            ' Only the scheme, host and port of DataPath are used to build the request.
             If DataPath.ToUpper.StartsWith("HTTP") Then
                 Dim myURI As Uri = New Uri(DataPath)
                 Dim serverName As String = myURI.Host

@@ -390,7 +390,7 @@ Partial Public Class AdministrationCircuit
 
                 dsf.Name = "Circuit.xml"
 
-                ' Only the host and port of sDataPath are kept. The file is serialized to Base64
+                ' Only the scheme, host and port of sDataPath are kept. The file is serialized to Base64
                 ' and sent in the query string of a PutFile request under the name Circuit.xml.
                 Dim url As String = uriPath.Scheme & "://" & Host & ":" & Port & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(dsf)
 

@@ -189,8 +189,8 @@ Public Class AdministrationCustomizations
     Private Sub SaveData()
         Dim sFilename As String = "Customizations.xml"
 
-        ' A path starting with "http" in any case means a remote server. Only its host and port
-        ' are used.
+        ' A path starting with "http" in any case means a remote server. Only its scheme, host
+        ' and port are used.
         If sDataPath.ToUpper.StartsWith("HTTP") Then
             Dim Uri As New System.Uri(sDataPath)
             Dim sHost As String = Uri.Host

@@ -521,8 +521,8 @@ Public Partial Class AdministrationScannerConfiguration
     End Sub
 
     Private Sub SaveData()
-        ' Set before the write, so the event is raised whenever there were changes, even if the
-        ' remote write failed. The only exception is a local write error, which exits early.
+        ' Set before the write. A failed remote write clears it, and a failed local write exits
+        ' early, so neither raises the event.
         Dim bDatasetHasChanged As Boolean = False
         If dsScannerDataset.GetXml <> Me.dsScannerDataset_Original.GetXml Then
             bDatasetHasChanged = True
