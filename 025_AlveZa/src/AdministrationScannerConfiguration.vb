@@ -10,7 +10,6 @@ Public Partial Class AdministrationScannerConfiguration
     Private dsScannerDataset_Original As DataSet
     Private bChangingForm As Boolean = False
 
-    Private sPreviousRuleText As String = ""
     Private cboAction As ComboBox = Nothing
     Private stopToolTip As ToolTip = Nothing
 
@@ -372,22 +371,14 @@ Public Partial Class AdministrationScannerConfiguration
 
     Private Sub lvValidation_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvValidation.AfterLabelEdit
         ' e.Label is Nothing when the edit is cancelled or the text is left unchanged; in that
-        ' case the row is not touched.
-        If e.Label IsNot Nothing AndAlso e.Label = "" Then
-            'empty rows get rejected
-            lvValidation.Items(e.Item).SubItems(0).Text = sPreviousRuleText
-        End If
-        If e.Label Is Nothing OrElse e.Label = "" Then
+        ' case the row is not touched. An empty rule is rejected: the cancelled edit keeps the
+        ' item's text, which is not committed before this event.
+        If String.IsNullOrEmpty(e.Label) Then
             e.CancelEdit = True
         Else
             Dim dr As DataRow = lvValidation.Items(e.Item).Tag
             dr.Item("Rule") = e.Label
         End If
-    End Sub
-
-    Private Sub lvValidation_BeforeLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvValidation.BeforeLabelEdit
-        ' Remembered so that an edit leaving the rule empty can be put back.
-        sPreviousRuleText = Me.lvValidation.Items(e.Item).SubItems(0).Text
     End Sub
 
     Private Sub AddTheCombo()
