@@ -383,10 +383,7 @@ Public Partial Class AdministrationScannerConfiguration
 
     Private Sub AddTheCombo()
         ' The combo is overlaid on the Action cell of the selected rule.
-        If cboAction IsNot Nothing Then
-            RemoveHandler cboAction.SelectedIndexChanged, AddressOf SetCurrentAction
-            cboAction.Dispose()
-        End If
+        Me.KillTheCombo()
         cboAction = New ComboBox
         cboAction.DropDownStyle = ComboBoxStyle.DropDownList
         Call Functions.FillEnumCombo(cboAction, New ScanItemValidation.ValidationAction, CType(lvValidation.SelectedItems(0).Tag, DataRow).Item("Action"))
@@ -409,11 +406,16 @@ Public Partial Class AdministrationScannerConfiguration
     End Sub
 
     ''' <summary>
-    ''' Only detaches the combo from the list; cboAction still refers to it.
+    ''' Takes the combo out of the list and disposes of it.
     ''' </summary>
     Private Sub KillTheCombo()
         Try
             Me.lvValidation.Controls.Remove(cboAction)
+            If cboAction IsNot Nothing Then
+                RemoveHandler cboAction.SelectedIndexChanged, AddressOf SetCurrentAction
+                cboAction.Dispose()
+                cboAction = Nothing
+            End If
         Catch ex As Exception
             'whatever... just catching invalid objects when there's no combo
         End Try
