@@ -610,15 +610,9 @@ Public Partial Class AdministrationScannerConfiguration
     Private Sub txtStop_Enter(sender As Object, e As EventArgs) Handles txtStop.Enter
         Dim substringType As Integer = CType(cboSubstringType.SelectedItem, ComboItem).Value
         If substringType = 0 OrElse substringType = 1 Then
-            If stopToolTip Is Nothing Then stopToolTip = New ToolTip
+            ' The form's components container disposes of the tip with the form.
+            If stopToolTip Is Nothing Then stopToolTip = New ToolTip(components)
             stopToolTip.Show("TIP: Use 'END' to capture the rest of the string.", txtStop, 2000)
-        End If
-    End Sub
-
-    Private Sub AdministrationScannerConfiguration_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        If stopToolTip IsNot Nothing Then
-            stopToolTip.Dispose()
-            stopToolTip = Nothing
         End If
     End Sub
 
