@@ -77,9 +77,10 @@ Partial Public Class AdministrationCircuit
     ''' <summary>
     ''' The check runs only while the user is typing in the box. Text set from code while a circuit
     ''' is loading never colours it. SandyBrown marks a name that no output mapping refers to.
+    ''' SetDirty calls it after resetting the colour.
     ''' </summary>
-    Private Sub DetectNameInput() Handles txtName.TextChanged
-        If txtName.Focused And Not HasOutputMapping(txtName.Text) Then
+    Private Sub DetectNameInput()
+        If txtName.Focused AndAlso Not HasOutputMapping(txtName.Text) Then
             txtName.BackColor = Color.SandyBrown
         End If
     End Sub
