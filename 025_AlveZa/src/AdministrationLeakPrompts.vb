@@ -124,36 +124,7 @@ Public Class AdministrationLeakPrompts
                 ' Every field is compared with the row still being edited. workingRow is
                 ' reassigned only after the save prompt, so a save writes the old row.
                 If workingRow IsNot Nothing Then
-                    Dim ackSave As Boolean = False
-                    With workingRow
-                        If PromptNameTB.Text <> .Item("PROMPTNAME") Then
-                            ackSave = True
-                        End If
-                        If CircuitCB.Text <> .Item("CIRCUIT").ToString.Trim Then
-                            ackSave = True
-                        End If
-                        If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
-                            ackSave = True
-                        End If
-                        If TriggerValueTB.Text <> .Item("TRIGGERVALUE") Then
-                            ackSave = True
-                        End If
-                        If ResponseTagTB.Text <> .Item("RESPONSETAG").ToString.Trim Then
-                            ackSave = True
-                        End If
-                        If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
-                            ackSave = True
-                        End If
-                        If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST").ToString.Trim Then
-                            ackSave = True
-                        End If
-                        If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST").ToString.Trim Then
-                            ackSave = True
-                        End If
-                        If ImageTB.Text <> .Item("Base64Image") Then
-                            ackSave = True
-                        End If
-                    End With
+                    Dim ackSave As Boolean = RowHasEdits(workingRow)
                     If ackSave AndAlso MessageBox.Show("Current Row Has Unsaved Changes. Would You Like To Save?", "Unsaved Changes", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                         ' SaveBtn_Click rebuilds the list, so it is rebuilt again with the clicked
                         ' prompt selected, and the selection read below comes from that list.
@@ -278,40 +249,49 @@ Public Class AdministrationLeakPrompts
         Me.Close()
     End Sub
     ''' <summary>
+    ''' True when any field differs from the row being edited. Every field is compared.
+    ''' </summary>
+    Private Function RowHasEdits(ByVal dr As DataRow) As Boolean
+        Dim ackSave As Boolean = False
+        With dr
+            If PromptNameTB.Text <> .Item("PROMPTNAME") Then
+                ackSave = True
+            End If
+            If CircuitCB.Text <> .Item("CIRCUIT").ToString.Trim Then
+                ackSave = True
+            End If
+            If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
+                ackSave = True
+            End If
+            If TriggerValueTB.Text <> .Item("TRIGGERVALUE") Then
+                ackSave = True
+            End If
+            If ResponseTagTB.Text <> .Item("RESPONSETAG").ToString.Trim Then
+                ackSave = True
+            End If
+            If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
+                ackSave = True
+            End If
+            If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST").ToString.Trim Then
+                ackSave = True
+            End If
+            If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST").ToString.Trim Then
+                ackSave = True
+            End If
+            If ImageTB.Text <> .Item("Base64Image") Then
+                ackSave = True
+            End If
+        End With
+        Return ackSave
+    End Function
+
+    ''' <summary>
     ''' The Closing event cannot be cancelled here, so answering No discards the changes.
     ''' </summary>
     Private Sub Me_Closing(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Closing
         Dim ackSave As Boolean = False
         If workingRow IsNot Nothing Then
-            With workingRow
-                If PromptNameTB.Text <> .Item("PROMPTNAME") Then
-                    ackSave = True
-                End If
-                If CircuitCB.Text <> .Item("CIRCUIT").ToString.Trim Then
-                    ackSave = True
-                End If
-                If TriggerTagTB.Text <> .Item("TRIGGERTAG").ToString.Trim Then
-                    ackSave = True
-                End If
-                If TriggerValueTB.Text <> .Item("TRIGGERVALUE") Then
-                    ackSave = True
-                End If
-                If ResponseTagTB.Text <> .Item("RESPONSETAG").ToString.Trim Then
-                    ackSave = True
-                End If
-                If ResponseValueTB.Text <> .Item("RESPONSEVALUE") Then
-                    ackSave = True
-                End If
-                If LeakLocationsCB.Text <> .Item("LOCATION_LOOKUPLIST").ToString.Trim Then
-                    ackSave = True
-                End If
-                If LeakDescCB.Text <> .Item("DESCRIPTION_LOOKUPLIST").ToString.Trim Then
-                    ackSave = True
-                End If
-                If ImageTB.Text <> .Item("Base64Image") Then
-                    ackSave = True
-                End If
-            End With
+            ackSave = RowHasEdits(workingRow)
             If ackSave AndAlso MessageBox.Show("Current Row Has Unsaved Changes. Would You Like To Save?", "Unsaved Changes", MessageBoxButtons.YesNo) = DialogResult.Yes Then
                 Call SaveBtn_Click(Nothing, Nothing)
             End If
