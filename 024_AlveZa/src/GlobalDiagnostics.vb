@@ -139,12 +139,10 @@ Public Class GlobalDiagnostics
 
                   End Sub)
         If liTarget IsNot Nothing Then
+            ' The timer has no SynchronizingObject, so Elapsed runs on a pool thread, as the
+            ' Invoke above already assumes.
             Dim objPing As PingReply = [Global].Functions.PingAddress(sAddress)
-            If Me.lvPLC.InvokeRequired() Then
-                Me.Invoke(Sub() liTarget.SubItems(2).Text = objPing.Status.ToString)
-            Else
-                liTarget.SubItems(2).Text = objPing.Status.ToString
-            End If
+            Me.Invoke(Sub() liTarget.SubItems(2).Text = objPing.Status.ToString)
         End If
         ' This is the steady rate after the first 1000 ms tick.
         CType(sender, Timers.Timer).Interval = 5000
