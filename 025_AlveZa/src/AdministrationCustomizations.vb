@@ -23,10 +23,9 @@ Public Class AdministrationCustomizations
             Dim oName As Object = drCustom.Item("Name").ToString
             Dim oDesc As Object = drCustom.Item("Description").ToString
 
-            ' Rows with neither name nor description are not listed but stay in the dataset and
-            ' are saved as they are.
-            If (oName.Equals(Nothing) Or oName.Equals(String.Empty)) And _
-                (oDesc.Equals(Nothing) Or oDesc.Equals(String.Empty)) Then
+            ' Rows with neither name nor description (a missing value reads as an empty string)
+            ' are not listed but stay in the dataset and are saved as they are.
+            If oName.Equals(String.Empty) And oDesc.Equals(String.Empty) Then
                 Continue For
             End If
 
