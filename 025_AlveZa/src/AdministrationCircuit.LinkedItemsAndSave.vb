@@ -72,29 +72,30 @@ Partial Public Class AdministrationCircuit
         ' Each defined print link either appears in the list, tagged with this circuit's matching
         ' row, or is offered in the combo. Matching is by name, and only the first matching row is
         ' used.
-        For i As Integer = 0 To dsPrintLink.Tables("PRINTLINK").Rows.Count - 1
-            Dim bFound As Boolean = False
-            Dim CircuitLines() As DataRow
-            If lvCircuit.SelectedItems.Count = 0 Then Exit For
-            Dim CircuitId As Integer = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
-            CircuitLines = dsCircuitDataset.Tables("PRINTLINK").Select("CIRCUIT_Id=" & CircuitId.ToString)
-            For j As Integer = 0 To CircuitLines.Length - 1
-                If CircuitLines(j).Item("name") = dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME") Then
-                    bFound = True
-                    Dim lvItem As ListViewItem
-                    lvItem = lvPrintLink.Items.Add(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"))
-                    lvItem.SubItems.Add(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT"))
-                    lvItem.Tag = CircuitLines(j)
-                    Exit For
+        If lvCircuit.SelectedItems.Count <> 0 Then
+            For i As Integer = 0 To dsPrintLink.Tables("PRINTLINK").Rows.Count - 1
+                Dim bFound As Boolean = False
+                Dim CircuitLines() As DataRow
+                Dim CircuitId As Integer = CType(lvCircuit.SelectedItems.Item(0).Tag, DataRow).Item("CIRCUIT_Id")
+                CircuitLines = dsCircuitDataset.Tables("PRINTLINK").Select("CIRCUIT_Id=" & CircuitId.ToString)
+                For j As Integer = 0 To CircuitLines.Length - 1
+                    If CircuitLines(j).Item("name") = dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME") Then
+                        bFound = True
+                        Dim lvItem As ListViewItem
+                        lvItem = lvPrintLink.Items.Add(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"))
+                        lvItem.SubItems.Add(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT"))
+                        lvItem.Tag = CircuitLines(j)
+                        Exit For
+                    End If
+                Next
+
+                If Not bFound Then
+                    Dim comboitem As ObjectComboItem = New ObjectComboItem(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"), dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT"))
+
+                    cboPrintLinks.Items.Add(comboitem)
                 End If
             Next
-
-            If Not bFound Then
-                Dim comboitem As ObjectComboItem = New ObjectComboItem(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"), dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT"))
-
-                cboPrintLinks.Items.Add(comboitem)
-            End If
-        Next
+        End If
 
         ' The combo is enabled only when at least one unattached print link remains.
         If cboPrintLinks.Items.Count = 0 Then
