@@ -324,7 +324,6 @@ Partial Public Class AdministrationTag
 
                 df.Name = "TagGroup.xml"
 
-                Dim sURL As String = "http://" & sAddress & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(df)
                 Dim dsResponse As New DataSet
                 Try
                     dsResponse.ReadBeltadorEngineXML(sAddress, sPort, "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(df))
