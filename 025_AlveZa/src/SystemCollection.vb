@@ -17,7 +17,6 @@ Public Class SystemCollection
     Public Event System_Collection_Accepted(sender As Object, dsSystems As DataSet, sDataPath As String, sFileName As String)
     Private Property SystemList As New List(Of DataservSystem)
     Private Property LastSelected As MatteTile
-    Private HookedSystems As New HashSet(Of DataservSystem)
     Public Property MnuAddSystemProperty As ToolStripMenuItem
         Get
             Return _mnuAddSystem
@@ -103,7 +102,26 @@ Public Class SystemCollection
     Private Sub FillSystemList()
         SystemList.Clear()
         For Each row As DataRow In dsSystems.Tables("SYSTEM").Rows
-            SystemList.Add(New DataservSystem(row, True))
+            Dim oSystem As New DataservSystem(row, True)
+            AddHandler oSystem.OnlineStateChanged, AddressOf System_OnlineStateChanged
+            SystemList.Add(oSystem)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Attached once to each system when it is created; recolours the tile now showing it.
+    ''' </summary>
+    Private Sub System_OnlineStateChanged(sender As Object, e As OnlineStateChangedEventArgs)
+        Dim oSystem As DataservSystem = CType(sender, DataservSystem)
+        For Each ctl As Control In systemsPanel.Controls
+            If ctl.Tag Is oSystem Then
+                Dim shownTile As MatteTile = CType(ctl, MatteTile)
+                shownTile.BackColor = If(e.NewState, Color.SeaGreen, Color.IndianRed)
+                ' A black outline marks the selected tile and is kept. Other tiles take a darker
+                ' shade of their new state colour.
+                shownTile.OutlineColor = If(shownTile.OutlineColor = Color.Black, Color.Black, If(e.NewState, Color.SeaGreen.Darken(0.1F), Color.IndianRed.Darken(0.1F)))
+                shownTile.Text = If(e.NewState, $"V{oSystem.AssemblyVersion}", "Offline")
+            End If
         Next
     End Sub
 
@@ -256,21 +274,6 @@ Public Class SystemCollection
                 .ContextMenuStrip = mnuSystem
             End With
             AddHandler Tile.Click, AddressOf Tile_Click
-            If HookedSystems.Add(System) Then
-                AddHandler System.OnlineStateChanged, Sub(sender As Object, e As OnlineStateChangedEventArgs)
-                                                          For Each ctl As Control In systemsPanel.Controls
-                                                              If ctl.Tag Is System Then
-                                                                  Dim shownTile As MatteTile = CType(ctl, MatteTile)
-                                                                  shownTile.BackColor = If(e.NewState, Color.SeaGreen, Color.IndianRed)
-                                                                  ' A black outline marks the selected tile and is
-                                                                  ' kept. Other tiles take a darker shade of their new
-                                                                  ' state colour.
-                                                                  shownTile.OutlineColor = If(shownTile.OutlineColor = Color.Black, Color.Black, If(e.NewState, Color.SeaGreen.Darken(0.1F), Color.IndianRed.Darken(0.1F)))
-                                                                  shownTile.Text = If(e.NewState, $"V{System.AssemblyVersion}", "Offline")
-                                                              End If
-                                                          Next
-                                                      End Sub
-            End If
             systemsPanel.Controls.Add(Tile)
         Next
 
@@ -348,7 +351,9 @@ Public Class SystemCollection
         NewRow("Line") = ""
         NewRow("GUID") = Guid.NewGuid.ToString()
         dsSystems.Tables("SYSTEM").Rows.Add(NewRow)
-        SystemList.Add(New DataservSystem(NewRow, True))
+        Dim oSystem As New DataservSystem(NewRow, True)
+        AddHandler oSystem.OnlineStateChanged, AddressOf System_OnlineStateChanged
+        SystemList.Add(oSystem)
         PopulateView()
     End Sub
 
