@@ -301,31 +301,9 @@ Public Class RuleConfigForm
 
             Dim start As String = part_stack.Pop()
             Dim lookfor = ""
-            Dim index As Integer
             ' "<" is tested before ">" and "=" so that "<=" and "<>" are recognised as one
             ' operator.
-            If start.Contains("<") Then
-                index = start.IndexOf("<")
-                If index + 1 < start.Length AndAlso start(index + 1) = "=" Then
-                    lookfor = "<="
-                ElseIf index + 1 < start.Length AndAlso start(index + 1) = ">" Then
-                    lookfor = "<>"
-                Else
-                    lookfor = "<"
-                End If
-            ElseIf start.Contains(">") Then
-                index = start.IndexOf(">")
-                If index + 1 < start.Length AndAlso start(index + 1) = "=" Then
-                    lookfor = ">="
-                Else
-                    lookfor = ">"
-                End If
-            ElseIf start.Contains("=") Then
-                index = start.IndexOf("=")
-                lookfor = "="
-            Else
-                index = -1
-            End If
+            Dim index As Integer = SimpleRuleMorePanel.FindOperator(start, lookfor)
 
             ' With no operator the whole start text goes in the first box, and the operator and
             ' value boxes are hidden.

@@ -370,28 +370,7 @@ Public Class RuleConfigForm_LowRes
             Dim base_operator_index As Integer
 
             'If there is a base operator, extract it
-            If base_param.Contains("<") Then
-                base_operator_index = base_param.IndexOf("<")
-                If base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = "=" Then
-                    base_operator = "<="
-                ElseIf base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = ">" Then
-                    base_operator = "<>"
-                Else
-                    base_operator = "<"
-                End If
-            ElseIf base_param.Contains(">") Then
-                base_operator_index = base_param.IndexOf(">")
-                If base_operator_index + 1 < base_param.Length AndAlso base_param(base_operator_index + 1) = "=" Then
-                    base_operator = ">="
-                Else
-                    base_operator = ">"
-                End If
-            ElseIf base_param.Contains("=") Then
-                base_operator_index = base_param.IndexOf("=")
-                base_operator = "="
-            Else
-                base_operator_index = -1
-            End If
+            base_operator_index = SimpleRuleMorePanel.FindOperator(base_param, base_operator)
 
             'There was no operation there
             If base_operator_index = -1 Then

@@ -162,28 +162,7 @@ Public Class Rule_UpdateForm_Remote
 
                 ' "<" is tested before ">" and "=" so that "<=" and "<>" are found as one
                 ' operator. Only the first operator in the condition is used.
-                If searchText.Contains("<") = True Then
-                    pos = searchText.IndexOf("<")
-                    If pos + 1 < searchText.Length AndAlso (searchText(pos + 1) = "=") Then
-                        sign = "<="
-                    ElseIf pos + 1 < searchText.Length AndAlso searchText(pos + 1) = ">" Then
-                        sign = "<>"
-                    Else
-                        sign = "<"
-                    End If
-                ElseIf searchText.Contains(">") = True Then
-                    pos = searchText.IndexOf(">")
-                    If pos + 1 < searchText.Length AndAlso (searchText(pos + 1) = "=") Then
-                        sign = ">="
-                    Else
-                        sign = ">"
-                    End If
-                ElseIf searchText.Contains("=") = True Then
-                    pos = searchText.IndexOf("=")
-                    sign = "="
-                Else
-                    pos = -1
-                End If
+                pos = SimpleRuleMorePanel.FindOperator(searchText, sign)
 
                 ' For an empty rule the fields stay as ClearSimpleModePanel left them.
                 If Not String.IsNullOrEmpty(line_top) Then

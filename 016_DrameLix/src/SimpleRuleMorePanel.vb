@@ -48,43 +48,52 @@ Public Class SimpleRuleMorePanel
         Fit()
     End Sub
 
-    Public Sub LoadConditionalParts(ByVal logicop As String, ByVal expression As String)
+    ''' <summary>
+    ''' Finds the first comparison operator of a condition and returns its index, or -1 (with op
+    ''' "") when there is none. "<" is tested before ">" and "=" so that "<=" and "<>" are found
+    ''' as one operator; two-character operators are matched from their first character.
+    ''' </summary>
+    Public Shared Function FindOperator(ByVal expression As String, ByRef op As String) As Integer
         Dim i As Integer
-        Dim f As String
 
-        ' Only the first operator found is used. Two-character operators are matched from their
-        ' first character.
         If expression.Contains("<") Then
 
             i = expression.IndexOf("<")
             If i + 1 < expression.Length AndAlso expression(i + 1) = "=" Then
-                f = "<="
+                op = "<="
             ElseIf i + 1 < expression.Length AndAlso expression(i + 1) = ">" Then
-                f = "<>"
+                op = "<>"
             Else
-                f = "<"
+                op = "<"
             End If
 
         ElseIf expression.Contains(">") Then
 
             i = expression.IndexOf(">")
             If i + 1 < expression.Length AndAlso expression(i + 1) = "=" Then
-                f = ">="
+                op = ">="
             Else
-                f = ">"
+                op = ">"
             End If
 
         ElseIf expression.Contains("=") Then
 
             i = expression.IndexOf("=")
-            f = "="
+            op = "="
 
         Else
 
             i = -1
-            f = ""
+            op = ""
 
         End If
+
+        Return i
+    End Function
+
+    Public Sub LoadConditionalParts(ByVal logicop As String, ByVal expression As String)
+        Dim f As String = ""
+        Dim i As Integer = FindOperator(expression, f)
 
         ' With no operator, the whole expression goes into ValueTB, which takes the full width.
         If i = -1 Then
