@@ -154,32 +154,29 @@ Partial Public Class WPF_BeltadorRecipeControl
             ' in the template.
             Me.mnuShowData = Nothing
             Me.mnuShowData_Context = Nothing
-            If (Me.mnuShowData Is Nothing) Then
+            Me.dgOutput = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgOutput")
+            Me.dgCombo = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgCombo")
+            Me.dgLabel = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgLabel")
 
-                Me.dgOutput = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgOutput")
-                Me.dgCombo = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgCombo")
-                Me.dgLabel = LogicalTreeHelper.FindLogicalNode(grdLoaded, "dgLabel")
+            If Not (dgOutput Is Nothing) AndAlso Not dgCombo Is Nothing AndAlso Not dgLabel Is Nothing Then
+                dgCombo.ItemsSource = cblist
 
-                If Not (dgOutput Is Nothing) AndAlso Not dgCombo Is Nothing AndAlso Not dgLabel Is Nothing Then
-                    dgCombo.ItemsSource = cblist
+                'mnuShowData added to the menu nav 
+                Me.mnuShowData = New MenuItem()
+                mnuShowData.Header = "Show Data"
+                'add context menu item
+                Me.mnuShowData_Context = New MenuItem()
+                mnuShowData_Context.Header = "Show Data"
+                ' The new items go into whatever menu and context menu hold New Recipe, so
+                ' both New Recipe items must exist in the template.
+                Dim parent As MenuItem = mnuNewRecipe.Parent
+                Dim ctx As ContextMenu = mnuNewRecipe_Context.Parent
+                parent.Items.Add(mnuShowData)
+                ctx.Items.Add(mnuShowData_Context)
 
-                    'mnuShowData added to the menu nav 
-                    Me.mnuShowData = New MenuItem()
-                    mnuShowData.Header = "Show Data"
-                    'add context menu item
-                    Me.mnuShowData_Context = New MenuItem()
-                    mnuShowData_Context.Header = "Show Data"
-                    ' The new items go into whatever menu and context menu hold New Recipe, so
-                    ' both New Recipe items must exist in the template.
-                    Dim parent As MenuItem = mnuNewRecipe.Parent
-                    Dim ctx As ContextMenu = mnuNewRecipe_Context.Parent
-                    parent.Items.Add(mnuShowData)
-                    ctx.Items.Add(mnuShowData_Context)
+                AddHandler mnuShowData.Click, AddressOf ShowDataMenuItem_Click
+                AddHandler mnuShowData_Context.Click, AddressOf ShowDataMenuItem_Click
 
-                    AddHandler mnuShowData.Click, AddressOf ShowDataMenuItem_Click
-                    AddHandler mnuShowData_Context.Click, AddressOf ShowDataMenuItem_Click
-
-                End If
             End If
             ' IsEnabled is checked after FilePath is set above, so it reads this host's
             ' customizations.
