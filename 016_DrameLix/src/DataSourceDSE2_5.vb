@@ -266,6 +266,14 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
 
     End Sub
 
+    ' Marks the response as come and wakes the thread waiting on ResponseLock in GetDSEFiles.
+    Private Sub SignalResponse()
+        Monitor.Enter(ResponseLock)
+        ResponseSignaled = True
+        Monitor.Pulse(ResponseLock)
+        Monitor.Exit(ResponseLock)
+    End Sub
+
     Private Sub TaglistDownloadComplete(sender As Object, e As DownloadDataCompletedEventArgs)
         ' A cancelled download, as sent by Close, neither sets a flag nor pulses. Close does its
         ' own pulsing to release the thread.
@@ -274,10 +282,7 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                 'An error occured.
                 DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to download taglist.", DrameLix_Info.LogLevel.ErrorEvent, False)
                 ' Pulse even on error so the waiting thread wakes up and retries.
-                Monitor.Enter(ResponseLock)
-                ResponseSignaled = True
-                Monitor.Pulse(ResponseLock)
-                Monitor.Exit(ResponseLock)
+                SignalResponse()
             Else
                 'Process result
                 Dim response As Byte() = e.Result
@@ -287,17 +292,11 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                         ' a new DataSet so results from an earlier run are not merged in.
                         Me.DSETaglist.ReadXml(New StreamReader(New MemoryStream(response)))
                         GotTagList = True
-                        Monitor.Enter(ResponseLock)
-                        ResponseSignaled = True
-                        Monitor.Pulse(ResponseLock)
-                        Monitor.Exit(ResponseLock)
+                        SignalResponse()
                     End SyncLock
                 Catch ex As Exception
                     DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to read taglist.", DrameLix_Info.LogLevel.ErrorEvent, False)
-                    Monitor.Enter(ResponseLock)
-                    ResponseSignaled = True
-                    Monitor.Pulse(ResponseLock)
-                    Monitor.Exit(ResponseLock)
+                    SignalResponse()
                 End Try
             End If
 
@@ -310,29 +309,20 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                 If e.Error IsNot Nothing Then
                     'Error Occured
                     DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to download EnvConfig.", DrameLix_Info.LogLevel.ErrorEvent, False)
-                    Monitor.Enter(ResponseLock)
-                    ResponseSignaled = True
-                    Monitor.Pulse(ResponseLock)
-                    Monitor.Exit(ResponseLock)
+                    SignalResponse()
                 Else
                     'Process Result
                     Dim response As Byte() = e.Result
                     Me.DSEEnvConfig.ReadXml(New StreamReader(New MemoryStream(response)))
 
                     GotEnvConfig = True
-                    Monitor.Enter(ResponseLock)
-                    ResponseSignaled = True
-                    Monitor.Pulse(ResponseLock)
-                    Monitor.Exit(ResponseLock)
+                    SignalResponse()
                 End If
 
             End If
         Catch ex As Exception
             DrameLix_Info.getInstance.LogEvent("Error Occured when DataSource: " & Name & " tried to read EnvConfig.", DrameLix_Info.LogLevel.ErrorEvent, False)
-            Monitor.Enter(ResponseLock)
-            ResponseSignaled = True
-            Monitor.Pulse(ResponseLock)
-            Monitor.Exit(ResponseLock)
+            SignalResponse()
         End Try
     End Sub
 #End Region
