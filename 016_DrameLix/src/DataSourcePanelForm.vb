@@ -31,6 +31,7 @@ Public Class DataSourcePanelForm
         ' This blocks until Done or Cancel hides the form.
         Me.ShowDialog(MasterForm)
 
+        ' Removing the panel lets the next DisplayForm call add a fresh one to the reused form.
         If Not CreationPanel Is Nothing Then
             ContainerPanel.Controls.Remove(CreationPanel)
             CreationPanel = Nothing
@@ -62,18 +63,12 @@ Public Class DataSourcePanelForm
                     End If
 
                     Me.Hide()
-                    ' Removing the panel lets the next DisplayForm call add a fresh one to the
-                    ' reused form.
-                    ContainerPanel.Controls.Remove(CreationPanel)
-                    CreationPanel = Nothing
                 Else
                     If DataSourceManager.getInstance().DataSources.Count < DrameLixNestedHandler.getInstance.NumberofAllowedDatasources Then
                         DataSourceManager.getInstance.DataSources.Add(Source)
                     End If
 
                     Me.Hide()
-                    ContainerPanel.Controls.Remove(CreationPanel)
-                    CreationPanel = Nothing
                 End If
 
             End If
@@ -118,8 +113,6 @@ Public Class DataSourcePanelForm
 
     Private Sub CancelBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelBtn.Click
         Me.Hide()
-        ContainerPanel.Controls.Remove(CreationPanel)
-        CreationPanel = Nothing
     End Sub
 
     Private Sub DataSourcePanelForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
