@@ -449,7 +449,6 @@ Public Class WPF_BeltadorDocumentationControl
                 MsgBox("Upload Failed, Please Try Again.", MsgBoxStyle.Critical)
             End If
             ns.Close()
-            TC.Close()
         Catch ex As Exception
             UpdateProgressBar("Upload Failed!", 10, True)
         Finally

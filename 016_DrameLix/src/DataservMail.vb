@@ -419,7 +419,6 @@ Public Class DataservMail
             Dim s As String = System.Text.Encoding.ASCII.GetString(bytes)
             DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
             If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.ServiceReady Then
-                socket.Close()
                 Return False
             End If
 
@@ -433,15 +432,12 @@ Public Class DataservMail
             DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
             If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.Ok Then
                 If Not s.Contains("SMTP") Then
-                    socket.Close()
                     Return False
                 End If
             End If
 
             'made it this far so it's valid server.
             bSuccess = True
-
-            socket.Close()
         Catch ex As System.Exception
             'do nothing
         Finally
