@@ -194,16 +194,24 @@ Public Class SPCTimeFrame
         Me.TimeFrameType = spcType
     End Sub
 
+    ''' <summary>
+    ''' The calendar year in which the fiscal year holding dtIn began: the year before for a month
+    ''' before the fiscal start month.
+    ''' </summary>
+    Private Function FiscalYearStart(dtIn As Date) As Integer
+        Return If(dtIn.Month < iFirstMonthOfFiscalYear, Year(dtIn) - 1, Year(dtIn))
+    End Function
+
     Private Function FirstDayOfQuarter(dtIn As Date) As Date
         ' DateSerial rolls a month outside 1 to 12 into the adjacent year. With the fiscal start
         ' in April and a May date, this is 3 * 1 + 4 - 3 = month 4, 1 April.
-        Return DateSerial(If(dtIn.Month < iFirstMonthOfFiscalYear, Year(dtIn) - 1, Year(dtIn)), (3 * GetFiscalQuarter(dtIn) + iFirstMonthOfFiscalYear - 3), 1)
+        Return DateSerial(FiscalYearStart(dtIn), (3 * GetFiscalQuarter(dtIn) + iFirstMonthOfFiscalYear - 3), 1)
     End Function
 
     Private Function LastDayOfQuarter(dtIn As Date) As Date
         ' The first day of the next quarter minus one tick. With the fiscal start in April and
         ' quarter 1, this is month 7, giving 30 June 23:59:59.9999999.
-        Return DateSerial(If(dtIn.Month < iFirstMonthOfFiscalYear, Year(dtIn) - 1, Year(dtIn)), ((3 * GetFiscalQuarter(dtIn) + 1 + iFirstMonthOfFiscalYear - 1)), 1).Subtract(New TimeSpan(1))
+        Return DateSerial(FiscalYearStart(dtIn), ((3 * GetFiscalQuarter(dtIn) + 1 + iFirstMonthOfFiscalYear - 1)), 1).Subtract(New TimeSpan(1))
     End Function
 
     ''' <summary>
