@@ -9,10 +9,12 @@ Imports System.Windows.Media
 Public Class ChildTableOptions
 
     ''' <summary>
-    ''' Builds the options path by plain concatenation. tableDirectory must already end with a
-    ''' separator, or the file name joins onto the folder name.
+    ''' Builds the options path by concatenation, adding a trailing backslash to tableDirectory when
+    ''' it is missing. For example, "Options" with table "Press" gives
+    ''' "Options\ChildTableSettings_Press.xml".
     ''' </summary>
     Public Shared Function ComposeChildOptionsFile(tableName As String, ByVal tableDirectory As String) As String
+        tableDirectory = If(tableDirectory.EndsWith("\"), tableDirectory, tableDirectory & "\")
         Return tableDirectory & "ChildTableSettings_" & tableName & ".xml"
     End Function
     ''' <summary>
@@ -22,10 +24,6 @@ Public Class ChildTableOptions
     ''' <param name="savePath">save directory</param>
     ''' <param name="dsOptions"></param>
     Public Shared Sub SaveChildTableOptions(tableName As String, savePath As String, dsOptions As DataSet)
-        ' ComposeChildOptionsFile adds no separator, so the trailing backslash is added here. For
-        ' example, "Options" with table "Press" gives "Options\ChildTableSettings_Press.xml".
-        savePath = If(savePath.EndsWith("\"), savePath, savePath & "\")
-
         If Not Directory.Exists(savePath) Then
             Directory.CreateDirectory(savePath)
         End If
@@ -48,8 +46,6 @@ Public Class ChildTableOptions
         ' Returns Nothing when no saved file exists, so callers must check for Nothing before
         ' using the result.
         Dim dsMyOptions As DataSet = Nothing
-        ' As on the save path, the trailing backslash is added here when it is missing.
-        loadPath = If(loadPath.EndsWith("\"), loadPath, loadPath & "\")
         Dim sFileName As String = ComposeChildOptionsFile(tableName, loadPath)
         If File.Exists(sFileName) Then
             dsMyOptions = New DataSet
