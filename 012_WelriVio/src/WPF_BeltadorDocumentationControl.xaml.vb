@@ -20,7 +20,11 @@ Public Class WPF_BeltadorDocumentationControl
     Private sHost As String = "localhost"
     Private RemoteDocumentDirectory As String = "%%SPECIAL::CONFIGURATIONDATAPATH%%Documentation\"
     Private NoteFilePath As String = RemoteDocumentDirectory & "Notes.xml"
-    Private LocalDocumentDirectory As String = AppDomain.CurrentDomain.BaseDirectory & "\Files\" & sHost & "_" & iPort & "\Documentation\"
+    Private ReadOnly Property LocalDocumentDirectory As String
+        Get
+            Return AppDomain.CurrentDomain.BaseDirectory & "\Files\" & sHost & "_" & iPort & "\Documentation\"
+        End Get
+    End Property
     Private LocalDirFiles As New Dictionary(Of String, BeltadorFileInfo)
     Private sLabelText As String = "Documentation"
     Private files As New List(Of BeltadorDocumentObject)
@@ -122,7 +126,6 @@ Public Class WPF_BeltadorDocumentationControl
     Public Sub SetHost(ByVal h As String, ByVal p As Integer)
         sHost = h
         iPort = p
-        LocalDocumentDirectory = AppDomain.CurrentDomain.BaseDirectory & "\Files\" & sHost & "_" & iPort & "\Documentation\"
         LabelText = sHost
     End Sub
 
