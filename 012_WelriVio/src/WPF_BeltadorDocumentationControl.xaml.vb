@@ -334,19 +334,17 @@ Public Class WPF_BeltadorDocumentationControl
     Private Event RequestRefresh()
 
     Private Sub UpdateProgressBar(ByVal message As String, ByVal increase As Integer, Optional ByVal done As Boolean = False)
-        SyncLock lockobject
-            ProgressBarGrid.Dispatcher.InvokeAsync(
-            Sub()
-                MyProgressText.Text = message
-                MyProgressBar.Maximum = 100
-                If MyProgressBar.Value + increase >= 100 Then
-                    MyProgressBar.Value = 100
-                Else
-                    MyProgressBar.Value += increase
-                End If
-                If done Then MyProgressBar.Value = 0
-            End Sub)
-        End SyncLock
+        ProgressBarGrid.Dispatcher.InvokeAsync(
+        Sub()
+            MyProgressText.Text = message
+            MyProgressBar.Maximum = 100
+            If MyProgressBar.Value + increase >= 100 Then
+                MyProgressBar.Value = 100
+            Else
+                MyProgressBar.Value += increase
+            End If
+            If done Then MyProgressBar.Value = 0
+        End Sub)
     End Sub
 
     Private Sub Button_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs)
@@ -358,7 +356,6 @@ Public Class WPF_BeltadorDocumentationControl
 
     Public Event OpenNoteUpdateDialog(ByVal filename As String, ByVal currentnotes As String)
     Public Event OpenDocumentationUpdateDialog()
-    Private lockobject As New Object
     Private pForm As Windows.Forms.Form = Nothing
     Public Sub UpdateNote(ByVal filename As String, ByVal fullnote As String)
         Dim results() As DataRow = Nothing
