@@ -74,18 +74,7 @@ Public Class GlobalPreset
         sTheseComments = ""
         Dim sRevDate As String = Now.ToString
         If myRecipe.RequiresRevisionLogs Then
-            Dim frm As New RecipeRevisionNotes
-            AddHandler frm.CommentsAccepted, Sub(sender1 As Object, sComments As String)
-                                                 sTheseComments = sComments
-                                                 CType(sender1, RecipeRevisionNotes).Close()
-                                                 sender1 = Nothing
-                                             End Sub
-            Dim bNotesClosed As Boolean = False
-            AddHandler frm.Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
-            frm.ShowWithUser(sCurrentUser)
-            Do While sTheseComments = "" AndAlso Not bNotesClosed
-                DoEvents()
-            Loop
+            sTheseComments = New RecipeRevisionNotes().AskComments(sCurrentUser)
             If sTheseComments = "" Then Exit Sub
         End If
         If (Not bLookup AndAlso txtValue.Text <> "") OrElse (bLookup AndAlso cboValue.SelectedIndex > -1) Then
@@ -127,16 +116,5 @@ Public Class GlobalPreset
             MsgBox("Please enter a valid value.", MsgBoxStyle.Information, "Non-Blank Entry Required")
         End If
     End Sub
-
-    Private Sub DoEvents()
-        Dim frame As New DispatcherFrame()
-        Dispatcher.CurrentDispatcher.BeginInvoke(DispatcherPriority.Background, New DispatcherOperationCallback(AddressOf ExitFrame), frame)
-        Dispatcher.PushFrame(frame)
-    End Sub
-
-    Private Function ExitFrame(ByVal f As Object) As Object
-        CType(f, DispatcherFrame).Continue = False
-        Return Nothing
-    End Function
 
 End Class

@@ -15,23 +15,13 @@ Partial Public Class WPF_BeltadorRecipeControl
         If drCurrent IsNot Nothing Then
             Dim ans = Await ShowMessageBox("Delete recipe for model '" & drCurrent.Item(rcpRecipe.LookupField) & "'?", "YESNO", "Confirm Deleteion", 0, 0, 0)
             If ans = MessageBoxResult.Yes Then
-                ' The loop below waits until sTheseComments is non-empty, so clearing it first
-                ' keeps an earlier change's comments from ending the wait at once or being
-                ' sent with this delete.
+                ' Cleared so an earlier change's comments are not sent with this delete.
                 sTheseComments = ""
                 If Me.rcpRecipe.RequiresRevisionLogs Then
                     ''present a dialog to fill out comments for this item
                     If TextEntryArea Is Nothing Then
-                        Dim rdgComments As RecipeRevisionNotes = New RecipeRevisionNotes() 'a custom window for capturing comments with the change
-                        AddHandler rdgComments.CommentsAccepted, AddressOf CommentsFromPrompt
-                        Dim bNotesClosed As Boolean = False
-                        AddHandler rdgComments.Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
-                        rdgComments.ShowWithUser(sCurrentUser)
-                        ' DoEvents keeps messages flowing so the comments window stays usable
-                        ' while this handler waits; closing the window without comments cancels the delete.
-                        While sTheseComments = "" AndAlso Not bNotesClosed
-                            DoEvents()
-                        End While
+                        ' Closing the comments window without comments cancels the delete.
+                        sTheseComments = New RecipeRevisionNotes().AskComments(sCurrentUser)
                         If sTheseComments = "" Then Exit Sub
                     Else
                         Await ShowMessageBox("Please enter required Revision Comments for this recipe change. (500 character max)", "OK", "Revision Notes Required", 200, 300, 500)

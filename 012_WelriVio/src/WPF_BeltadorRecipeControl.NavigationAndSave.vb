@@ -249,23 +249,15 @@ Partial Public Class WPF_BeltadorRecipeControl
 
     Private Async Sub cmdSave_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles cmdSave.Click
         Dim bSaveOK As Boolean = False
-        ' Cleared so the wait below needs fresh comments from this save.
+        ' Cleared so an earlier change's comments are not sent with this save.
         sTheseComments = ""
         Try
 
             If Me.rcpRecipe.RequiresRevisionLogs Then
                 If Me.TextEntryArea Is Nothing Then
-                    Dim RevisionPrompt As New RecipeRevisionNotes
-                    AddHandler RevisionPrompt.CommentsAccepted, AddressOf CommentsFromPrompt
-                    Dim bNotesClosed As Boolean = False
-                    AddHandler RevisionPrompt.Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
-                    RevisionPrompt.ShowWithUser(sCurrentUser)
-
-                    ' Pumps messages until CommentsFromPrompt supplies non-empty text. The save
-                    ' does not start before that; closing the window without comments cancels it.
-                    Do Until Not sTheseComments = "" OrElse bNotesClosed
-                        DoEvents()
-                    Loop
+                    ' The save does not start before the comments are given; closing the window
+                    ' without comments cancels it.
+                    sTheseComments = New RecipeRevisionNotes().AskComments(sCurrentUser)
                     If sTheseComments = "" Then Exit Sub
                 Else
                     ' Here the comments are entered in the message box itself, limited to 500
@@ -362,15 +354,6 @@ Partial Public Class WPF_BeltadorRecipeControl
 #End Region
 
 #End Region
-
-    ''' <summary>
-    ''' The revision notes window's accepted text becomes this change's comments (ending the save or
-    ''' delete wait on sTheseComments), and the window closes.
-    ''' </summary>
-    Private Sub CommentsFromPrompt(sender As Object, sComments As String)
-        sTheseComments = sComments
-        DirectCast(sender, Window).Close()
-    End Sub
 
     ''' <summary>
     ''' Shows the current recipe's SnifferTest in the selector; an empty value selects no test (-1).
