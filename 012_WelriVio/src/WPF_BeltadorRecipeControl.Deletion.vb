@@ -50,14 +50,9 @@ Partial Public Class WPF_BeltadorRecipeControl
             httpV = httpV & "&" & sColName & "=" & sColVal
         Next
         If Me.rcpRecipe.RequiresRevisionLogs Then
-            httpV = httpV & "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
-            httpV = httpV & "&RecipeRevisionDate=" & Uri.EscapeDataString(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
-            httpV = httpV & "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(Me.rcpRecipe.Name)
             ' The logged revision is one past the row's RevNum, so RevNum 4 logs revision 5.
             ' The row must have a RevNum column.
-            httpV = httpV & "&RecipeRevisionNumber=" & (drCurrent("RevNum") + 1)
-            ' The comment is free text and is escaped so spaces or '&' cannot split the query.
-            httpV = httpV & "&RecipeRevisionComment=" + Uri.EscapeDataString(sTheseComments)
+            httpV = httpV & RevisionLogParameters(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"), drCurrent("RevNum") + 1)
         End If
         Dim xmlResponse As New DataSet
         ' The schema is loaded first so ResponseStatus is read as an int. Only row 0 of

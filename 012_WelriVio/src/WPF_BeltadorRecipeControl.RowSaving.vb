@@ -123,11 +123,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         Dim sURL As String = "/UPDATEMULTIPLEMODELS?" & sFieldsAndValues & "MODELLIST=" & sSelectedCSV & "&RECIPENAME=" & Uri.EscapeUriString(rcpRecipe.Name)
         If rcpRecipe.RequiresRevisionLogs Then
-            sURL &= "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
-            sURL &= "&RecipeRevisionDate=" & Uri.EscapeDataString(sNow.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"))
-            sURL &= "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(rcpRecipe.Name)
-            sURL &= "&RecipeRevisionNumber=++"
-            sURL &= "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
+            sURL &= RevisionLogParameters(sNow.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"), "++")
         End If
 
 
@@ -284,11 +280,7 @@ Partial Public Class WPF_BeltadorRecipeControl
             SetRevisionFields(drCurrent, sUpdateURL)
 
             If rcpRecipe.RequiresRevisionLogs Then
-                sUpdateURL &= "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, ""))
-                sUpdateURL &= "&RecipeRevisionDate=" & Uri.EscapeDataString(CStr(If(bNewRow, sNow, drCurrent.Item("RevDate"))))
-                sUpdateURL &= "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(rcpRecipe.Name)
-                sUpdateURL &= "&RecipeRevisionNumber=" & If(bNewRow, "1", drCurrent.Item("RevNum"))
-                sUpdateURL &= "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
+                sUpdateURL &= RevisionLogParameters(CStr(If(bNewRow, sNow, drCurrent.Item("RevDate"))), If(bNewRow, "1", drCurrent.Item("RevNum")))
 
                 If bNewRow And bRecipeCopied Then
                     sUpdateURL &= "&RecipeCopied=True&RecipeCopiedFrom=" & sRecipeCopiedFrom
@@ -432,6 +424,18 @@ Partial Public Class WPF_BeltadorRecipeControl
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' The revision-log parameters of a save or delete request: the current user, sDate, the
+    ''' recipe name and this change's comments escaped, and the revision number as given.
+    ''' </summary>
+    Private Function RevisionLogParameters(sDate As String, oRevisionNumber As Object) As String
+        Return "&RecipeRevisionUser=" & Uri.EscapeDataString(If(sCurrentUser, "")) &
+            "&RecipeRevisionDate=" & Uri.EscapeDataString(sDate) &
+            "&RecipeRevisionRecipeName=" & Uri.EscapeDataString(rcpRecipe.Name) &
+            "&RecipeRevisionNumber=" & oRevisionNumber &
+            "&RecipeRevisionComment=" & Uri.EscapeDataString(If(sTheseComments, ""))
+    End Function
 
     Private Function GetDateString(dt As Date) As String
         Return dt.ToString("o", CultureInfo.InvariantCulture)
