@@ -89,20 +89,15 @@ Public Class MailConfigForm
                     DrameLix.BeltadorMailManager.getInstance.Load(mailconfig, True)
                 End Using
             End Using
-
-            Try
-                IO.File.Delete(tmpFile)
-            Catch ex As Exception
-
-            End Try
         Catch ex As Exception
             ' Any failure in download, decryption or parsing ends here. The form is not shown.
             MsgBox("Could not open remote mail configuration file.")
+            Exit Sub
+        Finally
             Try
                 If tmpFile <> "" Then IO.File.Delete(tmpFile)
             Catch
             End Try
-            Exit Sub
         End Try
 
         LoadServerTab()
@@ -461,20 +456,15 @@ Public Class MailConfigForm
 
                 Catch ex As Exception
                     MsgBox("Error updating remote. " & ex.Message)
-                    Try
-                        IO.File.Delete(tmpFile)
-                    Catch
-                    End Try
                     If TypeOf (e) Is System.Windows.Forms.FormClosingEventArgs AndAlso DirectCast(e, FormClosingEventArgs).CloseReason = CloseReason.UserClosing Then
                         DirectCast(e, FormClosingEventArgs).Cancel = True
                     End If
                     Exit Sub
-                End Try
-
-                Try
-                    IO.File.Delete(tmpFile)
-                Catch ex As Exception
-
+                Finally
+                    Try
+                        IO.File.Delete(tmpFile)
+                    Catch
+                    End Try
                 End Try
 
             Catch ex As Exception
