@@ -274,95 +274,91 @@ Public Class BeltadorODBCInterface
 
     Private Sub AddCriteriaFromCriterionCollection(cmd As OdbcCommand, colCriteria As CriterionCollection)
         For i As Integer = 0 To colCriteria.Count - 1
-            Try
-                If colCriteria(i).Operator = Criterion.CompareType.Between Then
-                    cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " BETWEEN " &
-                        "? AND ?"
-                    Dim Param1 As New OdbcParameter
-                    Dim Param2 As New OdbcParameter
-                    Param1.ParameterName = "@" & colCriteria(i).Field.Name & "_Min"
-                    Param2.ParameterName = "@" & colCriteria(i).Field.Name & "_Max"
-                    Param1.OdbcType = GetDBType(colCriteria(i).Field.DataType)
-                    Param2.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+            If colCriteria(i).Operator = Criterion.CompareType.Between Then
+                cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " BETWEEN " &
+                    "? AND ?"
+                Dim Param1 As New OdbcParameter
+                Dim Param2 As New OdbcParameter
+                Param1.ParameterName = "@" & colCriteria(i).Field.Name & "_Min"
+                Param2.ParameterName = "@" & colCriteria(i).Field.Name & "_Max"
+                Param1.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                Param2.OdbcType = GetDBType(colCriteria(i).Field.DataType)
 
-                    Dim Value1 As String = "NULL"
-                    Dim Value2 As String = "NULL"
+                Dim Value1 As String = "NULL"
+                Dim Value2 As String = "NULL"
 
-                    If TypeOf colCriteria(i).Operand Is Date Then
-                        Value1 = CType(colCriteria(i).Operand, Date).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
-                    ElseIf TypeOf colCriteria(i).Operand Is DateTimeOffset Then
-                        Value1 = CType(colCriteria(i).Operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
-                    Else
-                        Value1 = colCriteria(i).Operand.ToString
-                    End If
-
-                    If TypeOf colCriteria(i).Operand2 Is Date Then
-                        Value2 = CType(colCriteria(i).Operand2, Date).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
-                    ElseIf TypeOf colCriteria(i).Operand2 Is DateTimeOffset Then
-                        Value2 = CType(colCriteria(i).Operand2, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
-                    Else
-                        Value2 = colCriteria(i).Operand2.ToString
-                    End If
-
-                    Param1.Value = Value1
-                    Param2.Value = Value2
-                    Param1.Direction = ParameterDirection.Input
-                    Param2.Direction = ParameterDirection.Input
-                    cmd.Parameters.Add(Param1)
-                    cmd.Parameters.Add(Param2)
-                ElseIf colCriteria(i).Operator = Criterion.CompareType.In Then
-                    Dim Operands() As String = Split(colCriteria(i).Operand, ",")
-                    Dim NewOperands As String = ""
-
-                    For iCriteria As Integer = 0 To Operands.Count - 1
-                        Dim newParam1 As New OdbcParameter
-                        Dim sParamName As String = "@" & colCriteria(i).Field.Name & "_IN_" & i.ToString & "_" & iCriteria.ToString
-                        newParam1.ParameterName = sParamName
-                        newParam1.Value = Operands(iCriteria)
-                        newParam1.Direction = ParameterDirection.Input
-                        cmd.Parameters.Add(newParam1)
-
-                        NewOperands &= "?"
-
-                        If iCriteria <> Operands.Count - 1 Then
-                            NewOperands &= ","
-                        End If
-                    Next
-
-                    cmd.CommandText &= " " & GetEscapedColumn(colCriteria(i).Field.Name) & " IN (" & NewOperands & ")"
+                If TypeOf colCriteria(i).Operand Is Date Then
+                    Value1 = CType(colCriteria(i).Operand, Date).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                ElseIf TypeOf colCriteria(i).Operand Is DateTimeOffset Then
+                    Value1 = CType(colCriteria(i).Operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
                 Else
-                    Select Case colCriteria(i).Operator
-                        Case Criterion.CompareType.Equal
-                            If colCriteria(i).Operand Is DBNull.Value Then
-                                cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " IS NULL"
-                            Else
-                                cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " = ?"
-                            End If
-                        Case Criterion.CompareType.LessThan
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " < ?"
-                        Case Criterion.CompareType.GreaterThan
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " > ?"
-                        Case Criterion.CompareType.NotEqual
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " <> ?"
-                        Case Criterion.CompareType.StartsWith
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE ? + '%'"
-                        Case Criterion.CompareType.EndsWith
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ?"
-                        Case Criterion.CompareType.Contains
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ? + '%'"
-                    End Select
-                    If Not (colCriteria(i).Operator = Criterion.CompareType.Equal AndAlso colCriteria(i).Operand Is DBNull.Value) Then
-                        Dim theParam As New OdbcParameter
-                        theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
-                        theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
-                        theParam.Value = colCriteria(i).Operand
-                        theParam.Direction = ParameterDirection.Input
-                        cmd.Parameters.Add(theParam)
-                    End If
+                    Value1 = colCriteria(i).Operand.ToString
                 End If
-            Catch ex As Exception
-                Throw
-            End Try
+
+                If TypeOf colCriteria(i).Operand2 Is Date Then
+                    Value2 = CType(colCriteria(i).Operand2, Date).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                ElseIf TypeOf colCriteria(i).Operand2 Is DateTimeOffset Then
+                    Value2 = CType(colCriteria(i).Operand2, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                Else
+                    Value2 = colCriteria(i).Operand2.ToString
+                End If
+
+                Param1.Value = Value1
+                Param2.Value = Value2
+                Param1.Direction = ParameterDirection.Input
+                Param2.Direction = ParameterDirection.Input
+                cmd.Parameters.Add(Param1)
+                cmd.Parameters.Add(Param2)
+            ElseIf colCriteria(i).Operator = Criterion.CompareType.In Then
+                Dim Operands() As String = Split(colCriteria(i).Operand, ",")
+                Dim NewOperands As String = ""
+
+                For iCriteria As Integer = 0 To Operands.Count - 1
+                    Dim newParam1 As New OdbcParameter
+                    Dim sParamName As String = "@" & colCriteria(i).Field.Name & "_IN_" & i.ToString & "_" & iCriteria.ToString
+                    newParam1.ParameterName = sParamName
+                    newParam1.Value = Operands(iCriteria)
+                    newParam1.Direction = ParameterDirection.Input
+                    cmd.Parameters.Add(newParam1)
+
+                    NewOperands &= "?"
+
+                    If iCriteria <> Operands.Count - 1 Then
+                        NewOperands &= ","
+                    End If
+                Next
+
+                cmd.CommandText &= " " & GetEscapedColumn(colCriteria(i).Field.Name) & " IN (" & NewOperands & ")"
+            Else
+                Select Case colCriteria(i).Operator
+                    Case Criterion.CompareType.Equal
+                        If colCriteria(i).Operand Is DBNull.Value Then
+                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " IS NULL"
+                        Else
+                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " = ?"
+                        End If
+                    Case Criterion.CompareType.LessThan
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " < ?"
+                    Case Criterion.CompareType.GreaterThan
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " > ?"
+                    Case Criterion.CompareType.NotEqual
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " <> ?"
+                    Case Criterion.CompareType.StartsWith
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE ? + '%'"
+                    Case Criterion.CompareType.EndsWith
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ?"
+                    Case Criterion.CompareType.Contains
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ? + '%'"
+                End Select
+                If Not (colCriteria(i).Operator = Criterion.CompareType.Equal AndAlso colCriteria(i).Operand Is DBNull.Value) Then
+                    Dim theParam As New OdbcParameter
+                    theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
+                    theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                    theParam.Value = colCriteria(i).Operand
+                    theParam.Direction = ParameterDirection.Input
+                    cmd.Parameters.Add(theParam)
+                End If
+            End If
             If i <> colCriteria.Count - 1 Then
                 cmd.CommandText &= " AND "
             End If
