@@ -329,14 +329,12 @@ Public Class BeltadorODBCInterface
                 Next
 
                 cmd.CommandText &= " " & GetEscapedColumn(colCriteria(i).Field.Name) & " IN (" & NewOperands & ")"
+            ElseIf colCriteria(i).Operator = Criterion.CompareType.Equal AndAlso colCriteria(i).Operand Is DBNull.Value Then
+                cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " IS NULL"
             Else
                 Select Case colCriteria(i).Operator
                     Case Criterion.CompareType.Equal
-                        If colCriteria(i).Operand Is DBNull.Value Then
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " IS NULL"
-                        Else
-                            cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " = ?"
-                        End If
+                        cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " = ?"
                     Case Criterion.CompareType.LessThan
                         cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " < ?"
                     Case Criterion.CompareType.GreaterThan
@@ -350,14 +348,12 @@ Public Class BeltadorODBCInterface
                     Case Criterion.CompareType.Contains
                         cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " LIKE '%' + ? + '%'"
                 End Select
-                If Not (colCriteria(i).Operator = Criterion.CompareType.Equal AndAlso colCriteria(i).Operand Is DBNull.Value) Then
-                    Dim theParam As New OdbcParameter
-                    theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
-                    theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
-                    theParam.Value = colCriteria(i).Operand
-                    theParam.Direction = ParameterDirection.Input
-                    cmd.Parameters.Add(theParam)
-                End If
+                Dim theParam As New OdbcParameter
+                theParam.ParameterName = "@" & GetEscapedColumn(colCriteria(i).Field.Name)
+                theParam.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                theParam.Value = colCriteria(i).Operand
+                theParam.Direction = ParameterDirection.Input
+                cmd.Parameters.Add(theParam)
             End If
             If i <> colCriteria.Count - 1 Then
                 cmd.CommandText &= " AND "
