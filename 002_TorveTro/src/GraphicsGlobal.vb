@@ -284,27 +284,22 @@ Public Module GraphicsGlobal
     End Function
 
     Public Function GetScreenShot() As Bitmap
-        Try
-            ' The virtual screen spans all monitors, and its left or top can be negative. That is
-            ' why the cursor position is shifted by left and top into bitmap coordinates.
-            Dim left As Integer = SystemInformation.VirtualScreen.Left
-            Dim top As Integer = SystemInformation.VirtualScreen.Top
-            Dim width As Integer = SystemInformation.VirtualScreen.Width
-            Dim height As Integer = SystemInformation.VirtualScreen.Height
+        ' The virtual screen spans all monitors, and its left or top can be negative. That is
+        ' why the cursor position is shifted by left and top into bitmap coordinates.
+        Dim left As Integer = SystemInformation.VirtualScreen.Left
+        Dim top As Integer = SystemInformation.VirtualScreen.Top
+        Dim width As Integer = SystemInformation.VirtualScreen.Width
+        Dim height As Integer = SystemInformation.VirtualScreen.Height
 
-            Dim bmp As New Bitmap(width, height, PixelFormat.Format32bppArgb)
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            g.CopyFromScreen(left, top, 0, 0, bmp.Size)
+        Dim bmp As New Bitmap(width, height, PixelFormat.Format32bppArgb)
+        Dim g As Graphics = Graphics.FromImage(bmp)
+        g.CopyFromScreen(left, top, 0, 0, bmp.Size)
 
-            ' Stamp in the current cursor
-            Cursors.Default.Draw(g, New Rectangle(New Point(Cursor.Position.X - left, Cursor.Position.Y - top), Cursor.Current.Size))
-            g.Dispose()
+        ' Stamp in the current cursor
+        Cursors.Default.Draw(g, New Rectangle(New Point(Cursor.Position.X - left, Cursor.Position.Y - top), Cursor.Current.Size))
+        g.Dispose()
 
-            ' Any exception is passed on to the caller.
-            Return bmp
-        Catch eX As Exception
-            Throw
-        End Try
+        Return bmp
 
     End Function
 
