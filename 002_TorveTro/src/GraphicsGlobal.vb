@@ -583,12 +583,6 @@ Public Module GraphicsGlobal
 
             If iLineWeight > 0 Then
                 grDrawing.DrawEllipse(myPen, iLineOffset, iLineOffset, iWidth, iHeight)
-            Else
-
-                myBrush.Dispose()
-                myPen.Dispose()
-                grDrawing.Dispose()
-                Return bmpReturn
             End If
 
         ElseIf iShapeType = BeltadorPrintItem.ShapeTypes.Rectangle Then
