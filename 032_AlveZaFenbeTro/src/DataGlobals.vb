@@ -71,22 +71,8 @@ Public Module DataGlobals
                     If myCriteria.Item(iCount).Operand Is DBNull.Value Then
                         oSqlToReturn.Append(" IS NOT NULL")
                     Else
-                        Dim operand1 As String = "NULL"
-                        Dim operand2 As String = "NULL"
-                        If TypeOf myCriteria.Item(iCount).Operand Is DateTime Then
-                            operand1 = FormatOperand(myCriteria.Item(iCount).Operand, stStorageType)
-                        ElseIf TypeOf myCriteria.Item(iCount).Operand Is DateTimeOffset Then
-                            operand1 = Chr(39) & CType(myCriteria.Item(iCount).Operand, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
-                        Else
-                            operand1 = FormatOperand(myCriteria.Item(iCount).Operand, stStorageType)
-                        End If
-                        If TypeOf myCriteria.Item(iCount).Operand2 Is DateTime Then
-                            operand2 = FormatOperand(myCriteria.Item(iCount).Operand2, stStorageType)
-                        ElseIf TypeOf myCriteria.Item(iCount).Operand2 Is DateTimeOffset Then
-                            operand2 = Chr(39) & CType(myCriteria.Item(iCount).Operand2, DateTimeOffset).ToString("o", System.Globalization.CultureInfo.InvariantCulture) & Chr(39)
-                        Else
-                            operand2 = FormatOperand(myCriteria.Item(iCount).Operand2, stStorageType)
-                        End If
+                        Dim operand1 As String = FormatOperand(myCriteria.Item(iCount).Operand, stStorageType)
+                        Dim operand2 As String = FormatOperand(myCriteria.Item(iCount).Operand2, stStorageType)
                         oSqlToReturn.Append("BETWEEN " & operand1 & " AND " & operand2)
                     End If
 
