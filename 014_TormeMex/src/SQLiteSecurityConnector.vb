@@ -447,9 +447,7 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@hash", hash))
         cmd.Parameters.Add(New SQLiteParameter("@salt", salt))
         cmd.Parameters.Add(New SQLiteParameter("@isadmin", 0))
-        conn = TryConnection()
         Dim succ = cmd.ExecuteNonQuery()
-        CloseConnection(cmd.Connection)
         CloseConnection(conn)
         ' ExecuteNonQuery returns the number of rows affected. Only -1 is treated as failure.
         If Not succ = -1 Then
@@ -559,9 +557,7 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@newsalt", salt))
         cmd.Parameters.Add(New SQLiteParameter("@newadmin", adminint))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        conn = TryConnection()
         Dim succ = cmd.ExecuteNonQuery()
-        CloseConnection(cmd.Connection)
         CloseConnection(conn)
         If Not succ = -1 Then
             Return "Success."
