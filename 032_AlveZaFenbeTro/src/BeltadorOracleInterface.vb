@@ -396,8 +396,6 @@ Public Class BeltadorOracleInterface
                     cmd.CommandText &= colCriteria(icr).Field.Name & " BETWEEN ? AND ?"
                     Dim paramMin As New OleDbParameter
                     Dim paramMax As New OleDbParameter
-                    paramMin.ParameterName = "@" & colCriteria(icr).Field.Name & "_Min"
-                    paramMax.ParameterName = "@" & colCriteria(icr).Field.Name & "_Max"
                     paramMin.OleDbType = GetDBType(colCriteria(icr).Field.DataType)
                     paramMax.OleDbType = GetDBType(colCriteria(icr).Field.DataType)
                     paramMin.Value = colCriteria(icr).Operand
@@ -412,12 +410,6 @@ Public Class BeltadorOracleInterface
                     Dim sValues As String = ""
                     For i As Integer = 0 To arrValues.Count - 1
                         Dim param As New OleDbParameter
-                        ' The name carries both the criterion index and the value index. Two IN
-                        ' criteria on the same field therefore get distinct names. For example,
-                        ' field Code, criterion 2, operand "A,B" gives @Code_IN_2_0 and
-                        ' @Code_IN_2_1.
-                        Dim sParam As String = "@" & colCriteria(icr).Field.Name & "_IN_" & icr.ToString & "_" & i.ToString
-                        param.ParameterName = sParam
                         param.Value = arrValues(i)
                         param.Direction = ParameterDirection.Input
                         cmd.Parameters.Add(param)
