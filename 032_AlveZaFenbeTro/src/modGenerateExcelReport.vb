@@ -70,7 +70,6 @@ Public Module modGenerateExcelReport
                 szSize = Value
                 ' Re-render our control after changing our size.
                 If fgFlexGraph Is Nothing = False Then
-                    fgFlexGraph.Size = Value
                     Call UpdateGraph()
                 End If
 
