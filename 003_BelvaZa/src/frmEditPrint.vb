@@ -187,20 +187,7 @@ Public Class frmEditPrint
                         CType(lvVariables.SelectedItems(0).Tag, BeltadorPrintVariable).Value = txtEditValue.Text
                         lvVariables.SelectedItems(0).SubItems(1).Text = txtEditValue.Text
 
-                        Dim b As BeltadorPrintLayout
-
-                        ' Values are written into the object returned by Clone(pBaseLayout).
-                        ' pBaseLayout is kept as the template.
-                        b = Clone(pBaseLayout)
-
-                        ' Variables of pLayout that the clone lacks are skipped.
-                        For Each v As BeltadorPrintVariable In pLayout.Variables
-                            If b.Variables(v.Name) IsNot Nothing Then
-                                b.Variables(v.Name).Value = v.Value
-                            End If
-                        Next
-
-                        pbPrint.Image = b.Render
+                        pbPrint.Image = BuildPrintLayout().Render
 
                         KillTheTextbox()
                     End If
@@ -286,22 +273,31 @@ Public Class frmEditPrint
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim b As BeltadorPrintLayout
+    ''' <summary>
+    ''' The layout that is previewed after a variable edit and printed: pLayout when no base
+    ''' layout was found, otherwise a clone of pBaseLayout carrying pLayout's variable values.
+    ''' </summary>
+    Private Function BuildPrintLayout() As BeltadorPrintLayout
+        If pBaseLayout Is Nothing Then Return pLayout
 
+        ' Values are written into the object returned by Clone(pBaseLayout).
+        ' pBaseLayout is kept as the template.
+        Dim b As BeltadorPrintLayout = Clone(pBaseLayout)
+
+        ' Variables of pLayout that the clone lacks are skipped.
+        For Each v As BeltadorPrintVariable In pLayout.Variables
+            If b.Variables(v.Name) IsNot Nothing Then
+                b.Variables(v.Name).Value = v.Value
+            End If
+        Next
+
+        Return b
+    End Function
+
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' The same build as the preview after an edit, so the printout matches what was last
         ' rendered in variable mode.
-        If pBaseLayout Is Nothing Then
-            b = pLayout
-        Else
-            b = Clone(pBaseLayout)
-
-            For Each v As BeltadorPrintVariable In pLayout.Variables
-                If b.Variables(v.Name) IsNot Nothing Then
-                    b.Variables(v.Name).Value = v.Value
-                End If
-            Next
-        End If
+        Dim b As BeltadorPrintLayout = BuildPrintLayout()
 
         Dim oPrinter As New BeltadorPrintManager(pLink, b, pMapping)
 
