@@ -746,8 +746,9 @@ Public Class Serv_I_View
             End Try
             sCellName = "Cell_" + (myItems.Count - 1).ToString + "_" + iCell.ToString
 
-            iWidth = pnlMe.Controls("ColumnHeader_" + iCell.ToString).Width
-            pntLocation = New System.Drawing.Point(pnlMe.Controls("ColumnHeader_" + iCell.ToString).Left, iSubItemTop)
+            Dim ctrlHeader As Control = pnlMe.Controls("ColumnHeader_" + iCell.ToString)
+            iWidth = ctrlHeader.Width
+            pntLocation = New System.Drawing.Point(ctrlHeader.Left, iSubItemTop)
             iSubItemRight = pntLocation.X + iWidth
             Dim iDisplayType As Serv_I_View_Subitem.Serv_I_View_DisplayType
 
@@ -1056,16 +1057,12 @@ Public Class Serv_I_View
 
         ElseIf mItem.DisplayType = Serv_I_View_Subitem.Serv_I_View_DisplayType.PlainText Then
 
-            ' When ValidationType is System.Object, edited text is copied back without validation.
-            If mItem.ValidationType Is GetType(System.Object) Then
-                If mItem.Text <> sender.Text Then
-                    mItem.Text = sender.Text
-                End If
-            Else
+            If mItem.Text <> sender.Text Then
+                mItem.Text = sender.Text
+            End If
 
-                If Me.Items.Item(Integer.Parse(sParts(1))).SubItems.Item(Integer.Parse(sParts(2))).Text <> sender.Text Then
-                    Me.Items.Item(Integer.Parse(sParts(1))).SubItems.Item(Integer.Parse(sParts(2))).Text = sender.Text
-                End If
+            ' When ValidationType is System.Object, the edited text is not validated.
+            If mItem.ValidationType IsNot GetType(System.Object) Then
 
                 Dim thisConverter As System.ComponentModel.TypeConverter
                 thisConverter = System.ComponentModel.TypeDescriptor.GetConverter(mItem.ValidationType)
