@@ -855,8 +855,9 @@ Public Class BeltadorSliderBar
                         DrawMarker(bmpBack, markerColor, dCurrentValue)
                         If Me.IsHandleCreated Then
                             ShowSliderImage(bmpBack)
+                        Else
+                            bmpBack.Dispose()
                         End If
-                        bmpBack.Dispose()
                         bFirstPass = False
                         LastDrawTime = Now
                     End If
@@ -903,7 +904,6 @@ Public Class BeltadorSliderBar
 
                 DrawMarker(bmpEditor, markerColor, value)
                 ShowSliderImage(bmpEditor)
-                bmpEditor.Dispose()
 
                 bFirstPass = False
                 Threading.Monitor.Pulse(drawLock)
@@ -962,20 +962,18 @@ Public Class BeltadorSliderBar
     End Sub
 
     ''' <summary>
-    ''' Shows a copy of the drawn bitmap on the panel, rotated for horizontal, or gray when
-    ''' disabled (not rotated). The caller keeps and disposes bmp.
+    ''' Shows the drawn bitmap on the panel, rotated for horizontal, or a gray copy when disabled
+    ''' (not rotated). The panel takes bmp over; the gray path disposes it.
     ''' </summary>
     Private Sub ShowSliderImage(bmp As Bitmap)
         If bEnable Then
             If bHorizontal Then
                 bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                SetBackgroundImage(New Bitmap(bmp))
-            Else
-                SetBackgroundImage(New Bitmap(bmp))
             End If
-
-        ElseIf bEnable = False Then
+            SetBackgroundImage(bmp)
+        Else
             SetBackgroundImage(MakeGrayScale(bmp))
+            bmp.Dispose()
         End If
     End Sub
 
