@@ -194,8 +194,10 @@ Public Class OptionCodeTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub ByPassForm_StartsACycleWithTheEnteredCodes()
+    <Theory>
+    <InlineData("SN100", "SN100")>
+    <InlineData("LOT#5", "LOT%235")>
+    Public Sub ByPassForm_StartsACycleWithTheEnteredCodes(scan As String, sent As String)
         Dim port As Integer = StartEngine()
         Dim engineLog As New StringWriter
         Dim console As TextWriter = System.Console.Out
@@ -204,38 +206,14 @@ Public Class OptionCodeTests
             Dim frm As New OptionCodeByPassForm("127.0.0.1", port)
             frm.Show()
             Application.DoEvents()
-            Find(Of Panel)(frm, "ScanningPanel").Controls.OfType(Of TextBox).Single().Text = "SN100"
+            Find(Of Panel)(frm, "ScanningPanel").Controls.OfType(Of TextBox).Single().Text = scan
             Find(Of Panel)(frm, "ModelPanel").Controls.OfType(Of ListView).Single().Items(0).Selected = True
             Find(Of TextBox)(frm, "EnterOptionCodeTB").Text = "HD"
             Find(Of Button)(frm, "EnterOptionCodeButton").PerformClick()
             Find(Of Button)(frm, "StartCycleButton").PerformClick()
 
             Assert.True(frm.IsDisposed)
-            Assert.Contains("StartCycle?Serial=SN100&ByPassOptionCodes=1&ByPassModel=A100&ByPassActiveOptions=HD, -> 1", engineLog.ToString())
-        Finally
-            System.Console.SetOut(console)
-        End Try
-    End Sub
-
-
-    <Fact>
-    Public Sub ByPassForm_SendsAScanWithAHashWhole()
-        Dim port As Integer = StartEngine()
-        Dim engineLog As New StringWriter
-        Dim console As TextWriter = System.Console.Out
-        System.Console.SetOut(engineLog)
-        Try
-            Dim frm As New OptionCodeByPassForm("127.0.0.1", port)
-            frm.Show()
-            Application.DoEvents()
-            Find(Of Panel)(frm, "ScanningPanel").Controls.OfType(Of TextBox).Single().Text = "LOT#5"
-            Find(Of Panel)(frm, "ModelPanel").Controls.OfType(Of ListView).Single().Items(0).Selected = True
-            Find(Of TextBox)(frm, "EnterOptionCodeTB").Text = "HD"
-            Find(Of Button)(frm, "EnterOptionCodeButton").PerformClick()
-            Find(Of Button)(frm, "StartCycleButton").PerformClick()
-
-            Assert.True(frm.IsDisposed)
-            Assert.Contains("StartCycle?Serial=LOT%235&ByPassOptionCodes=1&ByPassModel=A100&ByPassActiveOptions=HD, -> 1", engineLog.ToString())
+            Assert.Contains("StartCycle?Serial=" & sent & "&ByPassOptionCodes=1&ByPassModel=A100&ByPassActiveOptions=HD, -> 1", engineLog.ToString())
         Finally
             System.Console.SetOut(console)
         End Try
