@@ -59,6 +59,20 @@ Public Class ReprintTests
             Function(frm) Serials(frm).Length = 3)
     End Sub
 
+    ' Selects the first variable, enters SN9999 for it and checks the preview against the base layout with that value.
+    Private Shared Sub EnterSerialAndCompare(frm As frmEditPrint)
+        Find(Of ListView)(frm, "lvVariables").Items(0).Selected = True
+        Pump(200)
+        Dim txt As TextBox = Find(Of TextBox)(frm, "txtEditValue")
+        txt.Text = "SN9999"
+        Invoke(frm, "SetCurrentVariable", txt, New KeyPressEventArgs(ChrW(Keys.Enter)))
+
+        Dim expected As BeltadorPrintLayout = AlveZa.Global.Functions.Clone(Find(Of BeltadorPrintLayout)(frm, "pBaseLayout"))
+        expected.Variables("SERIAL").Value = "SN9999"
+        expected.Variables("MODEL").Value = "A100"
+        Assert.True(GraphicsGlobal.CompareMemCmp(expected.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
+    End Sub
+
     <Fact>
     Public Sub EditPrint_ListsTheLabelsVariables_AndAnEnteredValueRerendersTheCurrentLayout()
         Dim pi As DatabasePrintedItem = engine.PrintedItem("SN1001")
@@ -69,17 +83,8 @@ Public Class ReprintTests
                 Assert.Equal({"SERIAL", "MODEL"}, lvVariables.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
                 Assert.Equal({"Unit", "Carton"}, Find(Of ToolStripMenuItem)(frm, "mnuLayouts").DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
 
-                lvVariables.Items(0).Selected = True
-                Pump(200)
-                Dim txt As TextBox = Find(Of TextBox)(frm, "txtEditValue")
-                txt.Text = "SN9999"
-                Invoke(frm, "SetCurrentVariable", txt, New KeyPressEventArgs(ChrW(Keys.Enter)))
-
+                EnterSerialAndCompare(frm)
                 Assert.Equal("SN9999", pi.Layout.Variables("SERIAL").Value)
-                Dim expected As BeltadorPrintLayout = AlveZa.Global.Functions.Clone(Find(Of BeltadorPrintLayout)(frm, "pBaseLayout"))
-                expected.Variables("SERIAL").Value = "SN9999"
-                expected.Variables("MODEL").Value = "A100"
-                Assert.True(GraphicsGlobal.CompareMemCmp(expected.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
             End Sub)
     End Sub
 
@@ -89,17 +94,7 @@ Public Class ReprintTests
         WhileShown(Of frmEditPrint)(
             Sub() Call New frmEditPrint().DisplayDialog(pi.Link, pi.Mapping, pi.Layout, "127.0.0.1", engine.Port.ToString),
             Sub(frm)
-                Dim lvVariables As ListView = Find(Of ListView)(frm, "lvVariables")
-                lvVariables.Items(0).Selected = True
-                Pump(200)
-                Dim txt As TextBox = Find(Of TextBox)(frm, "txtEditValue")
-                txt.Text = "SN9999"
-                Invoke(frm, "SetCurrentVariable", txt, New KeyPressEventArgs(ChrW(Keys.Enter)))
-
-                Dim expected As BeltadorPrintLayout = AlveZa.Global.Functions.Clone(Find(Of BeltadorPrintLayout)(frm, "pBaseLayout"))
-                expected.Variables("SERIAL").Value = "SN9999"
-                expected.Variables("MODEL").Value = "A100"
-                Assert.True(GraphicsGlobal.CompareMemCmp(expected.Render(), Find(Of PictureBox)(frm, "pbPrint").Image))
+                EnterSerialAndCompare(frm)
             End Sub)
     End Sub
 
