@@ -22,26 +22,31 @@ Public Class SpcTests
         Return dt
     End Function
 
-    <Fact>
-    Public Sub Evaluation_RatesTheModelsPassedResultsAgainstItsRecipeRange()
+    ''' <summary>The pressure evaluation of model M1 over the given output, its recipe ranging from min to max.</summary>
+    Private Shared Function Evaluation(output As DataTable, max As Double, min As Double) As SPCEvaluationDataPoints
         Dim dsTables As DataSet = AlveZa.Files.ReadDataSet(AlveZa.Files.TABLE, AlveZa.Files.GetSchema(AlveZa.Files.TABLE), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Spc") & Path.DirectorySeparatorChar)
         Dim drTable As DataRow = dsTables.Tables("Table").Rows(0)
         Dim tables As New TableCollection
         tables.Add(New Table(drTable, drTable.GetChildRows("Table_Field"), drTable.GetChildRows("Table_KeyField")))
-        Dim dtNow As Date = Now.AddHours(-1)
         Dim dsOutput As New DataSet
-        dsOutput.Tables.Add(Results({"S1", "M1", 1, dtNow, 7.0}, {"S2", "M1", 1, dtNow, 8.0}, {"S3", "M1", 1, dtNow, 9.0},
-                                    {"S4", "M1", 2, dtNow, 50.0}, {"S5", "M2", 1, dtNow, 100.0}))
+        dsOutput.Tables.Add(output)
         Dim dsRecipe As New DataSet
         Dim dtRecipe As DataTable = dsRecipe.Tables.Add("Recipes")
         dtRecipe.Columns.Add("Model")
         dtRecipe.Columns.Add("MaxPressure", GetType(Double))
         dtRecipe.Columns.Add("MinPressure", GetType(Double))
-        dtRecipe.Rows.Add("M1", 10.0, 4.0)
+        dtRecipe.Rows.Add("M1", max, min)
         Dim process As New SPCProcessEvaluation_StationProcess(dsRecipe, dsOutput, tables, "Results", "Recipes", "Model")
         Dim relation As New DorsaTia.RecipeToOutputField("RANGE", "MaxPressure", "MinPressure", "Recipes", "Pressure", "Results")
 
-        Dim spc As New SPCEvaluationDataPoints(New DorsaTia.DataservSystem() With {.Tables = tables}, Nothing, relation, dtRecipe.Rows(0), process)
+        Return New SPCEvaluationDataPoints(New DorsaTia.DataservSystem() With {.Tables = tables}, Nothing, relation, dtRecipe.Rows(0), process)
+    End Function
+
+    <Fact>
+    Public Sub Evaluation_RatesTheModelsPassedResultsAgainstItsRecipeRange()
+        Dim dtNow As Date = Now.AddHours(-1)
+        Dim spc As SPCEvaluationDataPoints = Evaluation(Results({"S1", "M1", 1, dtNow, 7.0}, {"S2", "M1", 1, dtNow, 8.0}, {"S3", "M1", 1, dtNow, 9.0},
+                                                                {"S4", "M1", 2, dtNow, 50.0}, {"S5", "M2", 1, dtNow, 100.0}), 10.0, 4.0)
         spc.GetDataByRange()
 
         ' Passed M1 units only: 7, 8, 9 give an average of 8 and a deviation of 1 within 4..10.
@@ -51,28 +56,14 @@ Public Class SpcTests
 
     <Fact>
     Public Sub Evaluation_FourFullDaysOfResults_GiveTheXBarControlLimits()
-        Dim dsTables As DataSet = AlveZa.Files.ReadDataSet(AlveZa.Files.TABLE, AlveZa.Files.GetSchema(AlveZa.Files.TABLE), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "Spc") & Path.DirectorySeparatorChar)
-        Dim drTable As DataRow = dsTables.Tables("Table").Rows(0)
-        Dim tables As New TableCollection
-        tables.Add(New Table(drTable, drTable.GetChildRows("Table_Field"), drTable.GetChildRows("Table_KeyField")))
-        Dim dsOutput As New DataSet
-        dsOutput.Tables.Add(Results())
+        Dim dtOutput As DataTable = Results()
         ' Five passed units a day on four days: each day averages 10 with a range of 2.
         For iDay As Integer = 1 To 4
             For Each dValue As Double In {9.0, 10.0, 11.0, 10.0, 10.0}
-                dsOutput.Tables(0).Rows.Add("S" & dsOutput.Tables(0).Rows.Count, "M1", 1, Date.Today.AddDays(-iDay).AddHours(12).AddMinutes(dsOutput.Tables(0).Rows.Count), dValue)
+                dtOutput.Rows.Add("S" & dtOutput.Rows.Count, "M1", 1, Date.Today.AddDays(-iDay).AddHours(12).AddMinutes(dtOutput.Rows.Count), dValue)
             Next
         Next
-        Dim dsRecipe As New DataSet
-        Dim dtRecipe As DataTable = dsRecipe.Tables.Add("Recipes")
-        dtRecipe.Columns.Add("Model")
-        dtRecipe.Columns.Add("MaxPressure", GetType(Double))
-        dtRecipe.Columns.Add("MinPressure", GetType(Double))
-        dtRecipe.Rows.Add("M1", 14.0, 6.0)
-        Dim process As New SPCProcessEvaluation_StationProcess(dsRecipe, dsOutput, tables, "Results", "Recipes", "Model")
-        Dim relation As New DorsaTia.RecipeToOutputField("RANGE", "MaxPressure", "MinPressure", "Recipes", "Pressure", "Results")
-
-        Dim spc As New SPCEvaluationDataPoints(New DorsaTia.DataservSystem() With {.Tables = tables}, Nothing, relation, dtRecipe.Rows(0), process)
+        Dim spc As SPCEvaluationDataPoints = Evaluation(dtOutput, 14.0, 6.0)
         spc.GetDataByRange()
         FileUploadTests.WaitFor(Function() spc.UCL <> "0")
 
