@@ -43,13 +43,21 @@ Public Class PanelDesignerTests
         Raise(c, "OnDoubleClick", EventArgs.Empty)
     End Sub
 
-    ''' <summary>Puts a control of type T on the main screen as a screen file would (its template's values).</summary>
-    Private Shared Function Loaded(Of T As SeldaVex.DisplayObject)() As T
-        Before()
+    ''' <summary>
+    ''' Puts a control of type T on the main screen as a screen file would (its template's values, changed by values),
+    ''' in edit mode or, with edit False, out of it.
+    ''' </summary>
+    Private Shared Function Loaded(Of T As SeldaVex.DisplayObject)(Optional values As Action(Of DataRow) = Nothing, Optional edit As Boolean = True) As T
+        If edit Then
+            Before()
+        ElseIf Handler.EditMode Then
+            Handler.EditMode = False
+        End If
         Dim table = CType(GetType(T).GetMethod("CreationFields").Invoke(Nothing, Nothing), DataTable)
         Dim name As String = GetType(T).Name & "_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         table.Rows(0)("name") = name
         table.Rows(0)("parent") = "doMainScreen"
+        values?.Invoke(table.Rows(0))
         Dim ds As New DataSet
         ds.Tables.Add(table)
         Handler.LoadScreenFromDataSet(ds, False, False, False)
@@ -79,15 +87,7 @@ Public Class PanelDesignerTests
 
     <Fact>
     Public Sub StepPanel_StaysDisabled_WhileItsDisabledTagIsHigh()
-        If Handler.EditMode Then Handler.EditMode = False
-        Dim table = SeldaVex.BeltadorStepPanel.CreationFields()
-        Dim name As String = "stp_" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
-        table.Rows(0)("tagfor_DisabledTag") = "LITERAL::1"
-        Dim ds As New DataSet
-        ds.Tables.Add(table)
-        Handler.LoadScreenFromDataSet(ds, False, False, False)
-        Dim panel = CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorStepPanel)
+        Dim panel = Loaded(Of SeldaVex.BeltadorStepPanel)(Sub(r) r("tagfor_DisabledTag") = "LITERAL::1", edit:=False)
         ' Each tag update works the state out again: the panel stays disabled.
         For i = 1 To 3
             panel.ForceUpdateDisplay()
@@ -97,16 +97,10 @@ Public Class PanelDesignerTests
 
     <Fact>
     Public Sub StepPanel_ErrorTagChanged_ClearTagOnTheSameTagStillClears()
-        If Handler.EditMode Then Handler.EditMode = False
-        Dim table = SeldaVex.BeltadorStepPanel.CreationFields()
-        Dim name As String = "stp_" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
-        table.Rows(0)("tagfor_StepTag") = "LITERAL::3" : table.Rows(0)("tagfor_StepNumber") = "LITERAL::3"
-        table.Rows(0)("tagfor_ErrorTag") = "LITERAL::1" : table.Rows(0)("tagfor_ClearTag") = "LITERAL::1"
-        Dim ds As New DataSet
-        ds.Tables.Add(table)
-        Handler.LoadScreenFromDataSet(ds, False, False, False)
-        Dim panel = CType(Handler.GetDisplayObject(name), SeldaVex.BeltadorStepPanel)
+        Dim panel = Loaded(Of SeldaVex.BeltadorStepPanel)(Sub(r)
+                                                              r("tagfor_StepTag") = "LITERAL::3" : r("tagfor_StepNumber") = "LITERAL::3"
+                                                              r("tagfor_ErrorTag") = "LITERAL::1" : r("tagfor_ClearTag") = "LITERAL::1"
+                                                          End Sub, edit:=False)
         ' The clear tag keeps its value, so the active step still reads as cleared.
         panel.ErrorTag = "LITERAL::2"
         panel.ForceUpdateDisplay()
