@@ -6,11 +6,6 @@ Imports Xunit
 ''' </summary>
 Public Class ProcessScreenTests2
 
-    Private Shared Sub WriteEngineTag(name As String, value As String)
-        Dim wrote = StartPathTests.Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::{name}={Uri.EscapeDataString(value)}")
-        Assert.True(StartPathTests.WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::" & name)) = value, 10))
-    End Sub
-
     <Fact>
     Public Sub OperatorIdCheck_ByTheEnginesPlugin_AcceptsListedIds_AndRejectsOthers()
         StartPathTests.MainScreen()
@@ -18,15 +13,15 @@ Public Class ProcessScreenTests2
         Const Enabled As String = "Beltador Environment Items::TAG::EnableOPIDValidation"
         Dim given As String = XDocument.Parse(StartPathTests.Engine($"Read?TagScope=Tag&ValueOnly=True&TagName=TAGGROUP::{Parameter}")).Descendants("ObjectData").First().Value
         Try
-            WriteEngineTag(Parameter, "PLUGIN:Badges")
-            WriteEngineTag(Enabled, "True")
+            StartPathTests.WriteEngineTag(Parameter, "PLUGIN:Badges")
+            StartPathTests.WriteEngineTag(Enabled, "True")
             Dim used As String = Nothing
             Assert.True(SeldaVex.BeltadorOperatorBox.CheckValidation("777", used))
             Assert.Equal("00777", used)
             Assert.False(SeldaVex.BeltadorOperatorBox.CheckValidation("778"))
         Finally
-            WriteEngineTag(Enabled, "False")
-            WriteEngineTag(Parameter, given)
+            StartPathTests.WriteEngineTag(Enabled, "False")
+            StartPathTests.WriteEngineTag(Parameter, given)
         End Try
     End Sub
 

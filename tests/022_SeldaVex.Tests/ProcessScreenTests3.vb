@@ -9,11 +9,6 @@ Imports SeldaVex.Tests.StartPathTests
 ''' </summary>
 Public Class ProcessScreenTests3
 
-    Private Shared Sub WriteEngineTag(name As String, value As String)
-        Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::{name}={Uri.EscapeDataString(value)}")
-        Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::" & name)) = value, 10))
-    End Sub
-
     ''' <summary>Hands an object to the HMI as the engine's answer does, off the UI thread.</summary>
     Private Shared Sub FromTheEngine(obj As Object)
         Dim packet = New XElement("DataServ_Response", New XElement("Response", New XElement("ResponseStatus", 1),

@@ -115,6 +115,12 @@ Public Class StartPathTests
         Return answer.Result
     End Function
 
+    ''' <summary>Writes the engine's tag TAGGROUP::name and waits until the HMI's tag store holds the value.</summary>
+    Friend Shared Sub WriteEngineTag(name As String, value As String)
+        Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::{name}={Uri.EscapeDataString(value)}")
+        Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::" & name)) = value, 10))
+    End Sub
+
     ''' <summary>The visible form of type T, once it shows (Nothing if it doesn't within the seconds).</summary>
     Friend Shared Function Shown(Of T As Form)(Optional seconds As Integer = 15) As T
         Dim f As T = Nothing
@@ -213,8 +219,7 @@ Public Class StartPathTests
         button.Editing = False
         ' Both states read "Pump" in the same colours; each writes its own name.
         For Each value In {"71", "72"}
-            Dim wrote = Engine("Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Counter=" & value)
-            Assert.True(WaitFor(Function() CStr(SeldaVex.TagHandler.GetInstance.GetValueForTag("TAGGROUP::Demo::TAG::Counter")) = value, 10))
+            WriteEngineTag("Demo::TAG::Counter", value)
             button.ForceUpdateDisplay()
         Next
         Raise(Member(Of Button)(button, "btnDisplayButton"), "OnClick", EventArgs.Empty)
