@@ -54,9 +54,9 @@ Public Class EditorsGroupCTests
         tmr.Start()
     End Sub
 
-    ''' <summary>Presses the button of the next message box whose text is sButton (Yes, OK...).</summary>
+    ''' <summary>Presses the button sButton (Yes, OK...) of the next message box that has one.</summary>
     Friend Shared Sub Answer(ByVal sButton As String)
-        WhenShown(Function(f) f.GetType.Name = "MessageBoxForm",
+        WhenShown(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Controls.OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = sButton),
                   Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick())
     End Sub
 
@@ -191,8 +191,7 @@ Public Class EditorsGroupCTests
         Raise(Find(Of Panel)(editor, "systemsPanel").Controls(0), "OnClick")
         Find(Of TextBox)(editor, "txtDisplay").Text = "Line 2 Filler"
         Answer("Yes")
-        WhenShown(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Controls.OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = "OK"),
-                  Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick())
+        Answer("OK")
         editor.Close()
         Assert.False(editor.IsDisposed)
         Assert.Equal("Line 2 Filler", Find(Of TextBox)(editor, "txtDisplay").Text)
