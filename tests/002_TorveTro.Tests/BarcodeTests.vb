@@ -24,15 +24,13 @@ Public Class BarcodeTests
         Return reader.Decode(bmpPadded)?.Text
     End Function
 
-    <Fact>
-    Public Sub Code39WithMod43CheckDecodes()
-        ' The reader verifies and drops the Mod 43 character, so a wrong check gives no text.
-        Assert.Equal("AB-12", Decode(Make(Sym.BeltadorBarcodeStyle_Code39, "AB-12"), BarcodeFormat.CODE_39, True))
-    End Sub
-
-    <Fact>
-    Public Sub Code39LowerCaseTextGetsTheCheckOfItsCapitals()
-        Assert.Equal("AB-12", Decode(Make(Sym.BeltadorBarcodeStyle_Code39, "ab-12"), BarcodeFormat.CODE_39, True))
+    <Theory>
+    <InlineData("AB-12")>
+    <InlineData("ab-12")>
+    Public Sub Code39WithMod43CheckDecodes(text As String)
+        ' The reader verifies and drops the Mod 43 character, so a wrong check gives no text; lower case text gets the
+        ' check of its capitals.
+        Assert.Equal("AB-12", Decode(Make(Sym.BeltadorBarcodeStyle_Code39, text), BarcodeFormat.CODE_39, True))
     End Sub
 
     <Fact>
