@@ -70,11 +70,11 @@ namespace MibeNix.Instructions.String
             return $"LITERAL::{res}";
         }
 
-        public static string Mid(string s, int a, int b)
+        public static string Mid(string value, int start, int length)
         {
-            // a is 1-based and b is a length: Mid("LITERAL::abcdef", 2, 3) gives "LITERAL::bcd";
+            // start is 1-based: Mid("LITERAL::abcdef", 2, 3) gives "LITERAL::bcd";
             // out-of-range values throw.
-            return $"LITERAL::{s.Replace("LITERAL::", "").Substring(a - 1, b)}";
+            return $"LITERAL::{value.Replace("LITERAL::", "").Substring(start - 1, length)}";
         }
 
         public string StringRight(string value, int length)
