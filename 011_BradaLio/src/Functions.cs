@@ -163,11 +163,11 @@ namespace BradaLio
 						request.Method = "POST";
 						request.ContentType = "application/json; charset=utf-8";
 
-						JObject obj = JObject.FromObject(new { source = "en", target = "es", format = "text", q = tran.Original });
+						JObject requestBody = JObject.FromObject(new { source = "en", target = "es", format = "text", q = tran.Original });
 
 						using (StreamWriter sw = new StreamWriter(request.GetRequestStream()))
 						{
-							sw.Write(obj.ToString());
+							sw.Write(requestBody.ToString());
 							sw.Flush();
 							sw.Close();
 						}
@@ -198,9 +198,9 @@ namespace BradaLio
 				Directory.CreateDirectory(Path.GetDirectoryName(resultpath));
 			}
 
-			using (StreamWriter swe = new StreamWriter(resultpath))
+			using (StreamWriter writer = new StreamWriter(resultpath))
 			{
-				using (CsvWriter csv = new CsvWriter(swe))
+				using (CsvWriter csv = new CsvWriter(writer))
 				{
 					csv.WriteRecords(translationtable);
 				}
