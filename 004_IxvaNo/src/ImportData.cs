@@ -3,7 +3,7 @@ using System.Collections.Generic;
 namespace IxvaNo
 {
     /// <summary>
-    /// Describes one import. Column names in IncludedColumns and MappedColumns refer to the source,
+    /// Describes one import. Column names in RemovedColumns and MappedColumns refer to the source,
     /// because columns are filtered before any renaming.
     /// </summary>
     public class ImportData
@@ -27,7 +27,7 @@ namespace IxvaNo
 
         public string DestinationTableName { get; set; }
 
-        public List<string> IncludedColumns { get; set; } = new List<string>();
+        public List<string> RemovedColumns { get; set; } = new List<string>();
 
         public Dictionary<string, string> MappedColumns { get; set; } = new Dictionary<string, string>();
 

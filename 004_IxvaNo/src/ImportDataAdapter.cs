@@ -25,7 +25,7 @@ namespace IxvaNo
                 var translator = new Data.DataTranslator();
                 // Columns are filtered before renaming, so renaming only applies to columns that
                 // were kept.
-                await translator.RemoveColumns(cachedModel, data.IncludedColumns);
+                await translator.RemoveColumns(cachedModel, data.RemovedColumns);
 
                 translator.Mappings = data.MappedColumns;
                 if (translator.Mappings.Count > 0)

@@ -148,7 +148,7 @@ namespace IxvaNo
             {
                 var name = (string)row.Cells["Column"].Value;
                 if (Equals(row.Cells["Remove"].Value, true))
-                    data.IncludedColumns.Add(name);
+                    data.RemovedColumns.Add(name);
                 else if (!string.IsNullOrEmpty((string)row.Cells["Rename"].Value))
                     data.MappedColumns[name] = (string)row.Cells["Rename"].Value;
             }
