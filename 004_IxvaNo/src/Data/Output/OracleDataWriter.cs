@@ -27,8 +27,8 @@ namespace IxvaNo.Data.Output
 
         public override bool Write(DataModel model)
         {
-            string con = $"{this.Destination}";
-            OracleConnection conn = new OracleConnection(con);
+            string connectionString = $"{this.Destination}";
+            OracleConnection conn = new OracleConnection(connectionString);
             try
             {
             conn.Open();

@@ -26,8 +26,8 @@ namespace IxvaNo.Data.Output
 
         public override bool Write(DataModel model)
         {
-            string con = $"{this.Destination}";
-            using (SqlConnection conn = new SqlConnection(con))
+            string connectionString = $"{this.Destination}";
+            using (SqlConnection conn = new SqlConnection(connectionString))
             {
             conn.Open();
             // Each dot-separated part is quoted on its own, so schema.table becomes
