@@ -378,8 +378,7 @@ namespace ZenraNex
                 for (int i = 0; i < fieldNames.Length; i++)
                 {
                     // A missing tag or a null value counts as "-1" instead of throwing.
-                    var tResult = Context.BeltadorTaglist.Tag(resultTagFullPaths[i])?.Value?.ToString();
-                    results[i] = tResult ?? "-1";
+                    results[i] = Context.BeltadorTaglist.Tag(resultTagFullPaths[i])?.Value?.ToString() ?? "-1";
                     if (results[i] == "-1")
                     {
                         allReady = false;
