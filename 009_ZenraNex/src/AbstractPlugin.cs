@@ -989,12 +989,12 @@ namespace ZenraNex
             // A missing group or tag returns default(T), so 0 and false cannot be told apart from
             // "never set".
             if (tagGroups[path] == null) return default;
-            var t = tagGroups[path].Tags[name];
-            if (t == null) return default;
+            var tag = tagGroups[path].Tags[name];
+            if (tag == null) return default;
 
             // ChangeType throws on values that cannot be converted, and also on null when T is a
             // value type.
-            return (T)Convert.ChangeType(t.Value, typeof(T));
+            return (T)Convert.ChangeType(tag.Value, typeof(T));
         }
 
         /// <summary>
