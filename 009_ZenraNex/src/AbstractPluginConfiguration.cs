@@ -52,13 +52,13 @@ namespace ZenraNex
         {
             // XmlSerializer cannot fill an existing object, so it builds a new instance and its
             // members are then copied onto this one.
-            object obj;
+            object loaded;
             var type = GetType();
 
             // Throws if the file does not exist.
             using (var file = File.OpenRead(Filename))
             {
-                obj = new XmlSerializer(type).Deserialize(file);
+                loaded = new XmlSerializer(type).Deserialize(file);
             }
 
             foreach (var field in type.GetFields(BindingFlags.Instance | BindingFlags.Public))
@@ -68,7 +68,7 @@ namespace ZenraNex
                 {
                     continue;
                 }
-                field.SetValue(this, field.GetValue(obj));
+                field.SetValue(this, field.GetValue(loaded));
             }
             foreach (var prop in type.GetProperties(BindingFlags.Instance | BindingFlags.Public))
             {
@@ -77,7 +77,7 @@ namespace ZenraNex
                 {
                     continue;
                 }
-                prop.SetValue(this, prop.GetValue(obj));
+                prop.SetValue(this, prop.GetValue(loaded));
             }
         }
 
