@@ -49,8 +49,8 @@ namespace ZenraNex
 
             AbstractPlugin plugin;
             PluginData pluginData;
-            List<Diagnostic> e;
-            var loaded = PluginManager.LoadPlugin(filename, out plugin, out pluginData, out e);
+            List<Diagnostic> diagnostics;
+            var loaded = PluginManager.LoadPlugin(filename, out plugin, out pluginData, out diagnostics);
 
             bool added = false, updated = false;
             // Keys are full paths, so they match the paths the watcher handlers produce. If
@@ -74,7 +74,7 @@ namespace ZenraNex
             if (updated)
                 PluginChanged?.Invoke(this, filename);
 
-            return e;
+            return diagnostics;
         }
 
         public void LoadPlugins()
