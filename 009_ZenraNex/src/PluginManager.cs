@@ -401,12 +401,12 @@ namespace ZenraNex
         /// Null arguments are ignored. Any argument type other than TagEventArgs throws on the
         /// cast.
         /// </summary>
-        static void Tag_ValueChanged(object sender, EventArgs e1)
+        static void Tag_ValueChanged(object sender, EventArgs e)
         {
-            if (e1 != null)
+            if (e != null)
             {
-                TagEventArgs e = (TagEventArgs)e1;
-                PluginManager.TagChanged(e.Tag, e.Previous);
+                TagEventArgs tagArgs = (TagEventArgs)e;
+                PluginManager.TagChanged(tagArgs.Tag, tagArgs.Previous);
             }
         }
 
