@@ -499,14 +499,14 @@ namespace ZenraNex
 
         public static bool TryGetPluginDataForType(Type type, out PluginData pluginData)
         {
-            PluginData[] arr = Attribute.GetCustomAttributes(type, typeof(PluginData)) as PluginData[];
-            if (arr == null || arr.Length == 0)
+            PluginData[] attributes = Attribute.GetCustomAttributes(type, typeof(PluginData)) as PluginData[];
+            if (attributes == null || attributes.Length == 0)
             {
                 pluginData = null;
                 return false;
             }
 
-            pluginData = arr.First();
+            pluginData = attributes.First();
             return true;
         }
 
