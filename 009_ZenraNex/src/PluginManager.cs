@@ -142,8 +142,7 @@ namespace ZenraNex
                     }
                     sb.AppendLine();
                 }
-                string errorMessage = sb.ToString();
-                Context.Log.AddLogItem("Failed to load plugins - Assembly Type Issue", LogItem.BeltadorEvents.PLUG, errorMessage,
+                Context.Log.AddLogItem("Failed to load plugins - Assembly Type Issue", LogItem.BeltadorEvents.PLUG, sb.ToString(),
                     exc.StackTrace, LogLevel.Warning);
                 return false;
             }
