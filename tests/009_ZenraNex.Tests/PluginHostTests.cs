@@ -206,9 +206,9 @@ public class PluginHostTests : IDisposable
         Assert.Equal("Counter", form.GetPluginDataFromFilename(file).Name);
         File.WriteAllText(Path.Combine(dir, "New.cs"), "");
         File.Delete(file);
-        Assert.Equal(new[] { "Counter.cs", "New.cs" }, new[] { added.Take(), added.TryTake(out string a, 5000) ? a : null });
-        Assert.True(removed.TryTake(out string r, 5000));
-        Assert.Equal("Counter.cs", r);
+        Assert.Equal(new[] { "Counter.cs", "New.cs" }, new[] { added.Take(), added.TryTake(out string next, 5000) ? next : null });
+        Assert.True(removed.TryTake(out string removedFile, 5000));
+        Assert.Equal("Counter.cs", removedFile);
     }
 
     [Fact]
@@ -222,8 +222,8 @@ public class PluginHostTests : IDisposable
             new[] { typeof(object), typeof(CosturaAssemblyExtractor) }.Select(t => MetadataReference.CreateFromFile(t.Assembly.Location)),
             new CSharpCompilationOptions(OutputKind.ConsoleApplication));
         string exe = Path.Combine(dir, "PackedHost.exe");
-        using (var f = File.Create(exe))
-            Assert.True(host.Emit(f, manifestResources: new[] { new ResourceDescription("costura.probe.dll.compressed", () => new MemoryStream(packed.ToArray()), true) }).Success);
+        using (var stream = File.Create(exe))
+            Assert.True(host.Emit(stream, manifestResources: new[] { new ResourceDescription("costura.probe.dll.compressed", () => new MemoryStream(packed.ToArray()), true) }).Success);
         var domain = AppDomain.CreateDomain("PackedHost", null, AppDomain.CurrentDomain.SetupInformation);
         domain.ExecuteAssembly(exe);
         Assert.Equal(library, (byte[])domain.GetData("bytes"));
