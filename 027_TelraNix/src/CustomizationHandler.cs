@@ -130,10 +130,9 @@ namespace TelraNix
                 var rows = CustomizationDataSet.Tables["Customization"].Select("Name = '" + name.ToUpper().Replace("'", "''") + "'");
                 if (rows.Length == 0) return null;
                 var lic = rows[0]["License"] is DBNull ? "" : (string)rows[0]["License"];
-                CustomizationItem item = new CustomizationItem((string)rows[0]["Name"], (bool)rows[0]["Enabled"]
+                return new CustomizationItem((string)rows[0]["Name"], (bool)rows[0]["Enabled"]
                     , (CustomizationLocation)rows[0]["Location"], (CustomizationType)rows[0]["Type"]  
                     , (string)rows[0]["CustomData"], (string)rows[0]["Description"], lic);
-                return item;
             }
         }
         private readonly object RefreshDataLock = new object();
