@@ -90,13 +90,13 @@ namespace TelraNix.BrineNex
         /// </summary>
         public byte GetChecksum()
         {
-            return (byte) (0x1C + Destination + Source + PayloadLength + Flags + Object + Command + Data.Sum(x=>x));
+            return (byte) (Preamble + Destination + Source + PayloadLength + Flags + Object + Command + Data.Sum(x=>x));
         }
 
         public byte[] GetBytes()
         {
             List<byte> packet = new List<byte>(new byte[]{
-                0x1C, Destination, Source,
+                Preamble, Destination, Source,
                 PayloadLength, Flags, Object,
                 Command,
             });
