@@ -51,7 +51,7 @@ namespace TelraNix.BrineNex
         /// </summary>
         public StepperPacket(byte[] data)
         {
-            if (data == null || data.Length < 7)
+            if (data == null || data.Length < PacketTransport.MinimumPacketSize)
             {
                 Log.GetInstance().AddLogItem("Stepper", LogItem.BeltadorEvents.DGSNotConnected,
                     "Data was invalid", $"Data: {data}", LogLevel.Screen);
