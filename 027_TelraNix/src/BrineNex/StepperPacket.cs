@@ -30,7 +30,7 @@ namespace TelraNix.BrineNex
             byte source,
             byte payloadLength,
             byte flags,
-            byte o,
+            byte objectId,
             byte command,
             byte[] data
         )
@@ -39,7 +39,7 @@ namespace TelraNix.BrineNex
             Source = source;
             PayloadLength = payloadLength;
             Flags = flags;
-            Object = o;
+            Object = objectId;
             Command = command;
             Data = data;
             TimeStamp = DateTime.Now;
