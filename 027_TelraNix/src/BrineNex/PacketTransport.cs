@@ -72,11 +72,11 @@ namespace TelraNix.BrineNex
                 // Stale bytes are dropped first, so the reply read next belongs to this request.
                 port.DiscardInBuffer();
                 port.DiscardOutBuffer();
-                var packet2 = Exchange(port.BaseStream, bytesToSend);
+                var reply = Exchange(port.BaseStream, bytesToSend);
                 port.Close();
-                Log.GetInstance().AddLogItem("Stepper packer read", LogItem.BeltadorEvents.DGSNotConnected, $"Buffer: \r\n {packet2}", $"Buffer: \r\n {packet2}", LogLevel.Screen);
-                receivedPacket = packet2;
-                return packet2.IsAcknowledge();
+                Log.GetInstance().AddLogItem("Stepper packer read", LogItem.BeltadorEvents.DGSNotConnected, $"Buffer: \r\n {reply}", $"Buffer: \r\n {reply}", LogLevel.Screen);
+                receivedPacket = reply;
+                return reply.IsAcknowledge();
             }
             catch (Exception excep)
             {
@@ -99,11 +99,11 @@ namespace TelraNix.BrineNex
             // The reply is read as 5 header bytes (preamble, destination, source, length,
             // flags), then as many bytes as the length byte says, then one trailing checksum
             // byte. The checksum byte is consumed but not passed to the parsed packet.
-            var data = stream.Bytes(5).ToList();
-            var dataLen = data[3];
-            var data2 = stream.Bytes(dataLen);
-            var data3 = stream.Byte();
-            return new StepperPacket(data.Concat(data2).ToArray());
+            var header = stream.Bytes(5).ToList();
+            var dataLen = header[3];
+            var payload = stream.Bytes(dataLen);
+            var checksum = stream.Byte();
+            return new StepperPacket(header.Concat(payload).ToArray());
         }
 
         /// <summary>
