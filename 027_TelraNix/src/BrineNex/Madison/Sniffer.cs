@@ -38,11 +38,10 @@ namespace TelraNix.BrineNex.Madison
             {
                 config.ReadXml(stream);
             }
-            var basics = new SnifferSettings();
-            basics.DisableZero                  = bool.Parse(config.Tables["DisableZeroButtonDuringTest"].Rows[0][0] as string);
-            basics.InficonBaud                  = int.Parse(config.Tables["Inficon"].Rows[0]["Baud"] as string );
-            basics.StationCode                  = config.Tables["Station"].Rows[0]["Code"] as string;
-            var settings = basics;
+            var settings = new SnifferSettings();
+            settings.DisableZero                = bool.Parse(config.Tables["DisableZeroButtonDuringTest"].Rows[0][0] as string);
+            settings.InficonBaud                = int.Parse(config.Tables["Inficon"].Rows[0]["Baud"] as string );
+            settings.StationCode                = config.Tables["Station"].Rows[0]["Code"] as string;
 
             //Add I-Guid Mappings for MO's
             if (config.Tables.Contains("MO"))
