@@ -100,21 +100,21 @@ namespace TelraNix.BrineNex.Madison
             foreach (DataRow row in config.Tables["model"].Rows)
             {
                 //Determining the I-Guide of this model by its model_Id.
-                var IGuide = config.Tables["I-Guide"].Select(string.Format("model_Id='{0}'", row["model_Id"]))[0];
+                var guideRow = config.Tables["I-Guide"].Select(string.Format("model_Id='{0}'", row["model_Id"]))[0];
                 // Takes the second I-Guide row carrying that name, so each name needs at least two
                 // rows. Column 0 of that row must hold an Int32 and becomes the key for the detail
                 // tables.
-                var IGuide_Id = config.Tables["I-Guide"].Select(string.Format("name='{0}'", IGuide["name"]))[1];
-                var trg_value = (int)IGuide_Id[0];
+                var keyRow = config.Tables["I-Guide"].Select(string.Format("name='{0}'", guideRow["name"]))[1];
+                var guideId = (int)keyRow[0];
 
                 //Determining objects of I-Guide with ID found
-                var ProgramNum = config.Tables["ProgramNumber"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
+                var ProgramNum = config.Tables["ProgramNumber"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
                 // Each detail table needs at least one row for the key, or indexing [0] throws.
-                var NumOfJoints = config.Tables["NumberOfJoints"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var GasObject = config.Tables["Gas"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var GT = config.Tables["GlobalTrigger"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var Time = config.Tables["Time"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var limits = config.Tables["LIMIT"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value));
+                var NumOfJoints = config.Tables["NumberOfJoints"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var GasObject = config.Tables["Gas"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var globalTrigger = config.Tables["GlobalTrigger"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var Time = config.Tables["Time"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var limits = config.Tables["LIMIT"].Select(string.Format("[I-Guide_Id]='{0}'", guideId));
 
                 //Creation of the object is here, the order of assignment cannot be changed
                 var output = new Model
@@ -122,11 +122,11 @@ namespace TelraNix.BrineNex.Madison
                     Types = (row["types"] as string).Split(','),
                     Guide = new IGuide
                     {
-                        Name = IGuide["Name"] as string,
+                        Name = guideRow["Name"] as string,
                         ProgramNumber = int.Parse(ProgramNum["value"] as string),
                         NumberOfJoints = int.Parse(NumOfJoints["value"] as string),
                         GasNumber = int.Parse(GasObject["number"] as string),
-                        GasA = float.Parse(GT["GasA"] as string),
+                        GasA = float.Parse(globalTrigger["GasA"] as string),
                         MeasureTime = float.Parse(Time["MeasureTime"] as string),
                         WaitTime = float.Parse(Time["WaitTime"] as string),
                     }
@@ -167,16 +167,16 @@ namespace TelraNix.BrineNex.Madison
             {
                 // Needs a second row with the same name, as in GetModels; its column 0 is the
                 // Int32 key.
-                var IGuide_Id = config.Tables["I-Guide"].Select(string.Format("name='{0}'", row["name"]))[1];
-                var trg_value = (int)IGuide_Id[0];
+                var keyRow = config.Tables["I-Guide"].Select(string.Format("name='{0}'", row["name"]))[1];
+                var guideId = (int)keyRow[0];
 
                 //Determining objects of I-Guide with ID found
-                var ProgramNum = config.Tables["ProgramNumber"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var NumOfJoints = config.Tables["NumberOfJoints"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var GasObject = config.Tables["Gas"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var GT = config.Tables["GlobalTrigger"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var Time = config.Tables["Time"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value))[0];
-                var limits = config.Tables["LIMIT"].Select(string.Format("[I-Guide_Id]='{0}'", trg_value));
+                var ProgramNum = config.Tables["ProgramNumber"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var NumOfJoints = config.Tables["NumberOfJoints"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var GasObject = config.Tables["Gas"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var globalTrigger = config.Tables["GlobalTrigger"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var Time = config.Tables["Time"].Select(string.Format("[I-Guide_Id]='{0}'", guideId))[0];
+                var limits = config.Tables["LIMIT"].Select(string.Format("[I-Guide_Id]='{0}'", guideId));
 
                 //Creation of the object is here, the order of assignment cannot be changed
                 var guide = new IGuide
@@ -185,7 +185,7 @@ namespace TelraNix.BrineNex.Madison
                     ProgramNumber = int.Parse(ProgramNum["value"] as string),
                     NumberOfJoints = int.Parse(NumOfJoints["value"] as string),
                     GasNumber = int.Parse(GasObject["number"] as string),
-                    GasA = float.Parse(GT["GasA"] as string),
+                    GasA = float.Parse(globalTrigger["GasA"] as string),
                     MeasureTime = float.Parse(Time["MeasureTime"] as string),
                     WaitTime = float.Parse(Time["WaitTime"] as string),
                 };
