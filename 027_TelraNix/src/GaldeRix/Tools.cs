@@ -103,9 +103,8 @@ namespace TelraNix.GaldeRix
 		[HandleProcessCorruptedStateExceptions]
 		public static bool LoadDLLAndFunctions(string szDLLToLoad)
 		{
-			// Despite its name, this flag becomes true when any function is missing, and true
-			// means failure.
-			bool bHasAllFunctions = false;
+			// This flag becomes true when any function is missing, and true means failure.
+			bool bFunctionMissing = false;
 			pDLL = LoadLibrary(szDLLToLoad);
 
 			// LoadLibrary returns zero when the DLL cannot be found or loaded.
@@ -139,25 +138,25 @@ namespace TelraNix.GaldeRix
 
 				//Check to see if any of the Function Pointers are missing.
 				if (System.IntPtr.Zero == fpRP1210_ClientConnect)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_ClientDisconnect)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_SendMessage)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_ReadMessage)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_SendCommand)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_ReadVersion)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_ReadDetailedVersion)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_GetHardwareStatus)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 				if (System.IntPtr.Zero == fpRP1210_GetErrorMsg)
-					bHasAllFunctions = true;
+					bFunctionMissing = true;
 
-				if (bHasAllFunctions)
+				if (bFunctionMissing)
 				{
 					return false;
 				}
