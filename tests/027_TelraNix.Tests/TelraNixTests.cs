@@ -55,7 +55,7 @@ public class TelraNixTests
         Assert.Equal("01 1B DA 0B FA 02 10 F0 00 00 00 00 00", Tools.GetHexStringFromBytes(sent.Take(size).ToArray()));
         Assert.Equal(0x10, Tools.LastCommand);
         Assert.False(Tools.SendMessage(3, new byte[] { 2, 0x3E }));
-        Assert.Equal(3, Tools.ByteIndexeOf(sent, new byte[] { 0x0B, 0xFA }));
+        Assert.Equal(3, Tools.ByteIndexOf(sent, new byte[] { 0x0B, 0xFA }));
     }
 
     [Fact]

@@ -61,7 +61,7 @@ namespace TelraNix.GaldeRix
 		/// Returns the first index at or after iStartAt where btDelimiter appears in btIn, or -1;
 		/// an empty delimiter throws.
 		/// </summary>
-		public static int ByteIndexeOf(byte[] btIn, byte[] btDelimiter, int iStartAt = 0)
+		public static int ByteIndexOf(byte[] btIn, byte[] btDelimiter, int iStartAt = 0)
 		{
 			bool fOK = true;
 
