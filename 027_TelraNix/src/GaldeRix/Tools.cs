@@ -44,9 +44,9 @@ namespace TelraNix.GaldeRix
 		/// Parses space-separated hex pairs, e.g. "02 10 F0" gives {0x02,0x10,0xF0}; extra spaces
 		/// are skipped, and an invalid pair throws FormatException.
 		/// </summary>
-		public static byte[] GetBytesFromString(string sIncomming)
+		public static byte[] GetBytesFromString(string sIncoming)
 		{
-			var values = sIncomming.Split(" ".ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
+			var values = sIncoming.Split(" ".ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
 			var size = values.Length - 1;
 			byte[] retVal = new byte[size + 1];
 
