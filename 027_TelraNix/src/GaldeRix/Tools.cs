@@ -35,8 +35,7 @@ namespace TelraNix.GaldeRix
 		/// </summary>
 		public static string GetHexStringFromBytes(byte[] data)
 		{
-			string hex = BitConverter.ToString(data);
-			return hex.Replace("-", " ");
+			return BitConverter.ToString(data).Replace("-", " ");
 		}
 
 
