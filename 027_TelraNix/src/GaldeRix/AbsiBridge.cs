@@ -323,7 +323,7 @@ namespace TelraNix.GaldeRix
                 // Does nothing unless the read loop is open.
                 if (!Open) return;
                 Open = false;
-                Tools.SendMessage(CachedUID, Tools.GetBytesFromString("02 10 81 00 00 00 00 00"));
+                Tools.SendMessage(CachedUID, Tools.GetBytesFromString(Tools.EXIT_DIAGNOSTIC));
 
 
                 var resultTag = Tags.Tag("TAGGROUP::BELTADORTAGS::TAG::TimeSinceResponse");

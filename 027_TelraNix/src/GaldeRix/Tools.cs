@@ -244,7 +244,7 @@ namespace TelraNix.GaldeRix
 		/// Every payload is eight bytes to fill the frame built by SendMessage.
 		/// </summary>
 		internal static readonly string ENTER_DIAGNOSTIC = "02 10 F0 00 00 00 00 00";
-		private static readonly string EXIT_DIAGNOSTIC = "02 10 81 00 00 00 00 00";
+		internal static readonly string EXIT_DIAGNOSTIC = "02 10 81 00 00 00 00 00";
 		internal static readonly string TESTER_PRESENT = "02 3E 01 00 00 00 00 00";
 		internal static readonly string VALVE_SAMPLE = "05 B1 00 2B 03 00 00 00";
 
