@@ -184,10 +184,10 @@ namespace TelraNix.GaldeRix
                                 if (Open)
                                 {
 
-                                    short i = Tools.pRP1210_ReadMessage.Invoke(CachedUID, bytes, (short)bytes.Length, 0);
+                                    short readResult = Tools.pRP1210_ReadMessage.Invoke(CachedUID, bytes, (short)bytes.Length, 0);
                                     // Zero means no frame is waiting and a negative value is an
                                     // error; either stops polling for this pass.
-                                    if (i <= 0)
+                                    if (readResult <= 0)
                                     {
                                         break;
                                     }
