@@ -10,10 +10,10 @@ namespace TelraNix.GalneLia
             CustomizationCommandResponse result = null;
             // The URL keeps the %%SPECIAL::CONFIGURATIONDATAPATH%% token literally, and the port
             // is passed both as a string and inside the URL.
-            bool responseB = SolleRixApplyCache.ValidateCache(host, port.ToString(), $"http://{host}:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%");
+            bool cacheApplied = SolleRixApplyCache.ValidateCache(host, port.ToString(), $"http://{host}:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%");
 
             // Any false from validation maps to Fail; no detail of the cause reaches the response.
-            if (responseB)
+            if (cacheApplied)
             {
                 result = new CustomizationCommandResponse("SolleRix - Cache Successfully Applied.",
                     CustomizationCommandResponse.ResponseStatuses.Success);
