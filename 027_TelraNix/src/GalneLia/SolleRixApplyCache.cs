@@ -210,7 +210,7 @@ namespace TelraNix.GalneLia
 				return false;
 			}
 
-			var ttemp = (AlveZa.Components.Tags.TagList)AlveZa.Global.Functions.DeserializeFromBase64((string)dsTag.Tables["Response"].Rows[0]["ObjectData"]);
+			var tagList = (AlveZa.Components.Tags.TagList)AlveZa.Global.Functions.DeserializeFromBase64((string)dsTag.Tables["Response"].Rows[0]["ObjectData"]);
 
 			foreach (DataColumn dc in drCache.Table.Columns)
 			{
@@ -222,7 +222,7 @@ namespace TelraNix.GalneLia
 				var matchingWire = Wires.Values.Cast<FixtureWire>().Where(wire => wire.WireName.Equals(dc.ColumnName)).ToList();
 				if (matchingWire.Count == 1)
 				{
-					if (!int.Parse((string)drCache[dc.ColumnName]).Equals(ttemp.Tag(matchingWire[0].ReadTag).Value))
+					if (!int.Parse((string)drCache[dc.ColumnName]).Equals(tagList.Tag(matchingWire[0].ReadTag).Value))
 					{
 						cachedFixtureValid = false;
 						break;
