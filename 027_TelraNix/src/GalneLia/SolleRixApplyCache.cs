@@ -305,20 +305,20 @@ namespace TelraNix.GalneLia
 				Uri uri = new Uri(DataPath);
 
 				string tmpFileName;
-				using (FileStream fs2 = new FileStream(tmpFileName = Path.GetTempFileName(), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None, 0x1000, FileOptions.RandomAccess))
+				using (FileStream stream = new FileStream(tmpFileName = Path.GetTempFileName(), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None, 0x1000, FileOptions.RandomAccess))
 				{
-					dsIdLookups.WriteXml(fs2);
-					fs2.Close();
+					dsIdLookups.WriteXml(stream);
+					stream.Close();
 
 					try
 					{
 						var type = Type.GetType(AppDomain.CurrentDomain.GetAssemblies()
-								.FirstOrDefault(ass => ass.FullName.StartsWith("BeltadorCommunications"))
-								.DefinedTypes.FirstOrDefault(ty => ty.Name.StartsWith("BeltaDorFile")).AssemblyQualifiedName);
-						var temp = Activator.CreateInstance(type, tmpFileName);
-						type.InvokeMember("Name", BindingFlags.SetProperty | BindingFlags.Public | BindingFlags.Instance, Type.DefaultBinder, temp, new object[] { Files.IDLOOKUPS });
+								.FirstOrDefault(assembly => assembly.FullName.StartsWith("BeltadorCommunications"))
+								.DefinedTypes.FirstOrDefault(definedType => definedType.Name.StartsWith("BeltaDorFile")).AssemblyQualifiedName);
+						var file = Activator.CreateInstance(type, tmpFileName);
+						type.InvokeMember("Name", BindingFlags.SetProperty | BindingFlags.Public | BindingFlags.Instance, Type.DefaultBinder, file, new object[] { Files.IDLOOKUPS });
 
-						string getRequest = $"GET /PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(temp);
+						string getRequest = $"GET /PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(file);
 
 						DataSet ds = new DataSet();
 						ds.ReadXmlSchema(new StringReader(@"<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
