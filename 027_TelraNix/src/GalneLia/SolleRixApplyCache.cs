@@ -35,21 +35,21 @@ namespace TelraNix.GalneLia
 
 					foreach (DataRow dr in dsFixture.Tables["Wires"].Rows)
 					{
-						FixtureWire fw = new FixtureWire((int)dr["WireNumber"], (string)dr["WireName"], (string)dr["WriteTag"], (string)dr["ReadTag"]);
-						Wires.Add(fw.WireNumber, fw);
+						FixtureWire wire = new FixtureWire((int)dr["WireNumber"], (string)dr["WireName"], (string)dr["WriteTag"], (string)dr["ReadTag"]);
+						Wires.Add(wire.WireNumber, wire);
 					}
 
 					Pins.Add(-1, new FixturePin(-1, "Not Used"));
 					foreach (DataRow dr in dsFixture.Tables["Pins"].Rows)
 					{
-						FixturePin fp = new FixturePin((int)dr["PinNumber"], (string)dr["PinName"]);
-						Pins.Add(fp.PinNumber, fp);
+						FixturePin pin = new FixturePin((int)dr["PinNumber"], (string)dr["PinName"]);
+						Pins.Add(pin.PinNumber, pin);
 					}
 
 					foreach (DataRow dr in dsFixture.Tables["Fixtures"].Rows)
 					{
-						Fixture f = new Fixture((int)dr["FixtureNumber"], AlveZa.Global.Functions.UnescapeXMLString((string)dr["FixtureName"]));
-						Fixtures.Add(f.FixtureNumber, f);
+						Fixture fixture = new Fixture((int)dr["FixtureNumber"], AlveZa.Global.Functions.UnescapeXMLString((string)dr["FixtureName"]));
+						Fixtures.Add(fixture.FixtureNumber, fixture);
 					}
 
 					foreach (DataRow dr in dsFixtureCache.Tables["CachedFixture"].Rows)
@@ -57,12 +57,12 @@ namespace TelraNix.GalneLia
 						bool fixtureValidated = ValidateCachedFixture(datapath, dsFixture, Wires, Pins, Fixtures, Fixtures[int.Parse((string)dr["FixtureNumber"])], dr);
 						if (!fixtureValidated)
 						{
-							var tempFixture = Fixtures[int.Parse((string)dr["FixtureNumber"])];
-							Log.GetInstance().AddLogItem(string.Format("SolleRix - Invalid Fixture Found, Setting to Cached for Fixture '#{0} - {1}'", tempFixture.FixtureNumber, tempFixture.FixtureName), LogItem.BeltadorEvents.LOG_APP_INFO, LogLevel.LOG_APP_INFO);
+							var invalidFixture = Fixtures[int.Parse((string)dr["FixtureNumber"])];
+							Log.GetInstance().AddLogItem(string.Format("SolleRix - Invalid Fixture Found, Setting to Cached for Fixture '#{0} - {1}'", invalidFixture.FixtureNumber, invalidFixture.FixtureName), LogItem.BeltadorEvents.LOG_APP_INFO, LogLevel.LOG_APP_INFO);
 							bool fixtureSetSuccessfully = SetFixtureSetBlock(datapath, dsFixture, Wires, Pins, Fixtures, Fixtures[int.Parse((string)dr["FixtureNumber"])], dr);
 							if (!fixtureSetSuccessfully)
 							{
-								Log.GetInstance().AddLogItem(string.Format("SolleRix - Failed Setting to Cached Fixture '#{0} - {1}'", tempFixture.FixtureNumber, tempFixture.FixtureName), LogItem.BeltadorEvents.LOG_APP_ERROR, LogLevel.LOG_APP_INFO);
+								Log.GetInstance().AddLogItem(string.Format("SolleRix - Failed Setting to Cached Fixture '#{0} - {1}'", invalidFixture.FixtureNumber, invalidFixture.FixtureName), LogItem.BeltadorEvents.LOG_APP_ERROR, LogLevel.LOG_APP_INFO);
 								successfullyApplied = false;
 							}
 						}
