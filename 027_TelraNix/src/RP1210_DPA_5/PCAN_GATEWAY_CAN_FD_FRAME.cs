@@ -47,24 +47,24 @@ namespace TelraNix.RP1210_DPA_5
             {
                 // Length, message type, flags and CAN ID arrive most significant byte first, so
                 // they are reversed before BitConverter reads them on a little-endian host.
-                byte[] _Length = new byte[2];
-                Array.Copy(packet, 0, _Length, 0, 2);
-                Array.Reverse(_Length);
-                Length = BitConverter.ToUInt16(_Length, 0);
+                byte[] lengthBytes = new byte[2];
+                Array.Copy(packet, 0, lengthBytes, 0, 2);
+                Array.Reverse(lengthBytes);
+                Length = BitConverter.ToUInt16(lengthBytes, 0);
                 MessageType = (ushort)((packet[2] << 8) | packet[3]);
                 Tag = BitConverter.ToUInt64(packet, 4);
                 TimeStampLow = BitConverter.ToUInt32(packet, 12);
                 TimeStampHigh = BitConverter.ToUInt32(packet, 16);
                 Channel = packet[20];
                 DLC = packet[21];
-                byte[] _Flags = new byte[2];
-                Array.Copy(packet, 22, _Flags, 0, 2);
-                Array.Reverse(_Flags);
-                Flags = BitConverter.ToUInt16(_Flags, 0);
-                byte[] _CANID = new byte[4];
-                Array.Copy(packet, 24, _CANID, 0, 4);
-                Array.Reverse(_CANID);
-                CANID = BitConverter.ToUInt32(_CANID, 0);
+                byte[] flagsBytes = new byte[2];
+                Array.Copy(packet, 22, flagsBytes, 0, 2);
+                Array.Reverse(flagsBytes);
+                Flags = BitConverter.ToUInt16(flagsBytes, 0);
+                byte[] canIdBytes = new byte[4];
+                Array.Copy(packet, 24, canIdBytes, 0, 4);
+                Array.Reverse(canIdBytes);
+                CANID = BitConverter.ToUInt32(canIdBytes, 0);
                 // DLC is used directly as the count of data bytes that follow the header.
                 CANDATA = new byte[DLC];
                 Array.Copy(packet, 28, CANDATA, 0, DLC);
