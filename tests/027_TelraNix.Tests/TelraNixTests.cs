@@ -114,9 +114,9 @@ public class TelraNixTests
 
         Model model = Sniffer.GetModels(TestData("Sniffer.xml")).Single();
         Assert.Equal(new[] { "A100", "A200" }, model.Types);
-        IGuide g = model.Guide;
-        Assert.Equal(new object[] { "G1", 5, 2, 3, 1.5f, 4.5f, 2f, 0.5f, 3f }, new object[] { g.Name, g.ProgramNumber, g.NumberOfJoints, g.GasNumber, g.GasA, g.MeasureTime, g.WaitTime, g.GlobalLow, g.GlobalHigh });
-        Assert.Equal(new[] { 0.1f, 0.2f, 0f }, g.LowLimits.Take(3));
+        IGuide guide = model.Guide;
+        Assert.Equal(new object[] { "G1", 5, 2, 3, 1.5f, 4.5f, 2f, 0.5f, 3f }, new object[] { guide.Name, guide.ProgramNumber, guide.NumberOfJoints, guide.GasNumber, guide.GasA, guide.MeasureTime, guide.WaitTime, guide.GlobalLow, guide.GlobalHigh });
+        Assert.Equal(new[] { 0.1f, 0.2f, 0f }, guide.LowLimits.Take(3));
         Assert.Equal(new[] { 1.1f, 1.2f }, Sniffer.GetGuides(TestData("Sniffer.xml")).Last().HighLimits.Take(2));
     }
 
