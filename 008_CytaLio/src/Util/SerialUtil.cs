@@ -54,7 +54,7 @@ namespace CytaLio.Util
         {
             // Subscribed before InitializeComponent, but Load only fires when the form is first
             // shown, so the handler always sees the controls already built.
-            Load += Form1_Load;
+            Load += SerialUtil_Load;
 
             InitializeComponent();
         }
@@ -168,7 +168,7 @@ namespace CytaLio.Util
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        private void Form1_Load(object sender, EventArgs e)
+        private void SerialUtil_Load(object sender, EventArgs e)
         {
 
             //Sets Hypot Serial port settings to meet specs for Hypot C III. 
