@@ -24,7 +24,7 @@ namespace CytaLio.Util
         internal RadioButton radCRLF;
         internal RadioButton radCR;
         internal RadioButton radLF;
-        internal RadioButton RadioButton4;
+        internal RadioButton radNone;
         internal Label Label1;
         internal ComboBox cboBaud;
         internal Label Label2;
@@ -45,9 +45,9 @@ namespace CytaLio.Util
         internal TextBox txtIgnore;
         internal CheckBox chkIgnore;
         private Button logButton;
-        private Button button1;
-        private Button button2;
-        private Button button3;
+        private Button autoFindButton;
+        private Button openButton;
+        private Button sendButton;
         internal CheckBox rawBytes;
 
         public SerialUtil()
@@ -110,7 +110,7 @@ namespace CytaLio.Util
                 {
                     HypotPort.Close();
                     IsPortOpen = false;
-                    button2.Text = "Open Port";
+                    openButton.Text = "Open Port";
                 }
                 catch (Exception ex)
                 {
@@ -149,7 +149,7 @@ namespace CytaLio.Util
                 {
                     HypotPort.Open();
                     IsPortOpen = true;
-                    button2.Text = "Close Port";
+                    openButton.Text = "Close Port";
                 }
                 catch (Exception exception)
                 {
@@ -312,7 +312,7 @@ namespace CytaLio.Util
         /// ms. The first port that replies stays open and becomes the active port. RTS is not set
         /// here, unlike a manual open.
         /// </summary>
-        private void button1_Click_1(object sender, EventArgs e)
+        private void CmdAutoFindButtonClick(object sender, EventArgs e)
         {
             
             var allPorts = new List<string>(SerialPort.GetPortNames());
@@ -349,7 +349,7 @@ namespace CytaLio.Util
                             {
                                 Ignored = txtIgnore.Text.Split(',');
                                 IsPortOpen = true;
-                                button2.Text = "Close Port";
+                                openButton.Text = "Close Port";
                                 txtComm.Text = COMname.Replace("COM", "");
                                 MessageBox.Show("Port found " + COMname);
                                 break;
@@ -409,7 +409,7 @@ namespace CytaLio.Util
             radCRLF = new RadioButton();
             radCR = new RadioButton();
             radLF = new RadioButton();
-            RadioButton4 = new RadioButton();
+            radNone = new RadioButton();
             Label1 = new Label();
             cboBaud = new ComboBox();
             Label2 = new Label();
@@ -429,9 +429,9 @@ namespace CytaLio.Util
             Label10 = new Label();
             txtIgnore = new TextBox();
             chkIgnore = new CheckBox();
-            button1 = new Button();
-            button2 = new Button();
-            button3 = new Button();
+            autoFindButton = new Button();
+            openButton = new Button();
+            sendButton = new Button();
             rawBytes = new CheckBox();
             SuspendLayout();
             // 
@@ -493,16 +493,16 @@ namespace CytaLio.Util
             radLF.Text = "LF";
             radLF.UseVisualStyleBackColor = true;
             // 
-            // RadioButton4
+            // radNone
             // 
-            RadioButton4.AutoSize = true;
-            RadioButton4.Location = new Point(12, 399);
-            RadioButton4.Name = "RadioButton4";
-            RadioButton4.Size = new Size(56, 17);
-            RadioButton4.TabIndex = 8;
-            RadioButton4.TabStop = true;
-            RadioButton4.Text = "NONE";
-            RadioButton4.UseVisualStyleBackColor = true;
+            radNone.AutoSize = true;
+            radNone.Location = new Point(12, 399);
+            radNone.Name = "radNone";
+            radNone.Size = new Size(56, 17);
+            radNone.TabIndex = 8;
+            radNone.TabStop = true;
+            radNone.Text = "NONE";
+            radNone.UseVisualStyleBackColor = true;
             // 
             // Label1
             // 
@@ -681,35 +681,35 @@ namespace CytaLio.Util
             chkIgnore.Text = "Process Ignore List";
             chkIgnore.UseVisualStyleBackColor = true;
             // 
-            // button1
+            // autoFindButton
             // 
-            button1.Location = new Point(12, 24);
-            button1.Name = "button1";
-            button1.Size = new Size(153, 23);
-            button1.TabIndex = 28;
-            button1.Text = "Auto-Find";
-            button1.UseVisualStyleBackColor = true;
-            button1.Click += button1_Click_1;
+            autoFindButton.Location = new Point(12, 24);
+            autoFindButton.Name = "autoFindButton";
+            autoFindButton.Size = new Size(153, 23);
+            autoFindButton.TabIndex = 28;
+            autoFindButton.Text = "Auto-Find";
+            autoFindButton.UseVisualStyleBackColor = true;
+            autoFindButton.Click += CmdAutoFindButtonClick;
             // 
-            // button2
+            // openButton
             // 
-            button2.Location = new Point(12, 343);
-            button2.Name = "button2";
-            button2.Size = new Size(75, 23);
-            button2.TabIndex = 29;
-            button2.Text = "Open Port";
-            button2.UseVisualStyleBackColor = true;
-            button2.Click += CmdOpenButtonClick;
+            openButton.Location = new Point(12, 343);
+            openButton.Name = "openButton";
+            openButton.Size = new Size(75, 23);
+            openButton.TabIndex = 29;
+            openButton.Text = "Open Port";
+            openButton.UseVisualStyleBackColor = true;
+            openButton.Click += CmdOpenButtonClick;
             // 
-            // button3
+            // sendButton
             // 
-            button3.Location = new Point(561, 196);
-            button3.Name = "button3";
-            button3.Size = new Size(114, 23);
-            button3.TabIndex = 30;
-            button3.Text = "Send";
-            button3.UseVisualStyleBackColor = true;
-            button3.Click += CmdSendButtonClick;
+            sendButton.Location = new Point(561, 196);
+            sendButton.Name = "sendButton";
+            sendButton.Size = new Size(114, 23);
+            sendButton.TabIndex = 30;
+            sendButton.Text = "Send";
+            sendButton.UseVisualStyleBackColor = true;
+            sendButton.Click += CmdSendButtonClick;
             // 
             // rawBytes
             // 
@@ -727,9 +727,9 @@ namespace CytaLio.Util
             AutoScaleMode = AutoScaleMode.Font;
             ClientSize = new Size(687, 567);
             Controls.Add(rawBytes);
-            Controls.Add(button3);
-            Controls.Add(button2);
-            Controls.Add(button1);
+            Controls.Add(sendButton);
+            Controls.Add(openButton);
+            Controls.Add(autoFindButton);
             Controls.Add(chkIgnore);
             Controls.Add(Label10);
             Controls.Add(txtIgnore);
@@ -749,7 +749,7 @@ namespace CytaLio.Util
             Controls.Add(Label2);
             Controls.Add(cboBaud);
             Controls.Add(Label1);
-            Controls.Add(RadioButton4);
+            Controls.Add(radNone);
             Controls.Add(radLF);
             Controls.Add(radCR);
             Controls.Add(radCRLF);
