@@ -12,10 +12,10 @@ namespace CytaLio
         {
             get
             {
-                var plcCollectionA = List.Cast<PLC>().Where(p => p.Name == sPLCName);
-                if (plcCollectionA.ToArray().Length > 0)
+                var matchingPlcs = List.Cast<PLC>().Where(p => p.Name == sPLCName);
+                if (matchingPlcs.ToArray().Length > 0)
                 {
-                    return plcCollectionA.ToArray()[0];
+                    return matchingPlcs.ToArray()[0];
                 }
                 else
                 {
