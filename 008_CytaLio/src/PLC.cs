@@ -495,41 +495,41 @@ namespace CytaLio
         /// </summary>
         private int WriteDevComTagGroup(AlveZa.Components.Tags.TagGroup tg)
         {
-            Melvirex.DevCom.Data.Tag[] Tg = new Melvirex.DevCom.Data.Tag[tg.Tags.Values.Count];
+            Melvirex.DevCom.Data.Tag[] devComTags = new Melvirex.DevCom.Data.Tag[tg.Tags.Values.Count];
             for (int i = 0; i < tg.Tags.Count; i++)
             {
-                Tg[i] = new Melvirex.DevCom.Data.Tag(tg.Tags[i].Name);
+                devComTags[i] = new Melvirex.DevCom.Data.Tag(tg.Tags[i].Name);
                 switch (tg.Tags[i].Type)
                 {
                     case Tag.Tag_Type.Bool:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Bool;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Bool;
                         break;
                     case Tag.Tag_Type.DInt:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Int;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Int;
                         break;
                     case Tag.Tag_Type.Int:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Short;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Short;
                         break;
                     case Tag.Tag_Type.Real:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Real;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Real;
                         break;
                     case Tag.Tag_Type.SInt:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.SByte;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.SByte;
                         break;
                     case Tag.Tag_Type.STR:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
                         break;
                     case Tag.Tag_Type.LInt:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Long;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Long;
                         break;
                     default:
-                        Tg[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
+                        devComTags[i].DataType = Melvirex.DevCom.Data.DataType.Unknown;
                         break;
                 }
-                Tg[i].Value = tg.Tags[i].Value;
+                devComTags[i].Value = tg.Tags[i].Value;
             }
 
-            return (int)devController.WriteTags(Tg);
+            return (int)devController.WriteTags(devComTags);
 
         }
 
