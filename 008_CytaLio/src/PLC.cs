@@ -617,11 +617,9 @@ namespace CytaLio
         {
             // Create a new tag group that contains the Comet Tags
             Logix.TagGroup tgComet = new Logix.TagGroup();
-            object tmp = null;
             foreach (AlveZa.Components.Tags.Tag dr in tg.Tags.Values)
             {
-                tmp = cnLogix.CreateNewTag();
-                Logix.Tag cometTag = tmp as Logix.Tag;
+                Logix.Tag cometTag = cnLogix.CreateNewTag() as Logix.Tag;
                 cometTag.Name = dr.Name;
                 // ToLogixType's int result is cast straight to ATOMIC, so the two numberings have
                 // to agree.
