@@ -669,8 +669,7 @@ namespace CytaLio
             foreach (Tag dr in tg.Tags.Values)
             {
                 S7Link.Tag cometTag = new S7Link.Tag();
-                int AtomicTypeToUse = dr.ToSiemensS7Type();
-                cometTag.DataType = (S7Link.Tag.ATOMIC)AtomicTypeToUse;
+                cometTag.DataType = (S7Link.Tag.ATOMIC)dr.ToSiemensS7Type();
                 cometTag.Name = dr.Source;
                 cometTag.Value = dr.Value;
                 tgComet.Tags.Add(cometTag);
