@@ -617,19 +617,19 @@ namespace CytaLio
         {
             // Create a new tag group that contains the Comet Tags
             Logix.TagGroup tgComet = new Logix.TagGroup();
-            foreach (AlveZa.Components.Tags.Tag dr in tg.Tags.Values)
+            foreach (AlveZa.Components.Tags.Tag tag in tg.Tags.Values)
             {
                 Logix.Tag cometTag = cnLogix.CreateNewTag() as Logix.Tag;
-                cometTag.Name = dr.Name;
+                cometTag.Name = tag.Name;
                 // ToLogixType's int result is cast straight to ATOMIC, so the two numberings have
                 // to agree.
-                cometTag.DataType = (Logix.Tag.ATOMIC)dr.ToLogixType();
+                cometTag.DataType = (Logix.Tag.ATOMIC)tag.ToLogixType();
                 // In some cases the value may come in as a string.  We need to try to do the conversion
                 try
                 {
                     // When the value cannot be cast to the tag type it is left unset and is still
                     // added to the group and written.
-                    cometTag.Value = dr.Value;
+                    cometTag.Value = tag.Value;
                 }
                 catch (InvalidCastException ex)
                 { }
@@ -646,13 +646,13 @@ namespace CytaLio
         private int WriteSLCTagGroup(AlveZa.Components.Tags.TagGroup tg)
         {
             ABLink.TagGroup tgComet = new ABLink.TagGroup();
-            foreach (AlveZa.Components.Tags.Tag dr in tg.Tags.Values)
+            foreach (AlveZa.Components.Tags.Tag tag in tg.Tags.Values)
             {
                 ABLink.Tag cometTag = new ABLink.Tag();
                 // ABLink and S7 writes address the controller by Source, while Logix and DevCom
                 // use Name.
-                cometTag.Name = dr.Source;
-                cometTag.Value = dr.Value;
+                cometTag.Name = tag.Source;
+                cometTag.Value = tag.Value;
                 tgComet.Tags.Add(cometTag);
             }
             int ret = 0;
@@ -666,12 +666,12 @@ namespace CytaLio
         private int WriteSiemensS7TagGroup(AlveZa.Components.Tags.TagGroup tg)
         {
             S7Link.TagGroup tgComet = new S7Link.TagGroup();
-            foreach (Tag dr in tg.Tags.Values)
+            foreach (Tag tag in tg.Tags.Values)
             {
                 S7Link.Tag cometTag = new S7Link.Tag();
-                cometTag.DataType = (S7Link.Tag.ATOMIC)dr.ToSiemensS7Type();
-                cometTag.Name = dr.Source;
-                cometTag.Value = dr.Value;
+                cometTag.DataType = (S7Link.Tag.ATOMIC)tag.ToSiemensS7Type();
+                cometTag.Name = tag.Source;
+                cometTag.Value = tag.Value;
                 tgComet.Tags.Add(cometTag);
             }
             int ret = 0;
@@ -1007,10 +1007,10 @@ namespace CytaLio
                 if (ProcessorType == PLC_Type.DevComLogix)
                 {
                     DevComTags = new Melvirex.DevCom.Data.TagPool();
-                    foreach (AlveZa.Components.Tags.Tag dr in tgDataservTagGroup.Tags.Values)
+                    foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        Melvirex.DevCom.Data.Tag dc_Tag = new Melvirex.DevCom.Data.Tag(dr.Name);
-                        switch (dr.Type)
+                        Melvirex.DevCom.Data.Tag dc_Tag = new Melvirex.DevCom.Data.Tag(tag.Name);
+                        switch (tag.Type)
                         {
                             case Tag.Tag_Type.Bool:
                                 dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Bool;
@@ -1044,10 +1044,10 @@ namespace CytaLio
                 else if (ProcessorType == PLC_Type.LOGIX)
                 {
                     LogixTags = new Logix.TagGroup();
-                    foreach (AlveZa.Components.Tags.Tag dr in tgDataservTagGroup.Tags.Values)
+                    foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        Logix.Tag Tmp = new Logix.Tag(dr.Name ?? "");
-                        switch (dr.Type)
+                        Logix.Tag Tmp = new Logix.Tag(tag.Name ?? "");
+                        switch (tag.Type)
                         {
                             case Tag.Tag_Type.Bool:
                                 Tmp.DataType = Logix.Tag.ATOMIC.BIT;
@@ -1082,10 +1082,10 @@ namespace CytaLio
                 else if (ProcessorType == PLC_Type.SIEMENS_S7)
                 {
                     SiemensTags = new S7Link.TagGroup();
-                    foreach (AlveZa.Components.Tags.Tag dr in tgDataservTagGroup.Tags.Values)
+                    foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        S7Link.Tag Tmp = new S7Link.Tag(dr.Source);
-                        switch (dr.Type)
+                        S7Link.Tag Tmp = new S7Link.Tag(tag.Source);
+                        switch (tag.Type)
                         {
                             case Tag.Tag_Type.STR:
                                 // Strings use a fixed length of 64. Types other than STRING, DINT
