@@ -1009,36 +1009,36 @@ namespace CytaLio
                     DevComTags = new Melvirex.DevCom.Data.TagPool();
                     foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        Melvirex.DevCom.Data.Tag dc_Tag = new Melvirex.DevCom.Data.Tag(tag.Name);
+                        Melvirex.DevCom.Data.Tag devComTag = new Melvirex.DevCom.Data.Tag(tag.Name);
                         switch (tag.Type)
                         {
                             case Tag.Tag_Type.Bool:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Bool;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Bool;
                                 break;
                             case Tag.Tag_Type.DInt:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Int;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Int;
                                 break;
                             case Tag.Tag_Type.Int:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Short;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Short;
                                 break;
                             case Tag.Tag_Type.Real:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Real;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Real;
                                 break;
                             case Tag.Tag_Type.SInt:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.SByte;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.SByte;
                                 break;
                             case Tag.Tag_Type.STR:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
                                 break;
                             case Tag.Tag_Type.LInt:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Long;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Long;
                                 break;
                             case Tag.Tag_Type.Raw:
                             default:
-                                dc_Tag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
+                                devComTag.DataType = Melvirex.DevCom.Data.DataType.Unknown;
                                 break;
                         }
-                        DevComTags.Add(dc_Tag);
+                        DevComTags.Add(devComTag);
                     }
                 }
                 else if (ProcessorType == PLC_Type.LOGIX)
@@ -1046,37 +1046,37 @@ namespace CytaLio
                     LogixTags = new Logix.TagGroup();
                     foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        Logix.Tag Tmp = new Logix.Tag(tag.Name ?? "");
+                        Logix.Tag logixTag = new Logix.Tag(tag.Name ?? "");
                         switch (tag.Type)
                         {
                             case Tag.Tag_Type.Bool:
-                                Tmp.DataType = Logix.Tag.ATOMIC.BIT;
+                                logixTag.DataType = Logix.Tag.ATOMIC.BIT;
                                 break;
                             case Tag.Tag_Type.SInt:
-                                Tmp.DataType = Logix.Tag.ATOMIC.SINT;
+                                logixTag.DataType = Logix.Tag.ATOMIC.SINT;
                                 break;
                             case Tag.Tag_Type.STR:
-                                Tmp.DataType = Logix.Tag.ATOMIC.STRING;
+                                logixTag.DataType = Logix.Tag.ATOMIC.STRING;
                                 break;
                             case Tag.Tag_Type.Int:
-                                Tmp.DataType = Logix.Tag.ATOMIC.INT;
+                                logixTag.DataType = Logix.Tag.ATOMIC.INT;
                                 break;
                             case Tag.Tag_Type.DInt:
-                                Tmp.DataType = Logix.Tag.ATOMIC.DINT;
+                                logixTag.DataType = Logix.Tag.ATOMIC.DINT;
                                 break;
                             case Tag.Tag_Type.Real:
-                                Tmp.DataType = Logix.Tag.ATOMIC.REAL;
+                                logixTag.DataType = Logix.Tag.ATOMIC.REAL;
                                 break;
                             case Tag.Tag_Type.LInt:
-                                Tmp.DataType = Logix.Tag.ATOMIC.LINT;
+                                logixTag.DataType = Logix.Tag.ATOMIC.LINT;
                                 break;
                             case Tag.Tag_Type.Raw:
                             default:
                                 // UNKNOWN and unmapped types are read as STRING.
-                                Tmp.DataType = Logix.Tag.ATOMIC.STRING;
+                                logixTag.DataType = Logix.Tag.ATOMIC.STRING;
                                 break;
                         }
-                        LogixTags.AddTag(Tmp);
+                        LogixTags.AddTag(logixTag);
                     }
                 }
                 else if (ProcessorType == PLC_Type.SIEMENS_S7)
@@ -1084,30 +1084,30 @@ namespace CytaLio
                     SiemensTags = new S7Link.TagGroup();
                     foreach (AlveZa.Components.Tags.Tag tag in tgDataservTagGroup.Tags.Values)
                     {
-                        S7Link.Tag Tmp = new S7Link.Tag(tag.Source);
+                        S7Link.Tag s7Tag = new S7Link.Tag(tag.Source);
                         switch (tag.Type)
                         {
                             case Tag.Tag_Type.STR:
                                 // Strings use a fixed length of 64. Types other than STRING, DINT
                                 // and REAL keep the driver's default DataType.
-                                Tmp.DataType = S7Link.Tag.ATOMIC.S5STRING; Tmp.Length = 64;
+                                s7Tag.DataType = S7Link.Tag.ATOMIC.S5STRING; s7Tag.Length = 64;
                                 break;
                             case Tag.Tag_Type.DInt:
-                                Tmp.DataType = S7Link.Tag.ATOMIC.INTEGER;
+                                s7Tag.DataType = S7Link.Tag.ATOMIC.INTEGER;
                                 break;
                             case Tag.Tag_Type.Real:
-                                Tmp.DataType = S7Link.Tag.ATOMIC.REAL;
+                                s7Tag.DataType = S7Link.Tag.ATOMIC.REAL;
                                 break;
                         }
-                        SiemensTags.AddTag(Tmp);
+                        SiemensTags.AddTag(s7Tag);
                     }
                 }
                 else if (ProcessorType < PLC_Type.LOGIX)
                 {
                     CimquestTags = new ABLink.TagGroup();
-                    foreach (var temp in tgDataservTagGroup.Tags.Values)
+                    foreach (var item in tgDataservTagGroup.Tags.Values)
                     {
-                        ABLink.Tag PLCTmpTag = new ABLink.Tag(((AlveZa.Components.Tags.Tag)temp).Source ?? "");
+                        ABLink.Tag PLCTmpTag = new ABLink.Tag(((AlveZa.Components.Tags.Tag)item).Source ?? "");
                         CimquestTags.AddTag(PLCTmpTag);
                     }
                 }
