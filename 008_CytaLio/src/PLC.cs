@@ -538,7 +538,7 @@ namespace CytaLio
             // The exact runtime type is compared, so a subclass of either controller type lands on
             // the exception branch.
             if (sender.GetType() == typeof(ABLink.Controller))
-                HandlPLCAction_SLC(sender as ABLink.Controller, e as ABLink.Controller.ControllerEventArgs);
+                HandlePLCAction_SLC(sender as ABLink.Controller, e as ABLink.Controller.ControllerEventArgs);
             else if (sender.GetType() == typeof(Logix.Controller))
                 HandlePLCAction_Logix(sender as Logix.Controller, e as Logix.ControllerEventArgs);
             else
@@ -609,7 +609,7 @@ namespace CytaLio
 
         }
 
-        private void HandlPLCAction_SLC(ABLink.Controller sender, ABLink.Controller.ControllerEventArgs e)
+        private void HandlePLCAction_SLC(ABLink.Controller sender, ABLink.Controller.ControllerEventArgs e)
         {
         }
 
