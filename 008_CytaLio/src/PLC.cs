@@ -892,15 +892,15 @@ namespace CytaLio
 
         public AlveZa.Components.Tags.TagGroup ReadTagGroup(string sGroupName, bool forceRead = false)
         {
-            AlveZa.Components.Tags.TagGroup tf = null;
+            AlveZa.Components.Tags.TagGroup group = null;
             foreach (PLCTimer tmr in tmrRead)
                 if (tmr.GroupName == sGroupName)
                 {
                     ReadTagGroup(tmr, forceRead);
-                    tf = tmr.CimquestTagGroup.DataservTagGroup;
+                    group = tmr.CimquestTagGroup.DataservTagGroup;
                     break;
                 }
-            return tf;
+            return group;
         }
 
         public delegate void ReadCompleteEventHandler(object sender, AlveZa.Components.Tags.TagGroup tg);
