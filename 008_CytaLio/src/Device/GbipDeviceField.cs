@@ -73,19 +73,19 @@ namespace CytaLio.Device
                 stream.DiscardInBuffer();
                 stream.DiscardOutBuffer();
 
-                string sms = "";
+                string command = "";
 
                 // Read mode sends ReadCommand, any other mode sends WriteCommand.
-                sms = (this.CommandMode == DeviceCommandMode.CommandModeRead ? ReadCommand : WriteCommand);
+                command = (this.CommandMode == DeviceCommandMode.CommandModeRead ? ReadCommand : WriteCommand);
                 // Each "%%" in the command is replaced by the current Value, e.g. a write command
                 // carrying the value to set.
-                if (sms.Contains("%%"))
+                if (command.Contains("%%"))
                 {
-                    sms = Strings.Replace(sms, "%%", Value);
+                    command = Strings.Replace(command, "%%", Value);
                 }
                 try
                 {
-                    stream.Write(sms + LineTerminator);
+                    stream.Write(command + LineTerminator);
                 }
                 catch (Exception ex)
                 {
