@@ -46,7 +46,7 @@ namespace CytaLio.Device
         {
             get
             {
-                return this.Find(ip => ip.Name == name);
+                return this.Find(device => device.Name == name);
             }
         }
     }

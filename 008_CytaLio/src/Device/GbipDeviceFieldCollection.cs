@@ -46,11 +46,11 @@ namespace CytaLio.Device
             {
                 lock (objSyncLock)
                 {
-                    foreach (GbipDeviceField gbiPdevicefield in List)
+                    foreach (GbipDeviceField field in List)
                     {
-                        if (gbiPdevicefield.TagName == sTag)
+                        if (field.TagName == sTag)
                         {
-                            return gbiPdevicefield;
+                            return field;
                         }
                     }
                 }
