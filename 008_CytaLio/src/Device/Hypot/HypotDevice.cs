@@ -132,9 +132,9 @@ namespace CytaLio.Device.Hypot
                 var idx = 1;
                 Tests.ForEach(test =>
                 {
-                    var t = test.TestType;
-                    t = t != "GND" ? t + "," : "";
-                    var line = $"{command} {t}{test}";
+                    var testType = test.TestType;
+                    testType = testType != "GND" ? testType + "," : "";
+                    var line = $"{command} {testType}{test}";
                     Write($"SS {idx++}");
                     Write(line);
                 });
