@@ -145,11 +145,11 @@ namespace CytaLio.Device.GenericSerial
                     }
                     else
                     {
-                        var r = new Regex(item.TagRegex);
+                        var tagRegex = new Regex(item.TagRegex);
 
                         // When several matches occur, the last one with exactly one capture group
                         // wins.
-                        foreach (Match m in r.Matches(input))     // If we've got a TagRegex, then find the capture groups.
+                        foreach (Match m in tagRegex.Matches(input))     // If we've got a TagRegex, then find the capture groups.
                         {
                             if (m.Groups.Count == 2)
                             {
@@ -158,9 +158,9 @@ namespace CytaLio.Device.GenericSerial
                         }
                     }
 
-                    var r2 = new Regex(item.ValueRegex);
+                    var valueRegex = new Regex(item.ValueRegex);
 
-                    foreach (Match m in r2.Matches(input))
+                    foreach (Match m in valueRegex.Matches(input))
                     {
                         if (m.Groups.Count == 2)
                         {
@@ -180,9 +180,9 @@ namespace CytaLio.Device.GenericSerial
             // needs exactly two capture groups: first the name, then the value.
             if (String.IsNullOrEmpty(tagname) && String.IsNullOrEmpty(tagvalue) && !String.IsNullOrEmpty(_defaultTagRegex))        // if we didn't find a tag&value, then lets try Default TagRegex, if there is one.
             {
-                var r = new Regex(_defaultTagRegex);
+                var defaultRegex = new Regex(_defaultTagRegex);
 
-                foreach (Match m in r.Matches(input))     // If we've got a TagRegex, then find the capture groups.
+                foreach (Match m in defaultRegex.Matches(input))     // If we've got a TagRegex, then find the capture groups.
                 {
                     if (m.Groups.Count == 3)
                     {
