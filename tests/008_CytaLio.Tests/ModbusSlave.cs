@@ -46,31 +46,31 @@ namespace CytaLio.Tests
             }
         }
 
-        private byte[] Answer(byte[] r)
+        private byte[] Answer(byte[] request)
         {
-            int start = r[2] << 8 | r[3], count = r[4] << 8 | r[5];
-            var head = new[] {r[0], r[1]};
-            switch (r[1])
+            int start = request[2] << 8 | request[3], count = request[4] << 8 | request[5];
+            var head = new[] {request[0], request[1]};
+            switch (request[1])
             {
                 case 1:
                 case 2:
-                    var bits = r[1] == 1 ? Coils : Inputs;
+                    var bits = request[1] == 1 ? Coils : Inputs;
                     var packed = Enumerable.Range(0, (count + 7) / 8).Select(b => (byte) Enumerable.Range(0, 8)
                         .Where(i => b * 8 + i < count && bits[start + b * 8 + i]).Sum(i => 1 << i)).ToArray();
                     return head.Concat(new[] {(byte) packed.Length}).Concat(packed).ToArray();
                 case 3:
                 case 4:
-                    var words = (r[1] == 3 ? Holding : Input).Skip(start).Take(count);
+                    var words = (request[1] == 3 ? Holding : Input).Skip(start).Take(count);
                     return head.Concat(new[] {(byte) (count * 2)}).Concat(words.SelectMany(w => new[] {(byte) (w >> 8), (byte) w})).ToArray();
                 case 5:
                     Coils[start] = count == 0xFF00;
-                    return r;
+                    return request;
                 case 6:
                     Holding[start] = (ushort) count;
-                    return r;
+                    return request;
                 default:
-                    for (var i = 0; i < count; i++) Holding[start + i] = (ushort) (r[7 + 2 * i] << 8 | r[8 + 2 * i]);
-                    return r.Take(6).ToArray();
+                    for (var i = 0; i < count; i++) Holding[start + i] = (ushort) (request[7 + 2 * i] << 8 | request[8 + 2 * i]);
+                    return request.Take(6).ToArray();
             }
         }
 
