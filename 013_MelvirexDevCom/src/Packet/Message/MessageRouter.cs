@@ -37,12 +37,12 @@ namespace Melvirex.DevCom.Packet.Message
 
         internal override void Write(BinaryStream stream)
         {
-            var p = Path.Write().ToArray();
+            var pathBytes = Path.Write().ToArray();
             // An odd-length path would lose a byte in this word count, so paths are expected to be
             // even.
             stream.Byte((byte) Service)
-                .Byte((byte) (p.Length / 2))
-                .Bytes(p)
+                .Byte((byte) (pathBytes.Length / 2))
+                .Bytes(pathBytes)
                 .Bytes(Data);
         }
     }
