@@ -19,9 +19,9 @@ namespace Melvirex.DevCom.Packet.Instance
             AttributeCount = stream.UShort();
             for (var i = 0; i < AttributeCount; i++)
             {
-                var a = new InstanceAttribute();
-                a.Read(stream);
-                Attributes.Add(a);
+                var attribute = new InstanceAttribute();
+                attribute.Read(stream);
+                Attributes.Add(attribute);
             }
         }
 

@@ -49,9 +49,9 @@ namespace Melvirex.DevCom.Packet.Instance
             // MemberCount must be set before Read, since the stream itself carries no count.
             for (var i = 0; i < MemberCount; i++)
             {
-                var a = new TemplateMemberInfo();
-                a.Read(stream);
-                MemberInfo.Add(a);
+                var member = new TemplateMemberInfo();
+                member.Read(stream);
+                MemberInfo.Add(member);
             }
 
             // Names are read as ASCII strings in member order, so MemberNames[i] pairs with
