@@ -28,8 +28,8 @@ namespace Melvirex.DevCom.Network
 
         public BinaryStream Bytes(IEnumerable<byte> bytes)
         {
-            var b = bytes?.ToArray() ?? new byte[0];
-            _stream.Write(b, 0, b.Length);
+            var array = bytes?.ToArray() ?? new byte[0];
+            _stream.Write(array, 0, array.Length);
             return this;
         }
 
