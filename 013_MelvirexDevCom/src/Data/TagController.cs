@@ -105,7 +105,7 @@ namespace Melvirex.DevCom.Data
     {
       Queue<Tag> pendingTags = new Queue<Tag>(tags);
       StatusCode statusCode = StatusCode.Success;
-      foreach (MessageRouter router in (IEnumerable<MessageRouter>) (routers as MessageRouter[] ?? routers.ToArray()))
+      foreach (MessageRouter router in routers as MessageRouter[] ?? routers.ToArray())
       {
         SendData packet = EncapsulationBuilder.BuildUnconnectedSendRequest(router, 1000);
         SendData sendData = new SendData();
