@@ -83,7 +83,7 @@ namespace EngineStandIn
             var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
             address = listener.LocalEndpoint.ToString();
-            new Thread(() => { while (true) { var c = listener.AcceptTcpClient(); ThreadPool.QueueUserWorkItem(_ => Serve(c)); } }) { IsBackground = true }.Start();
+            new Thread(() => { while (true) { var client = listener.AcceptTcpClient(); ThreadPool.QueueUserWorkItem(_ => Serve(client)); } }) { IsBackground = true }.Start();
             return ((IPEndPoint)listener.LocalEndpoint).Port;
         }
 
@@ -147,9 +147,9 @@ namespace EngineStandIn
 
         private static int IndexOfBlankLine(MemoryStream ms)
         {
-            byte[] b = ms.GetBuffer();
+            byte[] buffer = ms.GetBuffer();
             for (int i = 0; i + 3 < ms.Length; i++)
-                if (b[i] == 13 && b[i + 1] == 10 && b[i + 2] == 13 && b[i + 3] == 10) return i;
+                if (buffer[i] == 13 && buffer[i + 1] == 10 && buffer[i + 2] == 13 && buffer[i + 3] == 10) return i;
             return -1;
         }
 
