@@ -160,19 +160,19 @@ namespace EngineStandIn
             if (target.StartsWith("GET /", StringComparison.OrdinalIgnoreCase)) target = target.Substring(5);
             // The security client escapes the whole command, '?' and '&' included.
             if (!target.Contains("?") && target.IndexOf("%3F", StringComparison.OrdinalIgnoreCase) >= 0) target = Uri.UnescapeDataString(target);
-            int q = target.IndexOf('?');
-            string cmd = Uri.UnescapeDataString(q < 0 ? target : target.Substring(0, q));
+            int queryStart = target.IndexOf('?');
+            string cmd = Uri.UnescapeDataString(queryStart < 0 ? target : target.Substring(0, queryStart));
             var args = new List<KeyValuePair<string, string>>();
-            foreach (string part in (q < 0 ? "" : target.Substring(q + 1)).Split('&'))
+            foreach (string part in (queryStart < 0 ? "" : target.Substring(queryStart + 1)).Split('&'))
             {
                 if (part.Length == 0) continue;
-                int e = part.IndexOf('=');
-                args.Add(new KeyValuePair<string, string>(Uri.UnescapeDataString(e < 0 ? part : part.Substring(0, e)), e < 0 ? "" : Uri.UnescapeDataString(part.Substring(e + 1))));
+                int equalsAt = part.IndexOf('=');
+                args.Add(new KeyValuePair<string, string>(Uri.UnescapeDataString(equalsAt < 0 ? part : part.Substring(0, equalsAt)), equalsAt < 0 ? "" : Uri.UnescapeDataString(part.Substring(equalsAt + 1))));
             }
             foreach (string part in body.Split('&'))
             {
-                int e = part.IndexOf('=');
-                if (e > 0) args.Add(new KeyValuePair<string, string>(WebUtility.UrlDecode(part.Substring(0, e)), WebUtility.UrlDecode(part.Substring(e + 1))));
+                int equalsAt = part.IndexOf('=');
+                if (equalsAt > 0) args.Add(new KeyValuePair<string, string>(WebUtility.UrlDecode(part.Substring(0, equalsAt)), WebUtility.UrlDecode(part.Substring(equalsAt + 1))));
             }
             string Arg(string name) => args.FirstOrDefault(a => a.Key.Equals(name, StringComparison.OrdinalIgnoreCase)).Value;
 
