@@ -318,14 +318,14 @@ namespace EngineStandIn
                         {
                             // An export (the data dump) comes back as a file: the rows as CSV under a line of column names,
                             // or as XML with its schema.
-                            string tmp = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
+                            string exportFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
                             if (format.Equals("CSV", StringComparison.OrdinalIgnoreCase))
-                                File.WriteAllLines(tmp, new[] { string.Join(",", result.Tables[0].Columns.Cast<DataColumn>().Select(c => Csv(c.ColumnName))) }
+                                File.WriteAllLines(exportFile, new[] { string.Join(",", result.Tables[0].Columns.Cast<DataColumn>().Select(c => Csv(c.ColumnName))) }
                                     .Concat(result.Tables[0].AsEnumerable().Select(r => string.Join(",", r.ItemArray.Select(Csv)))));
                             else
-                                result.WriteXml(tmp, XmlWriteMode.WriteSchema);
-                            var export = new BeltaDorFile(tmp) { Name = result.Tables[0].TableName + "." + format.ToLowerInvariant() };
-                            File.Delete(tmp);
+                                result.WriteXml(exportFile, XmlWriteMode.WriteSchema);
+                            var export = new BeltaDorFile(exportFile) { Name = result.Tables[0].TableName + "." + format.ToLowerInvariant() };
+                            File.Delete(exportFile);
                             return One(ToBase64(export), typeof(BeltaDorFile).FullName);
                         }
                         return new List<Answer> { new Answer(ToBase64(result, true), "System.DataSet") { Compressed = true } };
@@ -678,14 +678,14 @@ namespace EngineStandIn
 
         private static string Csv(object value)
         {
-            string s = Convert.ToString(value);
-            return s.IndexOfAny(new[] { ',', '"', '\r', '\n' }) < 0 ? s : "\"" + s.Replace("\"", "\"\"") + "\"";
+            string text = Convert.ToString(value);
+            return text.IndexOfAny(new[] { ',', '"', '\r', '\n' }) < 0 ? text : "\"" + text.Replace("\"", "\"\"") + "\"";
         }
 
         private static string Cell(DataRow row, string key)
         {
-            object v = row[key.Substring(0, key.Length - 4)];
-            return v is DBNull ? "[NULL]" : Convert.ToString(v);
+            object value = row[key.Substring(0, key.Length - 4)];
+            return value is DBNull ? "[NULL]" : Convert.ToString(value);
         }
 
         private static DataRow[] Select(DataTable table, string criteria, string sortField, string sortDirection)
