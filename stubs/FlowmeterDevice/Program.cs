@@ -62,7 +62,7 @@ namespace FlowmeterDevice
         {
             var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
-            new Thread(() => { while (true) { var c = listener.AcceptTcpClient(); new Thread(() => Serve(c)) { IsBackground = true }.Start(); } }) { IsBackground = true }.Start();
+            new Thread(() => { while (true) { var client = listener.AcceptTcpClient(); new Thread(() => Serve(client)) { IsBackground = true }.Start(); } }) { IsBackground = true }.Start();
             return ((IPEndPoint) listener.LocalEndpoint).Port;
         }
 
@@ -89,29 +89,29 @@ namespace FlowmeterDevice
             }
         }
 
-        private byte[] Answer(byte[] r)
+        private byte[] Answer(byte[] request)
         {
-            int start = r[2] << 8 | r[3], count = r[4] << 8 | r[5];
-            switch (r[1])
+            int start = request[2] << 8 | request[3], count = request[4] << 8 | request[5];
+            switch (request[1])
             {
                 case 1:
                     var packed = Enumerable.Range(0, (count + 7) / 8).Select(b => (byte) Enumerable.Range(0, 8)
                         .Where(i => b * 8 + i < count && Coils[start + b * 8 + i]).Sum(i => 1 << i)).ToArray();
-                    return new[] {r[0], r[1], (byte) packed.Length}.Concat(packed).ToArray();
+                    return new[] {request[0], request[1], (byte) packed.Length}.Concat(packed).ToArray();
                 case 3:
                     var words = Holding.Skip(start).Take(count).SelectMany(w => new[] {(byte) (w >> 8), (byte) w});
-                    return new[] {r[0], r[1], (byte) (count * 2)}.Concat(words).ToArray();
+                    return new[] {request[0], request[1], (byte) (count * 2)}.Concat(words).ToArray();
                 case 5:
                     Coils[start] = count == 0xFF00;
-                    return r;
+                    return request;
                 case 6:
                     Holding[start] = (ushort) count;
-                    return r;
+                    return request;
                 case 16:
-                    for (var i = 0; i < count; i++) Holding[start + i] = (ushort) (r[7 + 2 * i] << 8 | r[8 + 2 * i]);
-                    return r.Take(6).ToArray();
+                    for (var i = 0; i < count; i++) Holding[start + i] = (ushort) (request[7 + 2 * i] << 8 | request[8 + 2 * i]);
+                    return request.Take(6).ToArray();
                 default:
-                    return new[] {r[0], (byte) (r[1] | 0x80), (byte) 1};
+                    return new[] {request[0], (byte) (request[1] | 0x80), (byte) 1};
             }
         }
 
