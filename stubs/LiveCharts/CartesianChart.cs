@@ -76,10 +76,10 @@ namespace LiveCharts.WinForms
                         sepPen.DashPattern = y.Separator.StrokeDashArray.Select(d => (float)Math.Max(d, 0.1)).ToArray();
                     for (int i = 0; i <= 5; i++)
                     {
-                        double v = min + (max - min) * i / 5;
+                        double value = min + (max - min) * i / 5;
                         float py = plot.Bottom - plot.Height * i / 5;
                         g.DrawLine(sepPen, plot.Left, py, plot.Right, py);
-                        string label = Format(v);
+                        string label = Format(value);
                         g.DrawString(label, yFont, yBrush, plot.Left - g.MeasureString(label, yFont).Width - 4, py - yFont.Height / 2f);
                     }
                     if (!string.IsNullOrEmpty(y.Title))
@@ -128,11 +128,11 @@ namespace LiveCharts.WinForms
                         }
                         if (s.PointGeometry != null)
                         {
-                            float d = (float)s.PointGeometrySize;
+                            float pointSize = (float)s.PointGeometrySize;
                             foreach (var p in points)
                             {
-                                g.FillEllipse(Brushes.White, p.X - d / 2, p.Y - d / 2, d, d);
-                                g.DrawEllipse(new Pen(color, 2), p.X - d / 2, p.Y - d / 2, d, d);
+                                g.FillEllipse(Brushes.White, p.X - pointSize / 2, p.Y - pointSize / 2, pointSize, pointSize);
+                                g.DrawEllipse(new Pen(color, 2), p.X - pointSize / 2, p.Y - pointSize / 2, pointSize, pointSize);
                             }
                         }
                         else if (points.Length == 1) g.FillEllipse(brush, points[0].X - 2, points[0].Y - 2, 4, 4);
@@ -147,8 +147,8 @@ namespace LiveCharts.WinForms
                     using (var textBrush = new SolidBrush(ToColor(DefaultLegend?.Foreground, ForeColor)))
                         foreach (var s in Series)
                         {
-                            using (var b = new SolidBrush(ToColor(s.Stroke, Color.RoyalBlue)))
-                                g.FillEllipse(b, lx, ly + (legendFont.Height - bullet) / 2, bullet, bullet);
+                            using (var bulletBrush = new SolidBrush(ToColor(s.Stroke, Color.RoyalBlue)))
+                                g.FillEllipse(bulletBrush, lx, ly + (legendFont.Height - bullet) / 2, bullet, bullet);
                             lx += bullet + 4;
                             g.DrawString(s.Title ?? "", legendFont, textBrush, lx, ly);
                             lx += g.MeasureString(s.Title ?? "", legendFont).Width + 16;
