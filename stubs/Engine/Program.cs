@@ -694,7 +694,7 @@ namespace EngineStandIn
             var rows = table.Select("", sort);
             if (string.IsNullOrEmpty(criteria)) return rows;
             var list = (Bag)FromBase64(criteria);
-            var items = list.M.Values.OfType<ArrayList>().First().Cast<Bag>().ToList();
+            var items = list.Members.Values.OfType<ArrayList>().First().Cast<Bag>().ToList();
             return rows.Where(r => items.All(c => Matches(r, c))).ToArray();
         }
 
@@ -702,9 +702,9 @@ namespace EngineStandIn
         // Contains, Between, GreaterThan, LessThan, StartsWith, EndsWith, In) and its operands.
         private static bool Matches(DataRow row, Bag criterion)
         {
-            string field = (string)((Bag)criterion.M["fField"]).M["sName"];
-            int compare = (int)((Bag)criterion.M["ctRelation"]).M["value__"];
-            object a = criterion.M["oOperand"], b = criterion.M["oOperand2"], value = row[field];
+            string field = (string)((Bag)criterion.Members["fField"]).Members["sName"];
+            int compare = (int)((Bag)criterion.Members["ctRelation"]).Members["value__"];
+            object a = criterion.Members["oOperand"], b = criterion.Members["oOperand2"], value = row[field];
             string text = Convert.ToString(value), operand = Convert.ToString(a);
             int Compare(object x) => Comparer.Default.Compare(value, Convert.ChangeType(x, row.Table.Columns[field].DataType, CultureInfo.InvariantCulture));
             bool equal = a is DBNull ? value is DBNull : !(value is DBNull) && (value is string ? text.Equals(operand, StringComparison.OrdinalIgnoreCase) : Compare(a) == 0);
@@ -774,10 +774,10 @@ namespace EngineStandIn
     [Serializable]
     internal sealed class Bag : ISerializable
     {
-        public readonly Dictionary<string, object> M = new Dictionary<string, object>();
+        public readonly Dictionary<string, object> Members = new Dictionary<string, object>();
         private Bag(SerializationInfo info, StreamingContext context)
         {
-            foreach (SerializationEntry e in info) M[e.Name.Substring(e.Name.LastIndexOf('+') + 1)] = e.Value;
+            foreach (SerializationEntry e in info) Members[e.Name.Substring(e.Name.LastIndexOf('+') + 1)] = e.Value;
         }
         public void GetObjectData(SerializationInfo info, StreamingContext context) { }
     }
