@@ -291,47 +291,47 @@ namespace CytaLio.Device.Hypot
                 ids.ReadXmlSchema(new StringReader(@"<?xml version=""1.0"" encoding=""utf-16""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema""><xs:element name=""ROOT""><xs:complexType><xs:sequence><xs:element name=""LOOKUPLIST""><xs:complexType><xs:sequence><xs:element name=""UNKNOWNSTATE""><xs:complexType><xs:attribute name=""display"" type=""xs:string"" use=""required"" /><xs:attribute name=""spanish"" type=""xs:string"" use=""required"" /><xs:attribute name=""forecolor"" type=""xs:int"" use=""required"" /><xs:attribute name=""backcolor"" type=""xs:int"" use=""required"" /></xs:complexType></xs:element><xs:element name=""SOURCE""><xs:complexType><xs:attribute name=""path"" type=""xs:string"" use=""required"" /><xs:attribute name=""parameter1"" type=""xs:string"" use=""required"" /><xs:attribute name=""parameter2"" type=""xs:string"" use=""required"" /></xs:complexType></xs:element><xs:element maxOccurs=""unbounded"" name=""ITEM""><xs:complexType><xs:attribute name=""value"" type=""xs:decimal"" use=""required"" /><xs:attribute name=""display"" type=""xs:string"" use=""required"" /><xs:attribute name=""spanish"" type=""xs:string"" use=""required"" /><xs:attribute name=""forecolor"" type=""xs:int"" use=""required"" /><xs:attribute name=""backcolor"" type=""xs:int"" use=""required"" /><xs:attribute name=""isDefault"" type=""xs:boolean"" default=""false"" /><xs:attribute name=""isSubmitable"" type=""xs:boolean"" default=""true"" /></xs:complexType></xs:element></xs:sequence><xs:attribute name=""description"" type=""xs:string"" use=""required"" /></xs:complexType></xs:element></xs:sequence></xs:complexType>  </xs:element></xs:schema>"));
                 ids.ReadXml(path);
 
-                var mapping = ids.Tables["LOOKUPLIST"].NewRow();
-                mapping["description"] = "Hypot Test State";
-                ids.Tables["LOOKUPLIST"].Rows.Add(mapping);
+                var lookupList = ids.Tables["LOOKUPLIST"].NewRow();
+                lookupList["description"] = "Hypot Test State";
+                ids.Tables["LOOKUPLIST"].Rows.Add(lookupList);
 
-                var dr4 = ids.Tables["UNKNOWNSTATE"].NewRow();
-                dr4["display"] = "Default Unknown State";
-                dr4["spanish"] = "Estado Desconocido";
-                dr4["forecolor"] = Color.Black.ToArgb();
-                dr4["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
-                dr4["LOOKUPLIST_Id"] = mapping["LOOKUPLIST_Id"];
-                ids.Tables["UNKNOWNSTATE"].Rows.Add(dr4);
+                var unknownState = ids.Tables["UNKNOWNSTATE"].NewRow();
+                unknownState["display"] = "Default Unknown State";
+                unknownState["spanish"] = "Estado Desconocido";
+                unknownState["forecolor"] = Color.Black.ToArgb();
+                unknownState["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
+                unknownState["LOOKUPLIST_Id"] = lookupList["LOOKUPLIST_Id"];
+                ids.Tables["UNKNOWNSTATE"].Rows.Add(unknownState);
 
-                var dr5 = ids.Tables["ITEM"].NewRow();
-                dr5["LOOKUPLIST_Id"] = mapping["LOOKUPLIST_Id"];
-                dr5["value"] = "1";
-                dr5["display"] = "Enabled";
-                dr5["spanish"] = "*";
-                dr5["forecolor"] = Color.Black.ToArgb();
-                dr5["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
-                ids.Tables["ITEM"].Rows.Add(dr5);
+                var enabledItem = ids.Tables["ITEM"].NewRow();
+                enabledItem["LOOKUPLIST_Id"] = lookupList["LOOKUPLIST_Id"];
+                enabledItem["value"] = "1";
+                enabledItem["display"] = "Enabled";
+                enabledItem["spanish"] = "*";
+                enabledItem["forecolor"] = Color.Black.ToArgb();
+                enabledItem["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
+                ids.Tables["ITEM"].Rows.Add(enabledItem);
 
-                var dr6 = ids.Tables["ITEM"].NewRow();
-                dr6["LOOKUPLIST_Id"] = mapping["LOOKUPLIST_Id"];
-                dr6["value"] = "0";
-                dr6["display"] = "Disabled";
-                dr6["spanish"] = "*";
-                dr6["forecolor"] = Color.Black.ToArgb();
-                dr6["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
-                ids.Tables["ITEM"].Rows.Add(dr6);
+                var disabledItem = ids.Tables["ITEM"].NewRow();
+                disabledItem["LOOKUPLIST_Id"] = lookupList["LOOKUPLIST_Id"];
+                disabledItem["value"] = "0";
+                disabledItem["display"] = "Disabled";
+                disabledItem["spanish"] = "*";
+                disabledItem["forecolor"] = Color.Black.ToArgb();
+                disabledItem["backcolor"] = Color.FromKnownColor(KnownColor.Control).ToArgb();
+                ids.Tables["ITEM"].Rows.Add(disabledItem);
 
                 checkGroups.ForEach((group) =>
                 {
                     var recRun = ids.Tables["SOURCE"].NewRow();
-                    recRun["LOOKUPLIST_Id"] = mapping["LOOKUPLIST_Id"];
+                    recRun["LOOKUPLIST_Id"] = lookupList["LOOKUPLIST_Id"];
                     recRun["path"] = "TABLE::" + recipeTableName + "::FIELD::" + group.SafeTestType + "_Run";
                     recRun["parameter1"] = "";
                     recRun["parameter2"] = "";
                     ids.Tables["SOURCE"].Rows.Add(recRun);
 
                     var otpRun = ids.Tables["SOURCE"].NewRow();
-                    otpRun["LOOKUPLIST_Id"] = mapping["LOOKUPLIST_Id"];
+                    otpRun["LOOKUPLIST_Id"] = lookupList["LOOKUPLIST_Id"];
                     otpRun["path"] = "TABLE::" + outputTableName + "::FIELD::" + group.SafeTestType + "_Run";
                     otpRun["parameter1"] = "";
                     otpRun["parameter2"] = "";
