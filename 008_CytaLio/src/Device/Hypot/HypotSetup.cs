@@ -173,12 +173,12 @@ namespace CytaLio.Device.Hypot
 
                     var runName = group.SafeTestType + "_Run";
 
-                    DataRow dr2 = ods.Tables["Mapping"].NewRow();
-                    dr2["OUTPUTMAPPING_Id"] = mapping["OUTPUTMAPPING_Id"];
-                    dr2["Source"] = "TAGGROUP::BELTADORTAGS::TAG::" + runName;
-                    dr2["Destination"] = runName;
+                    DataRow runMapping = ods.Tables["Mapping"].NewRow();
+                    runMapping["OUTPUTMAPPING_Id"] = mapping["OUTPUTMAPPING_Id"];
+                    runMapping["Source"] = "TAGGROUP::BELTADORTAGS::TAG::" + runName;
+                    runMapping["Destination"] = runName;
 
-                    ods.Tables["Mapping"].Rows.Add(dr2);
+                    ods.Tables["Mapping"].Rows.Add(runMapping);
                 });
 
                 ods.WriteXml(path);
@@ -242,14 +242,14 @@ namespace CytaLio.Device.Hypot
                             rec["DataType"] = "System.String";
                             rec["DefaultValue"] = group.Mapping[parameter];
 
-                            DataRow dr3 = tds.Tables["Field"].NewRow();
-                            dr3["Table_Id"] = outputTable["Table_Id"];
-                            dr3["Display"] = recName + " " + recDisplay;
-                            dr3["Name"] = recName;
-                            dr3["DataType"] = "System.String";
+                            DataRow outputField = tds.Tables["Field"].NewRow();
+                            outputField["Table_Id"] = outputTable["Table_Id"];
+                            outputField["Display"] = recName + " " + recDisplay;
+                            outputField["Name"] = recName;
+                            outputField["DataType"] = "System.String";
 
                             tds.Tables["Field"].Rows.Add(rec);
-                            tds.Tables["Field"].Rows.Add(dr3);
+                            tds.Tables["Field"].Rows.Add(outputField);
                         }
 
                         if (group.ResultsKeys.Contains(parameter))
@@ -266,21 +266,21 @@ namespace CytaLio.Device.Hypot
 
                     var runName = group.SafeTestType + "_Run";
 
-                    DataRow dr = tds.Tables["Field"].NewRow();
-                    dr["Table_Id"] = recipeTable["Table_Id"];
-                    dr["Display"] = runName;
-                    dr["Name"] = runName;
-                    dr["DataType"] = "System.Single";
-                    dr["DefaultValue"] = "0";
+                    DataRow recipeRunField = tds.Tables["Field"].NewRow();
+                    recipeRunField["Table_Id"] = recipeTable["Table_Id"];
+                    recipeRunField["Display"] = runName;
+                    recipeRunField["Name"] = runName;
+                    recipeRunField["DataType"] = "System.Single";
+                    recipeRunField["DefaultValue"] = "0";
 
-                    DataRow dr2 = tds.Tables["Field"].NewRow();
-                    dr2["Table_Id"] = outputTable["Table_Id"];
-                    dr2["Display"] = runName;
-                    dr2["Name"] = runName;
-                    dr2["DataType"] = "System.Single";
+                    DataRow outputRunField = tds.Tables["Field"].NewRow();
+                    outputRunField["Table_Id"] = outputTable["Table_Id"];
+                    outputRunField["Display"] = runName;
+                    outputRunField["Name"] = runName;
+                    outputRunField["DataType"] = "System.Single";
 
-                    tds.Tables["Field"].Rows.Add(dr);
-                    tds.Tables["Field"].Rows.Add(dr2);
+                    tds.Tables["Field"].Rows.Add(recipeRunField);
+                    tds.Tables["Field"].Rows.Add(outputRunField);
                 });
 
                 tds.WriteXml(path);
@@ -375,25 +375,25 @@ namespace CytaLio.Device.Hypot
                         {
                             var recName = "PRESET_" + group.SafeTestType + "_" + parameter;
 
-                            DataRow dr = rds.Tables["RecipeField"].NewRow();
-                            dr["Recipe_Id"] = recipe["Recipe_Id"];
-                            dr["Source"] = recName;
-                            dr["Destination"] = "TAGGROUP::BELTADORTAGS::TAG::" + recName;
-                            dr["Display"] = recName;
+                            DataRow presetField = rds.Tables["RecipeField"].NewRow();
+                            presetField["Recipe_Id"] = recipe["Recipe_Id"];
+                            presetField["Source"] = recName;
+                            presetField["Destination"] = "TAGGROUP::BELTADORTAGS::TAG::" + recName;
+                            presetField["Display"] = recName;
 
-                            rds.Tables["RecipeField"].Rows.Add(dr);
+                            rds.Tables["RecipeField"].Rows.Add(presetField);
                         }
                     }
 
                     var runName = group.SafeTestType + "_Run";
 
-                    DataRow dr2 = rds.Tables["RecipeField"].NewRow();
-                    dr2["Recipe_Id"] = recipe["Recipe_Id"];
-                    dr2["Source"] = runName;
-                    dr2["Destination"] = "TAGGROUP::BELTADORTAGS::TAG::" + runName;
-                    dr2["Display"] = runName;
+                    DataRow runField = rds.Tables["RecipeField"].NewRow();
+                    runField["Recipe_Id"] = recipe["Recipe_Id"];
+                    runField["Source"] = runName;
+                    runField["Destination"] = "TAGGROUP::BELTADORTAGS::TAG::" + runName;
+                    runField["Display"] = runName;
 
-                    rds.Tables["RecipeField"].Rows.Add(dr2);
+                    rds.Tables["RecipeField"].Rows.Add(runField);
                 });
 
                 rds.WriteXml(path);
@@ -454,37 +454,37 @@ namespace CytaLio.Device.Hypot
 
                     var passName = group.SafeTestType + "_Pass";
 
-                    DataRow dr = tds.Tables["TAG"].NewRow();
-                    dr["Name"] = passName;
-                    dr["GroupName"] = "BELTADORTAGS";
-                    dr["Source"] = "IIF(TAGGROUP::BELTADORTAGS::TAG::" + group.SafeTestType + "_Status=LITERAL::PASS, LITERAL::1, IIF(TAGGROUP::BELTADORTAGS::TAG::" + group.SafeTestType + "_Status=LITERAL::[NULL], LITERAL::2, LITERAL::0))";
-                    dr["TagType"] = 6;
-                    dr["BitPos"] = 0;
+                    DataRow passTag = tds.Tables["TAG"].NewRow();
+                    passTag["Name"] = passName;
+                    passTag["GroupName"] = "BELTADORTAGS";
+                    passTag["Source"] = "IIF(TAGGROUP::BELTADORTAGS::TAG::" + group.SafeTestType + "_Status=LITERAL::PASS, LITERAL::1, IIF(TAGGROUP::BELTADORTAGS::TAG::" + group.SafeTestType + "_Status=LITERAL::[NULL], LITERAL::2, LITERAL::0))";
+                    passTag["TagType"] = 6;
+                    passTag["BitPos"] = 0;
 
-                    tds.Tables["TAG"].Rows.Add(dr);
+                    tds.Tables["TAG"].Rows.Add(passTag);
 
                     var runName = group.SafeTestType + "_Run";
 
-                    DataRow dr2 = tds.Tables["TAG"].NewRow();
-                    dr2["Name"] = runName;
-                    dr2["GroupName"] = "BELTADORTAGS";
-                    dr2["Source"] = "";
-                    dr2["TagType"] = 6;
-                    dr2["BitPos"] = 0;
+                    DataRow runTag = tds.Tables["TAG"].NewRow();
+                    runTag["Name"] = runName;
+                    runTag["GroupName"] = "BELTADORTAGS";
+                    runTag["Source"] = "";
+                    runTag["TagType"] = 6;
+                    runTag["BitPos"] = 0;
 
-                    tds.Tables["TAG"].Rows.Add(dr2);
+                    tds.Tables["TAG"].Rows.Add(runTag);
                 });
 
                 var faultName = "HipotParamFail";
 
-                DataRow dr3 = tds.Tables["TAG"].NewRow();
-                dr3["Name"] = faultName;
-                dr3["GroupName"] = "BELTADORTAGS";
-                dr3["Source"] = "";
-                dr3["TagType"] = 7;
-                dr3["BitPos"] = 0;
+                DataRow faultTag = tds.Tables["TAG"].NewRow();
+                faultTag["Name"] = faultName;
+                faultTag["GroupName"] = "BELTADORTAGS";
+                faultTag["Source"] = "";
+                faultTag["TagType"] = 7;
+                faultTag["BitPos"] = 0;
 
-                tds.Tables["TAG"].Rows.Add(dr3);
+                tds.Tables["TAG"].Rows.Add(faultTag);
 
                 tds.WriteXml(path);
 
