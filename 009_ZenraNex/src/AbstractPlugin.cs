@@ -421,11 +421,10 @@ namespace ZenraNex
         /// <returns></returns>
         public bool UpdateEnvironmentItem<T>(string name, T value)
         {
-            WebClient client = new WebClient();
             // The name and value are placed into the query without URL encoding, so & or = inside
             // them would split the parameters. Success is detected by looking for this text in the
             // response body.
-            return client.DownloadString($"http://localhost:{Context.BeltadorListener.Port}/UpdateEnvironmentItem?ITEMNAME={name}&ITEMVALUE={value}").Contains("Environment Updated Successfully");
+            return new WebClient().DownloadString($"http://localhost:{Context.BeltadorListener.Port}/UpdateEnvironmentItem?ITEMNAME={name}&ITEMVALUE={value}").Contains("Environment Updated Successfully");
         }
 
         /// <summary>
@@ -543,8 +542,7 @@ namespace ZenraNex
             // The tag name and value go into the query unencoded. The call blocks until the local
             // listener responds, and an HTTP error surfaces as a WebException.
             string url = $"http://localhost:{Context.BeltadorListener.Port}/Write?WriteStyle=KEYPAIR&{tag.FullName}={tag.Value}";
-            WebClient wc = new WebClient();
-            var response = wc.DownloadData(url);
+            var response = new WebClient().DownloadData(url);
         }
 
         /// <summary>
@@ -555,8 +553,7 @@ namespace ZenraNex
         protected void WriteSpecificTag(string tagName, string newValue)
         {
             string url = $"http://localhost:{Context.BeltadorListener.Port}/Write?WriteStyle=KEYPAIR&{tagName}={newValue}";
-            WebClient wc = new WebClient();
-            var response = wc.DownloadData(url);
+            var response = new WebClient().DownloadData(url);
         }
 
         /// <summary>
