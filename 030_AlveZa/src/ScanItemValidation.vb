@@ -84,43 +84,43 @@ Public Class ScanItemValidation
 
         ' Rules have the form KIND:ARG[:ARG...], split on every colon; a REGEX pattern is the whole
         ' text after its first colon. An unknown KIND matches no case and the value passes.
-        Dim s() As String = Split(sValidationText, ":")
-        Select Case s(0).ToUpper
+        Dim asRule() As String = Split(sValidationText, ":")
+        Select Case asRule(0).ToUpper
             Case "LENGTH"
                 ' An operator not listed here matches no case and the value passes. For example,
                 ' LENGTH:>=:8 accepts "12345678" (length 8).
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "="
-                        If sValue.Length <> CInt(s(2)) Then
+                        If sValue.Length <> CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case ">"
-                        If Not sValue.Length > CInt(s(2)) Then
+                        If Not sValue.Length > CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case "<"
-                        If Not sValue.Length < CInt(s(2)) Then
+                        If Not sValue.Length < CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case "<="
-                        If Not sValue.Length <= CInt(s(2)) Then
+                        If Not sValue.Length <= CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case ">="
-                        If Not sValue.Length >= CInt(s(2)) Then
+                        If Not sValue.Length >= CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case "<>"
-                        If sValue.length = CInt(s(2)) Then
+                        If sValue.length = CInt(asRule(2)) Then
                             Validate = False
                         End If
                     Case "IN"
                         Dim found As Boolean = False
                         ' For example, LENGTH:IN:8,12,13 accepts lengths 8, 12 or 13. Every entry
                         ' must convert with CInt.
-                        Dim vt() As String = Split(s(2), ",")
-                        For c As Integer = 0 To vt.Length - 1
-                            If sValue.Length = CInt(vt(c)) Then
+                        Dim asValues() As String = Split(asRule(2), ",")
+                        For c As Integer = 0 To asValues.Length - 1
+                            If sValue.Length = CInt(asValues(c)) Then
                                 found = True
                                 Exit For
                             End If
@@ -136,7 +136,7 @@ Public Class ScanItemValidation
                     Validate = False
                 End If
             Case "STARTSWITH"
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "NUMERIC"
                         If Not IsNumeric(Mid(sValue, 1, 1)) Then
                             Validate = False
@@ -145,17 +145,17 @@ Public Class ScanItemValidation
                         ' ALPHA accepts only character codes 65 to 90 (A to Z), so lowercase
                         ' letters fail. For SUBSTRING only the first character of the slice is
                         ' tested.
-                        Dim a As Integer = Asc(Mid(sValue, 1, 1))
-                        If Not (a >= 65 And a <= 90) Then
+                        Dim iCode As Integer = Asc(Mid(sValue, 1, 1))
+                        If Not (iCode >= 65 And iCode <= 90) Then
                             Validate = False
                         End If
                     Case Else
                         Dim found As Boolean = False
                         ' For example, STARTSWITH:AB,CD accepts "AB123" or "CD9". The first match
                         ' ends the search.
-                        Dim p() As String = Split(s(1), ",")
-                        For c As Integer = 0 To p.Length - 1
-                            If sValue.StartsWith(p(c)) Then
+                        Dim asPrefixes() As String = Split(asRule(1), ",")
+                        For c As Integer = 0 To asPrefixes.Length - 1
+                            If sValue.StartsWith(asPrefixes(c)) Then
                                 found = True
                                 Exit For
                             End If
@@ -165,21 +165,21 @@ Public Class ScanItemValidation
                         End If
                 End Select
             Case "ENDSWITH"
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "NUMERIC"
                         If Not IsNumeric(Mid(sValue, sValue.Length, 1)) Then
                             Validate = False
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = Asc(Mid(sValue, sValue.Length, 1))
-                        If Not (a >= 65 And a <= 90) Then
+                        Dim iCode As Integer = Asc(Mid(sValue, sValue.Length, 1))
+                        If Not (iCode >= 65 And iCode <= 90) Then
                             Validate = False
                         End If
                     Case Else
                         Dim found As Boolean = False
-                        Dim vt() As String = Split(s(1), ",")
-                        For c As Integer = 0 To vt.Length - 1
-                            If sValue.EndsWith(vt(c)) Then
+                        Dim asValues() As String = Split(asRule(1), ",")
+                        For c As Integer = 0 To asValues.Length - 1
+                            If sValue.EndsWith(asValues(c)) Then
                                 found = True
                                 Exit For
                             End If
@@ -191,24 +191,24 @@ Public Class ScanItemValidation
             Case "SUBSTRING"
                 ' SUBSTRING:start:length:test uses 1-based Mid positions. For example,
                 ' SUBSTRING:3:2:NUMERIC on "AB12CD" tests "12" and passes. The test word sits in
-                ' s(3), and the Case Else list is also read from s(3).
-                Select Case s(3).ToUpper
+                ' asRule(3), and the Case Else list is also read from asRule(3).
+                Select Case asRule(3).ToUpper
                     Case "NUMERIC"
-                        If Not IsNumeric(Mid(sValue, s(1), s(2))) Then
+                        If Not IsNumeric(Mid(sValue, asRule(1), asRule(2))) Then
                             Validate = False
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = If(Mid(sValue, s(1), s(2)) = "", 0, Asc(Mid(sValue, s(1), s(2))))
-                        If Not (a >= 65 And a <= 90) Then
+                        Dim iCode As Integer = If(Mid(sValue, asRule(1), asRule(2)) = "", 0, Asc(Mid(sValue, asRule(1), asRule(2))))
+                        If Not (iCode >= 65 And iCode <= 90) Then
                             Validate = False
                         End If
                     Case Else
                         Dim found As Boolean = False
-                        Dim vt() As String = Split(s(3), ",")
-                        For c As Integer = 0 To vt.Length - 1
+                        Dim asValues() As String = Split(asRule(3), ",")
+                        For c As Integer = 0 To asValues.Length - 1
                             ' This list comparison ignores case. The STARTSWITH and ENDSWITH lists
                             ' compare with case.
-                            If Mid(sValue, s(1), s(2)).ToUpper = vt(c).ToUpper Then
+                            If Mid(sValue, asRule(1), asRule(2)).ToUpper = asValues(c).ToUpper Then
                                 found = True
                                 Exit For
                             End If
@@ -239,45 +239,45 @@ Public Class ScanItemValidation
             Return "Empty"
         End If
 
-        Dim s() As String = Split(sValidationText, ":")
-        Select Case s(0).ToUpper
+        Dim asRule() As String = Split(sValidationText, ":")
+        Select Case asRule(0).ToUpper
             Case "LENGTH"
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "="
-                        If sValue.Length <> CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected '{1}'", sValue.Length, CInt(s(2)))
+                        If sValue.Length <> CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case ">"
-                        If Not sValue.Length > CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected greater than '{1}'", sValue.Length, CInt(s(2)))
+                        If Not sValue.Length > CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected greater than '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case "<"
-                        If Not sValue.Length < CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected less than '{1}'", sValue.Length, CInt(s(2)))
+                        If Not sValue.Length < CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected less than '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case "<="
-                        If Not sValue.Length <= CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected less than or equal to '{1}'", sValue.Length, CInt(s(2)))
+                        If Not sValue.Length <= CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected less than or equal to '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case ">="
-                        If Not sValue.Length >= CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected greater than or equal to '{1}'", sValue.Length, CInt(s(2)))
+                        If Not sValue.Length >= CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected greater than or equal to '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case "<>"
-                        If sValue.length = CInt(s(2)) Then
-                            Return String.Format("Length is '{0}', expected greater than or less than '{1}'", sValue.Length, CInt(s(2)))
+                        If sValue.length = CInt(asRule(2)) Then
+                            Return String.Format("Length is '{0}', expected greater than or less than '{1}'", sValue.Length, CInt(asRule(2)))
                         End If
                     Case "IN"
                         Dim found As Boolean = False
-                        Dim vt() As String = Split(s(2), ",")
-                        For c As Integer = 0 To vt.Length - 1
-                            If sValue.Length = CInt(vt(c)) Then
+                        Dim asValues() As String = Split(asRule(2), ",")
+                        For c As Integer = 0 To asValues.Length - 1
+                            If sValue.Length = CInt(asValues(c)) Then
                                 found = True
                                 Exit For
                             End If
                         Next
                         If Not found Then
-                            Return String.Format("Length is '{0}', expected one of: '{1}'", sValue.Length, s(2))
+                            Return String.Format("Length is '{0}', expected one of: '{1}'", sValue.Length, asRule(2))
                         End If
                 End Select
             Case "ISNUMERIC"
@@ -285,81 +285,81 @@ Public Class ScanItemValidation
                     Return String.Format("Value: '{0}', is not numeric", sValue)
                 End If
             Case "STARTSWITH"
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "NUMERIC"
                         If Not IsNumeric(Mid(sValue, 1, 1)) Then
                             Return String.Format("Value: '{0}', is not numeric", Mid(sValue, 1, 1))
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = Asc(Mid(sValue, 1, 1))
-                        If Not (a >= 65 And a <= 90) Then
+                        Dim iCode As Integer = Asc(Mid(sValue, 1, 1))
+                        If Not (iCode >= 65 And iCode <= 90) Then
                             Return String.Format("Value: '{0}', is not an alpha character", Mid(sValue, 1, 1))
                         End If
                     Case Else
                         Dim found As Boolean = False
-                        Dim p() As String = Split(s(1), ",")
-                        For c As Integer = 0 To p.Length - 1
-                            If sValue.StartsWith(p(c)) Then
+                        Dim asPrefixes() As String = Split(asRule(1), ",")
+                        For c As Integer = 0 To asPrefixes.Length - 1
+                            If sValue.StartsWith(asPrefixes(c)) Then
                                 found = True
                                 Exit For
                             End If
                         Next
                         If Not found Then
-                            Return String.Format("Value: '{0}', does not start with one of the following: '{1}'", sValue, s(1))
+                            Return String.Format("Value: '{0}', does not start with one of the following: '{1}'", sValue, asRule(1))
                         End If
                 End Select
             Case "ENDSWITH"
-                Select Case s(1).ToUpper
+                Select Case asRule(1).ToUpper
                     Case "NUMERIC"
                         If Not IsNumeric(Mid(sValue, sValue.Length, 1)) Then
                             Return String.Format("Value: '{0}', does not end with a number", Mid(sValue, sValue.Length, 1))
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = Asc(Mid(sValue, sValue.Length, 1))
-                        If Not (a >= 65 And a <= 90) Then
+                        Dim iCode As Integer = Asc(Mid(sValue, sValue.Length, 1))
+                        If Not (iCode >= 65 And iCode <= 90) Then
                             Return String.Format("Value: '{0}', does not end with an alpha character", Mid(sValue, sValue.Length, 1))
                         End If
                     Case Else
                         Dim found As Boolean = False
-                        Dim vt() As String = Split(s(1), ",")
-                        For c As Integer = 0 To vt.Length - 1
-                            If sValue.EndsWith(vt(c)) Then
+                        Dim asValues() As String = Split(asRule(1), ",")
+                        For c As Integer = 0 To asValues.Length - 1
+                            If sValue.EndsWith(asValues(c)) Then
                                 found = True
                                 Exit For
                             End If
                         Next
                         If Not found Then
-                            Return String.Format("Value: '{0}', does not end with one of the following: '{1}'", sValue, s(1))
+                            Return String.Format("Value: '{0}', does not end with one of the following: '{1}'", sValue, asRule(1))
                         End If
                 End Select
             Case "SUBSTRING"
-                Select Case s(3).ToUpper
+                Select Case asRule(3).ToUpper
                     Case "NUMERIC"
-                        If Not IsNumeric(Mid(sValue, s(1), s(2))) Then
-                            Return String.Format("Value: '{0}' is not numeric", (Mid(sValue, s(1), s(2))))
+                        If Not IsNumeric(Mid(sValue, asRule(1), asRule(2))) Then
+                            Return String.Format("Value: '{0}' is not numeric", (Mid(sValue, asRule(1), asRule(2))))
                         End If
                     Case "ALPHA"
-                        Dim a As Integer = If(Mid(sValue, s(1), s(2)) = "", 0, Asc(Mid(sValue, s(1), s(2))))
-                        If Not (a >= 65 And a <= 90) Then
-                            Return String.Format("Value: '{0}' is not an alpha character", (Mid(sValue, s(1), s(2))))
+                        Dim iCode As Integer = If(Mid(sValue, asRule(1), asRule(2)) = "", 0, Asc(Mid(sValue, asRule(1), asRule(2))))
+                        If Not (iCode >= 65 And iCode <= 90) Then
+                            Return String.Format("Value: '{0}' is not an alpha character", (Mid(sValue, asRule(1), asRule(2))))
                         End If
                     Case Else
                         Dim found As Boolean = False
-                        Dim vt() As String = Split(s(3), ",")
-                        For c As Integer = 0 To vt.Length - 1
-                            If Mid(sValue, s(1), s(2)).ToUpper = vt(c).ToUpper Then
+                        Dim asValues() As String = Split(asRule(3), ",")
+                        For c As Integer = 0 To asValues.Length - 1
+                            If Mid(sValue, asRule(1), asRule(2)).ToUpper = asValues(c).ToUpper Then
                                 found = True
                                 Exit For
                             End If
                         Next
                         If Not found Then
-                            Return String.Format("Value: '{0}' is not equal to any of: '{1}'", (Mid(sValue, s(1), s(2))), s(3))
+                            Return String.Format("Value: '{0}' is not equal to any of: '{1}'", (Mid(sValue, asRule(1), asRule(2))), asRule(3))
                         End If
                 End Select
             Case "REGEX"
-                Dim p As New Regex(Split(sValidationText, ":", 2)(1))
-                If Not p.IsMatch(sValue) Then
-                    Return String.Format("Value: '{0}' has no match in: '{1}'", sValue, p)
+                Dim rxRule As New Regex(Split(sValidationText, ":", 2)(1))
+                If Not rxRule.IsMatch(sValue) Then
+                    Return String.Format("Value: '{0}' has no match in: '{1}'", sValue, rxRule)
                 End If
         End Select
 
