@@ -240,23 +240,23 @@ Public Class ScanItem
     Private Shared Function FindIndex(ByVal sText As String, ByVal sIndex As String, ByVal bStop As Boolean) As Integer
         If IsNumeric(sIndex) Then Return CInt(sIndex)
         If sIndex.ToUpper = "END" Then Return sText.Length
-        Dim m As Match = System.Text.RegularExpressions.Regex.Match(sIndex, "^(FIRST|SECOND|LAST)INDEX(INCLUDING|EXCLUDING)\((.*)\)$", RegexOptions.IgnoreCase)
-        If Not m.Success Then Return -1
-        Dim sFind As String = m.Groups(3).Value
-        Dim i As Integer
-        Select Case m.Groups(1).Value.ToUpper
+        Dim mIndex As Match = System.Text.RegularExpressions.Regex.Match(sIndex, "^(FIRST|SECOND|LAST)INDEX(INCLUDING|EXCLUDING)\((.*)\)$", RegexOptions.IgnoreCase)
+        If Not mIndex.Success Then Return -1
+        Dim sFind As String = mIndex.Groups(3).Value
+        Dim iFound As Integer
+        Select Case mIndex.Groups(1).Value.ToUpper
             Case "FIRST"
-                i = sText.IndexOf(sFind)
+                iFound = sText.IndexOf(sFind)
             Case "SECOND"
-                i = sText.IndexOf(sFind)
-                If i >= 0 Then i = sText.IndexOf(sFind, i + sFind.Length)
+                iFound = sText.IndexOf(sFind)
+                If iFound >= 0 Then iFound = sText.IndexOf(sFind, iFound + sFind.Length)
             Case Else
-                i = sText.LastIndexOf(sFind)
+                iFound = sText.LastIndexOf(sFind)
         End Select
-        If i < 0 Then Return -1
+        If iFound < 0 Then Return -1
         ' A start that excludes s, or a stop that includes it, lies just past s.
-        If (m.Groups(2).Value.ToUpper = "EXCLUDING") <> bStop Then i += sFind.Length
-        Return i
+        If (mIndex.Groups(2).Value.ToUpper = "EXCLUDING") <> bStop Then iFound += sFind.Length
+        Return iFound
     End Function
 
 #End Region
