@@ -72,8 +72,7 @@ Public Class SerialScanner
             ReDim bReceived(Me.spSerialPort.BytesToRead - 1)
             Me.spSerialPort.Read(bReceived, 0, bReceived.Length)
             ' Bytes above 127 do not survive ASCII decoding and come out as "?".
-            Dim sTemp As String = System.Text.Encoding.ASCII.GetString(bReceived)
-            sReceived &= sTemp
+            sReceived &= System.Text.Encoding.ASCII.GetString(bReceived)
             If (InStr(sReceived, Me.sFieldTerminator) > -1) Then
                 Dim bTrail As Boolean = sReceived.EndsWith(Me.sFieldTerminator)
                 Dim asReceived() As String = Split(sReceived, Me.sFieldTerminator)
