@@ -269,8 +269,8 @@ Public Module Beltador_ISO15434
         ' Fields are separated by the group separator, character 29.
         Dim sParts() As String = Content.Split(Chr(29))
         For Each sPart In sParts
-            If GetDI(CStr(sPart).ToCharArray) = sIdentifier Then
-                Return GetData(CStr(sPart), sIdentifier)
+            If GetDI(sPart.ToCharArray) = sIdentifier Then
+                Return GetData(sPart, sIdentifier)
             End If
         Next
         ' The first matching field wins. "Unknown" means no field had this identifier.
@@ -292,7 +292,7 @@ Public Module Beltador_ISO15434
 
     Public Function GetData(ByVal Data As String, ByVal DI As String) As String
         Data = Data.Substring(Data.IndexOf(DI) + Len(DI))
-        For Each digit As Char In CStr(Data)
+        For Each digit As Char In Data
             ' Control characters are replaced with Chr(0), not removed, so the length stays the
             ' same.
             If Char.IsControl(digit) Then Data = Data.Replace(digit, Chr(0))
