@@ -306,12 +306,12 @@ Public Module Beltador_ISO15434
 
         ' If the record separator, character 30, splits the content into more than one piece, only
         ' the second piece is searched.
-        Dim is1E As String() = Content.Split(New String() {Chr(30)}, StringSplitOptions.RemoveEmptyEntries) : If is1E.Length > 1 Then Content = is1E(1)
+        Dim asRecords As String() = Content.Split(New String() {Chr(30)}, StringSplitOptions.RemoveEmptyEntries) : If asRecords.Length > 1 Then Content = asRecords(1)
 
-        Dim is1D As String() = Content.Split(New String() {Chr(29)}, StringSplitOptions.RemoveEmptyEntries)
+        Dim asFields As String() = Content.Split(New String() {Chr(29)}, StringSplitOptions.RemoveEmptyEntries)
         ' Index 0 is skipped because it holds the format header, not a field.
-        For index As Integer = 1 To is1D.Length - 1
-            Dim current As String = is1D(index)
+        For index As Integer = 1 To asFields.Length - 1
+            Dim current As String = asFields(index)
 
             ' This is a prefix match, and a later match overwrites an earlier one. For example,
             ' "1P12345" with identifier "1P" gives "12345".
