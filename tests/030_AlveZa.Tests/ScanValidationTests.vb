@@ -11,11 +11,11 @@ Public Class ScanValidationTests
     <InlineData("SUBSTRING:3:1:ALPHA", "ABCD", "AB", "Value: '' is not an alpha character")>
     <InlineData("REGEX:^\d{2}:\d{2}$", "12:34", "1234", "Value: '1234' has no match in: '^\d{2}:\d{2}$'")>
     Public Sub Rule_PassesGoodValue_FailsBadWithReason(sRule As String, sGood As String, sBad As String, sReason As String)
-        Dim v As New ScanItemValidation(sRule)
-        Assert.True(v.Validate(sGood))
-        Assert.Null(v.ValidateReason(sGood))
-        Assert.False(v.Validate(sBad))
-        Assert.Equal(sReason, v.ValidateReason(sBad))
+        Dim rule As New ScanItemValidation(sRule)
+        Assert.True(rule.Validate(sGood))
+        Assert.Null(rule.ValidateReason(sGood))
+        Assert.False(rule.Validate(sBad))
+        Assert.Equal(sReason, rule.ValidateReason(sBad))
     End Sub
 
     <Fact>
