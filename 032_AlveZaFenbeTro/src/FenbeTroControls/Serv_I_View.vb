@@ -34,7 +34,7 @@ Public Class Serv_I_View
     ''' Leaving the header clears the hover state and detaches the press and release handlers, so a
     ''' later press does not begin a resize.
     ''' </summary>
-    Private Sub Seacrest_Out(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ColumnLeave(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim ctrl As Control = CType(sender, Control)
 
         Me.Cursor = Cursors.Default
@@ -468,7 +468,7 @@ Public Class Serv_I_View
             If pnlMe.Controls(sHeaderName) Is Nothing Then
                 ctrlHeader = New Button()
                 AddHandler ctrlHeader.MouseMove, AddressOf ColumnHover
-                AddHandler ctrlHeader.MouseLeave, AddressOf Seacrest_Out
+                AddHandler ctrlHeader.MouseLeave, AddressOf ColumnLeave
 
 
                 ctrlHeader.Name = sHeaderName
@@ -498,7 +498,7 @@ Public Class Serv_I_View
                 ' lacked and loses the tag.
                 If ctrlHeader.Tag = "Holder" Then
                     AddHandler ctrlHeader.MouseMove, AddressOf ColumnHover
-                    AddHandler ctrlHeader.MouseLeave, AddressOf Seacrest_Out
+                    AddHandler ctrlHeader.MouseLeave, AddressOf ColumnLeave
                     ctrlHeader.Tag = ""
 
                 End If
