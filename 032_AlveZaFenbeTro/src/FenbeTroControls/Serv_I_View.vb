@@ -226,16 +226,16 @@ Public Class Serv_I_View
     ''' </summary>
     Private Sub SetSizeColumn(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        Dim ctrl As Integer = Mid(sender.Name, sender.Name.ToString.IndexOf("_") + 2, sender.name.ToString.Length - sender.Name.ToString.IndexOf("_"))
+        Dim iColumn As Integer = Mid(sender.Name, sender.Name.ToString.IndexOf("_") + 2, sender.name.ToString.Length - sender.Name.ToString.IndexOf("_"))
 
 
         ' The left grip of header N resizes column N-1, the column whose right edge it sits on.
         If HoveringAt = HoverSide.Left Then
-            ctrl -= 1
+            iColumn -= 1
         End If
 
         ' Kept as a string because it is only ever concatenated into control names.
-        SizingColumn = ctrl.ToString
+        SizingColumn = iColumn.ToString
         ' Both values are captured at the press, so SizeColumn works from the total drag distance
         ' rather than from per-move steps.
         RelativeX = MousePosition.X
@@ -306,16 +306,16 @@ Public Class Serv_I_View
     ''' <summary>
     ''' This is the last scroll value seen, used to turn the absolute Value into a delta.
     ''' </summary>
-    Private ac As Integer
+    Private iLastScrollValue As Integer
     Private Sub vScroll_Scroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles vScroll.Scroll
         'Determine ctrl.distance Scrolled
         Dim iYScrollValue As Integer
 
-        ' Cells are moved by the change since the last event, not to an absolute position, so ac
+        ' Cells are moved by the change since the last event, not to an absolute position, so iLastScrollValue
         ' must keep pace with vScroll.Value. Example: a value going from 10 to 25 moves every cell
         ' up 15. Header buttons are not moved, so they stay at the top.
-        iYScrollValue = vScroll.Value - ac
-        ac = vScroll.Value
+        iYScrollValue = vScroll.Value - iLastScrollValue
+        iLastScrollValue = vScroll.Value
 
         Dim ctrl As Control
         For Each ctrl In pnlMe.Controls
@@ -397,14 +397,14 @@ Public Class Serv_I_View
 
                 Do While True
                     Try
-                        Dim sigh As Control
+                        Dim ctrlHeader As Control
 
                         ' This walks every header, including the spacer at index Columns.Count.
                         ' The first missing name makes FillVerticalSpace throw, which ends the
                         ' loop.
-                        sigh = pnlMe.Controls("ColumnHeader_" + i.ToString)
+                        ctrlHeader = pnlMe.Controls("ColumnHeader_" + i.ToString)
 
-                        FillVerticalSpace(CType(sigh, System.Windows.Forms.Button), i)
+                        FillVerticalSpace(CType(ctrlHeader, System.Windows.Forms.Button), i)
 
                         i += 1
                     Catch ex As Exception
@@ -460,7 +460,7 @@ Public Class Serv_I_View
 
 
         For iCount = 0 To myColumns.Count - 1
-            Dim c As Serv_I_View_Column = myColumns.Item(iCount)
+            Dim thisColumn As Serv_I_View_Column = myColumns.Item(iCount)
 
             Dim sHeaderName As String = "ColumnHeader_" + iCount.ToString
             Dim ctrlHeader As Button = Nothing
@@ -472,9 +472,9 @@ Public Class Serv_I_View
 
 
                 ctrlHeader.Name = sHeaderName
-                ctrlHeader.Size = New System.Drawing.Size(c.Width, c.Height)
+                ctrlHeader.Size = New System.Drawing.Size(thisColumn.Width, thisColumn.Height)
                 ctrlHeader.Location = New System.Drawing.Point(iLeft, 0)
-                ctrlHeader.Text = c.Text
+                ctrlHeader.Text = thisColumn.Text
                 pnlMe.Controls.Add(ctrlHeader)
 
             Else
@@ -482,13 +482,13 @@ Public Class Serv_I_View
                 'ColumnHeader exists. If its different from our specs, update it
                 ctrlHeader = CType(pnlMe.Controls(sHeaderName), Button)
 
-                Dim test As New Size(c.Width, c.Height)
-                If Not ctrlHeader.Size = test Then
-                    ctrlHeader.Size = test
+                Dim szHeader As New Size(thisColumn.Width, thisColumn.Height)
+                If Not ctrlHeader.Size = szHeader Then
+                    ctrlHeader.Size = szHeader
                 End If
 
-                If ctrlHeader.Text <> c.Text Then
-                    ctrlHeader.Text = c.Text
+                If ctrlHeader.Text <> thisColumn.Text Then
+                    ctrlHeader.Text = thisColumn.Text
                 End If
 
                 ctrlHeader.Location = New System.Drawing.Point(iLeft, 0)
@@ -508,7 +508,7 @@ Public Class Serv_I_View
             FillVerticalSpace(ctrlHeader, iCount)
 
             iLeft += ctrlHeader.Width
-            c = Nothing
+            thisColumn = Nothing
         Next
         If iLeft < Me.Width Then
             AddColumnSpacer(iLeft)
@@ -604,11 +604,11 @@ Public Class Serv_I_View
                     If myItems.Item(x).SubItems.Item(z) Is SubItem Then
                         Dim sThisName As String = "Cell_" + x.ToString + "_" + z.ToString
                         'we have our Item index and subitem index
-                        Dim dusty As Serv_I_View_ComboBox = CType(pnlMe.Controls(sThisName), Serv_I_View_ComboBox)
-                        dusty.Items.Clear()
+                        Dim cboCell As Serv_I_View_ComboBox = CType(pnlMe.Controls(sThisName), Serv_I_View_ComboBox)
+                        cboCell.Items.Clear()
 
                         For h As Integer = 0 To SubItem.ComboItems.Count - 1
-                            dusty.Items.Add(SubItem.ComboItems(h))
+                            cboCell.Items.Add(SubItem.ComboItems(h))
                         Next
                         Exit For
                     End If
@@ -1070,19 +1070,19 @@ Public Class Serv_I_View
 
                     'test for range
                     If mItem.Parent IsNot Nothing AndAlso TypeOf mItem.Parent.Tag Is DataRow Then
-                        Dim ht As DataRow = CType(mItem.Parent.Tag, DataRow)
+                        Dim drParent As DataRow = CType(mItem.Parent.Tag, DataRow)
                         ' The range applies only when the parent's Tag is a DataRow with both
                         ' RangeValidationMin and RangeValidationMax present and non-null. The
                         ' bounds go through the same converter. For example, Int32 with min "1"
                         ' and max "10" marks "12" as in error.
-                        If ht.Table.Columns.Contains("RangeValidationMin") = True AndAlso (Not IsDBNull(ht.Item("RangeValidationMin"))) AndAlso ht.Table.Columns.Contains("RangeValidationMax") = True AndAlso (Not IsDBNull(ht.Item("RangeValidationMax"))) Then
+                        If drParent.Table.Columns.Contains("RangeValidationMin") = True AndAlso (Not IsDBNull(drParent.Item("RangeValidationMin"))) AndAlso drParent.Table.Columns.Contains("RangeValidationMax") = True AndAlso (Not IsDBNull(drParent.Item("RangeValidationMax"))) Then
 
                             Dim ThisMin As Object
                             Dim thisMax As Object
                             Dim thisValue As Object
 
-                            ThisMin = thisConverter.ConvertFromString(ht.Item("RangeValidationMin"))
-                            thisMax = thisConverter.ConvertFromString(ht.Item("RangeValidationMax"))
+                            ThisMin = thisConverter.ConvertFromString(drParent.Item("RangeValidationMin"))
+                            thisMax = thisConverter.ConvertFromString(drParent.Item("RangeValidationMax"))
                             thisValue = thisConverter.ConvertFromString(sender.text)
 
                             ' This is a late-bound comparison, so the converted values must be
@@ -1175,13 +1175,13 @@ Public Class Serv_I_View
         For x As Integer = 0 To myColumns.Count - 1
             'Create new cell at new location on the end of the list
             Dim sCellNameNew As String = "Cell_" + (myItems.Count).ToString + "_" + x.ToString
-            Dim w As Integer = Columns.Item(x).Width
+            Dim iWidth As Integer = Columns.Item(x).Width
             Dim iLeft As Integer = pnlMe.Controls("ColumnHeader_" + x.ToString).Left
             Dim pntNewLocation As New System.Drawing.Point(iLeft, iLocation)
 
             ' Adds a placeholder row at index Count so the grid stays filled to the same depth
             ' after the rows move up.
-            ConfigurePlainTextCell("", sCellNameNew, w, pntNewLocation, Color.Black, Color.SeaShell, True)
+            ConfigurePlainTextCell("", sCellNameNew, iWidth, pntNewLocation, Color.Black, Color.SeaShell, True)
         Next
 
 
