@@ -23,10 +23,10 @@ Public Class Serv_I_View_SubItemCollection
         SI.ComboItems = New DataComboItem(liLookup.LookupStates.Count - 1) {}
 
         For i = 0 To liLookup.LookupStates.Count - 1
-            Dim s As String = liLookup.LookupStates(i).BaseText
-            s = AlveZa.[Global].Functions.ReplacePercent(s, Parm1, 1)
-            s = AlveZa.[Global].Functions.ReplacePercent(s, Parm2, 2)
-            SI.ComboItems(i) = New DataComboItem(liLookup.LookupStates(i).Value, s)
+            Dim sDisplay As String = liLookup.LookupStates(i).BaseText
+            sDisplay = AlveZa.[Global].Functions.ReplacePercent(sDisplay, Parm1, 1)
+            sDisplay = AlveZa.[Global].Functions.ReplacePercent(sDisplay, Parm2, 2)
+            SI.ComboItems(i) = New DataComboItem(liLookup.LookupStates(i).Value, sDisplay)
             ' This compares the item's Integer Value with the Decimal argument, so a fractional
             ' Value never matches and always gets the extra entry.
             If SI.ComboItems(i).Value = Value Then
