@@ -143,13 +143,13 @@ Public Module modGenerateExcelReport
         End Sub
 
 
-        Sub New(ByVal sTitle As String, ByVal dt As DataTable, ByVal lulz As LookupList, ByVal TableCodeField As String, _
+        Sub New(ByVal sTitle As String, ByVal dt As DataTable, ByVal llLookup As LookupList, ByVal TableCodeField As String, _
                 ByVal TableSerialField As String, ByVal TableModelField As String, ByVal RunDateField As String)
 
             ' Set the title.
             Me.sTitle = sTitle
 
-            llLookupList = lulz
+            llLookupList = llLookup
 
             Me.sTableCodeField = TableCodeField
             Me.sTableSerialField = TableSerialField
@@ -510,7 +510,7 @@ Public Module modGenerateExcelReport
 
     End Sub
 
-    Public Function GenerateOutputExcelDocument(ByVal desc As String, ByVal range As String, ByVal data As DataSet, ByVal lulz As LookupList, _
+    Public Function GenerateOutputExcelDocument(ByVal desc As String, ByVal range As String, ByVal data As DataSet, ByVal llLookup As LookupList, _
             ByVal TableCodeField As String, ByVal TableSerialField As String, ByVal TableModelField As String, ByVal TableDateField As String, _
             ByVal caller As Form, ByVal SourceTable As Table) As String
 
@@ -570,7 +570,7 @@ Public Module modGenerateExcelReport
             Dim bmpPareto As Bitmap
             ' The constructor throws ArgumentException when fields are unset or missing. The Catch
             ' below then writes that message in place of the chart.
-            Dim pareto As SPCParetoDisplay = New SPCParetoDisplay("Production Report", data.Tables(0), lulz, TableCodeField, TableSerialField, TableModelField, TableDateField)
+            Dim pareto As SPCParetoDisplay = New SPCParetoDisplay("Production Report", data.Tables(0), llLookup, TableCodeField, TableSerialField, TableModelField, TableDateField)
             bmpPareto = pareto.ParetoGraph
             ' Clipboard access needs the UI thread, so the paste runs through caller. caller must
             ' be a Form whose handle has been created.
