@@ -208,20 +208,20 @@ Public Module modGenerateExcelReport
             ' out. Starting at Double.MinValue makes the first row always open a new group. For
             ' example, codes 3, 3, 5 give (3, 2) and (5, 1).
             Dim lastcompletioncode As Double = Double.MinValue
-            Dim dr2 As DataRow = Nothing
+            Dim drGroup As DataRow = Nothing
             For Each row As DataRow In dr
                 If CDbl(row(Me.sTableCodeField)) <> lastcompletioncode Then
                     ' Add a new row.
                     ' Create a new row.
-                    dr2 = dsData.Tables("ParetoResults").NewRow()
-                    dr2("CompletionCode") = CDbl(row(Me.sTableCodeField))
-                    dr2("CountCompletionCode") = 1
-                    dsData.Tables("ParetoResults").Rows.Add(dr2)
+                    drGroup = dsData.Tables("ParetoResults").NewRow()
+                    drGroup("CompletionCode") = CDbl(row(Me.sTableCodeField))
+                    drGroup("CountCompletionCode") = 1
+                    dsData.Tables("ParetoResults").Rows.Add(drGroup)
 
                 Else
                     ' Increment our count of pareto results.
-                    Dim dr3 As DataRow = dr2
-                    ' dr3 is the same row as dr2, so this increments the count of the group that
+                    Dim dr3 As DataRow = drGroup
+                    ' dr3 is the same row as drGroup, so this increments the count of the group that
                     ' is currently open.
                     dr3("CountCompletionCode") += 1
                 End If
