@@ -220,10 +220,8 @@ Public Module modGenerateExcelReport
 
                 Else
                     ' Increment our count of pareto results.
-                    Dim dr3 As DataRow = drGroup
-                    ' dr3 is the same row as drGroup, so this increments the count of the group that
-                    ' is currently open.
-                    dr3("CountCompletionCode") += 1
+                    ' drGroup is the row of the group that is currently open.
+                    drGroup("CountCompletionCode") += 1
                 End If
                 lastcompletioncode = CDbl(row(Me.sTableCodeField))
             Next
