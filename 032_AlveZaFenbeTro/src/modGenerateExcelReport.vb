@@ -135,7 +135,7 @@ Public Module modGenerateExcelReport
             ' Run graph with new data.
             If Not fgFlexGraph Is Nothing Then
                 fgFlexGraph.Size = szSize
-                ' Series(0) is the counts series, whose DataSource is dtK. The key is rebuilt at
+                ' Series(0) is the counts series, whose DataSource is dsKey. The key is rebuilt at
                 ' the new size.
                 CompileParetoKey(fgFlexGraph.Series(0).DataSource)
             End If
@@ -244,22 +244,22 @@ Public Module modGenerateExcelReport
             ' Y Axis.
 
             ' make a new table with a translation for each completion code to give each bar 
-            Dim dtTrans As New DataSet()
-            dtTrans.Tables.Add("TABLE")
-            dtTrans.Tables("TABLE").Columns.Add("XCOL")
-            dtTrans.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(System.Int32)
+            Dim dsTrans As New DataSet()
+            dsTrans.Tables.Add("TABLE")
+            dsTrans.Tables("TABLE").Columns.Add("XCOL")
+            dsTrans.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(System.Int32)
 
             ' This table will be rendered as the key.
-            Dim dtK As New DataSet()
-            dtK.Tables.Add("TABLE")
-            dtK.Tables("TABLE").Columns.Add("XCOL")
-            dtK.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(System.Int32)
-            dtK.Tables("TABLE").Columns.Add("MESSAGE").DataType = GetType(String)
+            Dim dsKey As New DataSet()
+            dsKey.Tables.Add("TABLE")
+            dsKey.Tables("TABLE").Columns.Add("XCOL")
+            dsKey.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(System.Int32)
+            dsKey.Tables("TABLE").Columns.Add("MESSAGE").DataType = GetType(String)
 
             ' The next thing we need to do is make a key to tie the numeric value in the X-Axis to a namable
             ' translated value so that we can reference it in our key usefully.
             For count As Integer = 0 To dsData.Tables(0).Rows.Count - 1
-                Dim drKey As DataRow = dtK.Tables(0).NewRow
+                Dim drKey As DataRow = dsKey.Tables(0).NewRow
                 ' XCOL has no DataType, so it holds the code as a string. That suits the text X
                 ' axis set below.
                 drKey("XCOL") = dsData.Tables(0).Rows(count)("CompletionCode") ' use the raw x values to generate the graph.
@@ -272,7 +272,7 @@ Public Module modGenerateExcelReport
                 Else
                     drKey("MESSAGE") = "No translation for value '" & drKey("XCOL") & "'"
                 End If
-                dtK.Tables(0).Rows.Add(drKey)
+                dsKey.Tables(0).Rows.Add(drKey)
 
             Next
 
@@ -290,12 +290,12 @@ Public Module modGenerateExcelReport
             Dim dAccumulator As Decimal
             dAccumulator = 0.0
             For count As Integer = 0 To dsData.Tables(0).Rows.Count - 1
-                Dim drP As DataRow = dtTrans.Tables(0).NewRow
+                Dim drP As DataRow = dsTrans.Tables(0).NewRow
                 drP("XCOL") = dsData.Tables(0).Rows(count)("CompletionCode") ' use the raw x values to generate the graph.
                 'this is the %; add to dAcc; use the running total for the Y
                 dAccumulator += dsData.Tables(0).Rows(count)("CountCompletionCode") / intTotal * 100
                 drP("YCOL") = dAccumulator
-                dtTrans.Tables(0).Rows.Add(drP)
+                dsTrans.Tables(0).Rows.Add(drP)
 
             Next
 
@@ -312,13 +312,13 @@ Public Module modGenerateExcelReport
             Dim dBoost As Double = 0.0
             Dim dStep As Double = 1.0
             ' we should add one to the graph to give headroom.  We also need to get this value from the data table.
-            If dtK.Tables(0).Rows.Count > 0 Then
+            If dsKey.Tables(0).Rows.Count > 0 Then
                 ' Gives 20% headroom above the tallest bar. For example, a maximum count of 10
                 ' gives an axis top of 12.
-                dBoost = dtK.Tables(0).Compute("Max(YCOL)", String.Empty) * 1.2
+                dBoost = dsKey.Tables(0).Compute("Max(YCOL)", String.Empty) * 1.2
                 dStep = Math.Abs(dBoost / 10)
             End If
-            gsCounts.DataSource = dtK
+            gsCounts.DataSource = dsKey
             gsCounts.DrawLines = False
             gsCounts.DrawBars = True
             gsCounts.DrawPoints = False
@@ -332,7 +332,7 @@ Public Module modGenerateExcelReport
 
             ' Create the graph series for the 80/20 data, plot the output of this series on the RIGHT y axis.
             Dim gsPercent As New GraphSeries
-            gsPercent.DataSource = dtTrans
+            gsPercent.DataSource = dsTrans
             gsPercent.YAxisLegend = "Cumulative %"
             gsPercent.DrawLines = True
             gsPercent.DrawPoints = True
@@ -353,7 +353,7 @@ Public Module modGenerateExcelReport
             fgFlexGraph.XAxisType = XAxisType.Text
             fgFlexGraph.Size = szSize
             'plot the key
-            CompileParetoKey(dtK)
+            CompileParetoKey(dsKey)
 
         End Sub
 
