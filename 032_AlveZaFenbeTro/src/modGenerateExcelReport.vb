@@ -267,8 +267,7 @@ Public Module modGenerateExcelReport
                 If Me.llLookupList IsNot Nothing Then
                     ' The lookup key is CInt of the code, so a fractional code is rounded before
                     ' translation.
-                    Dim sMessage As String = Me.llLookupList.CurrentState(CInt(dsData.Tables(0).Rows(count)("CompletionCode"))).BaseText
-                    drKey("MESSAGE") = sMessage
+                    drKey("MESSAGE") = Me.llLookupList.CurrentState(CInt(dsData.Tables(0).Rows(count)("CompletionCode"))).BaseText
                 Else
                     drKey("MESSAGE") = "No translation for value '" & drKey("XCOL") & "'"
                 End If
