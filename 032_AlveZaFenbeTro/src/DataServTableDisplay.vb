@@ -160,7 +160,7 @@ Public Class DataServTableDisplay
                       "&SortField=" & sSortField & _
                       "&SortDirection=" & sSortDirection & _
                       "&Criteria=" & Uri.EscapeDataString(Functions.SerializeToBase64(myCriteria)) & _
-                      "&RowsPerPage=" & CStr(If(bPagingNow, udResultsPerPage.Value.ToString, "-1")) & "&PageNumber=" & iPage.ToString & vbCrLf & vbCrLf
+                      "&RowsPerPage=" & If(bPagingNow, udResultsPerPage.Value.ToString, "-1") & "&PageNumber=" & iPage.ToString & vbCrLf & vbCrLf
 
         dsResponse.ReadBeltadorEngineXML(sPath)
 
@@ -1128,8 +1128,8 @@ Public Class DataServTableDisplay
 
                 sNew = myTable.Fields(intLoopFields).Name & "_NEW"
                 sOld = myTable.Fields(intLoopFields).Name & "_OLD"
-                sNewVal = Uri.EscapeDataString(CStr(If(dsNew.Tables(0).Rows(0)(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", dsNew.Tables(0).Rows(0)(myTable.Fields(intLoopFields).Name).ToString)))
-                sOldVal = Uri.EscapeDataString(CStr(If(drOld(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", drOld(myTable.Fields(intLoopFields).Name).ToString)))
+                sNewVal = Uri.EscapeDataString(If(dsNew.Tables(0).Rows(0)(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", dsNew.Tables(0).Rows(0)(myTable.Fields(intLoopFields).Name).ToString))
+                sOldVal = Uri.EscapeDataString(If(drOld(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", drOld(myTable.Fields(intLoopFields).Name).ToString))
                 sWritePath &= "&" & sNew & "=" & sNewVal & "&" & sOld & "=" & sOldVal
 
             Next
@@ -1415,7 +1415,7 @@ Public Class DataServTableDisplay
             For intLoopFields As Integer = 0 To myTable.Fields.Count - 1
 
                 sOld = myTable.Fields(intLoopFields).Name & "_OLD"
-                sOldVal = Uri.EscapeDataString(CStr(If(drDeleteThis(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", drDeleteThis(myTable.Fields(intLoopFields).Name).ToString)))
+                sOldVal = Uri.EscapeDataString(If(drDeleteThis(myTable.Fields(intLoopFields).Name) Is DBNull.Value, "[NULL]", drDeleteThis(myTable.Fields(intLoopFields).Name).ToString))
                 sWritePath &= "&" & sOld & "=" & sOldVal
 
             Next
