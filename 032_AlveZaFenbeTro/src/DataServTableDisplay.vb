@@ -758,35 +758,35 @@ Public Class DataServTableDisplay
 
                     If myTable.Fields(intItemLoop).DataType Is GetType(Boolean) Then
 
-                        Dim sivBoolean As New DataTable
+                        Dim dtBoolean As New DataTable
 
-                        sivBoolean.Columns.Add("Display")
-                        Dim ic As System.Data.DataColumn
-                        ic = sivBoolean.Columns.Add("Value")
-                        ic.DataType = GetType(Integer)
+                        dtBoolean.Columns.Add("Display")
+                        Dim dcValue As System.Data.DataColumn
+                        dcValue = dtBoolean.Columns.Add("Value")
+                        dcValue.DataType = GetType(Integer)
 
-                        Dim dr1 As DataRow
-                        Dim dr2 As DataRow
+                        Dim drTrue As DataRow
+                        Dim drFalse As DataRow
 
-                        dr1 = sivBoolean.NewRow
-                        dr1("Display") = "True"
-                        dr1("Value") = -1
-                        sivBoolean.Rows.Add(dr1)
+                        drTrue = dtBoolean.NewRow
+                        drTrue("Display") = "True"
+                        drTrue("Value") = -1
+                        dtBoolean.Rows.Add(drTrue)
 
-                        dr2 = sivBoolean.NewRow
-                        dr2("Display") = "False"
-                        dr2("Value") = 0
-                        sivBoolean.Rows.Add(dr2)
+                        drFalse = dtBoolean.NewRow
+                        drFalse("Display") = "False"
+                        drFalse("Value") = 0
+                        dtBoolean.Rows.Add(drFalse)
 
                         If drDisplay IsNot Nothing Then
 
                             If IsNumeric(drDisplay(myTable.Fields(intItemLoop).Name)) Then
 
-                                sivItem.SubItems.Add(sivBoolean.Select(), "Value", "Display", CInt(drDisplay(myTable.Fields(intItemLoop).Name)), sivItem)
+                                sivItem.SubItems.Add(dtBoolean.Select(), "Value", "Display", CInt(drDisplay(myTable.Fields(intItemLoop).Name)), sivItem)
 
                             Else
 
-                                sivItem.SubItems.Add(sivBoolean.Select(), "Value", "Display", If(CBool(drDisplay(myTable.Fields(intItemLoop).Name)), -1, 0), sivItem)
+                                sivItem.SubItems.Add(dtBoolean.Select(), "Value", "Display", If(CBool(drDisplay(myTable.Fields(intItemLoop).Name)), -1, 0), sivItem)
 
                             End If
 
