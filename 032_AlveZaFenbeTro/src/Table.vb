@@ -2004,13 +2004,13 @@ Imports System.ComponentModel
                     End If
                     ' The key lists are compared as sets in both directions, so a name missing on
                     ' either side counts as a difference. For example, local {Cycle_ID} against
-                    ' remote {} gives ra = {Cycle_ID}, and the key is set.
-                    Dim ra As List(Of String) = localPrimaryKeys.Except(remotePrimaryKeys).ToList
-                    Dim ra2 As List(Of String) = remotePrimaryKeys.Except(localPrimaryKeys).ToList
+                    ' remote {} gives localOnlyKeys = {Cycle_ID}, and the key is set.
+                    Dim localOnlyKeys As List(Of String) = localPrimaryKeys.Except(remotePrimaryKeys).ToList
+                    Dim remoteOnlyKeys As List(Of String) = remotePrimaryKeys.Except(localPrimaryKeys).ToList
                     ' The key is written only when the definition has at least one key field.
-                    ' Local {} against remote {Id} gives ra2 = {Id}, but with no local keys the
+                    ' Local {} against remote {Id} gives remoteOnlyKeys = {Id}, but with no local keys the
                     ' remote key is left as it is.
-                    If (ra.Any OrElse ra2.Any) AndAlso localPrimaryKeys.Count > 0 Then
+                    If (localOnlyKeys.Any OrElse remoteOnlyKeys.Any) AndAlso localPrimaryKeys.Count > 0 Then
                         ddi.SetPrimaryKey(thisTable, localPrimaryKeys)
                     End If
 
