@@ -1773,7 +1773,7 @@ Imports System.ComponentModel
             Dim thisTable As New Table(drThisTable, TabelDS.Tables("Field").Select("Table_Id=" & drThisTable("Table_Id")), TabelDS.Tables("KeyField").Select("Table_Id=" & drThisTable("Table_Id")))
             Dim Fields As FieldCollection = thisTable.Fields
             Dim msg As String = ""
-            Dim al As New List(Of String)
+            Dim unreachableTables As New List(Of String)
             ' And binds tighter than OrElse, so this reads as (not XML and CanConnect) or XML. XML
             ' stores skip the connection probe. Any other store that cannot be reached falls to
             ' the final Else, and the method returns False.
@@ -2031,11 +2031,11 @@ Imports System.ComponentModel
                     End Try
                 End If
             Else
-                ' al holds the names of tables whose store could not be reached. Any entry makes
+                ' unreachableTables holds the names of tables whose store could not be reached. Any entry makes
                 ' the result False.
-                al.Add(thisTable.Name)
+                unreachableTables.Add(thisTable.Name)
             End If
-            If al.Count > 0 Then
+            If unreachableTables.Count > 0 Then
                 Return False
             End If
             '############################################################
