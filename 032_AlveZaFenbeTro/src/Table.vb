@@ -1727,7 +1727,7 @@ Imports System.ComponentModel
 
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.OracleManaged
                     ' OracleManaged shows an error and returns False before any store is opened.
-                    Dim yikes As MessageDisplay = New MessageDisplay("Oracle Validation Has Not Been Implemented.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                    Dim md As MessageDisplay = New MessageDisplay("Oracle Validation Has Not Been Implemented.", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                     Return False
                 Case Global.AlveZa.FenbeTro.Table.DataStoreType.ODBC
                     ddi = New BeltadorODBCInterface(drThisTable("ConnectionString"))
@@ -1737,7 +1737,7 @@ Imports System.ComponentModel
                     ddi.StorageType = Global.AlveZa.FenbeTro.Table.DataStoreType.MySQL
                 ' Oracle, Access and CSV land here and return False without touching a store.
                 Case Else
-                    Dim yikes As MessageDisplay = New MessageDisplay("Unsupported Storage Type", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                    Dim md As MessageDisplay = New MessageDisplay("Unsupported Storage Type", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                     Return False
             End Select
             If ddi IsNot Nothing Then
@@ -1750,12 +1750,12 @@ Imports System.ComponentModel
                             If TypeOf sender Is FenbeTrobase Then
                                 Log.GetInstance.AddLogItem(String.Format("Database Error on '{0}'", CType(sender, FenbeTrobase).ConnectionString), Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                                 If showMessages Then
-                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error on '{0}' - {1}", CType(sender, FenbeTrobase).ConnectionString, subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                                    Dim md As New MessageDisplay("Database Error", String.Format("Database Error on '{0}' - {1}", CType(sender, FenbeTrobase).ConnectionString, subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                             Else
                                 Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                                 If showMessages Then
-                                    Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                                    Dim md As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                                 End If
                             End If
                         Catch ex As Exception
@@ -1763,7 +1763,7 @@ Imports System.ComponentModel
                             ' but without the connection string.
                             Log.GetInstance.AddLogItem("Database Error", Global.AlveZa.LogItem.BeltadorEvents.Database_Error, subMessage, sStackTrace, LogLevel.Error)
                             If showMessages Then
-                                Dim yikes As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                                Dim md As New MessageDisplay("Database Error", String.Format("Database Error - {0}", subMessage), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                             End If
                         End Try
                     End Sub
@@ -2075,7 +2075,7 @@ Imports System.ComponentModel
             Case GetType(Boolean)
                 Return SqlDbType.Bit
             Case Else
-                Dim yikes As MessageDisplay = New MessageDisplay("invalid type, '" & theType.ToString & "'", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+                Dim md As MessageDisplay = New MessageDisplay("invalid type, '" & theType.ToString & "'", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                 Return SqlDbType.BigInt
         End Select
     End Function
