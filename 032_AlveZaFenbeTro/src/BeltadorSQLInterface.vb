@@ -863,12 +863,12 @@ Public Class BeltadorSQLInterface
                 If sTemp = "System.DateTime" OrElse sTemp = "System.String" Then
                     Dim sParamName As String = "@SetValue" & lstParameters.Count.ToString()
                     sSet &= sParamName & ","
-                    lstParameters.Add(New SqlParameter(sParamName, CType(oPair.Value, String)))
+                    lstParameters.Add(New SqlParameter(sParamName, oPair.Value))
                 Else
                     Dim sParamName As String = "@SetValue" & lstParameters.Count.ToString()
                     sSet &= sParamName & ","
                     Dim oParameter As New SqlParameter(sParamName, GetDBType(dtTable.Fields(oPair.Key).DataType))
-                    oParameter.Value = CType(oPair.Value, String)
+                    oParameter.Value = oPair.Value
                     lstParameters.Add(oParameter)
                 End If
             End If
