@@ -147,8 +147,7 @@ Public Class BeltadorOracleInterface
                 ls.Add(If(bBrackets, "[", "") & sPrefix & dtTable.Fields(i).Name & If(bBrackets, "]", ""))
             End If
         Next
-        Dim sFields As String = String.Join(", ", ls.ToArray)
-        Return sFields
+        Return String.Join(", ", ls.ToArray)
     End Function
 
     Public Overrides Function TableExists(sTableName As String) As Boolean
