@@ -133,21 +133,21 @@ Public Class BeltadorOracleInterface
     ''' All field names in table order, including the identity column.
     ''' </summary>
     Private Function GetFieldList(ByVal dtTable As Table) As List(Of String)
-        Dim ls As New List(Of String)
+        Dim lstFields As New List(Of String)
         For i As Integer = 0 To dtTable.Fields.Count - 1
-            ls.Add(dtTable.Fields(i).Name)
+            lstFields.Add(dtTable.Fields(i).Name)
         Next
-        Return ls
+        Return lstFields
     End Function
 
     Private Function GetFieldList(ByVal dtTable As Table, ByVal sPrefix As String, ByVal bBrackets As Boolean, ByVal bIncludeIdentity As Boolean) As String
-        Dim ls As New List(Of String)
+        Dim lstFields As New List(Of String)
         For i As Integer = 0 To dtTable.Fields.Count - 1
             If bIncludeIdentity OrElse dtTable.Fields(i).Name <> dtTable.IdentityColumn Then
-                ls.Add(If(bBrackets, "[", "") & sPrefix & dtTable.Fields(i).Name & If(bBrackets, "]", ""))
+                lstFields.Add(If(bBrackets, "[", "") & sPrefix & dtTable.Fields(i).Name & If(bBrackets, "]", ""))
             End If
         Next
-        Return String.Join(", ", ls.ToArray)
+        Return String.Join(", ", lstFields.ToArray)
     End Function
 
     Public Overrides Function TableExists(sTableName As String) As Boolean
@@ -487,9 +487,9 @@ Public Class BeltadorOracleInterface
     ''' </summary>
     Public Function GetConnection() As OleDbConnection
         Try
-            Dim c As New OleDbConnection(ConnectionString)
-            c.Open()
-            Return c
+            Dim cn As New OleDbConnection(ConnectionString)
+            cn.Open()
+            Return cn
         Catch ex As Exception
             RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
             Return Nothing
