@@ -603,8 +603,8 @@ Public Class BeltadorSQLiteInterface
 
 	Private Function CreateResultDataTable(ByVal dtTable As Table) As System.Data.DataTable
 		Dim dtReturn As New System.Data.DataTable(dtTable.DatabaseName)
-		For Each dtField As Field In dtTable.Fields
-			dtReturn.Columns.Add(dtField.Name, dtField.DataType)
+		For Each fField As Field In dtTable.Fields
+			dtReturn.Columns.Add(fField.Name, fField.DataType)
 		Next
 		Return dtReturn
 	End Function
