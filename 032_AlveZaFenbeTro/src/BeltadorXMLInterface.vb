@@ -188,15 +188,15 @@ Public Class BeltadorXMLInterface
             Dim dsWrite As DataSet = OpenXML(True)
             ' A Nothing drOld means insert; otherwise drOld identifies the row to update.
             If drOld Is Nothing Then
-                Dim dcInsert As DataRow = dsWrite.Tables(dtTable.DatabaseName).NewRow
+                Dim drInsert As DataRow = dsWrite.Tables(dtTable.DatabaseName).NewRow
                 For i As Integer = 0 To dtTable.Fields.Count - 1
                     ' The identity column is never copied, on insert or on update, so its stored
                     ' value is left to the table.
                     If dtTable.Fields(i).Name <> dtTable.IdentityColumn Then
-                        dcInsert.Item(dtTable.Fields(i).Name) = drNew.Item(dtTable.Fields(i).Name)
+                        drInsert.Item(dtTable.Fields(i).Name) = drNew.Item(dtTable.Fields(i).Name)
                     End If
                 Next
-                dsWrite.Tables(dtTable.DatabaseName).Rows.Add(dcInsert)
+                dsWrite.Tables(dtTable.DatabaseName).Rows.Add(drInsert)
                 bResult = True
             Else
                 Dim sWhereClause As String = BuildWhereClause(BuildCriterionCollection(drOld, dtTable, IgnoreSearchColumns), stStorageType)
