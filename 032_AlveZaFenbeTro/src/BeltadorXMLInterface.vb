@@ -454,7 +454,7 @@ Public Class BeltadorXMLInterface
 
     End Function
     Private Sub ChangeColumnType(ByVal dt As DataTable, ByVal indexName As String, ByVal newType As Object)
-        Dim appendToColName As String = Convert.ToString("_new")
+        Dim appendToColName As String = "_new"
         ' The converted values are built in a temporary column with "_new" appended, which is then
         ' renamed over the original. DBNull values take the new column's DefaultValue.
         dt.Columns.Add(indexName & appendToColName, CType(newType, Type))
