@@ -1299,9 +1299,9 @@ Public Class FenbeTrobase_MySQL
     Public Overrides Function GetCloneData(dtTable As Table) As DataTable
         Dim dtReturn As DataTable = Nothing
         ' SELECT * returns every column of the table, including any not listed in Fields.
-        Dim dtTemp As DataSet = Me.QuickQuery(String.Format("SELECT * FROM {0}", dtTable.DatabaseName))
-        If Not dtTemp Is Nothing AndAlso dtTemp.Tables.Count > 0 Then
-            dtReturn = dtTemp.Tables(0)
+        Dim dsQuery As DataSet = Me.QuickQuery(String.Format("SELECT * FROM {0}", dtTable.DatabaseName))
+        If Not dsQuery Is Nothing AndAlso dsQuery.Tables.Count > 0 Then
+            dtReturn = dsQuery.Tables(0)
         End If
         Return dtReturn
     End Function
@@ -1325,14 +1325,14 @@ Public Class FenbeTrobase_MySQL
                 If colCriteria(i).Operator = Criterion.CompareType.Between Then
                     cmd.CommandText &= String.Format("{0} BETWEEN @{1}_Min And @{2}_Max", colCriteria(i).Field.Name, colCriteria(i).Field.Name, colCriteria(i).Field.Name)
 
-                    Dim p As New MySqlParameter
-                    Dim p2 As New MySqlParameter
+                    Dim pMin As New MySqlParameter
+                    Dim pMax As New MySqlParameter
 
-                    p.ParameterName = String.Format("@{0}_Min", colCriteria(i).Field.Name)
-                    p2.ParameterName = String.Format("@{0}_Max", colCriteria(i).Field.Name)
+                    pMin.ParameterName = String.Format("@{0}_Min", colCriteria(i).Field.Name)
+                    pMax.ParameterName = String.Format("@{0}_Max", colCriteria(i).Field.Name)
 
-                    p.MySqlDbType = GetDBType(colCriteria(i).Field.DataType)
-                    p2.MySqlDbType = GetDBType(colCriteria(i).Field.DataType)
+                    pMin.MySqlDbType = GetDBType(colCriteria(i).Field.DataType)
+                    pMax.MySqlDbType = GetDBType(colCriteria(i).Field.DataType)
 
                     Dim sValue1 As String = "NULL"
                     Dim sValue2 As String = "NULL"
@@ -1371,14 +1371,14 @@ Public Class FenbeTrobase_MySQL
                         End If
                     End If
 
-                    p.Value = sValue1
-                    p2.Value = sValue2
+                    pMin.Value = sValue1
+                    pMax.Value = sValue2
 
-                    p.Direction = ParameterDirection.Input
-                    p2.Direction = ParameterDirection.Input
+                    pMin.Direction = ParameterDirection.Input
+                    pMax.Direction = ParameterDirection.Input
 
-                    cmd.Parameters.Add(p)
-                    cmd.Parameters.Add(p2)
+                    cmd.Parameters.Add(pMin)
+                    cmd.Parameters.Add(pMax)
                 ElseIf colCriteria(i).Operator = Criterion.CompareType.In Then
                     ' The operand must be a String. It is split on commas without trimming, so "a,
                     ' b" binds "a" and " b". Each value is sent untyped.
@@ -1549,7 +1549,7 @@ Public Class FenbeTrobase_MySQL
 
         If strippedQuery.ToUpper.Contains("GETDATE()") Then
             Dim getDateRegEx As String = "(?i)GETDATE(?-i)\(\)"
-            Dim m As Match = Regex.Match(strippedQuery, getDateRegEx)
+            Dim mGetDate As Match = Regex.Match(strippedQuery, getDateRegEx)
             ' SYSDATE(3) returns the current time with millisecond precision.
             strippedQuery = Regex.Replace(strippedQuery, getDateRegEx, " SYSDATE(3) ")
         End If
