@@ -81,14 +81,14 @@ Public Class CacheAgent
     Public Sub AttemptFailureRetry(ByVal myLog As Log, ByVal tables As TableCollection)
         Try
             Dim sOutputRootDirectory As String = AlveZa.Global.Configuration.ConfigurationDataPath & "OutputCache\"
-            Dim oos As New DirectoryInfo(sOutputRootDirectory)
-            Dim tableDirs = oos.GetDirectories()
+            Dim outputRoot As New DirectoryInfo(sOutputRootDirectory)
+            Dim tableDirs = outputRoot.GetDirectories()
             For Each dir As DirectoryInfo In tableDirs
 
-                Dim db As String = dir.Name
+                Dim tableName As String = dir.Name
                 ' The directory name is looked up as a table name, matching how LoadDatabases
                 ' names the subdirectories. Disabled tables are skipped.
-                If tables(db) IsNot Nothing AndAlso tables(db).DisableProcessing Then
+                If tables(tableName) IsNot Nothing AndAlso tables(tableName).DisableProcessing Then
                     Continue For
                 End If
                 ' Find the Failure Directory.
@@ -371,10 +371,10 @@ Public Class CacheAgent
             dsOutput.Tables("ERRORREPORT").Columns.Add("Message")
             dsOutput.Tables("ERRORREPORT").Columns.Add("ErrorDate").DataType = GetType(DateTime)
         End If
-        Dim erdr As DataRow = dsOutput.Tables("ERRORREPORT").NewRow
-        erdr.Item("Message") = sErrorMessage
-        erdr.Item("ErrorDate") = Now
-        dsOutput.Tables("ERRORREPORT").Rows.Add(erdr)
+        Dim drError As DataRow = dsOutput.Tables("ERRORREPORT").NewRow
+        drError.Item("Message") = sErrorMessage
+        drError.Item("ErrorDate") = Now
+        dsOutput.Tables("ERRORREPORT").Rows.Add(drError)
         If bConnected = False Then
             ' Rows are appended at the end, so removing index 0 drops the oldest and keeps the
             ' newest 25.
