@@ -59,35 +59,35 @@ End Class
 
     Public Overrides Function ToString() As String
         'returns the criterion as a readable statement
-        Dim sTemp As String
+        Dim sText As String
         Select Case ctRelation
             Case CompareType.Equal
                 If oOperand.GetType Is GetType(DateTime) Then
-                    sTemp = fField.Display + " = " + CType(Operand, DateTime).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
+                    sText = fField.Display + " = " + CType(Operand, DateTime).ToString("o", System.Globalization.CultureInfo.InvariantCulture)
                 Else
-                    sTemp = fField.Display + " = " + oOperand.ToString
+                    sText = fField.Display + " = " + oOperand.ToString
                 End If
             Case CompareType.NotEqual
-                sTemp = fField.Display + " <> " + oOperand.ToString
+                sText = fField.Display + " <> " + oOperand.ToString
             Case CompareType.LessThan
-                sTemp = fField.Display + " < " + oOperand.ToString
+                sText = fField.Display + " < " + oOperand.ToString
             Case CompareType.GreaterThan
-                sTemp = fField.Display + " > " + oOperand.ToString
+                sText = fField.Display + " > " + oOperand.ToString
             Case CompareType.Between
-                sTemp = fField.Display + " BETWEEN " + oOperand.ToString + " AND " + oOperand2.ToString
+                sText = fField.Display + " BETWEEN " + oOperand.ToString + " AND " + oOperand2.ToString
             Case CompareType.Contains
-                sTemp = fField.Display + " CONTAINS " + oOperand.ToString
+                sText = fField.Display + " CONTAINS " + oOperand.ToString
             Case CompareType.StartsWith
-                sTemp = fField.Display + " STARTS WITH " + oOperand.ToString
+                sText = fField.Display + " STARTS WITH " + oOperand.ToString
             Case CompareType.EndsWith
-                sTemp = fField.Display + " ENDS WITH " + oOperand.ToString
+                sText = fField.Display + " ENDS WITH " + oOperand.ToString
             Case CompareType.In
-                sTemp = fField.Display + " ONE OF " + oOperand.ToString
+                sText = fField.Display + " ONE OF " + oOperand.ToString
             Case Else
                 Throw New InvalidOperationException("Not a valid compare type for ToString")
         End Select
 
-        Return sTemp
+        Return sText
     End Function
 
     Public ReadOnly Property ReadableText As String
