@@ -3,7 +3,7 @@ Imports System.Text
 Public Module DataGlobals
     'Builds a collection of criterion from a DataRow.
     Public Function BuildCriterionCollection(ByVal datarow As DataRow, ByVal table As Table, Optional ByVal IgnoreColumns As List(Of String) = Nothing) As CriterionCollection
-        Dim cTemp As CriterionCollection = New CriterionCollection
+        Dim colCriteria As CriterionCollection = New CriterionCollection
 
         For Each dc As DataColumn In datarow.Table.Columns
             If IgnoreColumns IsNot Nothing Then
@@ -19,9 +19,9 @@ Public Module DataGlobals
                 Continue For
 
             End If
-            cTemp.Add(New Criterion(table.Fields.Item(dc.ColumnName), Criterion.CompareType.Equal, datarow.Item(dc.ColumnName), Nothing))
+            colCriteria.Add(New Criterion(table.Fields.Item(dc.ColumnName), Criterion.CompareType.Equal, datarow.Item(dc.ColumnName), Nothing))
         Next
-        Return cTemp
+        Return colCriteria
     End Function
 
     'Builds a where-clause string from a criteria collection.
