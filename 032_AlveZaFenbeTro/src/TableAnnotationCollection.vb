@@ -33,12 +33,12 @@ Public Class TableAnnotationCollection
     ''' </summary>
     Default Public ReadOnly Property Item(ByVal sKey As String) As TableAnnotation
         Get
-            Dim ao = From Annotation As TableAnnotation In MyBase.List
+            Dim matches = From Annotation As TableAnnotation In MyBase.List
                      Where Annotation.Name.ToUpper = sKey.ToUpper
-            If ao.Count = 0 Then
+            If matches.Count = 0 Then
                 Return Nothing
             Else
-                Return ao(0)
+                Return matches(0)
             End If
 
         End Get
@@ -50,12 +50,12 @@ Public Class TableAnnotationCollection
     ''' </summary>
     Public ReadOnly Property GetBySourceTable(ByVal SourceTable As String) As List(Of TableAnnotation)
         Get
-            Dim ao = (From Annotation As TableAnnotation In MyBase.List
+            Dim matches = (From Annotation As TableAnnotation In MyBase.List
                      Where Annotation.SourceTable.ToUpper() = SourceTable.ToUpper()).ToList
-            If ao.Count = 0 Then
+            If matches.Count = 0 Then
                 Return Nothing
             Else
-                Return ao
+                Return matches
             End If
         End Get
     End Property
