@@ -22,29 +22,29 @@ Partial Class OracleDiscovery
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmdLoadTables = New System.Windows.Forms.Button()
         Me.Tables = New System.Windows.Forms.ListBox()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.cmdLoadFields = New System.Windows.Forms.Button()
         Me.Fields = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
-        Me.TextBox2 = New System.Windows.Forms.TextBox()
+        Me.txtServer = New System.Windows.Forms.TextBox()
+        Me.txtUser = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.TextBox3 = New System.Windows.Forms.TextBox()
+        Me.txtPassword = New System.Windows.Forms.TextBox()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.Button3 = New System.Windows.Forms.Button()
+        Me.cmdImport = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
-        'Button1
+        'cmdLoadTables
         '
-        Me.Button1.Location = New System.Drawing.Point(60, 225)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(86, 23)
-        Me.Button1.TabIndex = 0
-        Me.Button1.Text = "Load Tables"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdLoadTables.Location = New System.Drawing.Point(60, 225)
+        Me.cmdLoadTables.Name = "cmdLoadTables"
+        Me.cmdLoadTables.Size = New System.Drawing.Size(86, 23)
+        Me.cmdLoadTables.TabIndex = 0
+        Me.cmdLoadTables.Text = "Load Tables"
+        Me.cmdLoadTables.UseVisualStyleBackColor = True
         '
         'Tables
         '
@@ -54,14 +54,14 @@ Partial Class OracleDiscovery
         Me.Tables.Size = New System.Drawing.Size(152, 212)
         Me.Tables.TabIndex = 1
         '
-        'Button2
+        'cmdLoadFields
         '
-        Me.Button2.Location = New System.Drawing.Point(219, 225)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(86, 23)
-        Me.Button2.TabIndex = 3
-        Me.Button2.Text = "Load Fields"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.cmdLoadFields.Location = New System.Drawing.Point(219, 225)
+        Me.cmdLoadFields.Name = "cmdLoadFields"
+        Me.cmdLoadFields.Size = New System.Drawing.Size(86, 23)
+        Me.cmdLoadFields.TabIndex = 3
+        Me.cmdLoadFields.Text = "Load Fields"
+        Me.cmdLoadFields.UseVisualStyleBackColor = True
         '
         'Fields
         '
@@ -92,19 +92,19 @@ Partial Class OracleDiscovery
         Me.Label1.TabIndex = 5
         Me.Label1.Text = "Server"
         '
-        'TextBox1
+        'txtServer
         '
-        Me.TextBox1.Location = New System.Drawing.Point(58, 272)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(100, 20)
-        Me.TextBox1.TabIndex = 6
+        Me.txtServer.Location = New System.Drawing.Point(58, 272)
+        Me.txtServer.Name = "txtServer"
+        Me.txtServer.Size = New System.Drawing.Size(100, 20)
+        Me.txtServer.TabIndex = 6
         '
-        'TextBox2
+        'txtUser
         '
-        Me.TextBox2.Location = New System.Drawing.Point(205, 272)
-        Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.Size = New System.Drawing.Size(100, 20)
-        Me.TextBox2.TabIndex = 8
+        Me.txtUser.Location = New System.Drawing.Point(205, 272)
+        Me.txtUser.Name = "txtUser"
+        Me.txtUser.Size = New System.Drawing.Size(100, 20)
+        Me.txtUser.TabIndex = 8
         '
         'Label2
         '
@@ -115,12 +115,12 @@ Partial Class OracleDiscovery
         Me.Label2.TabIndex = 7
         Me.Label2.Text = "User"
         '
-        'TextBox3
+        'txtPassword
         '
-        Me.TextBox3.Location = New System.Drawing.Point(352, 272)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.Size = New System.Drawing.Size(100, 20)
-        Me.TextBox3.TabIndex = 10
+        Me.txtPassword.Location = New System.Drawing.Point(352, 272)
+        Me.txtPassword.Name = "txtPassword"
+        Me.txtPassword.Size = New System.Drawing.Size(100, 20)
+        Me.txtPassword.TabIndex = 10
         '
         'Label3
         '
@@ -131,31 +131,31 @@ Partial Class OracleDiscovery
         Me.Label3.TabIndex = 9
         Me.Label3.Text = "Pass"
         '
-        'Button3
+        'cmdImport
         '
-        Me.Button3.Location = New System.Drawing.Point(341, 225)
-        Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(86, 23)
-        Me.Button3.TabIndex = 11
-        Me.Button3.Text = "Import"
-        Me.Button3.UseVisualStyleBackColor = True
+        Me.cmdImport.Location = New System.Drawing.Point(341, 225)
+        Me.cmdImport.Name = "cmdImport"
+        Me.cmdImport.Size = New System.Drawing.Size(86, 23)
+        Me.cmdImport.TabIndex = 11
+        Me.cmdImport.Text = "Import"
+        Me.cmdImport.UseVisualStyleBackColor = True
         '
         'OracleDiscovery
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(470, 300)
-        Me.Controls.Add(Me.Button3)
-        Me.Controls.Add(Me.TextBox3)
+        Me.Controls.Add(Me.cmdImport)
+        Me.Controls.Add(Me.txtPassword)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.TextBox2)
+        Me.Controls.Add(Me.txtUser)
         Me.Controls.Add(Me.Label2)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.txtServer)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Fields)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.cmdLoadFields)
         Me.Controls.Add(Me.Tables)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdLoadTables)
         Me.Name = "OracleDiscovery"
         Me.Text = "OracleDiscovery"
         Me.ResumeLayout(False)
@@ -163,17 +163,17 @@ Partial Class OracleDiscovery
 
     End Sub
 
-    Friend WithEvents Button1 As Button
+    Friend WithEvents cmdLoadTables As Button
     Friend WithEvents Tables As ListBox
-    Friend WithEvents Button2 As Button
+    Friend WithEvents cmdLoadFields As Button
     Friend WithEvents Fields As ListView
     Friend WithEvents ColumnHeader1 As ColumnHeader
     Friend WithEvents ColumnHeader2 As ColumnHeader
     Friend WithEvents Label1 As Label
-    Friend WithEvents TextBox1 As TextBox
-    Friend WithEvents TextBox2 As TextBox
+    Friend WithEvents txtServer As TextBox
+    Friend WithEvents txtUser As TextBox
     Friend WithEvents Label2 As Label
-    Friend WithEvents TextBox3 As TextBox
+    Friend WithEvents txtPassword As TextBox
     Friend WithEvents Label3 As Label
-    Friend WithEvents Button3 As Button
+    Friend WithEvents cmdImport As Button
 End Class

@@ -39,15 +39,15 @@ Public Class OracleDiscovery
         Return oTableNames
     End Function
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub cmdLoadTables_Click(sender As Object, e As EventArgs) Handles cmdLoadTables.Click
         ' Load Fields and Import reuse the string built here, so they run with the credentials
         ' from the last Load Tables click, not the current text boxes.
-        connectionString = String.Format("Provider=OraOLEDB.Oracle;Data Source={0};User Id={1};Password={2};", TextBox1.Text, TextBox2.Text, TextBox3.Text)
+        connectionString = String.Format("Provider=OraOLEDB.Oracle;Data Source={0};User Id={1};Password={2};", txtServer.Text, txtUser.Text, txtPassword.Text)
         Dim tableNames As List(Of String) = GetAllTables(CStr(connectionString))
         Tables.DataSource = tableNames
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub cmdLoadFields_Click(sender As Object, e As EventArgs) Handles cmdLoadFields.Click
         ' Cleared before the query so a failed read leaves an empty list, not the previous table's
         ' columns.
         Me.Fields.Items.Clear()
@@ -72,7 +72,7 @@ Public Class OracleDiscovery
     ' Event fired when table is selected
     Public Event TableSelected(name As String, dtFields As DataTable, sConnectionString As String)
 
-    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+    Private Sub cmdImport_Click(sender As Object, e As EventArgs) Handles cmdImport.Click
         Try
         Dim sTable As String = CStr(Tables.SelectedItem)
         Dim o As New BeltadorOracleInterface(CStr(connectionString))
@@ -83,7 +83,7 @@ Public Class OracleDiscovery
                         {sTable})
         If dt Is Nothing Then Throw New Exception("no columns could be read for '" & sTable & "'")
 
-        ' Handlers receive the full connection string, including the password typed into TextBox3.
+        ' Handlers receive the full connection string, including the password typed into txtPassword.
         RaiseEvent TableSelected(sTable, dt, CStr(connectionString))
         Catch ex As Exception
             Dim dMsg As New MessageDisplay("Could not read", "Error reading: " & ex.Message,
