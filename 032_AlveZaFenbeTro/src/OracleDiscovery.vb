@@ -18,11 +18,11 @@ Public Class OracleDiscovery
         Dim oTableNames As New List(Of String)
 
 
-        Dim o As New BeltadorOracleInterface(connectionString)
+        Dim oOracle As New BeltadorOracleInterface(connectionString)
 
 
         Dim sSQL As String = "SELECT table_name FROM user_tables"
-        Dim dsList As DataSet = o.QuickQuery(sSQL)
+        Dim dsList As DataSet = oOracle.QuickQuery(sSQL)
 
 
         ' On a read failure the error goes only to the console, and the caller gets the names
@@ -53,10 +53,10 @@ Public Class OracleDiscovery
         Me.Fields.Items.Clear()
         Try
             Dim sTable As String = CStr(Tables.SelectedItem)
-            Dim o As New BeltadorOracleInterface(CStr(connectionString))
+            Dim oOracle As New BeltadorOracleInterface(CStr(connectionString))
 
             ' If the query runs successfully...
-            Dim dt As DataTable = o.ParameterizedQuery("select column_name,data_type from user_tab_columns where table_name = ?",
+            Dim dt As DataTable = oOracle.ParameterizedQuery("select column_name,data_type from user_tab_columns where table_name = ?",
                         {sTable})
 
             ' ...iterate through the results and add them to the list
@@ -75,11 +75,11 @@ Public Class OracleDiscovery
     Private Sub cmdImport_Click(sender As Object, e As EventArgs) Handles cmdImport.Click
         Try
         Dim sTable As String = CStr(Tables.SelectedItem)
-        Dim o As New BeltadorOracleInterface(CStr(connectionString))
+        Dim oOracle As New BeltadorOracleInterface(CStr(connectionString))
 
         ' Columns are queried again rather than read from the Fields list, so Import works without
         ' Load Fields. A failed query (Nothing) is reported below and TableSelected is not raised.
-        Dim dt As DataTable = o.ParameterizedQuery("select column_name,data_type from user_tab_columns where table_name = ?",
+        Dim dt As DataTable = oOracle.ParameterizedQuery("select column_name,data_type from user_tab_columns where table_name = ?",
                         {sTable})
         If dt Is Nothing Then Throw New Exception("no columns could be read for '" & sTable & "'")
 
