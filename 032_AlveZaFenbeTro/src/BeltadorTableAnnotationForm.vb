@@ -219,12 +219,12 @@ Public Class BeltadorTableAnnotationForm
         task.Start()
     End Sub
 
-    Private Sub UpdateNoticeText(str As String, Optional isError As Boolean = False)
+    Private Sub UpdateNoticeText(sNotice As String, Optional isError As Boolean = False)
         If NoticeLabel.InvokeRequired Then
             ' BeginInvoke posts the update without waiting, so this can be called from the worker
             ' tasks.
             NoticeLabel.BeginInvoke(Sub()
-                                        NoticeLabel.Text = str
+                                        NoticeLabel.Text = sNotice
                                         If isError Then
                                             NoticeLabel.ForeColor = Color.DarkRed
                                         Else
@@ -232,7 +232,7 @@ Public Class BeltadorTableAnnotationForm
                                         End If
                                     End Sub)
         Else
-            NoticeLabel.Text = str
+            NoticeLabel.Text = sNotice
             If isError Then
                 NoticeLabel.ForeColor = Color.DarkRed
             Else
@@ -254,11 +254,11 @@ Public Class BeltadorTableAnnotationForm
                 NoteTB.Text = ""
                 Return
             Else
-                Dim r As DataRow = SourceListView.SelectedItems(0).Tag
+                Dim drSelected As DataRow = SourceListView.SelectedItems(0).Tag
                 ' The row must contain both the lookup field and the Display column. If either is
                 ' missing, the exception is swallowed and the previous text stays.
-                RecordLabel.Text = r(oDataParameter.SourceLookupField)
-                NoteTB.Text = r(oDataParameter.Display)
+                RecordLabel.Text = drSelected(oDataParameter.SourceLookupField)
+                NoteTB.Text = drSelected(oDataParameter.Display)
             End If
         Catch ex As Exception
         End Try

@@ -73,9 +73,9 @@ Public Class ListSystemTables
         ' schema defines them, even when the file has no such elements.
         Dim drFields As DataRow() = dsTable.Tables("Field").Select("Table_Id=" & dr("Table_Id"))
         Dim drKeyFields As DataRow() = dsTable.Tables("KeyField").Select("Table_Id=" & dr("Table_Id"))
-        Dim ADT As New DataServTableDisplay
+        Dim tableDisplay As New DataServTableDisplay
         ' The viewer joins the same MDI container as this form, or has none if this form has none.
-        ADT.MdiParent = Me.MdiParent
-        ADT.Show(drSystem, dr, drFields, drKeyFields, dsIDLookups)
+        tableDisplay.MdiParent = Me.MdiParent
+        tableDisplay.Show(drSystem, dr, drFields, drKeyFields, dsIDLookups)
     End Sub
 End Class
