@@ -277,12 +277,12 @@ Public Class BeltadorODBCInterface
             If colCriteria(i).Operator = Criterion.CompareType.Between Then
                 cmd.CommandText &= GetEscapedColumn(colCriteria(i).Field.Name) & " BETWEEN " &
                     "? AND ?"
-                Dim Param1 As New OdbcParameter
-                Dim Param2 As New OdbcParameter
-                Param1.ParameterName = "@" & colCriteria(i).Field.Name & "_Min"
-                Param2.ParameterName = "@" & colCriteria(i).Field.Name & "_Max"
-                Param1.OdbcType = GetDBType(colCriteria(i).Field.DataType)
-                Param2.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                Dim ParamMin As New OdbcParameter
+                Dim ParamMax As New OdbcParameter
+                ParamMin.ParameterName = "@" & colCriteria(i).Field.Name & "_Min"
+                ParamMax.ParameterName = "@" & colCriteria(i).Field.Name & "_Max"
+                ParamMin.OdbcType = GetDBType(colCriteria(i).Field.DataType)
+                ParamMax.OdbcType = GetDBType(colCriteria(i).Field.DataType)
 
                 Dim Value1 As String = "NULL"
                 Dim Value2 As String = "NULL"
@@ -303,23 +303,23 @@ Public Class BeltadorODBCInterface
                     Value2 = colCriteria(i).Operand2.ToString
                 End If
 
-                Param1.Value = Value1
-                Param2.Value = Value2
-                Param1.Direction = ParameterDirection.Input
-                Param2.Direction = ParameterDirection.Input
-                cmd.Parameters.Add(Param1)
-                cmd.Parameters.Add(Param2)
+                ParamMin.Value = Value1
+                ParamMax.Value = Value2
+                ParamMin.Direction = ParameterDirection.Input
+                ParamMax.Direction = ParameterDirection.Input
+                cmd.Parameters.Add(ParamMin)
+                cmd.Parameters.Add(ParamMax)
             ElseIf colCriteria(i).Operator = Criterion.CompareType.In Then
                 Dim Operands() As String = Split(colCriteria(i).Operand, ",")
                 Dim NewOperands As String = ""
 
                 For iCriteria As Integer = 0 To Operands.Count - 1
-                    Dim newParam1 As New OdbcParameter
+                    Dim newParam As New OdbcParameter
                     Dim sParamName As String = "@" & colCriteria(i).Field.Name & "_IN_" & i.ToString & "_" & iCriteria.ToString
-                    newParam1.ParameterName = sParamName
-                    newParam1.Value = Operands(iCriteria)
-                    newParam1.Direction = ParameterDirection.Input
-                    cmd.Parameters.Add(newParam1)
+                    newParam.ParameterName = sParamName
+                    newParam.Value = Operands(iCriteria)
+                    newParam.Direction = ParameterDirection.Input
+                    cmd.Parameters.Add(newParam)
 
                     NewOperands &= "?"
 
