@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class SearchForm
     Private PanelLocation As New Point(15, 56)
-    Private dsTable As Table
+    Private tSearchTable As Table
     Private colCriteria As CriterionCollection = New CriterionCollection()
 
     Public Event SearchComplete(ByVal sender As Object, ByVal criteria As CriterionCollection)
@@ -14,13 +14,13 @@ Public Class SearchForm
         cboField.DisplayMember = "Display"
         cboField.ValueMember = "Value"
         cboField.Items.Clear()
-        For i As Integer = 0 To dsTable.Fields.Count - 1
-            cboField.Items.Add(New ObjectComboItem(dsTable.Fields(i).Display, dsTable.Fields(i)))
+        For i As Integer = 0 To tSearchTable.Fields.Count - 1
+            cboField.Items.Add(New ObjectComboItem(tSearchTable.Fields(i).Display, tSearchTable.Fields(i)))
         Next i
     End Sub
 
     Public Sub DisplayDialog(ByVal myTable As Table, ByVal existingCriteria As CriterionCollection)
-        dsTable = myTable
+        tSearchTable = myTable
         If Not existingCriteria Is Nothing Then
             ' The caller's collection is used directly, so additions and deletions made here
             ' change the caller's object even if SearchComplete is never raised.
@@ -149,7 +149,7 @@ Public Class SearchForm
         End Select
 
         ' The field is looked up by the name from SelectedField.
-        newCriterion = New Criterion(dsTable.Fields(SelectedField), ctOperator, txtSearch.Text, Nothing)
+        newCriterion = New Criterion(tSearchTable.Fields(SelectedField), ctOperator, txtSearch.Text, Nothing)
         colCriteria.Add(newCriterion)
         lvTable.Items.Add(strText).Tag = newCriterion
     End Sub
@@ -194,7 +194,7 @@ Public Class SearchForm
 
         ' IIf evaluates both arguments, so txtNumber2.Text is always read, but Operand2 is Nothing
         ' unless the operator is Between.
-        newCriterion = New Criterion(dsTable.Fields(SelectedField), ctOperator, txtNumber.Text, IIf(ctOperator = Criterion.CompareType.Between, txtNumber2.Text, Nothing))
+        newCriterion = New Criterion(tSearchTable.Fields(SelectedField), ctOperator, txtNumber.Text, IIf(ctOperator = Criterion.CompareType.Between, txtNumber2.Text, Nothing))
         colCriteria.Add(newCriterion)
         lvTable.Items.Add(strText).Tag = newCriterion
     End Sub
@@ -229,7 +229,7 @@ Public Class SearchForm
 
         ' Dates are stored as text from DateTime.ToString, so their format follows the current
         ' culture.
-        newCriterion = New Criterion(dsTable.Fields(SelectedField), ctOperator, dtStart.Value.ToString, IIf(ctOperator = Criterion.CompareType.Between, dtStop.Value.ToString, Nothing))
+        newCriterion = New Criterion(tSearchTable.Fields(SelectedField), ctOperator, dtStart.Value.ToString, IIf(ctOperator = Criterion.CompareType.Between, dtStop.Value.ToString, Nothing))
         colCriteria.Add(newCriterion)
         lvTable.Items.Add(strText).Tag = newCriterion
     End Sub
