@@ -903,9 +903,9 @@ Public Class Serv_I_View
     ''' </summary>
     Private Sub CellSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
-        Dim sA() As String = Split(sender.name, "_")
-        Dim iRow As Integer = sA(1)
-        Dim iCell As Integer = sA(2)
+        Dim asNameParts() As String = Split(sender.name, "_")
+        Dim iRow As Integer = asNameParts(1)
+        Dim iCell As Integer = asNameParts(2)
 
         'Add this item to the collection of selected items
         If ItemIsSelected(myItems(iRow)) = False Then
