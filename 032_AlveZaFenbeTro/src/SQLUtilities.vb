@@ -158,11 +158,11 @@ Public Class SQLUtilities
     ''' twice. Nothing gives "[]".
     ''' </summary>
     Private Shared Function QuoteIdentifier(ByVal sName As String) As String
-        Dim s As String = If(sName, "")
-        If s.Length >= 2 AndAlso s.StartsWith("[") AndAlso s.EndsWith("]") Then
-            s = s.Substring(1, s.Length - 2).Replace("]]", "]")
+        Dim sBare As String = If(sName, "")
+        If sBare.Length >= 2 AndAlso sBare.StartsWith("[") AndAlso sBare.EndsWith("]") Then
+            sBare = sBare.Substring(1, sBare.Length - 2).Replace("]]", "]")
         End If
-        Return "[" & s.Replace("]", "]]") & "]"
+        Return "[" & sBare.Replace("]", "]]") & "]"
     End Function
 
     ''' <summary>
