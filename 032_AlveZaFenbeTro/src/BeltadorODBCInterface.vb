@@ -147,8 +147,7 @@ Public Class BeltadorODBCInterface
             Dim cmd As New OdbcCommand
             With cmd
                 .Connection = cn
-                Dim CreateDatabaseScript = GetCreateTableScript(cn, dtTable)
-                .CommandText = CreateDatabaseScript
+                .CommandText = GetCreateTableScript(cn, dtTable)
                 .CommandType = CommandType.Text
                 .ExecuteNonQuery()
             End With
@@ -424,8 +423,7 @@ Public Class BeltadorODBCInterface
             Dim cmd As New OdbcCommand
             With cmd
                 .Connection = cn
-                Dim DropTableScript = "DROP TABLE " & dtTable.DatabaseName
-                .CommandText = DropTableScript
+                .CommandText = "DROP TABLE " & dtTable.DatabaseName
                 .CommandType = CommandType.Text
                 .ExecuteNonQuery()
             End With
