@@ -582,8 +582,7 @@ Public Class FenbeTrobase_MySQL
 
         ' Removes any trailing separator so the SET list ends with an assignment.
         If sSetFieldStatement.EndsWith(", ") Then
-            Dim sTrimmedSetFieldStatement As String = sSetFieldStatement.Substring(0, sSetFieldStatement.Length - 2)
-            sSetFieldStatement = sTrimmedSetFieldStatement & " "
+            sSetFieldStatement = sSetFieldStatement.Substring(0, sSetFieldStatement.Length - 2) & " "
         End If
         'finish the query statement
         ' second statement is used to verify the update
@@ -691,9 +690,7 @@ Public Class FenbeTrobase_MySQL
                                 Dim dateValue As DateTime = CType(drOutputRow.Item(dtTable.Fields.Item(i).Name), DateTime)
 
                                 'MySQL doesn't support milliseconds in DateTime columns
-                                Dim stringValue As String = dateValue.ToString("yyyy-MM-dd HH:mm:ss")
-
-                                sbValueList.Append(stringValue)
+                                sbValueList.Append(dateValue.ToString("yyyy-MM-dd HH:mm:ss"))
                             Else
                                 sbValueList.Append(MySqlHelper.EscapeString(drOutputRow.Item(dtTable.Fields.Item(i).Name).ToString))
                             End If
