@@ -541,9 +541,8 @@ Public Class BeltadorOracleInterface
             For i As Integer = 0 To params.Length - 1
                 cmd.Parameters.Add(New OleDb.OleDbParameter("@var" & i, params(i)))
             Next
-            Dim data = cmd.ExecuteReader()
             ' The reader is fully loaded into dt before the Finally block closes the connection.
-            dt.Load(data)
+            dt.Load(cmd.ExecuteReader())
             Return dt
         Catch ex As Exception
             RaiseDatabaseError(Me, ex.Message, ex.StackTrace)
