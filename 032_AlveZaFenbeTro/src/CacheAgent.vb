@@ -82,8 +82,7 @@ Public Class CacheAgent
         Try
             Dim sOutputRootDirectory As String = AlveZa.Global.Configuration.ConfigurationDataPath & "OutputCache\"
             Dim outputRoot As New DirectoryInfo(sOutputRootDirectory)
-            Dim tableDirs = outputRoot.GetDirectories()
-            For Each dir As DirectoryInfo In tableDirs
+            For Each dir As DirectoryInfo In outputRoot.GetDirectories()
 
                 Dim tableName As String = dir.Name
                 ' The directory name is looked up as a table name, matching how LoadDatabases
@@ -95,11 +94,10 @@ Public Class CacheAgent
                 Dim failureDir = New DirectoryInfo($"{dir.FullName}\Failures\")
                 If failureDir.Exists Then
                     myLog.AddLogItem($"Attempting to retry write failure {failureDir.FullName}", LogItem.BeltadorEvents.DataservEngine, LogLevel.Critical)
-                    Dim files = failureDir.GetFiles()
                     ' Unlike the main pass, this retry does not count failures, convert to UTC or
                     ' add error reports. A file is deleted only after a successful insert and
                     ' otherwise stays in Failures for the next call.
-                    For Each file As FileInfo In files
+                    For Each file As FileInfo In failureDir.GetFiles()
                         Try
                         Dim dsOutput As New DataSet()
                         dsOutput.ReadXml(file.FullName, XmlReadMode.ReadSchema)
