@@ -267,8 +267,7 @@ Public Module Beltador_ISO15434
 
     Public Function ISO15434_06Parse(ByVal Content As String, ByVal sIdentifier As String) As String
         ' Fields are separated by the group separator, character 29.
-        Dim sParts() As String = Content.Split(Chr(29))
-        For Each sPart In sParts
+        For Each sPart In Content.Split(Chr(29))
             If GetDI(sPart.ToCharArray) = sIdentifier Then
                 Return GetData(sPart, sIdentifier)
             End If
