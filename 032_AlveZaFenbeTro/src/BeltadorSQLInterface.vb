@@ -850,7 +850,7 @@ Public Class BeltadorSQLInterface
         Dim sSQL As String = "UPDATE " & dtTable.DatabaseName & " SET "
         Dim sWhere As String = DataGlobals.BuildWhereClause(colCriteria, Table.DataStoreType.SQL)
         Dim sSet As String = ""
-        Dim sTemp As String
+        Dim sTypeName As String
         Dim lstParameters As New List(Of SqlParameter)
         For Each oPair As KeyValuePair(Of String, String) In kv
             If Replace(oPair.Value.ToString, " ", "") = "++" Then
@@ -859,8 +859,8 @@ Public Class BeltadorSQLInterface
                 sSet &= oPair.Key & "=" & oPair.Key & "+1,"
             Else
                 sSet &= oPair.Key & "="
-                sTemp = dtTable.Fields(oPair.Key).DataType.ToString()    'Makes sure string/datetime's are quoted
-                If sTemp = "System.DateTime" OrElse sTemp = "System.String" Then
+                sTypeName = dtTable.Fields(oPair.Key).DataType.ToString()    'Makes sure string/datetime's are quoted
+                If sTypeName = "System.DateTime" OrElse sTypeName = "System.String" Then
                     Dim sParamName As String = "@SetValue" & lstParameters.Count.ToString()
                     sSet &= sParamName & ","
                     lstParameters.Add(New SqlParameter(sParamName, oPair.Value))
