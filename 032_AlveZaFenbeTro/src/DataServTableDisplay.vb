@@ -177,11 +177,11 @@ Public Class DataServTableDisplay
 
         Else
 
-            Dim dsTemp As New DataSet
-            dsTemp.ReadXml(New StringReader(dsResponse.Tables("Response").Rows(0).Item("ObjectData")))
-            dtData = dsTemp.Tables(0)
+            Dim dsRead As New DataSet
+            dsRead.ReadXml(New StringReader(dsResponse.Tables("Response").Rows(0).Item("ObjectData")))
+            dtData = dsRead.Tables(0)
 
-            dsWorking = dsTemp.Copy
+            dsWorking = dsRead.Copy
 
         End If
 
