@@ -45,20 +45,20 @@ namespace AlveZa.Components.Tags
                 {
                     // New rows are never attached to the table, only used to feed the Tag
                     // constructor.
-                    DataRow newr2 = drTags[x].Table.NewRow();
-                    DataRow newr = drTags[x].Table.NewRow();
-                    newr2["Name"] = drTags[x]["Name"]?.ToString() + "_ForegroundColor";
-                    newr["Name"] = drTags[x]["Name"]?.ToString() + "_BackgroundColor";
-                    newr2["GroupName"] = drTags[x]["GroupName"];
-                    newr["GroupName"] = drTags[x]["GroupName"];
-                    newr2["Source"] = "N/A";
-                    newr["Source"] = "N/A";
-                    newr2["TagType"] = Tag.Tag_Type.Raw;
-                    newr["TagType"] = Tag.Tag_Type.Raw;
-                    newr2["BitPos"] = 0;
-                    newr["BitPos"] = 0;
-                    Tags.Add(new Tag(newr2));
-                    Tags.Add(new Tag(newr));
+                    DataRow foregroundRow = drTags[x].Table.NewRow();
+                    DataRow backgroundRow = drTags[x].Table.NewRow();
+                    foregroundRow["Name"] = drTags[x]["Name"]?.ToString() + "_ForegroundColor";
+                    backgroundRow["Name"] = drTags[x]["Name"]?.ToString() + "_BackgroundColor";
+                    foregroundRow["GroupName"] = drTags[x]["GroupName"];
+                    backgroundRow["GroupName"] = drTags[x]["GroupName"];
+                    foregroundRow["Source"] = "N/A";
+                    backgroundRow["Source"] = "N/A";
+                    foregroundRow["TagType"] = Tag.Tag_Type.Raw;
+                    backgroundRow["TagType"] = Tag.Tag_Type.Raw;
+                    foregroundRow["BitPos"] = 0;
+                    backgroundRow["BitPos"] = 0;
+                    Tags.Add(new Tag(foregroundRow));
+                    Tags.Add(new Tag(backgroundRow));
                 }
             }
         }
