@@ -72,23 +72,23 @@ namespace AlveZa.Components.Tags
         {
             foreach (Tag t in InputTags)
             {
-                TagGroup targrp = TagGroups[t.GroupName];
-                if (targrp == null)
+                TagGroup group = TagGroups[t.GroupName];
+                if (group == null)
                 {
                     // Groups created here poll at 0 and have no source.
-                    targrp = new TagGroup(t.GroupName, "", 0, "");
-                    TagGroups.Add(targrp);
+                    group = new TagGroup(t.GroupName, "", 0, "");
+                    TagGroups.Add(group);
                 }
-                Tag targ = targrp.Tags[t.Name];
-                if (targ == null)
+                Tag existing = group.Tags[t.Name];
+                if (existing == null)
                 {
-                    targrp.Tags.Add(t);
+                    group.Tags.Add(t);
                 }
                 else
                 {
                     // An existing tag keeps its object and only its value is copied, so
                     // subscribers see the change.
-                    targ.Value = t.Value;
+                    existing.Value = t.Value;
                 }
             }
         }
