@@ -166,8 +166,8 @@ namespace AlveZa.Components.Tags
                                 }
                                 // The bit tag's source is the force word's full name, and the bit
                                 // number is the third address part.
-                                Tag newtag2 = new Tag(name, "DATASERVFORCETAGS", forceWordName, Tag.Tag_Type.BitPos, Convert.ToInt32(sourceparts[2]), "");
-                                result.TagGroups["DATASERVFORCETAGS"].Tags.Add(newtag2);
+                                Tag bitTag = new Tag(name, "DATASERVFORCETAGS", forceWordName, Tag.Tag_Type.BitPos, Convert.ToInt32(sourceparts[2]), "");
+                                result.TagGroups["DATASERVFORCETAGS"].Tags.Add(bitTag);
                             }
                             else
                             {
