@@ -37,10 +37,10 @@ public class AutoStart
         // "AUTOSTARTSOURCE_Id=3". An empty match leaves the collections empty.
         DataRow[] drWriteBack = dr.Table.DataSet!.Tables["WRITEBACK"]!.Select("AUTOSTARTSOURCE_Id=" + dr["AUTOSTARTSOURCE_Id"]);
         DataRow[] drScanItemCrossRef = dr.Table.DataSet.Tables["SCANITEMSOURCETAG"]!.Select("AUTOSTARTSOURCE_Id=" + dr["AUTOSTARTSOURCE_Id"]);
-        foreach (DataRow drArm in drWriteBack)
-            cWriteBacks.Add(new AutoStartWriteBack(drArm));
-        foreach (DataRow drCrnRef in drScanItemCrossRef)
-            cSourceTags.Add(new AutoStartScanItemSourceTag(drCrnRef));
+        foreach (DataRow drWriteBackRow in drWriteBack)
+            cWriteBacks.Add(new AutoStartWriteBack(drWriteBackRow));
+        foreach (DataRow drSourceTagRow in drScanItemCrossRef)
+            cSourceTags.Add(new AutoStartScanItemSourceTag(drSourceTagRow));
     }
 
     // ReSharper disable once ConvertToAutoProperty
