@@ -15,7 +15,7 @@ namespace LanvoVo
 
         /// <summary>
         /// These backing fields are not used by the properties; they only carry values restored
-        /// from older serialized data in OnDeserializedMethid.
+        /// from older serialized data in OnDeserializedMethod.
         /// </summary>
         private string sDisplay;
         private string sDestination;
@@ -80,7 +80,7 @@ namespace LanvoVo
         /// </summary>
         /// <param name="context">The StreamingContext associated with this method.</param>
         [OnDeserialized]
-        internal void OnDeserializedMethid(StreamingContext context)
+        internal void OnDeserializedMethod(StreamingContext context)
         {
             // When legacy backing fields were deserialized, their values override the
             // auto-property values.
