@@ -86,11 +86,11 @@ public class Circuit
                         // through OUTPUTMAPPING_Id.
                         var drTables = dsOutputMappings.Tables["Mapping"]!.Select("OUTPUTMAPPING_Id=" +
                             (int)drOutputMap["OUTPUTMAPPING_Id"]);
-                        var o = new OutputMapping(AllDataservTables[(string)drOutputMap["Table"]],
+                        var outputMapping = new OutputMapping(AllDataservTables[(string)drOutputMap["Table"]],
                             (string)drOutputMap["Name"], drTables);
-                        if (!string.IsNullOrEmpty(o.Name))
+                        if (!string.IsNullOrEmpty(outputMapping.Name))
                         {
-                            omOutputMappings.Add(o);
+                            omOutputMappings.Add(outputMapping);
                             break;
                         }
                     }
