@@ -64,11 +64,11 @@ namespace LanvoVo
                 return false;
             }
 
-            Notification c = obj as Notification;
+            Notification other = obj as Notification;
 
             // Equality ignores DateStarted and Started, so two notifications with the same text
             // collide as one key in a set or dictionary.
-            return c != null && c.Message.Equals(Message);
+            return other != null && other.Message.Equals(Message);
         }
     }
 }
