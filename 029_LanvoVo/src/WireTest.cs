@@ -40,10 +40,7 @@ namespace LanvoVo
         public Panel GetEditor()
         {
             // The panel is returned with no controls added.
-            Panel pnlB = new Panel();
-            
-          
-            return pnlB;
+            return new Panel();
         }
 
         public Wire_Collection VerticalWires { get; set; } = new Wire_Collection();
