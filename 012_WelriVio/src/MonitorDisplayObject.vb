@@ -122,8 +122,8 @@ Public Class MonitorDisplayObject
                 Return sDesc
             End If
             sDesc = "Process: " & sProcessName & ", Stations: "
-            For Each sing As DataservSystem In myStations.Values
-                sDesc = sDesc & sing.Display + ", "
+            For Each station As DataservSystem In myStations.Values
+                sDesc = sDesc & station.Display + ", "
             Next
             ' This drops the trailing ", ". For example, "Process: P, Stations: A, B, " becomes
             ' "Process: P, Stations: A, B". With no stations, "Process: P, Stations: " becomes
@@ -228,13 +228,13 @@ Public Class MonitorDisplayObject
         Me.iUnitSkipTime = iUnitSkipTime
         ' If process display type, add member stations
         If iDisplayType = MonitorDisplayTypes.Process Then
-            For Each sing As DataservSystem In theStations.Values
-                Dim singStationCollction As New Dictionary(Of String, DataservSystem)
-                singStationCollction.Add(sing.GUID, sing)
+            For Each station As DataservSystem In theStations.Values
+                Dim singleStationCollection As New Dictionary(Of String, DataservSystem)
+                singleStationCollection.Add(station.GUID, station)
                 ' Each member is built as a Station display with a single station, so it adds no
                 ' members of its own. It also prompts for and loads its own station's files.
-                Dim monSing As New MonitorDisplayObject(singStationCollction, pProcess, tfTimeFrame, iUnitSkipTime, MonitorDisplayTypes.Station)
-                myMemberStations.Add(monSing)
+                Dim memberDisplay As New MonitorDisplayObject(singleStationCollection, pProcess, tfTimeFrame, iUnitSkipTime, MonitorDisplayTypes.Station)
+                myMemberStations.Add(memberDisplay)
             Next
         End If
 
@@ -371,23 +371,23 @@ Public Class MonitorDisplayObject
             Dim myTables As New Dictionary(Of String, DataTable)
             Dim fld1 As String = ""
             Dim PrimKey As String = ""
-            For Each sing As DataservSystem In myStations.Values
+            For Each station As DataservSystem In myStations.Values
                 ' Processing stops at the first station without tables. No data from any station
                 ' is shown in that case.
-                If sing.Tables Is Nothing Then
+                If station.Tables Is Nothing Then
                     MsgBox("Unable to load Tables!")
                     Exit Sub
                 End If
                 ' The process mapping for this station names the output table that its results are
                 ' read from.
-                Dim oMapping = pProcess.ProcessSystems(sing.GUID)
-                Dim myTable As Table = sing.Tables(oMapping.OutputTable)
+                Dim oMapping = pProcess.ProcessSystems(station.GUID)
+                Dim myTable As Table = station.Tables(oMapping.OutputTable)
                 If myTable Is Nothing OrElse myTable.Fields(myTable.DateField) Is Nothing Then
                     MsgBox(String.Format("Unable to load data table, invalid field name for {0}.{1}", oMapping.OutputTable, If(myTable IsNot Nothing, myTable.DateField, "")))
                     Exit Sub
                 End If
                 Dim myFld As Field = myTable.Fields(myTable.DateField)
-                Dim oCachedSystemTable As DataservSystem.CachedSystemDataTable = sing.SystemData(oMapping.OutputTable)
+                Dim oCachedSystemTable As DataservSystem.CachedSystemDataTable = station.SystemData(oMapping.OutputTable)
                 ' Stations without valid cached data add no rows. PrimKey and fld1 end up taken
                 ' from the last station that had valid data.
                 If oCachedSystemTable.HasValidData Then
@@ -398,13 +398,13 @@ Public Class MonitorDisplayObject
                     ' filtered above.
                     Dim newDT As DataSet = oCachedSystemTable.DataSet.Clone
                     For Each Row As DataRow In FilteredRows
-                        newDT.Tables(sing.Tables(oMapping.OutputTable).DatabaseName).ImportRow(Row)
+                        newDT.Tables(station.Tables(oMapping.OutputTable).DatabaseName).ImportRow(Row)
                     Next
                     'prepare the normalized result datatable for this table
-                    Dim normalizedTable As DataTable = AlveZa.FenbeTro.BeltadorSPC.Normalization.GetNormalizedDataTable(sing.Tables(oMapping.OutputTable), newDT.Tables(0))
-                    myTables.Add(sing.GUID, normalizedTable)
+                    Dim normalizedTable As DataTable = AlveZa.FenbeTro.BeltadorSPC.Normalization.GetNormalizedDataTable(station.Tables(oMapping.OutputTable), newDT.Tables(0))
+                    myTables.Add(station.GUID, normalizedTable)
                     PrimKey = oMapping.OutputTable
-                    fld1 = sing.Tables(sing.Tables(oMapping.OutputTable).Name).CodeField
+                    fld1 = station.Tables(station.Tables(oMapping.OutputTable).Name).CodeField
                 End If
 
 
