@@ -369,8 +369,8 @@ Public Class MonitorDisplayObject
         SetField(bLoadingData, True, "LoadingData")
         Try
             Dim myTables As New Dictionary(Of String, DataTable)
-            Dim fld1 As String = ""
-            Dim PrimKey As String = ""
+            Dim sCodeField As String = ""
+            Dim sOutputTable As String = ""
             For Each station As DataservSystem In myStations.Values
                 ' Processing stops at the first station without tables. No data from any station
                 ' is shown in that case.
@@ -388,7 +388,7 @@ Public Class MonitorDisplayObject
                 End If
                 Dim myFld As Field = myTable.Fields(myTable.DateField)
                 Dim oCachedSystemTable As DataservSystem.CachedSystemDataTable = station.SystemData(oMapping.OutputTable)
-                ' Stations without valid cached data add no rows. PrimKey and fld1 end up taken
+                ' Stations without valid cached data add no rows. sOutputTable and sCodeField end up taken
                 ' from the last station that had valid data.
                 If oCachedSystemTable.HasValidData Then
                     'filter dates 
@@ -396,15 +396,15 @@ Public Class MonitorDisplayObject
                     Dim FilteredRows As DataRow() = oCachedSystemTable.DataSet.Tables(0).Select(sDateFilter)
                     ' Clone copies only the schema, so the new DataSet holds just the rows
                     ' filtered above.
-                    Dim newDT As DataSet = oCachedSystemTable.DataSet.Clone
+                    Dim dsFiltered As DataSet = oCachedSystemTable.DataSet.Clone
                     For Each Row As DataRow In FilteredRows
-                        newDT.Tables(station.Tables(oMapping.OutputTable).DatabaseName).ImportRow(Row)
+                        dsFiltered.Tables(station.Tables(oMapping.OutputTable).DatabaseName).ImportRow(Row)
                     Next
                     'prepare the normalized result datatable for this table
-                    Dim normalizedTable As DataTable = AlveZa.FenbeTro.BeltadorSPC.Normalization.GetNormalizedDataTable(station.Tables(oMapping.OutputTable), newDT.Tables(0))
+                    Dim normalizedTable As DataTable = AlveZa.FenbeTro.BeltadorSPC.Normalization.GetNormalizedDataTable(station.Tables(oMapping.OutputTable), dsFiltered.Tables(0))
                     myTables.Add(station.GUID, normalizedTable)
-                    PrimKey = oMapping.OutputTable
-                    fld1 = station.Tables(station.Tables(oMapping.OutputTable).Name).CodeField
+                    sOutputTable = oMapping.OutputTable
+                    sCodeField = station.Tables(station.Tables(oMapping.OutputTable).Name).CodeField
                 End If
 
 
@@ -434,12 +434,12 @@ Public Class MonitorDisplayObject
                 RaiseEvent NewDataArrived(Me, dtOut)
                 If spcParetoChart Is Nothing Then
                     ' The lookup comes from the first station's IDLOOKUPS data. If that file did not
-                    ' load, no lookup list is passed. The key is built as, for example, PrimKey
-                    ' "Results" and fld1 "Code" giving "TABLE::Results::FIELD::Code".
+                    ' load, no lookup list is passed. The key is built as, for example, sOutputTable
+                    ' "Results" and sCodeField "Code" giving "TABLE::Results::FIELD::Code".
                     Dim lookupTable As AlveZa.LookupList = Nothing
                     Dim dsLookups As DataSet = Nothing
                     If dsIDLookups.TryGetValue(myStations(myStations.Keys(0)).GUID, dsLookups) Then
-                        lookupTable = CompileLookupListCollectionFromDataset(dsLookups, {"TABLE"}).LookupListFor("TABLE::" & PrimKey & "::FIELD::" & fld1)
+                        lookupTable = CompileLookupListCollectionFromDataset(dsLookups, {"TABLE"}).LookupListFor("TABLE::" & sOutputTable & "::FIELD::" & sCodeField)
                     End If
                     ' The chart is created once, so its title and lookup list come from the first
                     ' load. Later loads only replace the source data.
