@@ -244,11 +244,11 @@ Public Class MonitorDisplayObject
         Dim asStations = myStations.Values.Where(Function(s) Not s.Online AndAlso Not s.WorkingOffline).Select(Function(s) s).ToArray
         Dim asSNames = (From s In asStations Select s.Display).ToArray
         If asStations.Count > 0 Then
-            Dim myM As New MessageDisplay(strDesc:="There are stations offline, would you like to set them to 'Working Offline' and use cached data for them?",
+            Dim myOfflinePrompt As New MessageDisplay(strDesc:="There are stations offline, would you like to set them to 'Working Offline' and use cached data for them?",
                                           strTitle:=String.Format("Offline Stations: '{0}'", String.Join(",", asSNames)),
                                           iTheme:=Theme.Themes.Question, bTypes:=ButtonType.YesNo,
                                           frmParent:=Nothing)
-            If myM.DialogResult = Forms.DialogResult.Yes Then
+            If myOfflinePrompt.DialogResult = Forms.DialogResult.Yes Then
                 For Each stationOffline In asStations
                     stationOffline.WorkingOffline = True
                 Next
