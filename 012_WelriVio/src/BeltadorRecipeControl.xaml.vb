@@ -258,18 +258,18 @@ Partial Public Class WPF_BeltadorRecipeControl
 
             bMultiUpdateInProgress = True
 
-            Dim p As New GlobalPreset
+            Dim globalPresetWindow As New GlobalPreset
 
             Dim bRevert As Boolean = False
 
             Me.Dispatcher.Invoke(Sub() bRevert = Me.recipeList.SelectedItem Is Nothing = False)
 
 
-            p.SetData(rcpRecipe, dsTable, dlLookups, sDSEHost, sDSEPort, sCurrentUser, colSystems, bRevert)
+            globalPresetWindow.SetData(rcpRecipe, dsTable, dlLookups, sDSEHost, sDSEPort, sCurrentUser, colSystems, bRevert)
 
             RaiseEvent InvisibilityDesired(Me, Nothing)
 
-            p.ShowDialog()
+            globalPresetWindow.ShowDialog()
 
         Catch ex As Exception
             MsgBox(ex.Message & vbCrLf & ex.StackTrace)
@@ -392,21 +392,21 @@ Partial Public Class WPF_BeltadorRecipeControl
         iCurrentPosition = -1
         drCurrent = Nothing
 
-        For Each cmb As WPFColumnResolver In myColumnResolver
-            Dim t As Type = cmb.Element.GetType
+        For Each mCol As WPFColumnResolver In myColumnResolver
+            Dim elementType As Type = mCol.Element.GetType
 
-            If t = GetType(System.Windows.Controls.TextBox) Then
-                Dim txt As TextBox = cmb.Element
+            If elementType = GetType(System.Windows.Controls.TextBox) Then
+                Dim txt As TextBox = mCol.Element
                 txt.Text = ""
-            ElseIf t = GetType(System.Windows.Controls.ComboBox) Then
-                Dim cb As ComboBox = cmb.Element
+            ElseIf elementType = GetType(System.Windows.Controls.ComboBox) Then
+                Dim cb As ComboBox = mCol.Element
 
-                Dim dlLookupList As LookupList = dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & cmb.Element.Name)
+                Dim dlLookupList As LookupList = dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & mCol.Element.Name)
 
                 If dlLookupList Is Nothing = False Then
                     cb.Items.Clear()
 
-                    Dim lslLookupList As LookupList = Me.dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & cmb.Element.Name)
+                    Dim lslLookupList As LookupList = Me.dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & mCol.Element.Name)
 
                     cb.DisplayMemberPath = "BaseText"
                     cb.SelectedValuePath = "Value"
@@ -526,16 +526,16 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 Try
                     ' Initialize the Controls
-                    For Each wpf_cmb As WPFColumnResolver In myColumnResolver
-                        Dim t As Type = wpf_cmb.Element.GetType
+                    For Each mCol As WPFColumnResolver In myColumnResolver
+                        Dim elementType As Type = mCol.Element.GetType
 
-                        If t = GetType(System.Windows.Controls.TextBox) Then
-                            CType(wpf_cmb.Element, System.Windows.Controls.TextBox).Text = drCurrent.Item(wpf_cmb.Column.ColumnName).ToString
+                        If elementType = GetType(System.Windows.Controls.TextBox) Then
+                            CType(mCol.Element, System.Windows.Controls.TextBox).Text = drCurrent.Item(mCol.Column.ColumnName).ToString
 
-                        ElseIf t = GetType(System.Windows.Controls.ComboBox) Then
-                            Dim oControl As System.Windows.Controls.Control = CType(wpf_cmb.Element, System.Windows.Controls.ComboBox)
+                        ElseIf elementType = GetType(System.Windows.Controls.ComboBox) Then
+                            Dim oControl As System.Windows.Controls.Control = CType(mCol.Element, System.Windows.Controls.ComboBox)
 
-                            Dim lslLookupList As LookupList = dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & wpf_cmb.Element.Name)
+                            Dim lslLookupList As LookupList = dlLookups.LookupListFor("TABLE::" & Me.rcpRecipe.SourceTable & "::FIELD::" & mCol.Element.Name)
 
                             ' 3.1.0.4
                             If lslLookupList Is Nothing = False Then
@@ -550,7 +550,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                 For Each lkState In lslLookupList.LookupStates
                                     oCombo.Items.Add(lkState)
 
-                                    If IsDBNull(drCurrent.Item(wpf_cmb.Column.ColumnName)) = False AndAlso lkState.Value = drCurrent.Item(wpf_cmb.Column.ColumnName) Then
+                                    If IsDBNull(drCurrent.Item(mCol.Column.ColumnName)) = False AndAlso lkState.Value = drCurrent.Item(mCol.Column.ColumnName) Then
                                         oCombo.SelectedIndex = oCombo.Items.Count - 1
                                     End If
                                 Next
@@ -564,7 +564,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                                 For Each sWorkOrderName In lWorkOrderIds
                                     oCombo.Items.Add(sWorkOrderName)
 
-                                    If Me.drCurrent.Item(wpf_cmb.Column.ColumnName) IsNot DBNull.Value AndAlso sWorkOrderName.Equals(Me.drCurrent.Item(wpf_cmb.Column.ColumnName)) Then
+                                    If Me.drCurrent.Item(mCol.Column.ColumnName) IsNot DBNull.Value AndAlso sWorkOrderName.Equals(Me.drCurrent.Item(mCol.Column.ColumnName)) Then
                                         oCombo.SelectedIndex = oCombo.Items.Count - 1
                                     End If
                                 Next
