@@ -8,7 +8,7 @@ Imports AlveZa
 Public Class WPF_CalveVelControl
     Private dlLookups As AlveZa.LookupListCollection
     Private dsAllEnvironmentItems As DataSet = Nothing
-    Private dtEnvironemnt As DataTable
+    Private dtEnvironment As DataTable
     Private sDSEHost As String = "localhost"
     Private sDSEPort As String = "19336"
 
@@ -90,13 +90,13 @@ Public Class WPF_CalveVelControl
             Select Case r("ObjectClass")
                 Case "System.Data.DataTable"
                     'DataTable is our Environment Table
-                    dtEnvironemnt = AlveZa.[Global].Functions.DeserializeFromBase64(r("ObjectData"))
+                    dtEnvironment = AlveZa.[Global].Functions.DeserializeFromBase64(r("ObjectData"))
 
-                    If Not dtEnvironemnt.Columns.Contains("Location") Then
-                        dtEnvironemnt.Columns.Add(New DataColumn("Location"))
+                    If Not dtEnvironment.Columns.Contains("Location") Then
+                        dtEnvironment.Columns.Add(New DataColumn("Location"))
                     End If
 
-                    For Each dr As DataRow In dtEnvironemnt.Rows
+                    For Each dr As DataRow In dtEnvironment.Rows
                         If IsDBNull(dr("Location")) Then
                             dr("Location") = "Generic"
                         End If
@@ -121,7 +121,7 @@ Public Class WPF_CalveVelControl
                                  Dim c As New List(Of String)
                                  Dim trash As New List(Of DataRow)
 
-                                 Dim vDt = dtEnvironemnt.Copy
+                                 Dim vDt = dtEnvironment.Copy
 
                                  For Each Row As DataRow In vDt.Rows
                                      If IsDBNull(Row("Location")) Then
@@ -385,7 +385,7 @@ Public Class WPF_CalveVelControl
         Dim drv As DataRowView = lstLocation.Items(index)
         Dim dr As DataRow = drv.Row
 
-        Dim vDt = dtEnvironemnt.Copy
+        Dim vDt = dtEnvironment.Copy
 
         vDt.Rows.Cast(Of Object).Select(Function(row) CType(row, DataRow)).Where(Function(row) Not row("Location") = dr("Location")).ToList.ForEach(Sub(row) vDt.Rows.Remove(row))
 
