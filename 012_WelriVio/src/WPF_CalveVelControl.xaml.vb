@@ -83,14 +83,14 @@ Public Class WPF_CalveVelControl
         cRows = dsAllEnvironmentItems.Tables("Response").Rows.Count - 1
 
         For i = 0 To cRows
-            Dim r As DataRow
+            Dim drResponse As DataRow
 
-            r = dsAllEnvironmentItems.Tables("Response").Rows(i)
+            drResponse = dsAllEnvironmentItems.Tables("Response").Rows(i)
 
-            Select Case r("ObjectClass")
+            Select Case drResponse("ObjectClass")
                 Case "System.Data.DataTable"
                     'DataTable is our Environment Table
-                    dtEnvironment = AlveZa.[Global].Functions.DeserializeFromBase64(r("ObjectData"))
+                    dtEnvironment = AlveZa.[Global].Functions.DeserializeFromBase64(drResponse("ObjectData"))
 
                     If Not dtEnvironment.Columns.Contains("Location") Then
                         dtEnvironment.Columns.Add(New DataColumn("Location"))
@@ -102,10 +102,10 @@ Public Class WPF_CalveVelControl
                         End If
                     Next
                 Case "AlveZa.LookupListCollection"
-                    dlLookups = AlveZa.[Global].Functions.DeserializeFromBase64(r("ObjectData"))
+                    dlLookups = AlveZa.[Global].Functions.DeserializeFromBase64(drResponse("ObjectData"))
             End Select
 
-            r = Nothing
+            drResponse = Nothing
         Next
 
         FillListView()
