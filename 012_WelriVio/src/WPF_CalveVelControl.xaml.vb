@@ -118,7 +118,7 @@ Public Class WPF_CalveVelControl
     Private Sub FillListView()
         Me.Dispatcher.Invoke(Sub()
 
-                                 Dim c As New List(Of String)
+                                 Dim locations As New List(Of String)
                                  Dim trash As New List(Of DataRow)
 
                                  Dim vDt = dtEnvironment.Copy
@@ -128,8 +128,8 @@ Public Class WPF_CalveVelControl
                                          Row("Location") = "Generic"
                                      End If
 
-                                     If Not c.Contains(Row("Location")) Then
-                                         c.Add(Row("Location"))
+                                     If Not locations.Contains(Row("Location")) Then
+                                         locations.Add(Row("Location"))
                                      Else
                                          trash.Add(Row)
                                      End If
@@ -166,10 +166,10 @@ Public Class WPF_CalveVelControl
         cboValue.DisplayMemberPath = "Display"
         cboValue.SelectedValuePath = "Value"
 
-        For Each bl As AlveZa.LookupState In dlLookups.LookupListFor("ENV::" & dr("Name")).LookupStates
-            cboValue.Items.Add(New ComboItem(bl.Value, bl.BaseText))
+        For Each lkState As AlveZa.LookupState In dlLookups.LookupListFor("ENV::" & dr("Name")).LookupStates
+            cboValue.Items.Add(New ComboItem(lkState.Value, lkState.BaseText))
 
-            If bl.Value = dr("Value") Then
+            If lkState.Value = dr("Value") Then
                 cboValue.SelectedItem = cboValue.Items.Item(cboValue.Items.Count - 1)
             End If
         Next
@@ -399,9 +399,9 @@ Public Class WPF_CalveVelControl
 
         For Each Row As DataRow In vDt.Rows
             If Not dlLookups.LookupListFor("ENV::" & Row("Name")) Is Nothing Then
-                For Each cr As AlveZa.LookupState In dlLookups.LookupListFor("ENV::" & Row("Name")).LookupStates
-                    If cr.Value = Row("Value") Then
-                        Row.SetField("HumanReadableValue", cr.BaseText)
+                For Each lkState As AlveZa.LookupState In dlLookups.LookupListFor("ENV::" & Row("Name")).LookupStates
+                    If lkState.Value = Row("Value") Then
+                        Row.SetField("HumanReadableValue", lkState.BaseText)
                     End If
                 Next
             Else
