@@ -146,8 +146,7 @@ Public Class WPF_CalveVelControl
 
                                  lstLocation.DataContext = vDt
 
-                                 Dim b As New Binding
-                                 lstLocation.SetBinding(ItemsControl.ItemsSourceProperty, b)
+                                 lstLocation.SetBinding(ItemsControl.ItemsSourceProperty, New Binding)
 
                                  If nIndex <> Int32.MinValue Then
                                      lstLocation.SelectedItem = lstLocation.Items(nIndex)
@@ -444,8 +443,7 @@ Public Class WPF_CalveVelControl
 
         lstEnvironment.DataContext = vDt
 
-        Dim b As New Binding
-        lstEnvironment.SetBinding(ItemsControl.ItemsSourceProperty, b)
+        lstEnvironment.SetBinding(ItemsControl.ItemsSourceProperty, New Binding)
 
     End Sub
 
