@@ -456,8 +456,7 @@ Public Class WPF_DataservRunThisModel
 		If dr.Table.Columns.Contains(sSourceFromRecipe) Then
 			If Not IsDBNull(dr(sSourceFromRecipe)) Then ret_val = CStr(dr(sSourceFromRecipe))
 		ElseIf sSourceFromRecipe.ToUpper.StartsWith("ENVIRONMENT::") Then
-			Dim t As String() = Split(sSourceFromRecipe, "::")
-			ret_val = myEnvironment.Item(t(1)).Value.ToString
+			ret_val = myEnvironment.Item(Split(sSourceFromRecipe, "::")(1)).Value.ToString
 		ElseIf sSourceFromRecipe.ToUpper.StartsWith("LITERAL::") Then
 			ret_val = Split(sSourceFromRecipe, "::")(1)
 		Else
