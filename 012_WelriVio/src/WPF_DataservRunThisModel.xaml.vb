@@ -414,8 +414,7 @@ Public Class WPF_DataservRunThisModel
 			For Each dsrf As RecipeField In r.RecipeFields
 				Dim sDisplay As String = dsrf.Display
 				Dim sSource As String = dsrf.Source
-				Dim strtmp As String = ParseRecipeValue(sSource, dr.DataRow)
-				Dim drf As New DisplayRecipeField(sDisplay, strtmp)
+				Dim drf As New DisplayRecipeField(sDisplay, ParseRecipeValue(sSource, dr.DataRow))
 				dr.RecipeFields.Add(drf)
 
 				If Not sSource.Contains("::") Then
