@@ -61,20 +61,20 @@ Public Class WPF_DataservRunThisModel
 
 	Public Sub SetData(ds As DataSet)
 
-		Dim objtmp As Object
+		Dim oObjectClass As Object
 		For Each dr As DataRow In ds.Tables("RESPONSE").Rows
-			objtmp = dr.Item("ObjectClass")
-			If objtmp = "AlveZa.LookupListCollection" Then
+			oObjectClass = dr.Item("ObjectClass")
+			If oObjectClass = "AlveZa.LookupListCollection" Then
 				myLookups = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.AlveZa.LookupListCollection)
-			ElseIf objtmp = "AlveZa.CycleAttributes.CycleCollection" Then
+			ElseIf oObjectClass = "AlveZa.CycleAttributes.CycleCollection" Then
 				myCycles = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.LanvoVo.CycleCollection)
-			ElseIf objtmp = "AlveZa.DataservData.TableCollection" Then
+			ElseIf oObjectClass = "AlveZa.DataservData.TableCollection" Then
 				myTables = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.AlveZa.FenbeTro.TableCollection)
-			ElseIf objtmp = "AlveZa.RecipeCollection" Then
+			ElseIf oObjectClass = "AlveZa.RecipeCollection" Then
 				myRecipes = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.LanvoVo.RecipeCollection)
-			ElseIf objtmp = "AlveZa.CalveVelItemCollection" Then
+			ElseIf oObjectClass = "AlveZa.CalveVelItemCollection" Then
 				myEnvironment = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.AlveZa.CalveVelItemCollection)
-			ElseIf objtmp = "AlveZa.ScanItemCollection" Then
+			ElseIf oObjectClass = "AlveZa.ScanItemCollection" Then
                 myScanItems = CType(AlveZa.[Global].Functions.DeserializeFromBase64(CType(dr.Item("ObjectData"), String)), Global.AlveZa.ScanItemCollection)
                 For Each si As ScanItem In myScanItems
                     si.Value = ""
