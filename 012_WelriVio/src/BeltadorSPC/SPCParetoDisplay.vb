@@ -106,11 +106,11 @@ Public Class SPCParetoDisplay
         End If
     End Sub
 
-    Public Sub New(ByVal sTitle As String, ByVal dt As DataTable, ByVal lulz As Global.AlveZa.LookupList)
+    Public Sub New(ByVal sTitle As String, ByVal dt As DataTable, ByVal llLookup As Global.AlveZa.LookupList)
         Me.sTitle = sTitle
         ' The lookup list must be set before SetSourceData because messages are looked up while
         ' the table is built.
-        llLookupList = lulz
+        llLookupList = llLookup
         Me.SetSourceData(dt)
     End Sub
 
