@@ -163,11 +163,11 @@ Public Class SPCParetoDisplay
         ds.Tables.Remove("ParetoResults")
         ds.Tables.Add(dtParetoResults)
 
-        Dim dsOuttaHere As New DataSet
-        dsOuttaHere.Tables.Add("TABLE")
+        Dim dsCumulative As New DataSet
+        dsCumulative.Tables.Add("TABLE")
         ' XCOL has no type set, so the codes are stored as text.
-        dsOuttaHere.Tables("TABLE").Columns.Add("XCOL")
-        dsOuttaHere.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(Integer)
+        dsCumulative.Tables("TABLE").Columns.Add("XCOL")
+        dsCumulative.Tables("TABLE").Columns.Add("YCOL").DataType = GetType(Integer)
 
         Dim dsPlot As New DataSet
         dsPlot.Tables.Add("TABLE")
@@ -177,17 +177,17 @@ Public Class SPCParetoDisplay
 
         For lp As Integer = 0 To ds.Tables(0).Rows.Count - 1
             If Not ds.Tables(0).Rows(lp)("CompletionCode") Is System.DBNull.Value Then
-                Dim drbmine As DataRow = dsPlot.Tables(0).NewRow
-                drbmine("XCOL") = ds.Tables(0).Rows(lp)("CompletionCode")
-                drbmine("YCOL") = ds.Tables(0).Rows(lp)("CountCompletionCode")
+                Dim drPoint As DataRow = dsPlot.Tables(0).NewRow
+                drPoint("XCOL") = ds.Tables(0).Rows(lp)("CompletionCode")
+                drPoint("YCOL") = ds.Tables(0).Rows(lp)("CountCompletionCode")
                 If Not llLookupList Is Nothing Then
                     ' CInt rounds the code to the nearest even integer, so 2.5 looks up 2.
                     Dim sMessage As String = llLookupList.CurrentState(CInt(ds.Tables(0).Rows(lp)("CompletionCode"))).BaseText
-                    drbmine("MESSAGE") = sMessage
+                    drPoint("MESSAGE") = sMessage
                 Else
-                    drbmine("MESSAGE") = "No translation for value '" & drbmine("XCOL") & "'"
+                    drPoint("MESSAGE") = "No translation for value '" & drPoint("XCOL") & "'"
                 End If
-                dsPlot.Tables(0).Rows.Add(drbmine)
+                dsPlot.Tables(0).Rows.Add(drPoint)
             End If
         Next
 
@@ -200,13 +200,13 @@ Public Class SPCParetoDisplay
         'build the cumulative percentage table to plot
         Dim fDiv As Decimal = 0.0!
         For lp As Integer = 0 To ds.Tables(0).Rows.Count - 1
-            Dim drbmine As DataRow = dsOuttaHere.Tables(0).NewRow
-            drbmine("XCOL") = ds.Tables(0).Rows(lp)("CompletionCode")
+            Dim drPoint As DataRow = dsCumulative.Tables(0).NewRow
+            drPoint("XCOL") = ds.Tables(0).Rows(lp)("CompletionCode")
             ' Counts 6, 3, 1 out of 10 give 60, 90, 100. YCOL is Integer, so each point is stored
             ' as a whole number while fDiv keeps the fractions.
             fDiv += CDec(ds.Tables(0).Rows(lp)("CountCompletionCode") / iTotal * 100)
-            drbmine("YCOL") = fDiv
-            dsOuttaHere.Tables(0).Rows.Add(drbmine)
+            drPoint("YCOL") = fDiv
+            dsCumulative.Tables(0).Rows.Add(drPoint)
         Next
 
         'create the graph
@@ -235,7 +235,7 @@ Public Class SPCParetoDisplay
 
         'now the line graph
         Dim gs2 As New GraphSeries
-        gs2.DataSource = dsOuttaHere
+        gs2.DataSource = dsCumulative
         gs2.YAxisLegend = "Cumulative %"
         gs2.DrawLines = True
         gs2.DrawPoints = True
