@@ -234,26 +234,26 @@ Public Class SPCParetoDisplay
 
 
         'now the line graph
-        Dim gs2 As New GraphSeries
-        gs2.DataSource = dsCumulative
-        gs2.YAxisLegend = "Cumulative %"
-        gs2.DrawLines = True
-        gs2.DrawPoints = True
-        gs2.DrawBars = False
-        gs2.YMinValue = 0
-        gs2.YMaxValue = 100
-        gs2.YAxisAlignment = HorizontalAlignment.Right
-        gs2.YLabelStep = CDec(10)
-        gs2.PlotYAxis = True
+        Dim gsCumulative As New GraphSeries
+        gsCumulative.DataSource = dsCumulative
+        gsCumulative.YAxisLegend = "Cumulative %"
+        gsCumulative.DrawLines = True
+        gsCumulative.DrawPoints = True
+        gsCumulative.DrawBars = False
+        gsCumulative.YMinValue = 0
+        gsCumulative.YMaxValue = 100
+        gsCumulative.YAxisAlignment = HorizontalAlignment.Right
+        gsCumulative.YLabelStep = CDec(10)
+        gsCumulative.PlotYAxis = True
 
         'added the 90% line
         Dim hl As New HorizontalLine(90, "90%")
         hl.Color = Color.Red
-        gs2.HorizontalLines.Add(hl)
+        gsCumulative.HorizontalLines.Add(hl)
 
         ' The bar series must stay first, because UpdateGraph reads Series(0) for the key.
         fgFlexGraph.Series.Add(gs)
-        fgFlexGraph.Series.Add(gs2)
+        fgFlexGraph.Series.Add(gsCumulative)
         fgFlexGraph.XAxisType = XAxisType.Pareto
         fgFlexGraph.Size = szSize
         CompileParetoKey(dsPlot)
