@@ -78,19 +78,19 @@ Public Class SPCParetoDisplay
                 ' The plot sits on top and the key is drawn directly under it, at the plot's
                 ' height.
                 Using bmpMy As New Bitmap(pt.Width, pt.Height + bmpKey.Height)
-                    Using gr2 As Graphics = Graphics.FromImage(bmpMy)
-                        gr2.DrawImage(pt, 0, 0)
-                        gr2.DrawImage(bmpKey, 0, pt.Height)
+                    Using gr As Graphics = Graphics.FromImage(bmpMy)
+                        gr.DrawImage(pt, 0, 0)
+                        gr.DrawImage(bmpKey, 0, pt.Height)
                     End Using
                     szLast = bmpMy.Size
                     Return ConvertBitmapToBitmapSource(bmpMy)
                 End Using
             Catch ex As Exception
                 Dim bmpMy As New Bitmap(szLast.Width, szLast.Height)
-                Dim gr2 As Graphics = Graphics.FromImage(bmpMy)
-                gr2.Clear(Color.White)
+                Dim gr As Graphics = Graphics.FromImage(bmpMy)
+                gr.Clear(Color.White)
                 Dim bmpError As Bitmap = GraphicsGlobal.GetStringBMP(Nothing, "Failure Rendering Graph", fntKeyFont, Color.Red, Color.White)
-                gr2.DrawImage(bmpError, New Point(CInt((bmpMy.Width - bmpError.Width) / 2), CInt((bmpMy.Height - bmpError.Height) / 2)))
+                gr.DrawImage(bmpError, New Point(CInt((bmpMy.Width - bmpError.Width) / 2), CInt((bmpMy.Height - bmpError.Height) / 2)))
                 Return ConvertBitmapToBitmapSource(bmpMy)
             End Try
         End Get
@@ -269,19 +269,19 @@ Public Class SPCParetoDisplay
         ' px give 84 px.
         If bmpKey IsNot Nothing Then bmpKey.Dispose()
         bmpKey = New Bitmap(Me.szSize.Width, Convert.ToInt32(Math.Ceiling(ds.Tables(0).Rows.Count * bmpTest.Height)) + 4)
-        Dim gr2 As Graphics = Graphics.FromImage(bmpKey)
-        gr2.Clear(Color.White)
+        Dim gr As Graphics = Graphics.FromImage(bmpKey)
+        gr.Clear(Color.White)
         Dim y As Integer = 2
         For lp As Integer = 0 To ds.Tables(0).Rows.Count - 1
             ' Row lookup by name falls back to a case-insensitive match, so "Message" finds the
             ' MESSAGE column.
             Dim bmpLine As Bitmap = GraphicsGlobal.GetStringBMP(Nothing, ds.Tables(0).Rows(lp)("XCOL") & ", " & ds.Tables(0).Rows(lp)("Message"), fntKeyFont, Color.Black, Color.White)
-            gr2.DrawImage(bmpLine, New Point(2, y))
+            gr.DrawImage(bmpLine, New Point(2, y))
             bmpLine.Dispose()
             y += bmpTest.Height
         Next
-        gr2.DrawRectangle(Pens.Black, 0, 0, bmpKey.Width - 1, bmpKey.Height - 1)
-        gr2.Dispose()
+        gr.DrawRectangle(Pens.Black, 0, 0, bmpKey.Width - 1, bmpKey.Height - 1)
+        gr.Dispose()
         bmpTest.Dispose()
     End Sub
 
