@@ -46,8 +46,7 @@ Public Class SPCParetoDisplay
             Return szSize.Width
         End Get
         Set(ByVal value As Integer)
-            Dim szMy As Size = New Size(value, szSize.Height)
-            Me.Size = szMy
+            Me.Size = New Size(value, szSize.Height)
         End Set
     End Property
 
