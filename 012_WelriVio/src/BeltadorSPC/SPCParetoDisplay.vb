@@ -181,8 +181,7 @@ Public Class SPCParetoDisplay
                 drPoint("YCOL") = ds.Tables(0).Rows(lp)("CountCompletionCode")
                 If Not llLookupList Is Nothing Then
                     ' CInt rounds the code to the nearest even integer, so 2.5 looks up 2.
-                    Dim sMessage As String = llLookupList.CurrentState(CInt(ds.Tables(0).Rows(lp)("CompletionCode"))).BaseText
-                    drPoint("MESSAGE") = sMessage
+                    drPoint("MESSAGE") = llLookupList.CurrentState(CInt(ds.Tables(0).Rows(lp)("CompletionCode"))).BaseText
                 Else
                     drPoint("MESSAGE") = "No translation for value '" & drPoint("XCOL") & "'"
                 End If
