@@ -259,14 +259,14 @@ Public Class SPCEvaluationDataPoints
     End Sub
 
     Private Function RandomNumber(ByVal MaxNumber As Integer, Optional ByVal MinNumber As Integer = 0) As Integer
-        Dim S As Random = New Random(Now.Millisecond)
+        Dim rndGenerator As Random = New Random(Now.Millisecond)
         ' Reversed bounds are swapped so Random.Next always gets them in order.
         If MinNumber > MaxNumber Then
             Dim imin As Integer = MinNumber
             MinNumber = MaxNumber
             MaxNumber = imin
         End If
-        Return S.Next(MinNumber, MaxNumber)
+        Return rndGenerator.Next(MinNumber, MaxNumber)
     End Function
 
 
