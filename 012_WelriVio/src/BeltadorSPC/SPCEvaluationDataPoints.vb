@@ -217,21 +217,21 @@ Public Class SPCEvaluationDataPoints
         Average = sngOutputtotal / iActualCount
 
         Records = iActualCount
-        Dim dtmp As Single()
-        ReDim dtmp(0 To iActualCount - 1)
+        Dim sngSquaredDeviations As Single()
+        ReDim sngSquaredDeviations(0 To iActualCount - 1)
         Dim iCounter = 0
         For Each dr As DataRow In dtOutput.Rows
             If dr(thisProcessData.OutputCodeField) = 1 OrElse bPassedUnitsOnly = False Then
                 ' This second pass reads sngAverage, which the Average setter filled from the
                 ' first pass.
-                dtmp(iCounter) = (dr(rofRelation.OutputField) - sngAverage) * (dr(rofRelation.OutputField) - sngAverage)
+                sngSquaredDeviations(iCounter) = (dr(rofRelation.OutputField) - sngAverage) * (dr(rofRelation.OutputField) - sngAverage)
                 iCounter += 1
             End If
         Next
 
         ' This is the sample variance with an n-1 divisor. A single counted row makes the divisor
         ' zero.
-        Variance = dtmp.Sum() / (iActualCount - 1)
+        Variance = sngSquaredDeviations.Sum() / (iActualCount - 1)
 
 
         StandardDeviation = CSng(Math.Sqrt(sngVariance))
