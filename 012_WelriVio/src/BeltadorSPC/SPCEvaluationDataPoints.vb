@@ -583,17 +583,17 @@ Public Class SPCEvaluationDataPoints
 
             Else
                 'reduce with random numbers
-                Dim dtReducedResults As New DataSet
+                Dim dsReducedResults As New DataSet
                 ' The matching rows are copied into a separate table so picked rows can be removed
                 ' without touching dtOutput. Each subgroup therefore draws five different rows.
-                dtReducedResults.Tables.Add(drOverallResults(0).Table.Clone)
+                dsReducedResults.Tables.Add(drOverallResults(0).Table.Clone)
                 For I = 0 To drOverallResults.Length - 1
-                    dtReducedResults.Tables(0).ImportRow(drOverallResults(I))
+                    dsReducedResults.Tables(0).ImportRow(drOverallResults(I))
                 Next
                 For I = 1 To iSubGroupMemberSize
-                    Dim iRandomNumber As Integer = RandomNumber(dtReducedResults.Tables(0).Rows.Count, 0)
-                    sg.Members.Add(New TorveTro.SubGroupMember(dtReducedResults.Tables(0).Rows(iRandomNumber)(rofRelation.OutputField)))
-                    dtReducedResults.Tables(0).Rows.RemoveAt(iRandomNumber)
+                    Dim iRandomNumber As Integer = RandomNumber(dsReducedResults.Tables(0).Rows.Count, 0)
+                    sg.Members.Add(New TorveTro.SubGroupMember(dsReducedResults.Tables(0).Rows(iRandomNumber)(rofRelation.OutputField)))
+                    dsReducedResults.Tables(0).Rows.RemoveAt(iRandomNumber)
                 Next
             End If
             chart.SubGroups.Add(sg)
