@@ -304,13 +304,13 @@ Public Class SPCEvaluationDataPoints
                 dRangeStart = New Date(dtMinimum.Year, dtMinimum.Month, dtMinimum.Day)
                 ' 864000000000 ticks of 100 ns make one day. Likewise 36000000000 make one hour
                 ' and 600000000 make one minute.
-                tBin = TimeSpan.FromTicks(864000000000)
+                tBin = TimeSpan.FromTicks(TimeSpan.TicksPerDay)
             Case "HOUR"
                 dRangeStart = New Date(dtMinimum.Year, dtMinimum.Month, dtMinimum.Day, dtMinimum.Hour, 0, 0)
-                tBin = TimeSpan.FromTicks(36000000000)
+                tBin = TimeSpan.FromTicks(TimeSpan.TicksPerHour)
             Case "MINUTE"
                 dRangeStart = New Date(dtMinimum.Year, dtMinimum.Month, dtMinimum.Day, dtMinimum.Hour, dtMinimum.Minute, 0)
-                tBin = TimeSpan.FromTicks(600000000)
+                tBin = TimeSpan.FromTicks(TimeSpan.TicksPerMinute)
 
         End Select
         Dim dRangeStop = dRangeStart.Add(tBin)
