@@ -100,15 +100,15 @@ Public Class GlobalPreset
                 MsgBox("Failed to update Recipes: '" & myData.Tables(0).Rows(0).Item("ObjectData") & "'")
             End If
             If chkApplySister.IsChecked Then
-                Dim myData2 As DataSet
+                Dim mySisterData As DataSet
                 For Each sis As DataservSystem In colSystems
-                    Dim sUrl2 As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & System.Uri.EscapeDataString(If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text)) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
-                    sUrl2 &= sRevisionParams
-                    myData2 = New DataSet
-                    myData2.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-                    myData2.ReadBeltadorEngineXML(sUrl2)
-                    If myData2.Tables(0).Rows(0).Item("ResponseStatus") <> 1 Then
-                        MsgBox("Failed to update Recipes for sister station '" & sis.Display & "' : " & myData2.Tables(0).Rows(0).Item("ObjectData") & "'")
+                    Dim sSisterUrl As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/SETGLOBALPRESET?RECIPENAME=" & myRecipe.Name & "&RECIPEFIELD=" & sField & "&NEWVALUE=" & System.Uri.EscapeDataString(If(bLookup, CType(cboValue.SelectedItem, LookupState).Value.ToString, txtValue.Text)) & "&USER=" & sCurrentUser & "&REVDATE=" & Now.ToString
+                    sSisterUrl &= sRevisionParams
+                    mySisterData = New DataSet
+                    mySisterData.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
+                    mySisterData.ReadBeltadorEngineXML(sSisterUrl)
+                    If mySisterData.Tables(0).Rows(0).Item("ResponseStatus") <> 1 Then
+                        MsgBox("Failed to update Recipes for sister station '" & sis.Display & "' : " & mySisterData.Tables(0).Rows(0).Item("ObjectData") & "'")
                     End If
                 Next
             End If
