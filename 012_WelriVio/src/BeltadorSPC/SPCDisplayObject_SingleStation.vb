@@ -188,13 +188,13 @@ Public Class SPCDisplayObject_SingleStation
         Dim dtLast As Date = Date.MinValue
         Dim dtCurrent As Date = Date.MinValue
 
-        For Each i As DataRow In dr
+        For Each drRun As DataRow In dr
             ' Date.MinValue marks "no previous row yet", so a row whose RunDate equals MinValue is
             ' treated as a first row again.
             If dtLast = Date.MinValue Then
-                dtLast = i("RunDate")
+                dtLast = drRun("RunDate")
             Else
-                dtCurrent = i("RunDate")
+                dtCurrent = drRun("RunDate")
                 ' The difference is in whole seconds. Identical timestamps give 0, which still
                 ' counts as a gap.
                 Dim iDiff As Integer = DateDiff(DateInterval.Second, dtLast, dtCurrent)
