@@ -473,11 +473,11 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         Dim dt As DataTable = Nothing
 
-        For Each ds As DataservSystem In colSystems
-            If ds.WorkingOffline Then Continue For
+        For Each sis As DataservSystem In colSystems
+            If sis.WorkingOffline Then Continue For
 
             'first read the current sister recipe
-            Dim sSISUpdateURL As String = "http://" & ds.HostToRead & ":" & ds.ListenPort & "/" &
+            Dim sSISUpdateURL As String = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/" &
             "GetData?" &
             "Table=" & rcpRecipe.SourceTable & "&" &
             "Criteria=" & sCriteria & "&" &
@@ -498,19 +498,19 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                     Catch ex As Exception
                         bSuccess = False
-                        sFailure = "Failed to load data from Sister System '" & ds.Display & "'" & vbCrLf & ex.Message
+                        sFailure = "Failed to load data from Sister System '" & sis.Display & "'" & vbCrLf & ex.Message
 
                     End Try
 
                 Else
                     bSuccess = False
-                    sFailure = "Failed to load data from Sister System '" & ds.Display & "'"
+                    sFailure = "Failed to load data from Sister System '" & sis.Display & "'"
                 End If
 
 
             Catch ex As Exception
                 bSuccess = False
-                sFailure = "Failed to load data from Sister System '" & ds.Display & "'"
+                sFailure = "Failed to load data from Sister System '" & sis.Display & "'"
 
 
             End Try
@@ -519,7 +519,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 'do the update
 
-                sSISUpdateURL = "http://" & ds.HostToRead & ":" & ds.ListenPort & "/" &
+                sSISUpdateURL = "http://" & sis.HostToRead & ":" & sis.ListenPort & "/" &
                 "SetData?" &
                 "Table=" & rcpRecipe.SourceTable & "&" &
                 "Insert=" & If(dt.Rows.Count = 0, "True", "False")
@@ -570,7 +570,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                     If CBool(ds4.Tables(0).Rows(0).Item("ResponseStatus") <> ResponseStatus.Success) Then
                         Dispatcher.Invoke(Sub()
 
-                                              MessageBox.Show("Update of data to Sister System '" & ds.Display & "' failed", "Partial Failure Updating Sister", MessageBoxButton.OK, MessageBoxImage.Error)
+                                              MessageBox.Show("Update of data to Sister System '" & sis.Display & "' failed", "Partial Failure Updating Sister", MessageBoxButton.OK, MessageBoxImage.Error)
 
                                           End Sub)
                     End If
@@ -578,7 +578,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 Catch ex As Exception
                     bSuccess = False
-                    sFailure = "Failure updating Sister System '" & ds.Display & "': " & ex.Message & vbCrLf & ex.StackTrace
+                    sFailure = "Failure updating Sister System '" & sis.Display & "': " & ex.Message & vbCrLf & ex.StackTrace
 
                 End Try
 
@@ -595,7 +595,7 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 Dispatcher.Invoke(Sub()
 
-                                      MessageBox.Show(ds.Display & " is not available.  Recipe data is not being updated.", "Sister Unavailable", MessageBoxButton.OK, MessageBoxImage.Error)
+                                      MessageBox.Show(sis.Display & " is not available.  Recipe data is not being updated.", "Sister Unavailable", MessageBoxButton.OK, MessageBoxImage.Error)
 
                                   End Sub)
             End If
@@ -622,13 +622,13 @@ Partial Public Class WPF_BeltadorRecipeControl
     ''' UpdateSingleSisterRow skips it, and one that answers as online again.
     ''' </summary>
     Private Sub CheckSisterSystemStatus()
-        For Each ds As DataservSystem In colSystems
+        For Each sis As DataservSystem In colSystems
             Dim dsStatus As New DataSet
             Try
-                dsStatus.ReadBeltadorEngineXML(ds.HostToRead, CInt(ds.ListenPort), "GET /Status?Type=RECIPE", 5000)
-                ds.WorkingOffline = CInt(dsStatus.Tables(0).Rows(0).Item("ResponseStatus")) <> ResponseStatus.Success
+                dsStatus.ReadBeltadorEngineXML(sis.HostToRead, CInt(sis.ListenPort), "GET /Status?Type=RECIPE", 5000)
+                sis.WorkingOffline = CInt(dsStatus.Tables(0).Rows(0).Item("ResponseStatus")) <> ResponseStatus.Success
             Catch ex As Exception
-                ds.WorkingOffline = True
+                sis.WorkingOffline = True
             End Try
         Next
     End Sub
