@@ -483,18 +483,18 @@ Partial Public Class WPF_BeltadorRecipeControl
             "Criteria=" & sCriteria & "&" &
             "SortField=" & rcpRecipe.LookupField & "&SortDirection=ASC"
 
-            Dim ds2 As New DataSet
-            ds2.ReadXmlSchema(New IO.StringReader(sResponseSchema))
+            Dim dsGetResponse As New DataSet
+            dsGetResponse.ReadXmlSchema(New IO.StringReader(sResponseSchema))
             Dim bSuccess As Boolean = True
             Dim sFailure As String = ""
             Try
 
-                ds2.ReadXml(sSISUpdateURL)
+                dsGetResponse.ReadXml(sSISUpdateURL)
 
-                If CBool(ds2.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success) Then    '0=Fail, 1=Success
+                If CBool(dsGetResponse.Tables(0).Rows(0).Item("ResponseStatus") = ResponseStatus.Success) Then    '0=Fail, 1=Success
 
                     Try
-                        dt = CType(AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(ds2.Tables(0).Rows(0).Item("ObjectData")), DataSet).Tables(0)
+                        dt = CType(AlveZa.[Global].Functions.DeserializeCompressedObjectFromBase64(dsGetResponse.Tables(0).Rows(0).Item("ObjectData")), DataSet).Tables(0)
 
                     Catch ex As Exception
                         bSuccess = False
@@ -560,14 +560,14 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 Next
 
-                Dim ds4 As New DataSet
-                ds4.ReadXmlSchema(New IO.StringReader(sResponseSchema))
+                Dim dsSetResponse As New DataSet
+                dsSetResponse.ReadXmlSchema(New IO.StringReader(sResponseSchema))
 
                 Try
 
-                    ds4.ReadXml(sSISUpdateURL)
+                    dsSetResponse.ReadXml(sSISUpdateURL)
 
-                    If CBool(ds4.Tables(0).Rows(0).Item("ResponseStatus") <> ResponseStatus.Success) Then
+                    If CBool(dsSetResponse.Tables(0).Rows(0).Item("ResponseStatus") <> ResponseStatus.Success) Then
                         Dispatcher.Invoke(Sub()
 
                                               MessageBox.Show("Update of data to Sister System '" & sis.Display & "' failed", "Partial Failure Updating Sister", MessageBoxButton.OK, MessageBoxImage.Error)
