@@ -83,22 +83,22 @@ Partial Public Class WPF_BeltadorRecipeControl
 
             Dim sValue As String = ""
 
-            Dim vt As Type
+            Dim elementType As Type
 
             Dispatcher.Invoke(Sub()
 
-                                  vt = res.Element.GetType
+                                  elementType = res.Element.GetType
 
                               End Sub)
 
-            If vt = GetType(TextBox) Then
+            If elementType = GetType(TextBox) Then
                 Dispatcher.Invoke(Sub()
 
                                       sValue = GetFormValueByColumnName(res.Column.ColumnName)
 
                                   End Sub)
                 If sValue <> "" AndAlso sValue <> "[NULL]" Then sFieldsAndValues &= res.Column.ColumnName & "=" & Uri.EscapeDataString(sValue) & "&"
-            ElseIf vt = GetType(ComboBox) Then
+            ElseIf elementType = GetType(ComboBox) Then
 
                 Dim bHasControlError As Boolean = False
 
