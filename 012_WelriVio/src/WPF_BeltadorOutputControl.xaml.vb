@@ -1526,18 +1526,18 @@ Public Class WPF_BeltadorOutputControl
             Dim graphOptionsId As Object = dispItem.Options(dataSourceIndex).Tables("GraphOptions").Rows(0).Item("GraphOptions_Id")
             Dim series As DataRow() = dispItem.Options(dataSourceIndex).Tables("Series").Select(String.Format("GraphOptions_Id = {0}", graphOptionsId))
 
-            For Each s As DataRow In series
-                If Not columns.Contains(CStr(s.Item("XCol"))) Then columns.Add(CStr(s.Item("XCol")))
-                If Not columns.Contains(CStr(s.Item("YCol"))) Then columns.Add(CStr(s.Item("YCol")))
+            For Each drSeries As DataRow In series
+                If Not columns.Contains(CStr(drSeries.Item("XCol"))) Then columns.Add(CStr(drSeries.Item("XCol")))
+                If Not columns.Contains(CStr(drSeries.Item("YCol"))) Then columns.Add(CStr(drSeries.Item("YCol")))
             Next
 
             'Build a string for the values to fill the cells with the correct data.
             Dim sb As New StringBuilder
             sb.AppendLine(String.Join(",", columns))
             For Each sourceRow As DataRow In sourceRows
-                For Each c As String In columns
+                For Each sColumn As String In columns
                     Try
-                        sb.Append(sourceRow.Item(c))
+                        sb.Append(sourceRow.Item(sColumn))
                     Catch ex As Exception
                         sb.Append("[NULL]")
                     End Try
