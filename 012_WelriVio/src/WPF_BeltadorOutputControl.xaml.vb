@@ -1435,8 +1435,7 @@ Public Class WPF_BeltadorOutputControl
             GraphSetup.DisplayDialog(myOptions, myTables(sChildTable))
 
             If GraphSetup.DialogResult Then
-                Dim ds As DataSet = GraphSetup.GraphSetup
-                ChildTableOptions.SaveChildTableOptions(sChildTable, sLayoutFilePath, ds)
+                ChildTableOptions.SaveChildTableOptions(sChildTable, sLayoutFilePath, GraphSetup.GraphSetup)
             End If
         End If
     End Sub
