@@ -19,11 +19,11 @@ Public Class RecipeRevisionNotes
     Public Function AskComments(sUserName As String) As String
         Dim sComments As String = ""
         Dim bNotesClosed As Boolean = False
-        AddHandler CommentsAccepted, Sub(sender1 As Object, sAccepted As String)
+        AddHandler CommentsAccepted, Sub(sender As Object, sAccepted As String)
                                          sComments = sAccepted
                                          Me.Close()
                                      End Sub
-        AddHandler Closed, Sub(sender2 As Object, e2 As EventArgs) bNotesClosed = True
+        AddHandler Closed, Sub(sender As Object, e As EventArgs) bNotesClosed = True
         ShowWithUser(sUserName)
         Do While sComments = "" AndAlso Not bNotesClosed
             DoEvents()
