@@ -300,14 +300,14 @@ Partial Public Class WPF_BeltadorRecipeControl
                             sFieldsConflictingMulti.Add(zColumnResolver.Column.ColumnName)
                         End If
                     ElseIf elementType Is GetType(ComboBox) Then
-                        Dim bIsComboNeg1 As Boolean = False
+                        Dim bIsComboUnchanged As Boolean = False
                         Dispatcher.Invoke(Sub()
                                               ' Index 0 is treated as the combo being left
                                               ' unchanged.
-                                              bIsComboNeg1 = CBool(DirectCast(zColumnResolver.Element, ComboBox).SelectedIndex = 0)
+                                              bIsComboUnchanged = CBool(DirectCast(zColumnResolver.Element, ComboBox).SelectedIndex = 0)
                                           End Sub)
 
-                        If Not bIsComboNeg1 And Not HasEqualValues(zColumnResolver.Column.ColumnName) Then
+                        If Not bIsComboUnchanged And Not HasEqualValues(zColumnResolver.Column.ColumnName) Then
                             bMultiFieldChange = True
                             sFieldsConflictingMulti.Add(zColumnResolver.Column.ColumnName)
                         End If
