@@ -304,7 +304,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                         Dispatcher.Invoke(Sub()
                                               ' Index 0 is treated as the combo being left
                                               ' unchanged.
-                                              bIsComboUnchanged = CBool(DirectCast(zColumnResolver.Element, ComboBox).SelectedIndex = 0)
+                                              bIsComboUnchanged = DirectCast(zColumnResolver.Element, ComboBox).SelectedIndex = 0
                                           End Sub)
 
                         If Not bIsComboUnchanged And Not HasEqualValues(zColumnResolver.Column.ColumnName) Then
