@@ -808,14 +808,14 @@ Public Class WPF_KeyComponent_ByRecipe
                     lstModels.ItemsSource = myDisplayRecipes.Item(myTable.Name)
                 Else
                     Dim myRDS As DataSet = Await GetRecipeDataset(myTable, myRecipe)
-                    Dim myDecipes As New DisplayRecipeCollection
+                    Dim myTableDisplayRecipes As New DisplayRecipeCollection
                     If Not myRDS Is Nothing Then
                         For Each DR As DataRow In myRDS.Tables(0).Rows
-                            myDecipes.Add(New DisplayRecipe(DR, DR(myRecipe.LookupField)))
+                            myTableDisplayRecipes.Add(New DisplayRecipe(DR, DR(myRecipe.LookupField)))
                         Next
 
-                        myDisplayRecipes(myTable.Name) = myDecipes
-                        lstModels.ItemsSource = myDecipes
+                        myDisplayRecipes(myTable.Name) = myTableDisplayRecipes
+                        lstModels.ItemsSource = myTableDisplayRecipes
                     End If
                 End If
             End If
