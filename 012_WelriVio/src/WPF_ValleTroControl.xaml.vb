@@ -7,7 +7,7 @@ Imports LanvoVo
 Public Class WPF_ValleTroControl
   Dim sHost, sPort As String
   Dim sRecipe As String = ""
-  Dim theRecepies As RecipeCollection = Nothing
+  Dim theRecipes As RecipeCollection = Nothing
 
   Public Sub SetInformation(ByVal sHost As String, ByVal sPort As String, Optional sRecipeName As String = "")
     Me.sHost = sHost
@@ -27,12 +27,12 @@ Public Class WPF_ValleTroControl
 
     Try
       DS.ReadXml("http://" & sHost & ":" & sPort & "/GETRECIPES")
-      theRecepies = (AlveZa.Global.Functions.DeserializeFromBase64(CStr(DS.Tables("Response").Rows(0).Item("ObjectData"))))
+      theRecipes = (AlveZa.Global.Functions.DeserializeFromBase64(CStr(DS.Tables("Response").Rows(0).Item("ObjectData"))))
 
       Me.Dispatcher.Invoke(
       Sub()
-        rlRecipes.ItemsSource = theRecepies
-        mlModels.Recipes = theRecepies
+        rlRecipes.ItemsSource = theRecipes
+        mlModels.Recipes = theRecipes
       End Sub)
 
     Catch ex As Exception
@@ -43,8 +43,8 @@ Public Class WPF_ValleTroControl
   End Sub
 
   Private Sub AllowRecipeManipulation(ByVal sender As Object, ByVal e As System.EventArgs) Handles mlModels.DoneLoading
-    If theRecepies IsNot Nothing AndAlso theRecepies.Count = 1 Then
-      sRecipe = theRecepies(0).Name
+    If theRecipes IsNot Nothing AndAlso theRecipes.Count = 1 Then
+      sRecipe = theRecipes(0).Name
     End If
     If sRecipe <> "" Then
       Me.Dispatcher.Invoke(
