@@ -828,7 +828,7 @@ Public Class WPF_KeyComponent_ByRecipe
 
     Private Async Function GetRecipeDataset(myTable As Table, myRecipe As Recipe) As System.Threading.Tasks.Task(Of DataSet)
 
-        Dim myDataSet = Await System.Threading.Tasks.Task(Of DataSet).Run(Function()
+        Return Await System.Threading.Tasks.Task(Of DataSet).Run(Function()
 
                                                                               Dim returnDS = New DataSet
 
@@ -840,8 +840,6 @@ Public Class WPF_KeyComponent_ByRecipe
                                                                               Return modWPFGlobals.GetTableDataFromDataservEngine("http://" & Me.sHost & ":" & Me.sPort & "/GETDATA?Table=" & myTable.Name & "&SortField=" & myRecipe.LookupField & "&SortDirection=ASC")
 
                                                                           End Function)
-
-        Return myDataSet
 
     End Function
 
