@@ -86,14 +86,12 @@ Public Class TimeFrameDropdown : Inherits ComboBox
         colTimeFrames.Add(New SPCTimeFrame("Last Week", SPCTimeFrame.SPCTimeFrameTypes.LastWeek))
         colTimeFrames.Add(New SPCTimeFrame("This Month", SPCTimeFrame.SPCTimeFrameTypes.ThisMonth))
         colTimeFrames.Add(New SPCTimeFrame("Last Month", SPCTimeFrame.SPCTimeFrameTypes.LastMonth))
-        Dim Last30Days = New SPCTimeFrame("Last 30 Days", SPCTimeFrame.SPCTimeFrameTypes.Last30Days)
-        colTimeFrames.Add(Last30Days)
+        colTimeFrames.Add(New SPCTimeFrame("Last 30 Days", SPCTimeFrame.SPCTimeFrameTypes.Last30Days))
         colTimeFrames.Add(New SPCTimeFrame("This Fiscal Quarter", SPCTimeFrame.SPCTimeFrameTypes.ThisFiscalQuarter))
         colTimeFrames.Add(New SPCTimeFrame("This Year", SPCTimeFrame.SPCTimeFrameTypes.ThisYear))
         colTimeFrames.Add(New SPCTimeFrame("Last Year", SPCTimeFrame.SPCTimeFrameTypes.LastYear))
         colTimeFrames.Add(New SPCTimeFrame("This Fiscal Year", SPCTimeFrame.SPCTimeFrameTypes.ThisFiscalYear))
-        Dim AllTime = New SPCTimeFrame("All Time", SPCTimeFrame.SPCTimeFrameTypes.AllTime)
-        colTimeFrames.Add(AllTime)
+        colTimeFrames.Add(New SPCTimeFrame("All Time", SPCTimeFrame.SPCTimeFrameTypes.AllTime))
         DefaultSelectedItem = thisWeekTF
         ItemsSource = colTimeFrames
 
