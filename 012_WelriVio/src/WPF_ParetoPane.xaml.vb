@@ -13,8 +13,7 @@ Public Class WPF_ParetoPane
     ''' </summary>
     Private Sub ImageMenu_Click(sender As Object, e As RoutedEventArgs)
         Dim myPareto As BeltadorSPC.SPCParetoDisplay = DataContext
-        Dim bmp As System.Drawing.Bitmap = modWPFGlobals.ConvertBitmapSourceToBitmap(myPareto.ParetoGraph)
-        Clipboard.SetDataObject(bmp)
+        Clipboard.SetDataObject(modWPFGlobals.ConvertBitmapSourceToBitmap(myPareto.ParetoGraph))
     End Sub
 
 End Class
