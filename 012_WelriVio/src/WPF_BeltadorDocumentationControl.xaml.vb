@@ -246,8 +246,7 @@ Public Class WPF_BeltadorDocumentationControl
     End Function
 
     Private Function ConvertBitmapToSource(ByVal source As Bitmap) As Object
-        Dim bms = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
-        Return bms
+        Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(source.GetHbitmap(), IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions())
     End Function
 
     Private Function GetNotesForFile(ByVal sFileName As String) As String
