@@ -221,17 +221,17 @@ Public Class WPF_BeltadorDocumentationControl
 
     Private Function GetIcon(ByVal sExtension As String) As System.Drawing.Bitmap
         Dim iIcon As Icon = System.Drawing.SystemIcons.WinLogo
-        Dim b As Bitmap = Nothing
+        Dim bmpIcon As Bitmap = Nothing
         If IconDict.Keys.Contains(sExtension) Then
-            b = IconDict(sExtension)
+            bmpIcon = IconDict(sExtension)
         Else
             If Not Directory.Exists(AppDomain.CurrentDomain.BaseDirectory & "Garbage\") Then
                 Directory.CreateDirectory(AppDomain.CurrentDomain.BaseDirectory & "Garbage")
             End If
             Dim CreatedFile As String = AppDomain.CurrentDomain.BaseDirectory & "Garbage\TempFile." & sExtension
             System.IO.File.WriteAllText(CreatedFile, "")
-            b = System.Drawing.Icon.ExtractAssociatedIcon(CreatedFile).ToBitmap
-            IconDict.Add(sExtension, b)
+            bmpIcon = System.Drawing.Icon.ExtractAssociatedIcon(CreatedFile).ToBitmap
+            IconDict.Add(sExtension, bmpIcon)
             'Clean Up
             System.Threading.ThreadPool.QueueUserWorkItem(Sub()
                                                               System.Threading.Thread.Sleep(3000)
@@ -242,7 +242,7 @@ Public Class WPF_BeltadorDocumentationControl
                                                           End Sub)
         End If
 
-        Return b
+        Return bmpIcon
     End Function
 
     Private Function ConvertBitmapToSource(ByVal source As Bitmap) As Object
