@@ -110,20 +110,20 @@ Public Class AdminFileUploadViewModel
                 ' none.
                 Dim port As String = dsURI.Port
 
-                Dim tempFileS As String = System.IO.Path.GetTempFileName()
-                _dsFileUploadConfiguration.WriteXml(tempFileS)
-                Dim ServerFile As New AlveZa.BeltaDorFile(tempFileS)
+                Dim sTempFile As String = System.IO.Path.GetTempFileName()
+                _dsFileUploadConfiguration.WriteXml(sTempFile)
+                Dim ServerFile As New AlveZa.BeltaDorFile(sTempFile)
                 ServerFile.Name = AlveZa.Files.FILEUPLOADCONFIGURATION
 
-                Dim newds As New DataSet
+                Dim dsResponse As New DataSet
                 Try
-                    newds.ReadBeltadorEngineXML(ipAddress, port, "PutFile?File=" & Functions.SerializeToBase64(ServerFile), 0)
+                    dsResponse.ReadBeltadorEngineXML(ipAddress, port, "PutFile?File=" & Functions.SerializeToBase64(ServerFile), 0)
                     ' A ResponseStatus of 1 means the server stored the file; otherwise ObjectData
                     ' holds the message shown.
-                    If newds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
+                    If dsResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                         _dsFileUploadConfiguration_Original = _dsFileUploadConfiguration.Copy
                     Else
-                        MsgBox("Failed to write Backup Configuration: " & newds.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
+                        MsgBox("Failed to write Backup Configuration: " & dsResponse.Tables(0).Rows(0).Item("ObjectData"), MsgBoxStyle.Exclamation, "Write Failure")
                     End If
                 Catch ex As Exception
                     MsgBox("Failed to write Backup Configuration: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
@@ -131,7 +131,7 @@ Public Class AdminFileUploadViewModel
                 ' The temp file is removed whether or not the upload worked; a failed delete is
                 ' ignored.
                 Try
-                    File.Delete(tempFileS)
+                    File.Delete(sTempFile)
                 Catch ex As Exception
 
                 End Try
