@@ -203,8 +203,7 @@ Public Class FileUploadViewModel
         Else
             ' The acknowledgement is sent only when no upload is running, and its result becomes
             ' the close decision.
-            Dim ack = _fum.SendAcknowledge()
-            Return ack.Result
+            Return _fum.SendAcknowledge().Result
         End If
     End Function
 
