@@ -134,7 +134,7 @@ Public Class FileUploadModel
                                    Me._ExistingFiles.Clear()
                                End SyncLock
                                Dim ResultData As New DataSet
-                               ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, $"GET /GetDirectory?PATH={Me.OriginalRequest.RootPath}\{Me.OriginalRequest.StorageKey}", StringComparison.CurrentCulture)
+                               ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, $"GET /GetDirectory?PATH={Me.OriginalRequest.RootPath}\{Me.OriginalRequest.StorageKey}", 0)
                                If ResultData.Tables.Contains("Response") AndAlso ResultData.Tables("Response").Rows.Count > 0 AndAlso ResultData.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                                    Dim Files As AlveZa.BeltadorFileCollection = AlveZa.Global.Functions.DeserializeFromBase64(ResultData.Tables("Response").Rows(0).Item("ObjectData"))
                                    For Each FFile As AlveZa.BeltaDorFile In Files
@@ -173,7 +173,7 @@ Public Class FileUploadModel
                                Dim ResultData As New DataSet
                                Dim File As New AlveZa.BeltaDorFile(fullpath)
                                Dim RequestString As String = $"GET /PutFile?File={AlveZa.Global.Functions.SerializeToBase64(File)}&PATH={Me.OriginalRequest.RootPath}\{Me.OriginalRequest.StorageKey}"
-                               ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, RequestString, StringComparison.CurrentCulture)
+                               ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, RequestString, 0)
                                If ResultData.Tables.Contains("Response") AndAlso ResultData.Tables("Response").Rows.Count > 0 Then
                                    If ResultData.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                                        SyncLock Me.UploadFilesLock
@@ -209,7 +209,7 @@ Public Class FileUploadModel
                                       If Not String.IsNullOrEmpty(tagname) Then
                                           Dim ResultData As New DataSet
                                           Dim RequestString As String = $"GET /WRITE?WRITESTYLE=KEYPAIR&{tagname}={value}"
-                                          ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, RequestString, StringComparison.CurrentCulture)
+                                          ResultData.ReadBeltadorEngineXML(Me.Host, Me.Port, RequestString, 0)
                                           If ResultData.Tables.Contains("Response") AndAlso ResultData.Tables("Response").Rows.Count > 0 Then
                                               If ResultData.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
                                                   SuccessValue = True
