@@ -47,8 +47,8 @@ Module modWPFGlobals
             Dim encoder As New BmpBitmapEncoder()
             encoder.Frames.Add(BitmapFrame.Create(bitmapsource))
             encoder.Save(ms)
-            Using tmp As New System.Drawing.Bitmap(ms)
-                bmp = New System.Drawing.Bitmap(tmp)
+            Using bmpDecoded As New System.Drawing.Bitmap(ms)
+                bmp = New System.Drawing.Bitmap(bmpDecoded)
             End Using
         End Using
         Return bmp
