@@ -109,12 +109,12 @@ Public Class SPCProcessEvaluation_StationProcess
 
         ' The field names are read from the table definition once here; the properties return
         ' these stored values.
-        Dim newTable As Table = allTables(sOutputTableName)
+        Dim tblOutput As Table = allTables(sOutputTableName)
 
-        sOutputCodeField = newTable.CodeField
-        sOutputDateField = newTable.DateField
-        sOutputSerialField = newTable.SerialField
-        sOutputModelField = newTable.ModelField
+        sOutputCodeField = tblOutput.CodeField
+        sOutputDateField = tblOutput.DateField
+        sOutputSerialField = tblOutput.SerialField
+        sOutputModelField = tblOutput.ModelField
         Me.sRecipeModelField = sRecipeModelField
         Me.sRecipeTable = sRecipeTable
     End Sub
