@@ -32,7 +32,7 @@ Public Class SPCProcessEvaluationData
         ' Caches DataSets by table name so a table used by several processes is loaded once and
         ' the same DataSet is passed to each. Recipe and output lookups share this cache, so a
         ' name used as both gets one DataSet.
-        Dim dict As New Dictionary(Of String, DataSet)
+        Dim dictTableData As New Dictionary(Of String, DataSet)
         For Each pproc As DorsaTia.Process In allProcesses
 
             ' Processes with no entry for this system are skipped.
@@ -42,30 +42,30 @@ Public Class SPCProcessEvaluationData
                 Dim dsOutput As DataSet = Nothing
 
                 ' Recipe Table Definition
-                If Not dict.ContainsKey(sysproc.RecipeTable) Then
+                If Not dictTableData.ContainsKey(sysproc.RecipeTable) Then
                     ' On a failed load the error is only written to the console, dsRecipe stays
                     ' Nothing and nothing is cached, so a later process naming the same table
                     ' tries the load again.
                     Try
                         dsRecipe = mySystem.SystemData(sysproc.RecipeTable).DataSet
-                        dict.Add(sysproc.RecipeTable, dsRecipe)
+                        dictTableData.Add(sysproc.RecipeTable, dsRecipe)
                     Catch ex As Exception
                         Console.WriteLine("Failed to load recipe data for process " & pproc.Name)
                     End Try
                 Else
-                    dsRecipe = dict(sysproc.RecipeTable)
+                    dsRecipe = dictTableData(sysproc.RecipeTable)
                 End If
 
                 ' Output Table Definition
-                If Not dict.ContainsKey(sysproc.OutputTable) Then
+                If Not dictTableData.ContainsKey(sysproc.OutputTable) Then
                     Try
                         dsOutput = mySystem.SystemData(sysproc.OutputTable).DataSet
-                        dict.Add(sysproc.OutputTable, dsOutput)
+                        dictTableData.Add(sysproc.OutputTable, dsOutput)
                     Catch ex As Exception
                         Console.WriteLine("Failed to load output data for process " & pproc.Name)
                     End Try
                 Else
-                    dsOutput = dict(sysproc.OutputTable)
+                    dsOutput = dictTableData(sysproc.OutputTable)
                 End If
 
                 ' A process is kept only when both its recipe and output data loaded; otherwise it
