@@ -160,34 +160,34 @@ Partial Public Class WPF_BeltadorRecipeControl
                         Case GetType(System.Windows.Controls.TextBox)
                             DirectCast(wpfElement.Element, TextBox).Text = CStr(drCurrent(wpfElement.Column.ColumnName).ToString)
                         Case GetType(ComboBox)
-                            Dim zCombo As ComboBox = DirectCast(wpfElement.Element, ComboBox)
+                            Dim cboField As ComboBox = DirectCast(wpfElement.Element, ComboBox)
                             ' Lookup lists are keyed by source table and element name, not column
                             ' name.
                             If dlLookups.LookupListFor("TABLE::" & rcpRecipe.SourceTable & "::FIELD::" & wpfElement.Element.Name) IsNot Nothing Then
-                                zCombo.Items.Clear()
+                                cboField.Items.Clear()
                                 Dim LL As LookupList = dlLookups.LookupListFor("TABLE::" & rcpRecipe.SourceTable & "::FIELD::" & wpfElement.Element.Name)
-                                zCombo.DisplayMemberPath = "BaseText"
-                                zCombo.SelectedValuePath = "Value"
+                                cboField.DisplayMemberPath = "BaseText"
+                                cboField.SelectedValuePath = "Value"
 
-                                For Each zLS As LookupState In LL.LookupStates
-                                    zCombo.Items.Add(zLS)
-                                    Dim zValue As String = zLS.Value
+                                For Each lkState As LookupState In LL.LookupStates
+                                    cboField.Items.Add(lkState)
+                                    Dim zValue As String = lkState.Value
                                     ' Clearing the items resets the selection. When no state
                                     ' matches the row value, or the value is DBNull, the combo is
                                     ' left with nothing selected.
                                     If drCurrent(wpfElement.Column.ColumnName) IsNot DBNull.Value AndAlso _
-                                       zLS.Value = drCurrent(wpfElement.Column.ColumnName) Then
-                                        zCombo.SelectedIndex = zCombo.Items.Count() - 1
+                                       lkState.Value = drCurrent(wpfElement.Column.ColumnName) Then
+                                        cboField.SelectedIndex = cboField.Items.Count() - 1
                                     End If
                                 Next
-                            ElseIf zCombo.Name.Equals("idWorkOrderDefinition", StringComparison.InvariantCultureIgnoreCase) Then
+                            ElseIf cboField.Name.Equals("idWorkOrderDefinition", StringComparison.InvariantCultureIgnoreCase) Then
                                 'it's the workorderId field, find the list of workorders and fill it
-                                zCombo.Items.Clear()
+                                cboField.Items.Clear()
                                 For Each sWorkOrderId As String In lWorkOrderIds
-                                    zCombo.Items.Add(sWorkOrderId)
+                                    cboField.Items.Add(sWorkOrderId)
                                     If drCurrent(wpfElement.Column.ColumnName) IsNot DBNull.Value AndAlso
                                         sWorkOrderId.Equals(drCurrent(wpfElement.Column.ColumnName)) Then
-                                        zCombo.SelectedIndex = zCombo.Items.Count() - 1
+                                        cboField.SelectedIndex = cboField.Items.Count() - 1
                                     End If
                                 Next
                             End If
@@ -276,10 +276,10 @@ Partial Public Class WPF_BeltadorRecipeControl
                 Dim bMultiFieldChange As Boolean = False
                 Dim sFieldsConflictingMulti As New List(Of String)
 
-                For Each zColumnResolver As WPFColumnResolver In myColumnResolver
+                For Each mCol As WPFColumnResolver In myColumnResolver
                     Dim bFieldIsKeyComponent As Boolean = False
                     Dispatcher.Invoke(Sub()
-                                          If zColumnResolver.Element.Name = rcpRecipe.LookupField Then bFieldIsKeyComponent = True
+                                          If mCol.Element.Name = rcpRecipe.LookupField Then bFieldIsKeyComponent = True
                                       End Sub)
                     ' The lookup field is left out of the mismatch check.
                     If bFieldIsKeyComponent Then Continue For
@@ -287,29 +287,29 @@ Partial Public Class WPF_BeltadorRecipeControl
                     Dim sCurrentFieldValue As String = ""
 
                     Dispatcher.Invoke(Sub()
-                                          sCurrentFieldValue = Me.GetFormValueByColumnName(zColumnResolver.Column.ColumnName)
+                                          sCurrentFieldValue = Me.GetFormValueByColumnName(mCol.Column.ColumnName)
                                       End Sub)
 
-                    Dim elementType = zColumnResolver.Element.GetType()
+                    Dim elementType = mCol.Element.GetType()
                     If elementType Is GetType(TextBox) Then
                         ' A text field counts as changed only when it is neither blank nor
                         ' "[NULL]". Only a changed field whose value differs among the selected
                         ' rows is a conflict.
-                        If sCurrentFieldValue <> "" AndAlso sCurrentFieldValue <> "[NULL]" And Not HasEqualValues(zColumnResolver.Column.ColumnName) Then
+                        If sCurrentFieldValue <> "" AndAlso sCurrentFieldValue <> "[NULL]" And Not HasEqualValues(mCol.Column.ColumnName) Then
                             bMultiFieldChange = True
-                            sFieldsConflictingMulti.Add(zColumnResolver.Column.ColumnName)
+                            sFieldsConflictingMulti.Add(mCol.Column.ColumnName)
                         End If
                     ElseIf elementType Is GetType(ComboBox) Then
                         Dim bIsComboUnchanged As Boolean = False
                         Dispatcher.Invoke(Sub()
                                               ' Index 0 is treated as the combo being left
                                               ' unchanged.
-                                              bIsComboUnchanged = DirectCast(zColumnResolver.Element, ComboBox).SelectedIndex = 0
+                                              bIsComboUnchanged = DirectCast(mCol.Element, ComboBox).SelectedIndex = 0
                                           End Sub)
 
-                        If Not bIsComboUnchanged And Not HasEqualValues(zColumnResolver.Column.ColumnName) Then
+                        If Not bIsComboUnchanged And Not HasEqualValues(mCol.Column.ColumnName) Then
                             bMultiFieldChange = True
-                            sFieldsConflictingMulti.Add(zColumnResolver.Column.ColumnName)
+                            sFieldsConflictingMulti.Add(mCol.Column.ColumnName)
                         End If
                     End If
 
