@@ -158,7 +158,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                 For Each wpfElement In Me.myColumnResolver
                     Select Case wpfElement.Element.GetType
                         Case GetType(System.Windows.Controls.TextBox)
-                            DirectCast(wpfElement.Element, TextBox).Text = CStr(drCurrent(wpfElement.Column.ColumnName).ToString)
+                            DirectCast(wpfElement.Element, TextBox).Text = drCurrent(wpfElement.Column.ColumnName).ToString
                         Case GetType(ComboBox)
                             Dim cboField As ComboBox = DirectCast(wpfElement.Element, ComboBox)
                             ' Lookup lists are keyed by source table and element name, not column
