@@ -29,13 +29,13 @@ Partial Public Class WPF_BeltadorRecipeControl
             ' iCurrentPosition, so that index must be valid for recipeList.Items.
             drCurrent = CType(recipeList.Items(iCurrentPosition), ListBoxItem).Tag
             Dim DefaultUri As String = "http://" & sDSEHost & ":" & sDSEPort & "/%%SPECIAL::CONFIGURATIONDATAPATH%%"
-            Dim OutUri As String = DefaultUri & "OutputMapping.xml"
-            Dim MapUri As String = DefaultUri & "Circuit.xml"
-            Dim DSUri As String = DefaultUri & "Table.xml"
+            Dim OutputMappingUri As String = DefaultUri & "OutputMapping.xml"
+            Dim CircuitUri As String = DefaultUri & "Circuit.xml"
+            Dim TableUri As String = DefaultUri & "Table.xml"
 
-            Dim dsDS As New DataSet()
-            Dim dsMap As New DataSet()
-            Dim dsOut As New DataSet()
+            Dim dsOutputMappings As New DataSet()
+            Dim dsCircuits As New DataSet()
+            Dim dsTables As New DataSet()
 
 
             Dim ROutputSchemaString As String
@@ -69,12 +69,12 @@ Partial Public Class WPF_BeltadorRecipeControl
                 "  </xs:element>" & _
                 "</xs:schema>"
 
-            ' dsDS takes the OutputMapping.xml schema and is read from OutUri, dsMap holds
-            ' Circuit.xml and dsOut holds Table.xml. The query below depends on that pairing. Each
+            ' dsOutputMappings takes the OutputMapping.xml schema and is read from OutputMappingUri, dsCircuits holds
+            ' Circuit.xml and dsTables holds Table.xml. The query below depends on that pairing. Each
             ' schema must be loaded before ReadXml so the nested elements become separate tables
             ' joined by generated columns such as CIRCUIT_Id and Table_Id, which the query filters
             ' on.
-            dsDS.ReadXmlSchema(New StringReader(ROutputSchemaString))
+            dsOutputMappings.ReadXmlSchema(New StringReader(ROutputSchemaString))
 
             Dim RCircuitSchemaString As String
             Dim RTableSchemaString As String
@@ -154,7 +154,7 @@ Partial Public Class WPF_BeltadorRecipeControl
                   "</xs:schema>"
 
 
-            dsMap.ReadXmlSchema(New StringReader(RCircuitSchemaString))
+            dsCircuits.ReadXmlSchema(New StringReader(RCircuitSchemaString))
 
             RTableSchemaString = _
                "<?xml version=""1.0"" encoding=""utf-8""?>" & _
@@ -215,14 +215,14 @@ Partial Public Class WPF_BeltadorRecipeControl
                "    </xs:complexType> <xs:unique name=""Constraint2"">" & vbCrLf & "              <xs:selector xpath="".//Table"" />" & vbCrLf & "              <xs:field xpath=""Name"" />" & vbCrLf & "              </xs:unique> </xs:element>" & _
                "</xs:schema>"
 
-            dsOut.ReadXmlSchema(New StringReader(RTableSchemaString))
+            dsTables.ReadXmlSchema(New StringReader(RTableSchemaString))
 
             ' A failed download or parse is shown to the operator and not rethrown. The query
             ' below is then skipped and the result is an empty list.
             Try
-                dsDS.ReadXml(OutUri)
-                dsMap.ReadXml(MapUri)
-                dsOut.ReadXml(DSUri)
+                dsOutputMappings.ReadXml(OutputMappingUri)
+                dsCircuits.ReadXml(CircuitUri)
+                dsTables.ReadXml(TableUri)
 
             Catch ex As Exception
                 MsgBox(ex.Message)
@@ -236,13 +236,13 @@ Partial Public Class WPF_BeltadorRecipeControl
             ' whose Recipe is "A10". Only tables whose ConnectionString contains "localhost" are
             ' kept. ShowDataMenuItem_Click applies the same test before it fills history, so every
             ' name in the combo can have a history entry.
-            tablist.AddRange((From maps In (From row As DataRow In dsMap.Tables("CIRCUIT").Rows
+            tablist.AddRange((From maps In (From row As DataRow In dsCircuits.Tables("CIRCUIT").Rows
                                             Let id = row("CIRCUIT_Id")
                                             Let recipeName = row("Recipe")
                                             Where recipeName.Contains(rcpRecipe.Name)
-                                            From circuitMap In dsMap.Tables("OUTPUTMAPPING").Select("CIRCUIT_Id=" & id)
-                                            Select dsDS.Tables("OUTPUTMAPPING").Select("Name='" & circuitMap("Name").ToString().Replace("'", "''") & "'")(0))
-                              From table In dsOut.Tables("Table").Select("Name='" & maps("Table") & "'")
+                                            From circuitMap In dsCircuits.Tables("OUTPUTMAPPING").Select("CIRCUIT_Id=" & id)
+                                            Select dsOutputMappings.Tables("OUTPUTMAPPING").Select("Name='" & circuitMap("Name").ToString().Replace("'", "''") & "'")(0))
+                              From table In dsTables.Tables("Table").Select("Name='" & maps("Table") & "'")
                               Where table("ConnectionString").ToString.Contains("localhost")
                               Select table("Name")).Cast(Of String))
 
