@@ -503,19 +503,19 @@ Partial Public Class WPF_BeltadorRecipeControl
 
         recipeList.Items.Clear()
 
-        Dim tempitem As ListBoxItem
+        Dim lbiRecipe As ListBoxItem
 
         If recipeList IsNot Nothing AndAlso recipeList.Items IsNot Nothing AndAlso recipeList.Items.Count > 0 Then
             recipeList.Items.Clear()
 
         End If
         For Each entry As DataRow In dtRecipe.Select(sSearch, rcpRecipe.LookupField & " ASC")
-            tempitem = New ListBoxItem
-            tempitem.Tag = entry
-            tempitem.Content = entry.Item(rcpRecipe.LookupField)
+            lbiRecipe = New ListBoxItem
+            lbiRecipe.Tag = entry
+            lbiRecipe.Content = entry.Item(rcpRecipe.LookupField)
 
             If recipeList IsNot Nothing AndAlso recipeList.Items IsNot Nothing Then
-                recipeList.Items.Add(tempitem)
+                recipeList.Items.Add(lbiRecipe)
             End If
 
         Next
@@ -542,15 +542,15 @@ Partial Public Class WPF_BeltadorRecipeControl
     Private Function IsUnique(drRow As DataRow) As Boolean
 
         Dim bIsUnique As Boolean = True
-        Dim dta As DataRow()
+        Dim drMatches As DataRow()
         Dim sModelNumber As String = GetFormValueByColumnName(rcpRecipe.LookupField)
 
         ' Single quotes are doubled so the value stays inside the filter literal.
-        dta = dtRecipe.Select(rcpRecipe.LookupField & " = '" & Replace(sModelNumber, "'", "''") & "'")
+        drMatches = dtRecipe.Select(rcpRecipe.LookupField & " = '" & Replace(sModelNumber, "'", "''") & "'")
 
-        If dta.Length > 0 Then
-            For Each dtr As DataRow In dta
-                If dtr IsNot drRow Then
+        If drMatches.Length > 0 Then
+            For Each drMatch As DataRow In drMatches
+                If drMatch IsNot drRow Then
                     bIsUnique = False
                     Exit For
                 End If
@@ -570,11 +570,11 @@ Partial Public Class WPF_BeltadorRecipeControl
     Private Function IsUnique(ByVal sModelNumber As String) As Boolean
 
         Dim bIsUnique As Boolean = True
-        Dim dta As DataRow()
+        Dim drMatches As DataRow()
 
-        dta = dtRecipe.Select(rcpRecipe.LookupField & " = '" & Replace(sModelNumber, "'", "''") & "'")
+        drMatches = dtRecipe.Select(rcpRecipe.LookupField & " = '" & Replace(sModelNumber, "'", "''") & "'")
 
-        If dta.Length > 0 Then
+        If drMatches.Length > 0 Then
             bIsUnique = False
         End If
 
