@@ -86,25 +86,25 @@ Partial Public Class WPF_BeltadorRecipeControl
             'If coming from remote reciepe display
             If (CustomizationHandler.GetInstance().FilePath = "") Then
                 'Construct a web request and pull down the file contents to a temp file
-                Dim tmpdir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", sDSEHost + "_" + sDSEPort)
+                Dim sCacheDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", sDSEHost + "_" + sDSEPort)
                 ' Each host and port pair gets its own cache folder. For example, host "line1" and
                 ' port "8080" give Files\line1_8080\Customizations.xml under the application
                 ' folder.
-                Dim tmpFile As String = Path.Combine(tmpdir, "Customizations.xml")
+                Dim sCacheFile As String = Path.Combine(sCacheDir, "Customizations.xml")
 
                 'save pulled file to temp file
-                If Not Directory.Exists(tmpdir) Then
-                    Directory.CreateDirectory(tmpdir)
+                If Not Directory.Exists(sCacheDir) Then
+                    Directory.CreateDirectory(sCacheDir)
                 End If
 
-                Dim dse_content As String
+                Dim sCustomizationsXml As String
                 Using client As WebClient = New WebClient()
 
                     ' The path segment is sent to the DSE host exactly as written.
-                    dse_content = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                    sCustomizationsXml = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
                 End Using
 
-                Dim dt As New DataSet()
+                Dim dsCustomizations As New DataSet()
                 Dim settings As New XmlReaderSettings()
                 ' With DTDs prohibited and no resolver, the downloaded XML cannot pull in external
                 ' entities or files while it is parsed.
@@ -113,39 +113,39 @@ Partial Public Class WPF_BeltadorRecipeControl
                 ' The text is parsed into a DataSet and then written back out, so the cached file
                 ' holds the DataSet's serialization, not the raw download. Content that does not
                 ' parse throws before anything is written.
-                dt.ReadXml(XmlReader.Create(New StringReader(dse_content), settings))
-                dt.WriteXml(tmpFile)
+                dsCustomizations.ReadXml(XmlReader.Create(New StringReader(sCustomizationsXml), settings))
+                dsCustomizations.WriteXml(sCacheFile)
 
                 ' FilePath changes only after the download, parse and write all succeed. A failure
                 ' leaves the old path in place, so the next load tries again.
-                CustomizationHandler.GetInstance().FilePath = tmpFile
+                CustomizationHandler.GetInstance().FilePath = sCacheFile
             ElseIf (CustomizationHandler.GetInstance().FilePath.Contains("\Files\") AndAlso Not CustomizationHandler.GetInstance().FilePath.Contains(sDSEHost + "_" + sDSEPort)) Then
                 'if customizaitons xml file path already set but not sourced from this current remote DSE
                 'Construct a web request and pull down the file contents to a temp file
-                Dim tmpdir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", sDSEHost + "_" + sDSEPort)
+                Dim sCacheDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Files", sDSEHost + "_" + sDSEPort)
                 ' This branch refetches only when the current file came from the Files cache of a
                 ' different host. A path outside Files is left alone.
-                Dim tmpFile As String = Path.Combine(tmpdir, "Customizations.xml")
+                Dim sCacheFile As String = Path.Combine(sCacheDir, "Customizations.xml")
 
                 'save pulled file to temp file
-                If Not Directory.Exists(tmpdir) Then
-                    Directory.CreateDirectory(tmpdir)
+                If Not Directory.Exists(sCacheDir) Then
+                    Directory.CreateDirectory(sCacheDir)
                 End If
 
-                Dim dse_content As String
+                Dim sCustomizationsXml As String
                 Using client As WebClient = New WebClient()
 
-                    dse_content = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
+                    sCustomizationsXml = client.DownloadString("http://" + sDSEHost + ":" + sDSEPort + "/%%SPECIAL::CONFIGURATIONDATAPATH%%Customizations.xml")
                 End Using
 
-                Dim dt As New DataSet()
+                Dim dsCustomizations As New DataSet()
                 Dim settings As New XmlReaderSettings()
                 settings.DtdProcessing = DtdProcessing.Prohibit
                 settings.XmlResolver = Nothing
-                dt.ReadXml(XmlReader.Create(New StringReader(dse_content), settings))
-                dt.WriteXml(tmpFile)
+                dsCustomizations.ReadXml(XmlReader.Create(New StringReader(sCustomizationsXml), settings))
+                dsCustomizations.WriteXml(sCacheFile)
 
-                CustomizationHandler.GetInstance().FilePath = tmpFile
+                CustomizationHandler.GetInstance().FilePath = sCacheFile
 
             End If
 
