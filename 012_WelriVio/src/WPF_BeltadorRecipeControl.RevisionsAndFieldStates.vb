@@ -591,7 +591,6 @@ Partial Public Class WPF_BeltadorRecipeControl
 
                 If mType Is GetType(TextBox) Then
 
-                    Dim tble As Table
                     Dim datacolumntype As Type = Nothing
                     datacolumntype = drCurrent.Table.Columns(sColumnName).DataType
 
@@ -605,9 +604,8 @@ Partial Public Class WPF_BeltadorRecipeControl
                                 Dim c As TextBox
                                 c = mCol.Element
 
-                                tble = Me.dsTable
                                 Dim field As Field
-                                field = tble.Fields.Item(mCol.Column.ColumnName)
+                                field = Me.dsTable.Fields.Item(mCol.Column.ColumnName)
                                 If field IsNot Nothing Then
 
                                     If Not String.IsNullOrEmpty(field.MinimumValue) Then
