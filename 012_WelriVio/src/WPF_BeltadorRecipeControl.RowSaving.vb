@@ -328,9 +328,9 @@ Partial Public Class WPF_BeltadorRecipeControl
                             drUpdateStub.Item(DC.ColumnName) = 1
                         End If
                     End If
-                    Dim dsf As Field = dsTable.Fields.Item(DC.ColumnName)
-                    If dsf IsNot Nothing AndAlso Not String.IsNullOrEmpty(dsf.DefaultValue) Then
-                        sReqValue = dsf.DefaultValue
+                    Dim fField As Field = dsTable.Fields.Item(DC.ColumnName)
+                    If fField IsNot Nothing AndAlso Not String.IsNullOrEmpty(fField.DefaultValue) Then
+                        sReqValue = fField.DefaultValue
                         If Not IsDBNull(drCurrent.Item(DC.ColumnName)) Then sReqValue = CStr(drCurrent.Item(DC.ColumnName))
                         drUpdateStub.Item(DC.ColumnName) = sReqValue
                         sReqValue = Uri.EscapeDataString(sReqValue)
