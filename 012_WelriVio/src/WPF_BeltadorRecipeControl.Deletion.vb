@@ -40,25 +40,25 @@ Partial Public Class WPF_BeltadorRecipeControl
         ' Each non-DateTime column is added as Name_OLD=value so the service can match the row
         ' by its current values. For example, Model "A 1" becomes &Model_OLD=A%201, and DBNull
         ' is sent as [NULL].
-        Dim httpV As String = "http://" & Me.sDSEHost & ":" & Me.sDSEPort & "/DeleteData?Table=" & Me.rcpRecipe.SourceTable
+        Dim sDeleteUrl As String = "http://" & Me.sDSEHost & ":" & Me.sDSEPort & "/DeleteData?Table=" & Me.rcpRecipe.SourceTable
         ''build request URL
         For Each dc As DataColumn In drCurrent.Table.Columns
             If dc.DataType = System.Type.GetType("System.DateTime") Then Continue For 'for now lets skip over datetime kind of values
             ''for any other value, adding column value pairs
             sColName = dc.ColumnName & "_OLD"
             sColVal = Uri.EscapeDataString(If(drCurrent.Item(dc.ColumnName) Is DBNull.Value, "[NULL]", drCurrent.Item(dc.ColumnName).ToString))
-            httpV = httpV & "&" & sColName & "=" & sColVal
+            sDeleteUrl = sDeleteUrl & "&" & sColName & "=" & sColVal
         Next
         If Me.rcpRecipe.RequiresRevisionLogs Then
             ' The logged revision is one past the row's RevNum, so RevNum 4 logs revision 5.
             ' The row must have a RevNum column.
-            httpV = httpV & RevisionLogParameters(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"), drCurrent("RevNum") + 1)
+            sDeleteUrl = sDeleteUrl & RevisionLogParameters(Now.ToString("yyy-MM-ddTHH:mm:ss.ffffffzzz"), drCurrent("RevNum") + 1)
         End If
         Dim xmlResponse As New DataSet
         ' The schema is loaded first so ResponseStatus is read as an int. Only row 0 of
         ' Tables(0) is used, and an empty response throws here.
         xmlResponse.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-        xmlResponse.ReadBeltadorEngineXML(httpV)
+        xmlResponse.ReadBeltadorEngineXML(sDeleteUrl)
 
         ' Status 1 is the only success. Any other value shows ObjectData and leaves the local
         ' table untouched.
