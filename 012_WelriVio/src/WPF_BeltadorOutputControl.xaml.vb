@@ -1060,8 +1060,8 @@ Public Class WPF_BeltadorOutputControl
                 Dim dsDirectory As New DataSet
                 ReadBeltadorEngineXML(dsDirectory, sDSEHost, CInt(sDSEPort), String.Format("GET /GetDirectory?PATH=%%SPECIAL::CONFIGURATIONDATAPATH%%AllFileTemplates\{0}", drParent(CurrentTable.SerialField)), 0)
                 If dsDirectory.Tables.Contains("Response") AndAlso dsDirectory.Tables("Response").Rows.Count > 0 AndAlso dsDirectory.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
-                    Dim dsf As BeltadorFileCollection = DeserializeFromBase64(dsDirectory.Tables("Response").Rows(0).Item("ObjectData"))
-                    For Each f As BeltaDorFile In dsf
+                    Dim colFiles As BeltadorFileCollection = DeserializeFromBase64(dsDirectory.Tables("Response").Rows(0).Item("ObjectData"))
+                    For Each f As BeltaDorFile In colFiles
                         Dim urmd As New AlveZa.Global.Models.UnitReportMetaData
                         urmd.FileName = f.Name
                         urmd.CreationDate = f.CreationTime
@@ -1144,8 +1144,8 @@ Public Class WPF_BeltadorOutputControl
             Dim dsScreens As New DataSet
             ReadBeltadorEngineXML(dsScreens, String.Format("http://{0}:{1}/GetDirectory?PATH=%%SPECIAL::CONFIGURATIONDATAPATH%%ScreenRequests\{2}", sDSEHost, sDSEPort, drCircuit("Circuit_ID")))
             If dsScreens.Tables.Contains("Response") AndAlso dsScreens.Tables("Response").Rows.Count > 0 AndAlso dsScreens.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
-                Dim dsf As BeltadorFileCollection = DeserializeFromBase64(CStr(dsScreens.Tables("Response").Rows(0).Item("ObjectData")))
-                For Each f As BeltaDorFile In dsf
+                Dim colFiles As BeltadorFileCollection = DeserializeFromBase64(CStr(dsScreens.Tables("Response").Rows(0).Item("ObjectData")))
+                For Each f As BeltaDorFile In colFiles
                     If f.Name.EndsWith("png") Then diDisplayItem.EndofCycleScreenBytes.Add(f.FileBytes)
                 Next
             End If
@@ -1738,8 +1738,8 @@ Public Class WPF_BeltadorOutputControl
                 ReadBeltadorEngineXML(dsResponse, sDSEHost, CInt(sDSEPort), $"GET /GetDirectory?PATH={fuc.RootPath}\{dr.Item(fuc.HistoryKeyStatement)}", 0)
                 If dsResponse.Tables.Contains("Response") AndAlso dsResponse.Tables("Response").Rows.Count > 0 AndAlso dsResponse.Tables("Response").Rows(0).Item("ResponseStatus").Equals("1") Then
 
-                    Dim dsf As BeltadorFileCollection = DeserializeFromBase64(dsResponse.Tables("Response").Rows(0).Item("ObjectData"))
-                    For Each f As BeltaDorFile In dsf
+                    Dim colFiles As BeltadorFileCollection = DeserializeFromBase64(dsResponse.Tables("Response").Rows(0).Item("ObjectData"))
+                    For Each f As BeltaDorFile In colFiles
 
                         Dim fupm As New AlveZa.Global.Models.FileUploadFileMetaData()
                         fupm.EnginePath = $"{fuc.RootPath}\{dr.Item(fuc.HistoryKeyStatement)}"
