@@ -273,9 +273,9 @@ Public Class WPF_BeltadorDocumentationControl
         Dim iReturnCode As Double = ds.Tables("Response").Rows(0).Item("ResponseStatus").ToString
         If iReturnCode = 1 Then 'Success
             Dim serialstring As String = ds.Tables("Response").Rows(0).Item("ObjectData")
-            Dim dsf As BeltaDorFile = [Global].Functions.DeserializeFromBase64(serialstring)
+            Dim remoteFile As BeltaDorFile = [Global].Functions.DeserializeFromBase64(serialstring)
             NoteDS.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""NewDataSet"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Notes"">          <xs:complexType>            <xs:sequence>              <xs:element name=""FileName"" type=""xs:string"" />              <xs:element name=""Note"" type=""xs:string"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-            NoteDS.ReadXml(New MemoryStream(dsf.FileBytes))
+            NoteDS.ReadXml(New MemoryStream(remoteFile.FileBytes))
         End If
         UpdateProgressBar("Retrieved Note Info...", 10)
     End Sub
@@ -304,9 +304,9 @@ Public Class WPF_BeltadorDocumentationControl
         UpdateProgressBar("Recieved Response for File: " & remotefilename & " ...", 10)
         If iReturnCode = 1 Then 'Success
             Dim serialstring As String = ds.Tables("Response").Rows(0).Item("ObjectData")
-            Dim dsf As BeltaDorFile = [Global].Functions.DeserializeFromBase64(serialstring)
+            Dim remoteFile As BeltaDorFile = [Global].Functions.DeserializeFromBase64(serialstring)
             UpdateProgressBar("Saving File: " & remotefilename & " Locally...", 10)
-            File.WriteAllBytes(Path.Combine(LocalDocumentDirectory, remotefilename), dsf.FileBytes)
+            File.WriteAllBytes(Path.Combine(LocalDocumentDirectory, remotefilename), remoteFile.FileBytes)
             UpdateProgressBar("File: " & remotefilename & " Successfully Saved.", 10, True)
         Else
             If HasEscapeCharacters(remotefilename) Then
