@@ -113,9 +113,9 @@ public class Cycle
             // the cycle row and override whatever the Rule constructor set.
             if (drWatchdog.Length == 1)
             {
-                var i = wrWatchdogRules.Add(new Rule(dr));
-                wrWatchdogRules[i].Action = (Rule.RuleActions)drWatchdog[0]["Action"];
-                wrWatchdogRules[i].Prompt = (string)drWatchdog[0]["Prompt"];
+                var ruleIndex = wrWatchdogRules.Add(new Rule(dr));
+                wrWatchdogRules[ruleIndex].Action = (Rule.RuleActions)drWatchdog[0]["Action"];
+                wrWatchdogRules[ruleIndex].Prompt = (string)drWatchdog[0]["Prompt"];
             }
         }
     }
