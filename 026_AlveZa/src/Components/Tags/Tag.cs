@@ -207,12 +207,12 @@ namespace AlveZa.Components.Tags
             set
             {
                 object oldvalue = this.oValue;
-                System.Type tp = GetSystemTypeFromTagType(Type);
+                System.Type systemType = GetSystemTypeFromTagType(Type);
                 LastUpdateTime = (long)DateTime.UtcNow.Subtract(new DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)).TotalMilliseconds;
                 // Null writes are ignored, but LastUpdateTime has already moved.
                 if (value == null) return; // do nothing
                 // Exact type match is stored as is.
-                if (value.GetType() == tp)
+                if (value.GetType() == systemType)
                 {
                     this.oValue = value;
                     // Equals is value-based for boxed primitives, so rewriting the same number
@@ -220,7 +220,7 @@ namespace AlveZa.Components.Tags
                     if (oValue.Equals(oldvalue) == false) ValueChanged?.Invoke(this, new TagEventArgs(this, oldvalue));
 
                 }
-                else if (tp.IsInstanceOfType(value))
+                else if (systemType.IsInstanceOfType(value))
                 {
                     switch (Type)
                     {
