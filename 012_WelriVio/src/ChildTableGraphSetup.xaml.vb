@@ -145,9 +145,7 @@ Public Class ChildTableGraphSetup
                                   CInt(imgFont.Height - 1))
         objGraphics.DrawString("Sample", fnt, Drawing.Brushes.Black,
                                New Drawing.Point(5, 5))
-        Dim src As System.Windows.Media.Imaging.BitmapSource =
-                ConvertBitmapToBitmapSource(objBitmap)
-        imgFont.Source = src
+        imgFont.Source = ConvertBitmapToBitmapSource(objBitmap)
     End Sub
     ''' <summary>
     ''' The picked colour is only shown in the rectangle. It reaches the dataset when Save is
