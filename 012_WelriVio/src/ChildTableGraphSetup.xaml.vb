@@ -125,8 +125,7 @@ Public Class ChildTableGraphSetup
 
 
             ' FontStyle is stored as a byte and cast back to the Drawing.FontStyle flags.
-            Dim fnt As Drawing.Font = New Drawing.Font(.Item("FontFamily").ToString, CSng(.Item("FontSize")), CType(.Item("FontStyle"), Drawing.FontStyle))
-            SetFontImage(fnt)
+            SetFontImage(New Drawing.Font(.Item("FontFamily").ToString, CSng(.Item("FontSize")), CType(.Item("FontStyle"), Drawing.FontStyle)))
         End With
     End Sub
 
@@ -171,8 +170,7 @@ Public Class ChildTableGraphSetup
         Dim fntdialog As New Forms.FontDialog
 
         With dsGraphSetup.Tables("Series").Rows(0)
-            Dim fnt As Drawing.Font = New Drawing.Font(.Item("FontFamily").ToString, CSng(.Item("FontSize")), CType(.Item("FontStyle"), Drawing.FontStyle))
-            fntdialog.Font = fnt
+            fntdialog.Font = New Drawing.Font(.Item("FontFamily").ToString, CSng(.Item("FontSize")), CType(.Item("FontStyle"), Drawing.FontStyle))
 
             If fntdialog.ShowDialog = Forms.DialogResult.OK Then
                 SetFontImage(fntdialog.Font)
