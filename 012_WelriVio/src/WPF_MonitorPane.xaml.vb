@@ -65,11 +65,11 @@ Public Class WPF_MonitorPane
     Private Sub UpdateDateRange(dtStart As Date, dtStop As Date)
 
 
-        Dim myControl As MonitorDisplayObject = DataContext
-        myControl.StartDate = dtStart
-        myControl.StopDate = dtStop
-        If myControl.LoadingData = False Then
-            System.Threading.ThreadPool.QueueUserWorkItem(Sub() myControl.GetDataByRange())
+        Dim monDisplayObject As MonitorDisplayObject = DataContext
+        monDisplayObject.StartDate = dtStart
+        monDisplayObject.StopDate = dtStop
+        If monDisplayObject.LoadingData = False Then
+            System.Threading.ThreadPool.QueueUserWorkItem(Sub() monDisplayObject.GetDataByRange())
         End If
 
 
