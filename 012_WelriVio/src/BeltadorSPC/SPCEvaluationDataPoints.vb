@@ -317,13 +317,13 @@ Public Class SPCEvaluationDataPoints
         ' Bins keep being added while their stop is within one bin width past the maximum. For
         ' example, hourly rows from 08:15 to 10:40 give the bins 08-09, 09-10 and 10-11.
         Do While dRangeStop <= dtMaximum.Add(tBin)
-            Dim DR As New DateRange(dRangeStart, dRangeStop)
+            Dim binRange As New DateRange(dRangeStart, dRangeStop)
             If dtResult Is Nothing Then
                 ReDim dtResult(0 To 0)
-                dtResult(0) = DR
+                dtResult(0) = binRange
             Else
                 ReDim Preserve dtResult(0 To dtResult.Length)
-                dtResult(dtResult.Length - 1) = DR
+                dtResult(dtResult.Length - 1) = binRange
             End If
             dRangeStart = dRangeStop
             dRangeStop = dRangeStop.Add(tBin)
