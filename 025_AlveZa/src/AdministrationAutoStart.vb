@@ -104,11 +104,11 @@ Public Class AdministrationAutoStart
             Exit Sub
         End If
 
-        For Each d2 As DataRow In dr
-            Dim lvi As New ListViewItem(New String() {d2(0), d2(1)})
-            lvi.Tag = d2
+        For Each row As DataRow In dr
+            Dim lvi As New ListViewItem(New String() {row(0), row(1)})
+            lvi.Tag = row
             lv.Items.Add(lvi)
-            lvi.SubItems(1).Tag = d2
+            lvi.SubItems(1).Tag = row
         Next
         lv.AutoResizeColumns(ColumnHeaderAutoResizeStyle.ColumnContent)
         lv.AutoResizeColumns(ColumnHeaderAutoResizeStyle.HeaderSize)
@@ -198,11 +198,11 @@ Public Class AdministrationAutoStart
             HideTextEditor()
         End If
     End Sub
-    Private Sub DataView_MouseDown(sender As Object, e As MouseEventArgs) Handles ScanItem.MouseDown
+    Private Sub ScanItem_MouseDown(sender As Object, e As MouseEventArgs) Handles ScanItem.MouseDown
         HideTextEditor()
     End Sub
 
-    Private Sub List_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ScanItem.MouseDoubleClick
+    Private Sub ScanItem_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ScanItem.MouseDoubleClick
         Dim lvhti As ListViewHitTestInfo = ScanItem.HitTest(e.X, e.Y)
         _selectedLsi = lvhti.SubItem
 
@@ -264,11 +264,11 @@ Public Class AdministrationAutoStart
             HideTextEditor()
         End If
     End Sub
-    Private Sub DataView_MouseDown2(sender As Object, e As MouseEventArgs) Handles WriteBack.MouseDown
+    Private Sub WriteBack_MouseDown(sender As Object, e As MouseEventArgs) Handles WriteBack.MouseDown
         HideTextEditor()
     End Sub
 
-    Private Sub List_MouseDoubleClick2(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles WriteBack.MouseDoubleClick
+    Private Sub WriteBack_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles WriteBack.MouseDoubleClick
         Dim lvhti As ListViewHitTestInfo = WriteBack.HitTest(e.X, e.Y)
         _selectedLsi = lvhti.SubItem
 
