@@ -475,24 +475,24 @@ Public Class AdministrationCycle
         lvSniffers.Enabled = True
 
 
-        Dim drTemp2() As DataRow
+        Dim drAttached() As DataRow
 
         For i As Integer = 0 To dsWatchdog.Tables("RULE").Rows.Count - 1
             ' Quotes are doubled to fit the filter literal. For example, a rule named Can't Stop
             ' is matched as 'Can''t Stop'. CYCLE_Id is inserted unquoted as a number.
-            drTemp2 = dsCycleDataset.Tables("WATCHDOGRULE").Select("Name='" + dsWatchdog.Tables("RULE").Rows(i)("Name").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
+            drAttached = dsCycleDataset.Tables("WATCHDOGRULE").Select("Name='" + dsWatchdog.Tables("RULE").Rows(i)("Name").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
 
 
             ' Rules not yet attached to this cycle go into the combo, and attached ones go into
             ' the list. When several rows match, only the first is shown.
-            If drTemp2.Length = 0 Then
+            If drAttached.Length = 0 Then
                 cboWatchdog.Items.Add(dsWatchdog.Tables("RULE").Rows(i)("Name"))
             Else
                 With lvSelectedWatchdog.Items.Add(dsWatchdog.Tables("RULE").Rows(i)("Name").ToString)
                     ' Action holds a RuleActions value. GetName gives Nothing for a value outside
                     ' the enum, which leaves the Action column blank.
-                    .SubItems.Add([Enum].GetName(GetType(IxvoNix.Rule.RuleActions), drTemp2(0)("Action")))
-                    .Tag = drTemp2(0)
+                    .SubItems.Add([Enum].GetName(GetType(IxvoNix.Rule.RuleActions), drAttached(0)("Action")))
+                    .Tag = drAttached(0)
                 End With
             End If
         Next
@@ -500,13 +500,13 @@ Public Class AdministrationCycle
         'autostart
 
         For i As Integer = 0 To dsAutoStart.Tables("AUTOSTARTSOURCE").Rows.Count - 1
-            drTemp2 = dsCycleDataset.Tables("AUTOSTART").Select("Name='" + dsAutoStart.Tables("AUTOSTARTSOURCE").Rows(i)("NAME").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
+            drAttached = dsCycleDataset.Tables("AUTOSTART").Select("Name='" + dsAutoStart.Tables("AUTOSTARTSOURCE").Rows(i)("NAME").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
 
-            If drTemp2.Length = 0 Then
+            If drAttached.Length = 0 Then
                 cboAutoStart.Items.Add(dsAutoStart.Tables("AUTOSTARTSOURCE").Rows(i)("NAME"))
             Else
                 With lvSelectedAutostarts.Items.Add(dsAutoStart.Tables("AUTOSTARTSOURCE").Rows(i)("NAME").ToString)
-                    .Tag = drTemp2(0)
+                    .Tag = drAttached(0)
                 End With
             End If
         Next
@@ -514,13 +514,13 @@ Public Class AdministrationCycle
         'sniffer
 
         For i As Integer = 0 To dsInficon.Tables("INFICON").Rows.Count - 1
-            drTemp2 = dsCycleDataset.Tables("BELTADORINFICON").Select("Name='" + dsInficon.Tables("INFICON").Rows(i)("Name").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
+            drAttached = dsCycleDataset.Tables("BELTADORINFICON").Select("Name='" + dsInficon.Tables("INFICON").Rows(i)("Name").ToString().Replace("'", "''") + "' AND CYCLE_Id=" + dr("CYCLE_Id").ToString())
 
-            If drTemp2.Length = 0 Then
+            If drAttached.Length = 0 Then
                 cboSniffers.Items.Add(dsInficon.Tables("INFICON").Rows(i)("Name"))
             Else
                 With lvSniffers.Items.Add(dsInficon.Tables("INFICON").Rows(i)("Name").ToString)
-                    .Tag = drTemp2(0)
+                    .Tag = drAttached(0)
                 End With
             End If
         Next
@@ -1105,21 +1105,21 @@ Public Class AdministrationCycle
                             ' CodeField is needed for the rule to be kept.
                             If Not IsDBNull(tableRow(0).Item("CodeField")) AndAlso Not String.IsNullOrEmpty(tableRow(0).Item("CodeField")) Then
 
-                                Dim drLocation1 As DataRow
-                                drLocation1 = dtLocation.NewRow
-                                drLocation1.Item("RULE_Id") = id
-                                drLocation1.Item("Name") = String.Format("{0}", tableRow(0).Item("Name"))
-                                drLocation1.Item("TestPosition") = "1"
-                                drLocation1.Item("BeltadorTable") = String.Format("{0}", tableRow(0).Item("Name"))
-                                drLocation1.Item("FieldList") = "*"
-                                drLocation1.Item("SortField") = String.Format("{0}", tableRow(0).Item("DateField"))
-                                drLocation1.Item("SortDirection") = "DESC"
-                                dtLocation.Rows.Add(drLocation1)
+                                Dim drLocation As DataRow
+                                drLocation = dtLocation.NewRow
+                                drLocation.Item("RULE_Id") = id
+                                drLocation.Item("Name") = String.Format("{0}", tableRow(0).Item("Name"))
+                                drLocation.Item("TestPosition") = "1"
+                                drLocation.Item("BeltadorTable") = String.Format("{0}", tableRow(0).Item("Name"))
+                                drLocation.Item("FieldList") = "*"
+                                drLocation.Item("SortField") = String.Format("{0}", tableRow(0).Item("DateField"))
+                                drLocation.Item("SortDirection") = "DESC"
+                                dtLocation.Rows.Add(drLocation)
 
                                 dtLocation.AcceptChanges()
 
                                 Dim newId As Object
-                                newId = drLocation1.Item("LOCATION_Id")
+                                newId = drLocation.Item("LOCATION_Id")
 
                                 Dim dtCriteria As DataTable
                                 dtCriteria = dsWatchdog.Tables("CRITERIA")
