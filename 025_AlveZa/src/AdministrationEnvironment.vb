@@ -247,9 +247,9 @@ Public Class AdministrationEnvironment
             Next
 
             'Mark Them all good
-            For Each kvp2 As KeyValuePair(Of String, Serv_I_View) In ViewCol
+            For Each kvp As KeyValuePair(Of String, Serv_I_View) In ViewCol
 
-                kvp2.Value.ValidateAll()
+                kvp.Value.ValidateAll()
             Next
         End If
 
@@ -328,17 +328,17 @@ Public Class AdministrationEnvironment
                     dtTable.Columns.Add("Display")
 
                     dtTable.Columns.Add("Value").DataType = GetType(Integer)
-                    Dim drTemp As DataRow = dtTable.NewRow
-                    drTemp("Display") = "True"
+                    Dim drTrue As DataRow = dtTable.NewRow
+                    drTrue("Display") = "True"
                     ' True is -1, matching CInt(True) in Visual Basic, so CInt(bMatch) below
                     ' yields exactly one of the two list values.
-                    drTemp("Value") = 1 * -1
-                    dtTable.Rows.Add(drTemp)
+                    drTrue("Value") = 1 * -1
+                    dtTable.Rows.Add(drTrue)
 
-                    Dim drTemp2 As DataRow = dtTable.NewRow
-                    drTemp2("Display") = "False"
-                    drTemp2("Value") = 0
-                    dtTable.Rows.Add(drTemp2)
+                    Dim drFalse As DataRow = dtTable.NewRow
+                    drFalse("Display") = "False"
+                    drFalse("Value") = 0
+                    dtTable.Rows.Add(drFalse)
 
                     Dim bMatch As Boolean = False
                     If IsNumeric(drEnvironment("Value")) Then
