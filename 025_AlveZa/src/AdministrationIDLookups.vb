@@ -549,14 +549,14 @@ Public Class AdministrationIDLookups
         Dim lookupId As Integer = CType(lvList.SelectedItems(0).Tag, DataRow)("LOOKUPLIST_Id")
 
 
-        Dim str As String() = Split(sMessages, vbNewLine)
-        For i = 0 To str.Length - 1
+        Dim lines As String() = Split(sMessages, vbNewLine)
+        For i = 0 To lines.Length - 1
             Try
-                Dim comma As Integer = str(i).IndexOf(",")
+                Dim comma As Integer = lines(i).IndexOf(",")
                 If (comma > 0) Then
 
-                    Dim messageNumber As Decimal = Decimal.Parse(Mid(str(i), 1, comma))
-                    Dim messageText As String = Mid(str(i), comma + 2, str(i).Length - comma)
+                    Dim messageNumber As Decimal = Decimal.Parse(Mid(lines(i), 1, comma))
+                    Dim messageText As String = Mid(lines(i), comma + 2, lines(i).Length - comma)
 
                     ' An existing value only has its display replaced, and only if the user
                     ' agrees. Its colors and Spanish text stay.
@@ -583,7 +583,7 @@ Public Class AdministrationIDLookups
                 End If
             Catch ex As Exception
                 ' A bad line is reported, and the remaining lines are still processed.
-                MessageBox.Show(String.Format("Failure adding row: '{0}' because '{1}'", str(i), ex.Message))
+                MessageBox.Show(String.Format("Failure adding row: '{0}' because '{1}'", lines(i), ex.Message))
             End Try
         Next
 
@@ -793,8 +793,8 @@ Public Class AdministrationIDLookups
         Dim ds As New DataSet
         ds.ReadXml(filepath)
 
-        For Each dr2 As DataRow In ds.Tables("LIST").Select
-            Dim listid As String = dr2("LIST_Id")
+        For Each drList As DataRow In ds.Tables("LIST").Select
+            Dim listid As String = drList("LIST_Id")
 
             'add lookuplist row
             'If DSE 3.0 list already exists, update it.
@@ -803,12 +803,12 @@ Public Class AdministrationIDLookups
             ' Select filter.
             Dim drs() As DataRow =
                 dsIDLookups.Tables("LOOKUPLIST").Select(String.Format("description='{0}'",
-                                                                      dr2("description").ToString.Replace("'", "''")))
+                                                                      drList("description").ToString.Replace("'", "''")))
             Dim drlookup As DataRow
 
             If drs.Count = 0 Then
                 drlookup = dsIDLookups.Tables("LOOKUPLIST").NewRow
-                drlookup("description") = dr2("description").ToString
+                drlookup("description") = drList("description").ToString
                 dsIDLookups.Tables("LOOKUPLIST").Rows.Add(drlookup)
                 dsIDLookups.AcceptChanges()
             Else
@@ -830,15 +830,15 @@ Public Class AdministrationIDLookups
 
             'loop items and add items
             For Each dr As DataRow In ds.Tables("ITEM").Select("LIST_Id = '" & listid.Replace("'", "''") & "'")
-                Dim dr3 As DataRow = dsIDLookups.Tables("ITEM").NewRow
-                dr3("value") = dr("value")
-                dr3("display") = dr("display")
-                dr3("spanish") = dr("spanish")
+                Dim drItem As DataRow = dsIDLookups.Tables("ITEM").NewRow
+                drItem("value") = dr("value")
+                drItem("display") = dr("display")
+                drItem("spanish") = dr("spanish")
                 ' The old item type becomes a color pair through GetColor.
-                dr3("forecolor") = GetColor(dr("type"), True)
-                dr3("backcolor") = GetColor(dr("type"), False)
-                dr3("LOOKUPLIST_Id") = lookupliststring
-                dsIDLookups.Tables("ITEM").Rows.Add(dr3)
+                drItem("forecolor") = GetColor(dr("type"), True)
+                drItem("backcolor") = GetColor(dr("type"), False)
+                drItem("LOOKUPLIST_Id") = lookupliststring
+                dsIDLookups.Tables("ITEM").Rows.Add(drItem)
                 dsIDLookups.AcceptChanges()
                 cmdSave.Enabled = True
             Next
@@ -1256,10 +1256,10 @@ Public Class AdministrationIDLookups
     ''' setter fails. Example: 3.0.583 hides the flag columns, while 3.0.584 and 3.1.0 keep them.
     ''' </summary>
     Private Sub CheckFunctionality()
-        Dim v As String = AlveZa.Global.Functions.GetEngineAssemblyVersionByDataPath(Me.DataPath)
-        Dim v2 As Version = New Version(v)
-        If (v2.Major = 3 AndAlso v2.Minor = 0 AndAlso v2.Build <= 583) Then
-            Disable642()
+        Dim sEngineVersion As String = AlveZa.Global.Functions.GetEngineAssemblyVersionByDataPath(Me.DataPath)
+        Dim engineVersion As Version = New Version(sEngineVersion)
+        If (engineVersion.Major = 3 AndAlso engineVersion.Minor = 0 AndAlso engineVersion.Build <= 583) Then
+            HideFlagColumns()
         End If
     End Sub
 
@@ -1267,7 +1267,7 @@ Public Class AdministrationIDLookups
     ''' Widths of zero hide the two flag columns without removing them, so subitem indexes 2 and 3
     ''' still exist for SetItemRow and the flag handlers.
     ''' </summary>
-    Private Sub Disable642()
+    Private Sub HideFlagColumns()
         Me.ColumnHeader7.Width = 0
         Me.ColumnHeader8.Width = 0
         Me.mnuEditItemDefault.Visible = False
