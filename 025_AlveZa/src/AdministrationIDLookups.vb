@@ -1208,8 +1208,7 @@ Public Class AdministrationIDLookups
 
                 If (first_insert) Then
                     If (lvSource.Items.Count > 0) Then
-                        Dim p1 As String = lvSource.Items(0).SubItems(1).Text
-                        If BeltadorTagList.Tag(p1) Is Nothing Then
+                        If BeltadorTagList.Tag(lvSource.Items(0).SubItems(1).Text) Is Nothing Then
                             errors = errors + "Error in parameter 1 source tag"
                         End If
                     Else
@@ -1219,8 +1218,7 @@ Public Class AdministrationIDLookups
                 End If
                 If (second_insert) Then
                     If (lvSource.Items.Count > 0) Then
-                        Dim p2 As String = lvSource.Items(0).SubItems(2).Text
-                        If BeltadorTagList.Tag(p2) Is Nothing Then
+                        If BeltadorTagList.Tag(lvSource.Items(0).SubItems(2).Text) Is Nothing Then
                             errors = errors + "Error in parameter 2 source tag"
                         End If
                     Else
@@ -1256,8 +1254,7 @@ Public Class AdministrationIDLookups
     ''' setter fails. Example: 3.0.583 hides the flag columns, while 3.0.584 and 3.1.0 keep them.
     ''' </summary>
     Private Sub CheckFunctionality()
-        Dim sEngineVersion As String = AlveZa.Global.Functions.GetEngineAssemblyVersionByDataPath(Me.DataPath)
-        Dim engineVersion As Version = New Version(sEngineVersion)
+        Dim engineVersion As Version = New Version(AlveZa.Global.Functions.GetEngineAssemblyVersionByDataPath(Me.DataPath))
         If (engineVersion.Major = 3 AndAlso engineVersion.Minor = 0 AndAlso engineVersion.Build <= 583) Then
             HideFlagColumns()
         End If
