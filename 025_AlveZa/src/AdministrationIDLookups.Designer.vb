@@ -62,7 +62,7 @@ Partial Class AdministrationIDLookups
         Me.mnuNewList = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuDeleteList = New System.Windows.Forms.ToolStripMenuItem()
         Me.cmdSave = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmdImport = New System.Windows.Forms.Button()
         Me.TxtEdit = New System.Windows.Forms.TextBox()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.mnuItems.SuspendLayout()
@@ -347,15 +347,15 @@ Partial Class AdministrationIDLookups
         Me.cmdSave.Text = "Save"
         Me.cmdSave.UseVisualStyleBackColor = True
         '
-        'Button1
+        'cmdImport
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.Location = New System.Drawing.Point(495, 229)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(135, 23)
-        Me.Button1.TabIndex = 26
-        Me.Button1.Text = "Import DSE 2.5 Lookups"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdImport.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdImport.Location = New System.Drawing.Point(495, 229)
+        Me.cmdImport.Name = "cmdImport"
+        Me.cmdImport.Size = New System.Drawing.Size(135, 23)
+        Me.cmdImport.TabIndex = 26
+        Me.cmdImport.Text = "Import DSE 2.5 Lookups"
+        Me.cmdImport.UseVisualStyleBackColor = True
         '
         'TxtEdit
         '
@@ -376,7 +376,7 @@ Partial Class AdministrationIDLookups
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(804, 566)
         Me.Controls.Add(Me.TxtEdit)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdImport)
         Me.Controls.Add(Me.cmdSave)
         Me.Controls.Add(Me.cmdUnknownColors)
         Me.Controls.Add(Me.txtUnknown)
@@ -430,7 +430,7 @@ Partial Class AdministrationIDLookups
     Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader6 As System.Windows.Forms.ColumnHeader
     Friend WithEvents mnuEnterRange As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdImport As System.Windows.Forms.Button
     Friend WithEvents TxtEdit As System.Windows.Forms.TextBox
     Friend WithEvents Timer1 As Timer
     Friend WithEvents ColumnHeader7 As ColumnHeader
