@@ -520,10 +520,10 @@ Partial Public Class AdministrationPrintLayout
         If lvLayouts.SelectedItems.Count <> 1 Then Return
 
         '...get offset of clone from original
-        Dim s1 As String = InputBox("Enter Vertical Shift in Pixels", "Vertical Shift", 200)
-        Dim s2 As String = InputBox("Enter Horizontal Shift in Pixels", "Horizontal Shift", 200)
+        Dim sVerticalShift As String = InputBox("Enter Vertical Shift in Pixels", "Vertical Shift", 200)
+        Dim sHorizontalShift As String = InputBox("Enter Horizontal Shift in Pixels", "Horizontal Shift", 200)
 
-        If Not IsNumeric(s1) OrElse Not IsNumeric(s2) Then
+        If Not IsNumeric(sVerticalShift) OrElse Not IsNumeric(sHorizontalShift) Then
             MsgBox("Shifts must be numeric.", MsgBoxStyle.Exclamation, "Invalid Shift")
             Return
         End If
@@ -537,8 +537,8 @@ Partial Public Class AdministrationPrintLayout
             For Each dc As DataColumn In dr.Table.Columns
                 drNew(dc.ColumnName) = dr(dc.ColumnName)
             Next
-            drNew("x") += s2
-            drNew("y") += s1
+            drNew("x") += sHorizontalShift
+            drNew("y") += sVerticalShift
             dr.Table.Rows.Add(drNew)
 
             '...now add parallel item to ListView
