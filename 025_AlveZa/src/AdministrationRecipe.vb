@@ -211,8 +211,8 @@ Public Class AdministrationRecipe
         ' items are tried only after that. All tests are case-sensitive suffix tests: the tag
         ' source "TAGGROUP::Line1::TAG::BeltSpeed" matches field BeltSpeed because it ends with
         ' it. Exactly one recipe must be selected.
-        Static db As DataSet = Nothing
-        Static dc As DataSet = Nothing
+        Static dsTables As DataSet = Nothing
+        Static dsEnvironment As DataSet = Nothing
         Dim drTables() As DataRow
         Dim drFields() As DataRow
         Dim decideS As String
@@ -223,12 +223,12 @@ Public Class AdministrationRecipe
         ' Static locals in an instance method are kept per form instance. Table.xml and the
         ' environment are read once per form, so file edits made while the form is open are not
         ' seen.
-        If db Is Nothing Then db = GetTables()
-        If dc Is Nothing Then dc = CType(LoadData(), DataSet)
+        If dsTables Is Nothing Then dsTables = GetTables()
+        If dsEnvironment Is Nothing Then dsEnvironment = CType(LoadData(), DataSet)
         'Find Table
-        drTables = db.Tables("Table").Select("Name='" & ((CType(Me.lvRecipe.SelectedItems.Item(0).Tag, DataRow)("SourceTable"))) & "'")
+        drTables = dsTables.Tables("Table").Select("Name='" & ((CType(Me.lvRecipe.SelectedItems.Item(0).Tag, DataRow)("SourceTable"))) & "'")
         'Get table fields
-        drFields = db.Tables("Field").Select("Table_Id=" & drTables(0)("Table_Id"))
+        drFields = dsTables.Tables("Field").Select("Table_Id=" & drTables(0)("Table_Id"))
         'Looking for X_Y pattern
         For Each drField In drFields
             ' decideS is the raw field name and decideD is the same name passed through
@@ -262,11 +262,11 @@ Public Class AdministrationRecipe
         ' This is the environment fallback. A hit is stored as "ENVIRONMENT::" plus the item name,
         ' which QuickXAML later skips because of the "::".
         If sFinal(0) = "" Then
-            For Each drEnv As DataRow In dc.Tables("ENVIRONMENTITEM").Rows
-                Dim e As String = AlveZa.Global.Functions.AddSpacesToCamelCase(drEnv("Name"), False, False)
-                If e = "Evacuation Level" Then Console.WriteLine("heck")
-                Dim a As String = AlveZa.Global.Functions.AddSpacesToCamelCase(sAlias, False, False)
-                If e = sTagSource OrElse e.EndsWith(sTagSource) OrElse sTagSource.EndsWith(e) OrElse e = sAlias OrElse e = a OrElse a.EndsWith(e) Then
+            For Each drEnv As DataRow In dsEnvironment.Tables("ENVIRONMENTITEM").Rows
+                Dim sEnvironmentName As String = AlveZa.Global.Functions.AddSpacesToCamelCase(drEnv("Name"), False, False)
+                If sEnvironmentName = "Evacuation Level" Then Console.WriteLine("heck")
+                Dim sSpacedAlias As String = AlveZa.Global.Functions.AddSpacesToCamelCase(sAlias, False, False)
+                If sEnvironmentName = sTagSource OrElse sEnvironmentName.EndsWith(sTagSource) OrElse sTagSource.EndsWith(sEnvironmentName) OrElse sEnvironmentName = sAlias OrElse sEnvironmentName = sSpacedAlias OrElse sSpacedAlias.EndsWith(sEnvironmentName) Then
                     sFinal(0) = "ENVIRONMENT::" & drEnv("Name")
                     sFinal(1) = drEnv("Display")
                     Exit For
@@ -450,15 +450,15 @@ Public Class AdministrationRecipe
                 Exit Sub
             End If
         Next
-        Dim lvi2 As ListViewItem = lvField.Items.Add(dr("Source"))
-        lvi2.SubItems.Add(dr("Destination"))
+        Dim lviNew As ListViewItem = lvField.Items.Add(dr("Source"))
+        lviNew.SubItems.Add(dr("Destination"))
 
         Try
-            lvi2.SubItems.Add(dr("Display").ToString)
+            lviNew.SubItems.Add(dr("Display").ToString)
         Catch ex As Exception
             Console.Write("F")
         End Try
-        lvi2.Tag = dr
+        lviNew.Tag = dr
     End Sub
 
     Private Sub SetTriggerField(sTriggerField As String)
@@ -547,7 +547,7 @@ Public Class AdministrationRecipe
               </xs:unique> </xs:element></xs:schema>"))
         dsTables.ReadXml(sDataPath & "Table.xml")
         Dim drTable As DataRow() = If(cboTable.SelectedItem Is Nothing, New DataRow() {}, dsTables.Tables("Table").Select("name='" & CType(cboTable.SelectedItem, ObjectComboItem).Value & "'"))
-        Dim dr2 As DataRow() = If(drTable.Length = 0, New DataRow() {}, dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id").ToString))
+        Dim drFields As DataRow() = If(drTable.Length = 0, New DataRow() {}, dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id").ToString))
 
 
         Dim dsEnvironment As New DataSet
@@ -563,7 +563,7 @@ Public Class AdministrationRecipe
         frmDetail.DataPath = DataPath
         AddHandler frmDetail.Recipe_Field_Updated, AddressOf HandleFieldUpdate
         frmDetail.RecipeField = dr
-        frmDetail.DisplayDialog(dsTags.Tables("Tag").Select, dr2, drEnv)
+        frmDetail.DisplayDialog(dsTags.Tables("Tag").Select, drFields, drEnv)
     End Sub
 
     Private Sub HandleFieldUpdate(sender As Object, dr As DataRow)
@@ -1242,9 +1242,9 @@ Public Class AdministrationRecipe
               </xs:unique> </xs:element></xs:schema>"))
             dsTables.ReadXml(sDataPath & "Table.xml")
             Dim drTable As DataRow() = dsTables.Tables("Table").Select("Name='" & CType(cboTable.SelectedItem, ObjectComboItem).Value & "'")
-            Dim dr2 As DataRow() = dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id").ToString)
+            Dim drFields As DataRow() = dsTables.Tables("Field").Select("Table_Id=" & drTable(0)("Table_Id").ToString)
 
-            AlveZa.Global.Functions.FillObjectCombo(cboLookupField, dr2, "")
+            AlveZa.Global.Functions.FillObjectCombo(cboLookupField, drFields, "")
             AlveZa.Global.Functions.FillObjectCombo(cboTriggerField, dsRecipe.Tables("RecipeField").Select("RECIPE_Id=" & CType(lvRecipe.SelectedItems.Item(0).Tag, DataRow)("RECIPE_Id")), "")
             bChangingForm = False
         End If
