@@ -207,15 +207,15 @@ Public Class AdministrationSnifferTest
             End If
         Next
 
-        Dim nrow2 As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
+        Dim drNew As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
 
-        nrow2("Name") = "SnifferTestTopMargin"
-        nrow2("Display") = "Sniffer Test Top Margin"
-        nrow2("Value") = 266
-        nrow2("DataType") = "System.Integer"
-        nrow2("Location") = "Generic"
+        drNew("Name") = "SnifferTestTopMargin"
+        drNew("Display") = "Sniffer Test Top Margin"
+        drNew("Value") = 266
+        drNew("DataType") = "System.Integer"
+        drNew("Location") = "Generic"
 
-        Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(nrow2)
+        Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(drNew)
 
         Return 266
     End Function
@@ -228,15 +228,15 @@ Public Class AdministrationSnifferTest
             End If
         Next
 
-        Dim nrow2 As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
+        Dim drNew As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
 
-        nrow2("Name") = "SnifferTestTopMargin"
-        nrow2("Display") = "Sniffer Test Top Margin"
-        nrow2("Value") = value
-        nrow2("DataType") = "System.Integer"
-        nrow2("Location") = "Generic"
+        drNew("Name") = "SnifferTestTopMargin"
+        drNew("Display") = "Sniffer Test Top Margin"
+        drNew("Value") = value
+        drNew("DataType") = "System.Integer"
+        drNew("Location") = "Generic"
 
-        Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(nrow2)
+        Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(drNew)
     End Sub
 
     ''' <summary>
@@ -483,14 +483,14 @@ Public Class AdministrationSnifferTest
         Next
 
         If Not bFound Then
-            Dim nrow2 As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
-            nrow2("Name") = "SnifferTestFileSharePath"
-            nrow2("Display") = "Sniffer Test File Share Path"
-            nrow2("Value") = value
-            nrow2("DataType") = "System.String"
-            nrow2("Location") = "Generic"
+            Dim drNew As DataRow = Me.dsEnvironment.Tables("ENVIRONMENTITEM").NewRow
+            drNew("Name") = "SnifferTestFileSharePath"
+            drNew("Display") = "Sniffer Test File Share Path"
+            drNew("Value") = value
+            drNew("DataType") = "System.String"
+            drNew("Location") = "Generic"
 
-            Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(nrow2)
+            Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(drNew)
 
             SetFileShare(value)
         End If
