@@ -46,8 +46,8 @@ Partial Public Class AdministrationTable
         Dim sTableName As String
         Dim dsRecipe As DataSet
         Dim dsOldSnapshot As DataSet
-        Dim dr2 As DataRow
-        Dim drs() As DataRow, drs2() As DataRow
+        Dim drRecipe As DataRow
+        Dim drRecipes() As DataRow, drRecipeFields() As DataRow
 
         ' Recipes point at a table by its Name, not by Table_Id.
         sTableName = CType(lvTable.SelectedItems(0).Tag, DataRow).Item("Name")
@@ -72,18 +72,18 @@ Partial Public Class AdministrationTable
         End Try
 
         ' Only recipes fed from the selected table can use this field.
-        drs = dsRecipe.Tables("RECIPE").Select("SourceTable='" & sTableName & "'")
-        For Each dr2 In drs
-            drs2 = dsRecipe.Tables("RecipeField").Select("Source='" & dr("Name") & "' AND RECIPE_Id=" & dr2("RECIPE_Id"))
+        drRecipes = dsRecipe.Tables("RECIPE").Select("SourceTable='" & sTableName & "'")
+        For Each drRecipe In drRecipes
+            drRecipeFields = dsRecipe.Tables("RecipeField").Select("Source='" & dr("Name") & "' AND RECIPE_Id=" & drRecipe("RECIPE_Id"))
             ' Only a single matching recipe field is offered for update. Zero or several fields
             ' mapped from this name are left unchanged.
-            If drs2.Length = 1 Then
-                If drs2(0)("Display") <> dr("Display") Then
-                    If MsgBox("The field '" & dr("Display") & "' is used in Recipe '" & dr2("Display") & "' with the description '" & drs2(0)("Display") & "'" & vbCrLf & vbCrLf & "Would you like to update the recipe description as well?", vbYesNo, "Display Discrepency") = MsgBoxResult.Yes Then
+            If drRecipeFields.Length = 1 Then
+                If drRecipeFields(0)("Display") <> dr("Display") Then
+                    If MsgBox("The field '" & dr("Display") & "' is used in Recipe '" & drRecipe("Display") & "' with the description '" & drRecipeFields(0)("Display") & "'" & vbCrLf & vbCrLf & "Would you like to update the recipe description as well?", vbYesNo, "Display Discrepency") = MsgBoxResult.Yes Then
                         ' The copy holds the recipes as they were before the caption change and is
                         ' passed along with the edited set.
                         dsOldSnapshot = dsRecipe.Copy
-                        drs2(0)("Display") = dr("Display")
+                        drRecipeFields(0)("Display") = dr("Display")
 
                         If Not sDataPath.ToUpper.StartsWith("HTTP") Then
                             WriteDatasetWithBackup(sDataPath, "Recipe.xml", dsRecipe, dsOldSnapshot)
@@ -123,7 +123,7 @@ Partial Public Class AdministrationTable
 
                         ' The layout is touched only when the user accepted the new recipe
                         ' caption.
-                        ValidateRecipeForm(dr2, drs2(0), dr("Display"))
+                        ValidateRecipeForm(drRecipe, drRecipeFields(0), dr("Display"))
                     End If
                 End If
             End If
@@ -453,12 +453,12 @@ Partial Public Class AdministrationTable
 
                 drs = dsRecipe.Tables("RECIPE").Select("SourceTable='" & CType(lvTable.SelectedItems(0).Tag, DataRow).Item("Name").ToString & "'")
                 For Each row As DataRow In drs
-                    Dim drs2() As DataRow
+                    Dim drRecipeFields() As DataRow
                     ' Each recipe field fed from this name in the table's recipes is redirected,
                     ' so "Serial" becomes "ENVIRONMENT::Serial".
-                    drs2 = dsRecipe.Tables("RecipeField").Select("RECIPE_Id=" & row("RECIPE_Id") & " AND Source='" & sName & "'")
-                    For Each row2 As DataRow In drs2
-                        row2("Source") = "ENVIRONMENT::" & sName
+                    drRecipeFields = dsRecipe.Tables("RecipeField").Select("RECIPE_Id=" & row("RECIPE_Id") & " AND Source='" & sName & "'")
+                    For Each fieldRow As DataRow In drRecipeFields
+                        fieldRow("Source") = "ENVIRONMENT::" & sName
                     Next
                 Next
 
