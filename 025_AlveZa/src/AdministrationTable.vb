@@ -358,11 +358,11 @@ Partial Public Class AdministrationTable
                 ' Base64 and sent in the PutFile query.
                 Dim sTempFilename As String = System.IO.Path.GetTempFileName
                 Me.dsTableDataset.WriteXml(sTempFilename)
-                Dim file2 As New BeltaDorFile(sTempFilename)
-                file2.Name = "Table.xml"
+                Dim tableFile As New BeltaDorFile(sTempFilename)
+                tableFile.Name = "Table.xml"
                 Dim ds As New DataSet
                 Try
-                    ds.ReadBeltadorEngineXML(sServerName, sPort, "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(file2), 0)
+                    ds.ReadBeltadorEngineXML(sServerName, sPort, "PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(tableFile), 0)
 
                     ' A ResponseStatus of 1 counts as success. Any other value shows the
                     ' ObjectData text.
