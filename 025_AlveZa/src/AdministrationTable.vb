@@ -92,8 +92,7 @@ Partial Public Class AdministrationTable
         End If
 
         ' NONE is inserted after the fill, so it is always the first entry in the list.
-        Dim itm1 As New ObjectComboItem("NONE", "")
-        Me.cboLocalCache.Items.Insert(0, itm1)
+        Me.cboLocalCache.Items.Insert(0, New ObjectComboItem("NONE", ""))
 
         ' Null text fields are shown as empty boxes. SetTableRow then writes them back as empty
         ' strings, not nulls.
