@@ -8,7 +8,7 @@ Class OutsideFunctions
       Dim firstPercent As Integer, refConditional, selfReference, tString As String
       refConditional = branchItem.BranchConditional
       Dim tBuilder As New System.Text.StringBuilder("")
-      Dim ptr1 = 1
+      Dim startPosition = 1
       Do While Not refConditional.Length = 0
          firstPercent = refConditional.IndexOf("%%")
          If firstPercent = -1 Then
@@ -17,7 +17,7 @@ Class OutsideFunctions
          Else
             ' Mid is 1-based and IndexOf is 0-based. With "ab%%...", firstPercent is 2 and this
             ' takes "ab".
-            tBuilder.Append(Mid(refConditional, ptr1, firstPercent - ptr1 + 1))
+            tBuilder.Append(Mid(refConditional, startPosition, firstPercent - startPosition + 1))
             ' Skips both '%' characters: 1-based position firstPercent+3 is 0-based index
             ' firstPercent+2.
             refConditional = Mid(refConditional, firstPercent + 3, refConditional.Length - firstPercent - 2)
@@ -30,12 +30,12 @@ Class OutsideFunctions
             If parts(0).ToUpper = SELF_REFERENCE_KEYWORD Then
                Select Case parts(1).ToUpper
                   Case "SOURCE"
-                     Dim sheet1 = myScanItems.Item(branchItem.Source)
-                     If sheet1 Is Nothing Then
+                     Dim sourceItem = myScanItems.Item(branchItem.Source)
+                     If sourceItem Is Nothing Then
                         Throw New NullReferenceException("Scan item '" & branchItem.Source & "' not found in current collection.")
                      End If
                      ' EscapeDataString throws when the value is Nothing.
-                     selfReference = "LITERAL::" & System.Uri.EscapeDataString(sheet1.Value)
+                     selfReference = "LITERAL::" & System.Uri.EscapeDataString(sourceItem.Value)
                   Case Else
                      Throw New NotSupportedException("Unsupport Self-Reference, '" & selfReference & "' supplied in scan item branch conditional.")
                End Select
