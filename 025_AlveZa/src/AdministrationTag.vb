@@ -612,9 +612,9 @@ Partial Public Class AdministrationTag
     Private Sub CreateBitTagsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CreateBitTagsToolStripMenuItem.Click
         If lvTags.SelectedItems.Count = 1 Then
             Dim dr As DataRow = lvTags.SelectedItems(0).Tag
-            Dim Frm_CreateBitTags1 As New Tools_CreateBitTags
-            AddHandler Frm_CreateBitTags1.TagsCreated, AddressOf AddTagsFromToolForm
-            Frm_CreateBitTags1.DisplayDialog(dr)
+            Dim frmCreateBitTags As New Tools_CreateBitTags
+            AddHandler frmCreateBitTags.TagsCreated, AddressOf AddTagsFromToolForm
+            frmCreateBitTags.DisplayDialog(dr)
         End If
     End Sub
 
