@@ -268,9 +268,9 @@ Public Class AdministrationUniversalTagPicker
             Dim tnCycleScanItems As TreeNode = tnCycle.Nodes.Add("Scan Items")
             tnCycleScanItems.Tag = CompileScanItems(dr.Item("Name"))
             Dim drCircuits() As DataRow = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & dr.Item("Name").ToString.Replace("'", "''") & "'")
-            For Each dr1 As DataRow In drCircuits
-                Dim tnCircuit As TreeNode = tnCycle.Nodes.Add("Circuit: '" & dr1.Item("Name") & "'")
-                tnCircuit.Tag = CompileCircuitItems(dr1)
+            For Each drCircuit As DataRow In drCircuits
+                Dim tnCircuit As TreeNode = tnCycle.Nodes.Add("Circuit: '" & drCircuit.Item("Name") & "'")
+                tnCircuit.Tag = CompileCircuitItems(drCircuit)
 
                 ' The Recipe Items node is added before the Try, so it stays in the tree with no
                 ' Tag when the recipe lookup throws.
@@ -280,9 +280,9 @@ Public Class AdministrationUniversalTagPicker
                 ' the tree load. The recipe-table node is then not added for that circuit, and the
                 ' message box appears once per failing circuit.
                 Try
-                    tnRecipe.Tag = CompileRecipeItems(dr.Item("Name"), dr1)
+                    tnRecipe.Tag = CompileRecipeItems(dr.Item("Name"), drCircuit)
                     Dim tnRecipeTable As TreeNode = tnCircuit.Nodes.Add("Items from Recipe Table")
-                    tnRecipeTable.Tag = CompileRecipeTableItems(dr.Item("Name"), dr1)
+                    tnRecipeTable.Tag = CompileRecipeTableItems(dr.Item("Name"), drCircuit)
                 Catch ex As Exception
                     MsgBox("Could not load Recipe Items, Recipes for some circuits may not yet be mapped.", MsgBoxStyle.Information, "Special Tags Incomplete")
                 End Try
