@@ -78,38 +78,38 @@ Public Class AdministrationUniversalTagPicker
     ''' _20_Numeric, all prefixed Inficon_&lt;Name&gt;::TAG::.
     ''' </summary>
     Private Function CompileInficonDerivedTags(ByVal dr As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "Inficon_" & dr.Item("Name") & "::TAG::"
-        l.Add(s & "InficonLiveReading_Numeric")
-        l.Add(s & "InficonIGuideGlobalLevel_Numeric")
-        l.Add(s & "InficonIGuideGlobalLevel_Units")
-        l.Add(s & "InficonIGuideGlobalTrigger_Numeric")
-        l.Add(s & "InficonIGuideLeakRate_Point_Units")
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "Inficon_" & dr.Item("Name") & "::TAG::"
+        references.Add(sPrefix & "InficonLiveReading_Numeric")
+        references.Add(sPrefix & "InficonIGuideGlobalLevel_Numeric")
+        references.Add(sPrefix & "InficonIGuideGlobalLevel_Units")
+        references.Add(sPrefix & "InficonIGuideGlobalTrigger_Numeric")
+        references.Add(sPrefix & "InficonIGuideLeakRate_Point_Units")
         For i As Integer = 1 To 20
-            l.Add(s & "InficonIGuideLeakRate_Point_" & i.ToString & "_Numeric")
+            references.Add(sPrefix & "InficonIGuideLeakRate_Point_" & i.ToString & "_Numeric")
         Next
-        Return l
+        Return references
     End Function
 
     ''' <summary>
     ''' Returns 29 references: 9 fixed names plus InficonIGuideLeakRate_Point_1 through _20.
     ''' </summary>
     Private Function CompileInficonIguideTags(ByVal dr As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "Inficon_" & dr.Item("Name") & "::TAG::"
-        l.Add(s & "InficonIGuideGlobalLeakRate")
-        l.Add(s & "InficonIGuideSniffPoints")
-        l.Add(s & "InficonIGuideGlobalTrigger")
-        l.Add(s & "InficonIGuideGlobalLevel")
-        l.Add(s & "InficonIGuideProgramNumber")
-        l.Add(s & "InficonIGuideProgramName")
-        l.Add(s & "InficonIGuideMeasureTime")
-        l.Add(s & "InficonIGuideWaitTime")
-        l.Add(s & "InficonIGuideCurrentPoint")
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "Inficon_" & dr.Item("Name") & "::TAG::"
+        references.Add(sPrefix & "InficonIGuideGlobalLeakRate")
+        references.Add(sPrefix & "InficonIGuideSniffPoints")
+        references.Add(sPrefix & "InficonIGuideGlobalTrigger")
+        references.Add(sPrefix & "InficonIGuideGlobalLevel")
+        references.Add(sPrefix & "InficonIGuideProgramNumber")
+        references.Add(sPrefix & "InficonIGuideProgramName")
+        references.Add(sPrefix & "InficonIGuideMeasureTime")
+        references.Add(sPrefix & "InficonIGuideWaitTime")
+        references.Add(sPrefix & "InficonIGuideCurrentPoint")
         For i As Integer = 1 To 20
-            l.Add(s & "InficonIGuideLeakRate_Point_" & i.ToString)
+            references.Add(sPrefix & "InficonIGuideLeakRate_Point_" & i.ToString)
         Next
-        Return l
+        Return references
     End Function
 
     ''' <summary>
@@ -118,27 +118,27 @@ Public Class AdministrationUniversalTagPicker
     ''' "::".
     ''' </summary>
     Private Function CompileInficonTags(ByVal dr As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "Inficon_" & dr.Item("Name") & "::TAG::"
-        l.Add(s & "InficonSerialNumber")
-        l.Add(s & "InficonSoftwareVersion")
-        l.Add(s & "InficonName")
-        l.Add(s & "InficonStatus")
-        l.Add(s & "InficonStatus_LeakGas")
-        l.Add(s & "InficonStatus_LeakNominal")
-        l.Add(s & "InficonStatus_LeakEffective")
-        l.Add(s & "InficonStatus_ZeroStatus")
-        l.Add(s & "InficonStatus_ZeroTime")
-        l.Add(s & "InficonCurrentFlow")
-        l.Add(s & "InficonLiveReading")
-        l.Add(s & "InficonErrorStatus")
-        l.Add(s & "InficonStart")
-        l.Add(s & "InficonStandby")
-        l.Add(s & "InficonSearchLevel")
-        l.Add(s & "InficonGasTriggerLevel")
-        l.Add(s & "InficonSearchLevelExceeded")
-        l.Add(s & "InficonTriggerLevelExceeded")
-        Return l
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "Inficon_" & dr.Item("Name") & "::TAG::"
+        references.Add(sPrefix & "InficonSerialNumber")
+        references.Add(sPrefix & "InficonSoftwareVersion")
+        references.Add(sPrefix & "InficonName")
+        references.Add(sPrefix & "InficonStatus")
+        references.Add(sPrefix & "InficonStatus_LeakGas")
+        references.Add(sPrefix & "InficonStatus_LeakNominal")
+        references.Add(sPrefix & "InficonStatus_LeakEffective")
+        references.Add(sPrefix & "InficonStatus_ZeroStatus")
+        references.Add(sPrefix & "InficonStatus_ZeroTime")
+        references.Add(sPrefix & "InficonCurrentFlow")
+        references.Add(sPrefix & "InficonLiveReading")
+        references.Add(sPrefix & "InficonErrorStatus")
+        references.Add(sPrefix & "InficonStart")
+        references.Add(sPrefix & "InficonStandby")
+        references.Add(sPrefix & "InficonSearchLevel")
+        references.Add(sPrefix & "InficonGasTriggerLevel")
+        references.Add(sPrefix & "InficonSearchLevelExceeded")
+        references.Add(sPrefix & "InficonTriggerLevelExceeded")
+        Return references
     End Function
 
     ''' <summary>
@@ -146,45 +146,45 @@ Public Class AdministrationUniversalTagPicker
     ''' Inficon_&lt;Name&gt;::TAG::&lt;item&gt;.
     ''' </summary>
     Private Function CompileGBIPHypotTags(ByVal dr As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "Inficon_" & dr.Item("Name") & "::TAG::"
-        l.Add(s & "HypotSetAC")
-        l.Add(s & "HypotSetDC")
-        l.Add(s & "HypotRunTest")
-        l.Add(s & "HypotReset")
-        l.Add(s & "HypotFileLoad")
-        l.Add(s & "HypotFileSave")
-        l.Add(s & "HypotFileDelete")
-        l.Add(s & "HypotVoltage")
-        l.Add(s & "HypotChargeLo")
-        l.Add(s & "HypotContinuity")
-        l.Add(s & "HypotContinuityHi")
-        l.Add(s & "HypotContinuityLo")
-        l.Add(s & "HypotContinuityOffset")
-        l.Add(s & "HypotRampUp")
-        l.Add(s & "HypotRampDown")
-        l.Add(s & "HypotRampHi")
-        l.Add(s & "HypotDwell")
-        l.Add(s & "HypotDelay")
-        l.Add(s & "HypotArc")
-        l.Add(s & "HypotArcDetect")
-        l.Add(s & "HypotHiLimit")
-        l.Add(s & "HypotLoLimit")
-        l.Add(s & "HypotFrequency")
-        l.Add(s & "HypotRampUp")
-        l.Add(s & "HypotReadTestData")
-        l.Add(s & "HypotReadMaxCurrent")
-        l.Add(s & "HypotReadStep01Result")
-        l.Add(s & "HypotReadRemoteReset")
-        l.Add(s & "HypotReadRemoteInterlock")
-        l.Add(s & "HypotReadUSBStick")
-        l.Add(s & "HypotReadFileName")
-        l.Add(s & "HypotReadFileName01")
-        l.Add(s & "HypotReadPrompt")
-        l.Add(s & "HypotReadPromptStep01")
-        l.Add(s & "HypotReadStepParameters")
-        l.Add(s & "HypotReadStep01Parameters")
-        Return l
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "Inficon_" & dr.Item("Name") & "::TAG::"
+        references.Add(sPrefix & "HypotSetAC")
+        references.Add(sPrefix & "HypotSetDC")
+        references.Add(sPrefix & "HypotRunTest")
+        references.Add(sPrefix & "HypotReset")
+        references.Add(sPrefix & "HypotFileLoad")
+        references.Add(sPrefix & "HypotFileSave")
+        references.Add(sPrefix & "HypotFileDelete")
+        references.Add(sPrefix & "HypotVoltage")
+        references.Add(sPrefix & "HypotChargeLo")
+        references.Add(sPrefix & "HypotContinuity")
+        references.Add(sPrefix & "HypotContinuityHi")
+        references.Add(sPrefix & "HypotContinuityLo")
+        references.Add(sPrefix & "HypotContinuityOffset")
+        references.Add(sPrefix & "HypotRampUp")
+        references.Add(sPrefix & "HypotRampDown")
+        references.Add(sPrefix & "HypotRampHi")
+        references.Add(sPrefix & "HypotDwell")
+        references.Add(sPrefix & "HypotDelay")
+        references.Add(sPrefix & "HypotArc")
+        references.Add(sPrefix & "HypotArcDetect")
+        references.Add(sPrefix & "HypotHiLimit")
+        references.Add(sPrefix & "HypotLoLimit")
+        references.Add(sPrefix & "HypotFrequency")
+        references.Add(sPrefix & "HypotRampUp")
+        references.Add(sPrefix & "HypotReadTestData")
+        references.Add(sPrefix & "HypotReadMaxCurrent")
+        references.Add(sPrefix & "HypotReadStep01Result")
+        references.Add(sPrefix & "HypotReadRemoteReset")
+        references.Add(sPrefix & "HypotReadRemoteInterlock")
+        references.Add(sPrefix & "HypotReadUSBStick")
+        references.Add(sPrefix & "HypotReadFileName")
+        references.Add(sPrefix & "HypotReadFileName01")
+        references.Add(sPrefix & "HypotReadPrompt")
+        references.Add(sPrefix & "HypotReadPromptStep01")
+        references.Add(sPrefix & "HypotReadStepParameters")
+        references.Add(sPrefix & "HypotReadStep01Parameters")
+        Return references
     End Function
 
     ''' <summary>
@@ -201,45 +201,45 @@ Public Class AdministrationUniversalTagPicker
     End Sub
 
     Private Function CompileFlowmeterInputs(ByVal drMeter As DataRow) As List(Of String)
-        Dim l As New List(Of String)
+        Dim references As New List(Of String)
         ' Example: Display "FM1" and TagPrefix "FM1_" give TAGGROUP::FM1::TAG::FM1_Zero
         ' Calibration In Progress. The prefix is joined to the item name with no separator, and
         ' the item names keep their spaces.
-        Dim s As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
-        l.Add(s & "Zero Calibration In Progress")
-        Return l
+        Dim sPrefix As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
+        references.Add(sPrefix & "Zero Calibration In Progress")
+        Return references
     End Function
 
     Private Function CompileFlowmeterCoils(ByVal drMeter As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
-        l.Add(s & "Reset Totalizers")
-        l.Add(s & "Reset Inventories")
-        l.Add(s & "Perform Zero Calibration")
-        Return l
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
+        references.Add(sPrefix & "Reset Totalizers")
+        references.Add(sPrefix & "Reset Inventories")
+        references.Add(sPrefix & "Perform Zero Calibration")
+        Return references
     End Function
 
     ''' <summary>
     ''' Returns 14 register references, measured values first and their unit names after them.
     ''' </summary>
     Private Function CompileFlowmeterRegisters(ByVal drMeter As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
-        l.Add(s & "Mass Flow Rate")
-        l.Add(s & "Density")
-        l.Add(s & "Temperature")
-        l.Add(s & "Volume Flow Rate")
-        l.Add(s & "Pressure")
-        l.Add(s & "Mass Total")
-        l.Add(s & "Volume Total")
-        l.Add(s & "Mass Inventory")
-        l.Add(s & "Volume Inventory")
-        l.Add(s & "Mass Flow Unit")
-        l.Add(s & "Density Unit")
-        l.Add(s & "Temperature Unit")
-        l.Add(s & "Volume Flow Unit")
-        l.Add(s & "Pressure Unit")
-        Return l
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "TAGGROUP::" & drMeter("Display") & "::TAG::" & drMeter("TagPrefix")
+        references.Add(sPrefix & "Mass Flow Rate")
+        references.Add(sPrefix & "Density")
+        references.Add(sPrefix & "Temperature")
+        references.Add(sPrefix & "Volume Flow Rate")
+        references.Add(sPrefix & "Pressure")
+        references.Add(sPrefix & "Mass Total")
+        references.Add(sPrefix & "Volume Total")
+        references.Add(sPrefix & "Mass Inventory")
+        references.Add(sPrefix & "Volume Inventory")
+        references.Add(sPrefix & "Mass Flow Unit")
+        references.Add(sPrefix & "Density Unit")
+        references.Add(sPrefix & "Temperature Unit")
+        references.Add(sPrefix & "Volume Flow Unit")
+        references.Add(sPrefix & "Pressure Unit")
+        Return references
     End Function
 
     ''' <summary>
@@ -248,18 +248,18 @@ Public Class AdministrationUniversalTagPicker
     ''' </summary>
     Private Sub FillSpecials()
         Dim tn As TreeNode = tvSpecial.Nodes.Add("System Info, Special Tags not related to Cycles/Circuits")
-        Dim l As New List(Of String)
-        l.Add("SPECIAL::CONFIGURATIONDATAPATH")
-        l.Add("SPECIAL::COMPUTERNAME")
-        l.Add("SPECIAL::NOW")
-        l.Add("SPECIAL::NOW.SHORT")
-        l.Add("SPECIAL::NOW.TICKS")
+        Dim references As New List(Of String)
+        references.Add("SPECIAL::CONFIGURATIONDATAPATH")
+        references.Add("SPECIAL::COMPUTERNAME")
+        references.Add("SPECIAL::NOW")
+        references.Add("SPECIAL::NOW.SHORT")
+        references.Add("SPECIAL::NOW.TICKS")
         ' These three are tag-group references rather than SPECIAL:: references, even though they
         ' sit in the system node.
-        l.Add("TAGGROUP::SpecialStreams::Tag::CurrentClients")
-        l.Add("TAGGROUP::SpecialStreams::TAG::CurrentRequests")
-        l.Add("TAGGROUP::SpecialStreams::TAG::RunningCycles")
-        tn.Tag = l
+        references.Add("TAGGROUP::SpecialStreams::Tag::CurrentClients")
+        references.Add("TAGGROUP::SpecialStreams::TAG::CurrentRequests")
+        references.Add("TAGGROUP::SpecialStreams::TAG::RunningCycles")
+        tn.Tag = references
 
         ' A circuit belongs to a cycle when its Cycle column holds the cycle's Name.
         For Each dr As DataRow In dsCycle.Tables("CYCLE").Rows
@@ -296,17 +296,17 @@ Public Class AdministrationUniversalTagPicker
     ''' </summary>
     Private Sub SetSpecialTags(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvSpecial.AfterSelect
         lvSpecial.Items.Clear()
-        Dim l As New List(Of String)
+        Dim shownNames As New List(Of String)
         If TypeOf (e.Node.Tag) Is List(Of String) Then
-            For Each s As String In DirectCast(e.Node.Tag, List(Of String))
-                Dim sArr() As String = Split(s, "::")
+            For Each sReference As String In DirectCast(e.Node.Tag, List(Of String))
+                Dim sArr() As String = Split(sReference, "::")
                 Dim sItem As String = sArr(sArr.Count - 1)
                 ' Duplicate display names are shown once, and the first full reference wins. The
                 ' Scan Items list repeats every name once per circuit of the cycle, so without
                 ' this check each scan item would appear that many times.
-                If l.Contains(sItem) = False Then
-                    lvSpecial.Items.Add(sItem).Tag = s
-                    l.Add(sItem)
+                If shownNames.Contains(sItem) = False Then
+                    lvSpecial.Items.Add(sItem).Tag = sReference
+                    shownNames.Add(sItem)
                 End If
             Next
         End If
@@ -318,10 +318,10 @@ Public Class AdministrationUniversalTagPicker
     Private Sub SetFlowmeterTags(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvFlowmeters.AfterSelect
         lvFlowTags.Items.Clear()
         If TypeOf (e.Node.Tag) Is List(Of String) Then
-            For Each s As String In DirectCast(e.Node.Tag, List(Of String))
-                Dim sArr() As String = Split(s, "::")
+            For Each sReference As String In DirectCast(e.Node.Tag, List(Of String))
+                Dim sArr() As String = Split(sReference, "::")
                 Dim sItem As String = sArr(sArr.Count - 1)
-                lvFlowTags.Items.Add(sItem).Tag = s
+                lvFlowTags.Items.Add(sItem).Tag = sReference
             Next
         End If
     End Sub
@@ -358,9 +358,9 @@ Public Class AdministrationUniversalTagPicker
     Private Sub SetInficonTags(ByVal sender As Object, ByVal e As TreeViewEventArgs) Handles tvInficons.AfterSelect
         lvInficonTags.Items.Clear()
         If TypeOf (e.Node.Tag) Is List(Of String) Then
-            For Each s As String In DirectCast(e.Node.Tag, List(Of String))
-                Dim sArr() As String = Split(s, "::")
-                lvInficonTags.Items.Add(sArr(sArr.Count - 1)).Tag = s
+            For Each sReference As String In DirectCast(e.Node.Tag, List(Of String))
+                Dim sArr() As String = Split(sReference, "::")
+                lvInficonTags.Items.Add(sArr(sArr.Count - 1)).Tag = sReference
             Next
         End If
     End Sub
@@ -369,14 +369,14 @@ Public Class AdministrationUniversalTagPicker
     ''' Example: circuit "C1" yields RUNNINGCIRCUIT::C1::SPECIAL::CIRCUITID and three more.
     ''' </summary>
     Private Function CompileCircuitItems(ByVal dr As DataRow) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "RUNNINGCIRCUIT::" & dr.Item("Name") & "::SPECIAL::"
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "RUNNINGCIRCUIT::" & dr.Item("Name") & "::SPECIAL::"
 
-        l.Add(s & "CIRCUITID")
-        l.Add(s & "CIRCUITSTARTTIME")
-        l.Add(s & "CIRCUIT_CYCLENAME")
-        l.Add(s & "KEYCOMPONENTSVERIFIED")
-        Return l
+        references.Add(sPrefix & "CIRCUITID")
+        references.Add(sPrefix & "CIRCUITSTARTTIME")
+        references.Add(sPrefix & "CIRCUIT_CYCLENAME")
+        references.Add(sPrefix & "KEYCOMPONENTSVERIFIED")
+        Return references
     End Function
 
     ''' <summary>
@@ -439,11 +439,11 @@ Public Class AdministrationUniversalTagPicker
     ''' RunningCycle::Main::SPECIAL::KEYCOMPONENTSVERIFIED.
     ''' </summary>
     Private Function CompileCycleSpecialTags(ByVal sName As String) As List(Of String)
-        Dim l As New List(Of String)
-        Dim s As String = "RunningCycle::" & sName & "::SPECIAL::"
-        l.Add(s & "CYCLEID")
-        l.Add(s & "KEYCOMPONENTSVERIFIED")
-        Return l
+        Dim references As New List(Of String)
+        Dim sPrefix As String = "RunningCycle::" & sName & "::SPECIAL::"
+        references.Add(sPrefix & "CYCLEID")
+        references.Add(sPrefix & "KEYCOMPONENTSVERIFIED")
+        Return references
     End Function
 
     ''' <summary>
@@ -452,13 +452,13 @@ Public Class AdministrationUniversalTagPicker
     ''' distinct name once, 3 + 30 = 33 rows. A cycle with no circuits gives an empty list.
     ''' </summary>
     Private Function CompileScanItems(ByVal sCycleName As String) As List(Of String)
-        Dim l As New List(Of String)
+        Dim references As New List(Of String)
         Dim CircuitRows = dsCircuit.Tables("CIRCUIT").Select("Cycle='" & sCycleName.Replace("'", "''") & "'")
 
         For Each circuitRow In CircuitRows
             Dim sPrefix = "TAGGROUP::SpecialStreams::TAG::RunningCycle." & sCycleName & ".SCANITEM."
             For Each ScanItem In dsScanItems.Tables("ScanItem").Select("", "Type ASC")
-                l.Add(sPrefix & ScanItem("Name"))
+                references.Add(sPrefix & ScanItem("Name"))
             Next
         Next
 
@@ -468,12 +468,12 @@ Public Class AdministrationUniversalTagPicker
             Dim sPrefix = "TAGGROUP::SpecialStreams::TAG::RunningCycle." & sCycleName & ".SCANITEM."
             For Each ScanItem In dsScanItems.Tables("ScanItem").Select("", "Type ASC")
                 For i As Integer = 1 To 10
-                    l.Add(sPrefix & ScanItem("Name") & "_" & i.ToString)
+                    references.Add(sPrefix & ScanItem("Name") & "_" & i.ToString)
                 Next
             Next
         Next
 
-        Return l
+        Return references
     End Function
 
     ''' <summary>
@@ -612,53 +612,53 @@ Public Class AdministrationUniversalTagPicker
     ''' changes which branch runs.
     ''' </summary>
     Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim s As String = ""
+        Dim sSelection As String = ""
         If Me.tbMain.SelectedIndex = 0 Then
             If Me.lvTags.SelectedItems.Count = 1 Then
                 Dim dr As DataRow = CType(lvTags.SelectedItems(0).Tag, DataRow)
-                s = "TAGGROUP::" & dr.Item("GroupName") & "::TAG::" & dr.Item("Name")
+                sSelection = "TAGGROUP::" & dr.Item("GroupName") & "::TAG::" & dr.Item("Name")
             End If
         ElseIf Me.tbMain.SelectedIndex = 1 Then
             If Me.lvEnvironment.SelectedItems.Count = 1 Then
                 Dim dr As DataRow = CType(lvEnvironment.SelectedItems(0).Tag, DataRow)
-                s = "ENVIRONMENT::" & dr.Item("Name")
+                sSelection = "ENVIRONMENT::" & dr.Item("Name")
             End If
         ElseIf Me.tbMain.SelectedIndex = 2 Then
             If Me.lvSpecial.SelectedItems.Count = 1 Then
-                s = DirectCast(lvSpecial.SelectedItems(0).Tag, String)
+                sSelection = DirectCast(lvSpecial.SelectedItems(0).Tag, String)
             End If
         ElseIf Me.tbMain.SelectedIndex = 3 Then
             If Me.lvFlowTags.SelectedItems.Count = 1 Then
-                s = DirectCast(lvFlowTags.SelectedItems(0).Tag, String)
+                sSelection = DirectCast(lvFlowTags.SelectedItems(0).Tag, String)
             End If
         ElseIf Me.tbMain.SelectedIndex = 4 Then
             If Me.lvInficonTags.SelectedItems.Count = 1 Then
                 ' The list Tag starts at Inficon_<Name>, so the value returned here reads
                 ' TAGGROUP::Inficon_<Name>::TAG::<item>.
-                s = "TAGGROUP::" & CType(lvInficonTags.SelectedItems(0).Tag, String)
+                sSelection = "TAGGROUP::" & CType(lvInficonTags.SelectedItems(0).Tag, String)
             End If
         ElseIf Me.tbMain.SelectedIndex = 5 Then
             If Me.lvColumns.SelectedItems.Count = 1 Then
-                s = "TABLE::" & DirectCast(lvTables.SelectedItems(0).Tag, DataRow)("Name") & "::FIELD::" & DirectCast(lvColumns.SelectedItems(0).Tag, DataRow)("Name")
+                sSelection = "TABLE::" & DirectCast(lvTables.SelectedItems(0).Tag, DataRow)("Name") & "::FIELD::" & DirectCast(lvColumns.SelectedItems(0).Tag, DataRow)("Name")
             End If
         ElseIf Me.tbMain.SelectedIndex = 6 Then
             If Me.ListView1.SelectedItems.Count = 1 Then
-                s = Me.ListView1.SelectedItems(0).Tag
+                sSelection = Me.ListView1.SelectedItems(0).Tag
             End If
         ElseIf Me.tbMain.SelectedIndex = 7 Then
             ' Example: text "5" returns LITERAL::5, or just 5 with the box checked. Checked with
             ' empty text gives "" and no event. Unchecked with empty text still returns LITERAL::.
             If Me.CheckBox1.Checked Then
-                s = Me.TextBox1.Text
+                sSelection = Me.TextBox1.Text
             Else
-                s = "LITERAL::" & Me.TextBox1.Text
+                sSelection = "LITERAL::" & Me.TextBox1.Text
             End If
         End If
 
         ' An empty string means nothing usable was selected. No event is raised, but the form
         ' still hides.
-        If s <> "" Then
-            RaiseEvent OnSelection(s)
+        If sSelection <> "" Then
+            RaiseEvent OnSelection(sSelection)
         End If
         ' The form is hidden, not closed or disposed, so the instance and its filled controls
         ' remain.
