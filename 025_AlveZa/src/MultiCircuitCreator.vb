@@ -123,17 +123,17 @@ Public Class MultiCircuitCreator
     End Sub
 
     Private Sub CopyLastOutput(ByVal name As String)
-        Dim r As DataRow = outputs.Tables("OUTPUTMAPPING").NewRow
+        Dim newRow As DataRow = outputs.Tables("OUTPUTMAPPING").NewRow
         ' The template is the last mapping at call time. From the second copy on, that is the
         ' mapping made for the previous copy.
         Dim template = outputs.Tables("OUTPUTMAPPING").Rows(outputs.Tables("OUTPUTMAPPING").Rows.Count - 1)
-        r.Item("Name") = name
-        r.Item("Display") = [Global].Functions.AddSpacesToCamelCase(name, False, True)
-        r.Item("Table") = template.Item("Table")
-        outputs.Tables("OUTPUTMAPPING").Rows.Add(r)
+        newRow.Item("Name") = name
+        newRow.Item("Display") = [Global].Functions.AddSpacesToCamelCase(name, False, True)
+        newRow.Item("Table") = template.Item("Table")
+        outputs.Tables("OUTPUTMAPPING").Rows.Add(newRow)
         outputs.AcceptChanges()
 
-        Dim PK_O As Integer = CInt(r("OUTPUTMAPPING_Id"))
+        Dim PK_O As Integer = CInt(newRow("OUTPUTMAPPING_Id"))
 
         For Each item As DataRow In outputs.Tables("Mapping").Select("OUTPUTMAPPING_Id=" + template("OUTPUTMAPPING_Id").ToString())
             Dim row As DataRow = outputs.Tables("Mapping").NewRow
@@ -153,22 +153,22 @@ Public Class MultiCircuitCreator
             ' it.
             Dim last As DataRow = recipes.Tables("RECIPE").Rows(recipes.Tables("RECIPE").Rows.Count - 1)
 
-            Dim r As DataRow = recipes.Tables("RECIPE").NewRow
+            Dim newRow As DataRow = recipes.Tables("RECIPE").NewRow
 
-            r.Item("Name") = name
-            r.Item("Display") = [Global].Functions.AddSpacesToCamelCase(CStr(name), False, True)
-            r.Item("XAMLFile") = ""
-            r.Item("SourceTable") = last.Item("SourceTable")
-            r.Item("LookupField") = last.Item("LookupField")
-            r.Item("TriggerField") = last.Item("TriggerField")
-            r.Item("RequiresRevisionLogs") = last.Item("RequiresRevisionLogs")
+            newRow.Item("Name") = name
+            newRow.Item("Display") = [Global].Functions.AddSpacesToCamelCase(CStr(name), False, True)
+            newRow.Item("XAMLFile") = ""
+            newRow.Item("SourceTable") = last.Item("SourceTable")
+            newRow.Item("LookupField") = last.Item("LookupField")
+            newRow.Item("TriggerField") = last.Item("TriggerField")
+            newRow.Item("RequiresRevisionLogs") = last.Item("RequiresRevisionLogs")
             ' Generated recipes are hidden from users and have no XAML file.
-            r.Item("ShowToUser") = False
-            recipes.Tables("RECIPE").Rows.Add(r)
+            newRow.Item("ShowToUser") = False
+            recipes.Tables("RECIPE").Rows.Add(newRow)
             recipes.AcceptChanges()
 
             ' Copy recipefields
-            Dim PK As Integer = CInt(r.Item("RECIPE_Id"))
+            Dim PK As Integer = CInt(newRow.Item("RECIPE_Id"))
             For Each item As DataRow In recipes.Tables("RecipeField").Select("RECIPE_Id=" + last.Item("RECIPE_Id").ToString())
                 Dim row As DataRow = recipes.Tables("RecipeField").NewRow
                 row("RECIPE_Id") = PK
@@ -212,46 +212,46 @@ Public Class MultiCircuitCreator
 
         ' Copy outputs
         For Each item In outputs
-            Dim o As DataRow = circuits.Tables("OUTPUTMAPPING").NewRow
-            For Each col As DataColumn In o.Table.Columns
-                o(col.ColumnName) = item(col.ColumnName)
+            Dim outputCopy As DataRow = circuits.Tables("OUTPUTMAPPING").NewRow
+            For Each col As DataColumn In outputCopy.Table.Columns
+                outputCopy(col.ColumnName) = item(col.ColumnName)
             Next
-            o.Item("CIRCUIT_Id") = cpyId
-            circuits.Tables("OUTPUTMAPPING").Rows.Add(o)
+            outputCopy.Item("CIRCUIT_Id") = cpyId
+            circuits.Tables("OUTPUTMAPPING").Rows.Add(outputCopy)
             circuits.AcceptChanges()
         Next
 
         ' Copy Spawned
         For Each item In spawned
-            Dim o As DataRow = circuits.Tables("SPAWNEDCIRCUIT").NewRow
-            For Each col As DataColumn In o.Table.Columns
-                o(col.ColumnName) = item(col.ColumnName)
+            Dim spawnedCopy As DataRow = circuits.Tables("SPAWNEDCIRCUIT").NewRow
+            For Each col As DataColumn In spawnedCopy.Table.Columns
+                spawnedCopy(col.ColumnName) = item(col.ColumnName)
             Next
-            o.Item("CIRCUIT_Id") = cpyId
-            circuits.Tables("SPAWNEDCIRCUIT").Rows.Add(o)
+            spawnedCopy.Item("CIRCUIT_Id") = cpyId
+            circuits.Tables("SPAWNEDCIRCUIT").Rows.Add(spawnedCopy)
             circuits.AcceptChanges()
         Next
 
         ' Copy PrintLink
         For Each item In printlinks
-            Dim p As DataRow = circuits.Tables("PRINTLINK").NewRow
-            For Each col As DataColumn In p.Table.Columns
-                If Not col.AutoIncrement Then p(col.ColumnName) = item(col.ColumnName)
+            Dim printLinkCopy As DataRow = circuits.Tables("PRINTLINK").NewRow
+            For Each col As DataColumn In printLinkCopy.Table.Columns
+                If Not col.AutoIncrement Then printLinkCopy(col.ColumnName) = item(col.ColumnName)
             Next
-            p.Item("CIRCUIT_Id") = cpyId
-            circuits.Tables("PRINTLINK").Rows.Add(p)
+            printLinkCopy.Item("CIRCUIT_Id") = cpyId
+            circuits.Tables("PRINTLINK").Rows.Add(printLinkCopy)
             circuits.AcceptChanges()
 
-            Dim PK_L As Integer = CInt(p.Item("PRINTLINK_Id"))
+            Dim PK_L As Integer = CInt(printLinkCopy.Item("PRINTLINK_Id"))
 
             'Copy PrintCondition
-            For Each con As DataRow In circuits.Tables("PRINTCONDITION").Select("PRINTLINK_Id=" + item("PRINTLINK_Id").ToString)
-                Dim pc As DataRow = circuits.Tables("PRINTCONDITION").NewRow
-                For Each col As DataColumn In pc.Table.Columns
-                    pc(col.ColumnName) = con(col.ColumnName)
+            For Each condition As DataRow In circuits.Tables("PRINTCONDITION").Select("PRINTLINK_Id=" + item("PRINTLINK_Id").ToString)
+                Dim conditionCopy As DataRow = circuits.Tables("PRINTCONDITION").NewRow
+                For Each col As DataColumn In conditionCopy.Table.Columns
+                    conditionCopy(col.ColumnName) = condition(col.ColumnName)
                 Next
-                pc.Item("PRINTLINK_Id") = PK_L
-                circuits.Tables("PRINTCONDITION").Rows.Add(pc)
+                conditionCopy.Item("PRINTLINK_Id") = PK_L
+                circuits.Tables("PRINTCONDITION").Rows.Add(conditionCopy)
                 circuits.AcceptChanges()
             Next
         Next
