@@ -156,7 +156,7 @@ Public Class MultiCircuitCreator
             Dim newRow As DataRow = recipes.Tables("RECIPE").NewRow
 
             newRow.Item("Name") = name
-            newRow.Item("Display") = [Global].Functions.AddSpacesToCamelCase(CStr(name), False, True)
+            newRow.Item("Display") = [Global].Functions.AddSpacesToCamelCase(name, False, True)
             newRow.Item("XAMLFile") = ""
             newRow.Item("SourceTable") = last.Item("SourceTable")
             newRow.Item("LookupField") = last.Item("LookupField")
