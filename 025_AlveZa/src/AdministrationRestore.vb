@@ -78,10 +78,10 @@ Public Class AdministrationRestore
 
     Private Function StringToListViewItem(item As String)
 
-        Dim t As Date
-        Date.TryParseExact(item, "yyyy-MM-dd-HH-mm-ss", CultureInfo.CurrentCulture, DateTimeStyles.None, t)
+        Dim backupDate As Date
+        Date.TryParseExact(item, "yyyy-MM-dd-HH-mm-ss", CultureInfo.CurrentCulture, DateTimeStyles.None, backupDate)
 
-        Dim listItem As New ListViewItem({$"{t.ToShortDateString()} {t.ToShortTimeString()}"})
+        Dim listItem As New ListViewItem({$"{backupDate.ToShortDateString()} {backupDate.ToShortTimeString()}"})
         ' The raw timestamp goes in Tag, so the click handler rebuilds the exact backup file name
         ' from it.
         listItem.Tag = item
@@ -92,10 +92,10 @@ Public Class AdministrationRestore
 
     Private Function GetDateFromFileName(fileName As String) As Date
 
-        Dim d As Date
-        If Date.TryParseExact(fileName, "yyyy-MM-dd-HH-mm-ss", CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then
+        Dim backupDate As Date
+        If Date.TryParseExact(fileName, "yyyy-MM-dd-HH-mm-ss", CultureInfo.CurrentCulture, DateTimeStyles.None, backupDate) Then
 
-            Return d
+            Return backupDate
 
         Else
 
