@@ -17,7 +17,7 @@ Public Class AdministrationBarCode
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
         Try
-            Dim i As Object = Nothing
+            Dim barcodeImage As Object = Nothing
             Dim sym As String = SymBox.Text
             Dim txt As String = Data.Text
             ' A parse failure goes to the Catch below like any encoding error.
@@ -26,43 +26,43 @@ Public Class AdministrationBarCode
             ' Prefix matching is needed because several list items end in a space, such as "Code93
             ' " and "CodeQR ".
             If sym.StartsWith("Dmtx") Then
-                Dim d As New BeltadorBarcode_DataMatrix
+                Dim dataMatrix As New BeltadorBarcode_DataMatrix
                 Dim symbol As BeltadorBarcodeFactory.BarcodeSymbology
                 ' The list position is used as the enum value, so the six Dmtx items must stay
                 ' first and in this order; reordering SymBox changes the scheme picked.
                 System.Enum.TryParse(Of BeltadorBarcodeFactory.BarcodeSymbology)(SymBox.SelectedIndex, symbol)
 
 
-                i = d.GetBarcode(symbol, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
+                barcodeImage = dataMatrix.GetBarcode(symbol, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
 
             ElseIf sym.StartsWith("Code11") Then
-                Dim dr As BarcodeDraw
-                If Checksum.Checked Then dr = BarcodeDrawFactory.Code11WithChecksum Else dr = BarcodeDrawFactory.Code11WithoutChecksum
-                i = LabelAndRelease(dr.Draw(txt, height, unitSizeValue), txt)
+                Dim drawer As BarcodeDraw
+                If Checksum.Checked Then drawer = BarcodeDrawFactory.Code11WithChecksum Else drawer = BarcodeDrawFactory.Code11WithoutChecksum
+                barcodeImage = LabelAndRelease(drawer.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code25") Then
-                Dim dr As BarcodeDraw
-                If Checksum.Checked Then dr = BarcodeDrawFactory.Code25StandardWithChecksum Else dr = BarcodeDrawFactory.Code25StandardWithoutChecksum
-                i = LabelAndRelease(dr.Draw(txt, height, unitSizeValue), txt)
+                Dim drawer As BarcodeDraw
+                If Checksum.Checked Then drawer = BarcodeDrawFactory.Code25StandardWithChecksum Else drawer = BarcodeDrawFactory.Code25StandardWithoutChecksum
+                barcodeImage = LabelAndRelease(drawer.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code39") Then
-                i = New Beltador_Code39().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, Checksum.Checked, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, -1)
+                barcodeImage = New Beltador_Code39().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, Checksum.Checked, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, -1)
             ElseIf sym.StartsWith("Code93") Then
                 ' Code93, EAN-13, EAN-8 and QR ignore the Checksum box.
-                i = LabelAndRelease(BarcodeDrawFactory.Code93WithChecksum.Draw(txt, height, unitSizeValue), txt)
+                barcodeImage = LabelAndRelease(BarcodeDrawFactory.Code93WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("Code128") Then
-                i = New Beltador_Code128().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter)
+                barcodeImage = New Beltador_Code128().GetBarcode(txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter)
             ElseIf sym.StartsWith("UPC") Then
-                i = New BeltadorBarcode_UPCa().GetBarcode(BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_UPC, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
+                barcodeImage = New BeltadorBarcode_UPCa().GetBarcode(BeltadorBarcodeFactory.BarcodeSymbology.BeltadorBarcodeStyle_UPC, txt, txt, height, unitSizeValue, font, Color.Black, Color.White, Color.Black, Color.White, GraphicsGlobal.TextLocations.TextLocation_BottomCenter, Checksum.Checked)
             ElseIf sym.StartsWith("CodeEAN13") Then
-                i = LabelAndRelease(BarcodeDrawFactory.CodeEan13WithChecksum.Draw(txt, height, unitSizeValue), txt)
+                barcodeImage = LabelAndRelease(BarcodeDrawFactory.CodeEan13WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("CodeEAN8") Then
-                i = LabelAndRelease(BarcodeDrawFactory.CodeEan8WithChecksum.Draw(txt, height, unitSizeValue), txt)
+                barcodeImage = LabelAndRelease(BarcodeDrawFactory.CodeEan8WithChecksum.Draw(txt, height, unitSizeValue), txt)
             ElseIf sym.StartsWith("CodeQR") Then
-                i = LabelAndRelease(BarcodeDrawFactory.CodeQr.Draw(txt, height, unitSizeValue), txt)
+                barcodeImage = LabelAndRelease(BarcodeDrawFactory.CodeQr.Draw(txt, height, unitSizeValue), txt)
 
 
             End If
             Dim oldImage As Image = PictureBox1.Image
-            PictureBox1.Image = i
+            PictureBox1.Image = barcodeImage
             If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
             MsgBox($"Invalid Base Text For Specified Type ({ex.Message})")
@@ -94,15 +94,15 @@ Public Class AdministrationBarCode
     ''' white.
     ''' </summary>
     Public Shared Function ResizeImage(imgToResize As Image, size As Size) As Image
-        Dim b As New Bitmap(size.Width, size.Height)
-        Using g As Graphics = Graphics.FromImage(b)
+        Dim resized As New Bitmap(size.Width, size.Height)
+        Using g As Graphics = Graphics.FromImage(resized)
 
             g.Clear(Color.White)
 
             g.DrawImageUnscaled(imgToResize, 0, 0, imgToResize.Width, imgToResize.Height)
         End Using
 
-        Return b
+        Return resized
 
     End Function
 
