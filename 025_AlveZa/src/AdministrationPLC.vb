@@ -186,12 +186,12 @@ Public Class AdministrationPLC
         For Each item As ListViewItem In lvPLC.Items
             If item.Tag Is dr Then
                 fAdd = True
-                Dim p As PLC.PLC_Type = dr.Item("PLCType")
-                Dim d As PLC.Driver_Type = dr.Item("DriverType")
+                Dim plcType As PLC.PLC_Type = dr.Item("PLCType")
+                Dim driverType As PLC.Driver_Type = dr.Item("DriverType")
 
                 item.Text = CStr(dr.Item("PLCName"))
-                item.SubItems(1).Text = p.ToString
-                item.SubItems(2).Text = d.ToString
+                item.SubItems(1).Text = plcType.ToString
+                item.SubItems(2).Text = driverType.ToString
                 item.SubItems(3).Text = CStr(dr.Item("IP"))
             End If
         Next
