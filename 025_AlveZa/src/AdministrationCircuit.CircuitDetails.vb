@@ -98,8 +98,8 @@ Partial Public Class AdministrationCircuit
             txtName.BackColor = System.Drawing.SystemColors.Window
             DetectNameInput()
             If bChangingForm = False AndAlso lvCircuit.SelectedItems.Count = 1 Then
-                Dim d As DataRow = lvCircuit.SelectedItems(0).Tag
-                SetCircuitRow(d)
+                Dim drCircuit As DataRow = lvCircuit.SelectedItems(0).Tag
+                SetCircuitRow(drCircuit)
             End If
         Catch ex As ConstraintException
             txtName.BackColor = Color.IndianRed
