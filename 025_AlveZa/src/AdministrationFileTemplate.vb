@@ -614,9 +614,9 @@ Public Class AdministrationFileTemplate
         Dim dsf As New BeltaDorFile(sSourcePath)
         Dim ds As New DataSet
 
-        Dim u As New Uri(sDataPath)
-        Dim s As String = u.Host
-        Dim p As String = u.Port
+        Dim oUri As New Uri(sDataPath)
+        Dim sHost As String = oUri.Host
+        Dim sPort As String = oUri.Port
 
         'Since I'm anticipating some rapid fire changes to this function, I'm using a basic response schema definition so we can save and worry about it later.
 
@@ -644,7 +644,7 @@ Public Class AdministrationFileTemplate
 "</xs:schema>"))
 
         ' The destination path is appended to the query as typed.
-        ds.ReadBeltadorEngineXML(s, CInt(p), "PutFile?Path=" & sDestinationPath & "&File=" & [Global].Functions.SerializeToBase64(dsf), 0)
+        ds.ReadBeltadorEngineXML(sHost, CInt(sPort), "PutFile?Path=" & sDestinationPath & "&File=" & [Global].Functions.SerializeToBase64(dsf), 0)
 
     End Sub
 
