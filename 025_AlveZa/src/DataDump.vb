@@ -62,20 +62,20 @@ Public Class DataDump
         End If
         lastFile = Nothing
 
-        Dim s As String = ""
+        Dim sReturnFormat As String = ""
         Select Case cboReturn.SelectedIndex
             Case 0
-                s = "CSV"
+                sReturnFormat = "CSV"
             Case 1
-                s = "XML"
+                sReturnFormat = "XML"
             Case 2
                 ex = True
-                s = "XML"
+                sReturnFormat = "XML"
         End Select
         If lvTables.SelectedItems.Count = 1 Then
             Dim sItm As String = lvTables.SelectedItems.Item(0).SubItems(0).Text
             lblMessage.Text = "Fetching export of table '" & sItm & "'"
-            Dim sDataString As String = "http://" & myStation.HostToRead & ":" & myStation.ListenPort & "/GetData?" & "RETURNFORMAT=" & s & "&" & "TABLE=" & sItm & "&" & "IDLOOKUPS=" & (If(radExclude.Checked, "NONE", If(radInclude.Checked, "INCLUDE", "REPLACE")))
+            Dim sDataString As String = "http://" & myStation.HostToRead & ":" & myStation.ListenPort & "/GetData?" & "RETURNFORMAT=" & sReturnFormat & "&" & "TABLE=" & sItm & "&" & "IDLOOKUPS=" & (If(radExclude.Checked, "NONE", If(radInclude.Checked, "INCLUDE", "REPLACE")))
 
             ComCheck.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
             ComCheck.ReadXml(sDataString)
@@ -104,7 +104,7 @@ Public Class DataDump
             For i = 0 To lvTables.SelectedItems.Count - 1
                 Dim sItm As String = lvTables.SelectedItems.Item(i).SubItems(0).Text
                 lblMessage.Text = "Fetching export of table '" & sItm & "'"
-                Dim sDataString As String = "http://" & myStation.HostToRead & ":" & myStation.ListenPort & "/GetData?" & "RETURNFORMAT=" & s & "&" & "TABLE=" & sItm
+                Dim sDataString As String = "http://" & myStation.HostToRead & ":" & myStation.ListenPort & "/GetData?" & "RETURNFORMAT=" & sReturnFormat & "&" & "TABLE=" & sItm
                 Try
                     ComCheck.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""DataServ_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
                     ComCheck.ReadXml(sDataString)
