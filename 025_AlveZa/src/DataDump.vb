@@ -53,7 +53,7 @@ Public Class DataDump
 
     Private Async Sub cmdDownload_Click(sender As Object, e As EventArgs) Handles cmdDownload.Click
         Dim ComCheck As New DataSet
-        Dim ex As Boolean = False
+        Dim bExcel As Boolean = False
         Dim SelectedFile As BeltaDorFile = Nothing
 
         If lvTables.SelectedItems.Count <= 0 Then
@@ -69,7 +69,7 @@ Public Class DataDump
             Case 1
                 sReturnFormat = "XML"
             Case 2
-                ex = True
+                bExcel = True
                 sReturnFormat = "XML"
         End Select
         If lvTables.SelectedItems.Count = 1 Then
@@ -87,7 +87,7 @@ Public Class DataDump
                     Else
                         SelectedFile = AlveZa.[Global].Functions.DeserializeFromBase64(CStr(ComCheck.Tables("RESPONSE").Rows(0).Item("ObjectData")))
                     End If
-                    SaveFile(SelectedFile, ex)
+                    SaveFile(SelectedFile, bExcel)
                     Dim toast = New MeldeNor.Toasts.ToastNotification(Me, "Data Saved!")
                     MeldeNor.Toasts.ToastManager.AddToast(toast)
                 Else
@@ -124,12 +124,12 @@ Public Class DataDump
                         toast.SetType(MeldeNor.Toasts.NotificationType.Warning)
                         MeldeNor.Toasts.ToastManager.AddToast(toast)
                     End If
-                Catch ex2 As Exception
+                Catch ex As Exception
                     MsgBox("Could not retreive data for table '" & sItm & "'", MsgBoxStyle.Exclamation)
                 End Try
             Next
             lblMessage.Text = "Finished fetching data."
-            SaveFile(ds, ex)
+            SaveFile(ds, bExcel)
         End If
 
         If cboReturn.SelectedIndex = 2 AndAlso ComCheck IsNot Nothing Then
@@ -159,7 +159,7 @@ Public Class DataDump
 
     Dim lastFile As String
 
-    Private Sub SaveFile(ds As DataSet, Optional ex As Boolean = False)
+    Private Sub SaveFile(ds As DataSet, Optional bExcel As Boolean = False)
         Dim myFile = IO.Path.GetTempFileName
         ds.WriteXml(myFile, XmlWriteMode.WriteSchema)
         Dim DSF As BeltaDorFile = New BeltaDorFile(myFile)
@@ -167,12 +167,12 @@ Public Class DataDump
         SaveFile(DSF, False)
         Try
             IO.File.Delete(myFile)
-        Catch ex2 As Exception
+        Catch ex As Exception
         End Try
     End Sub
-    Private Sub SaveFile(ByVal myFile As BeltaDorFile, Optional ByVal ex As Boolean = False)
+    Private Sub SaveFile(ByVal myFile As BeltaDorFile, Optional ByVal bExcel As Boolean = False)
 
-        If ex = False Then
+        If bExcel = False Then
             Dim outsaver As New SaveFileDialog
             outsaver.InitialDirectory = "C://rensanor/DSE 3.0/"
             outsaver.FileName = myFile.Name
