@@ -1141,14 +1141,14 @@ Partial Public Class AdministrationOutputMapping
             lvField.SelectedItems.Clear()
 
             For Each lvi As ListViewItem In lvField.Items
-                Dim s() As String = Split(lvi.SubItems(0).Text, "::")
+                Dim sourceParts() As String = Split(lvi.SubItems(0).Text, "::")
                 ' Sources with three or fewer parts, such as literals and environment items, are
                 ' never flagged. Unlike ValidateMappingField_Source, SpecialStreams is not skipped
                 ' here.
-                If s Is Nothing OrElse s.Length <= 3 Then
+                If sourceParts Is Nothing OrElse sourceParts.Length <= 3 Then
                     lvi.Selected = False
                 Else
-                    Dim dr() As DataRow = ds.Tables("TAG").Select("Name='" & s(3).Replace("'", "''") & "' AND GroupName='" & s(1).Replace("'", "''") & "'")
+                    Dim dr() As DataRow = ds.Tables("TAG").Select("Name='" & sourceParts(3).Replace("'", "''") & "' AND GroupName='" & sourceParts(1).Replace("'", "''") & "'")
                     If dr.Length = 0 Then
                         ' The result is reported only through the selection, which the message
                         ' below counts.
@@ -1167,8 +1167,8 @@ Partial Public Class AdministrationOutputMapping
 
     Private Sub mnuAppend_Click(sender As Object, e As EventArgs) Handles mnuAppend.Click, mnuPrepend.Click
         If lvField.SelectedItems.Count > 0 Then
-            Dim str As String = InputBox("What would you like to add to the destination fields?", "Field Update", "Final")
-            If str <> "" Then
+            Dim sText As String = InputBox("What would you like to add to the destination fields?", "Field Update", "Final")
+            If sText <> "" Then
                 ' Only the rows change here; the list text keeps the old destination until
                 ' SetField runs again.
                 For i As Integer = lvField.SelectedItems.Count - 1 To 0 Step -1
@@ -1176,9 +1176,9 @@ Partial Public Class AdministrationOutputMapping
                     ' One handler serves both menu items, and the sender decides whether the text
                     ' goes at the end or the start.
                     If sender Is mnuAppend Then
-                        dr.Item("Destination") = dr.Item("Destination") & str
+                        dr.Item("Destination") = dr.Item("Destination") & sText
                     Else
-                        dr.Item("Destination") = str & dr.Item("Destination")
+                        dr.Item("Destination") = sText & dr.Item("Destination")
                     End If
                 Next
             End If
