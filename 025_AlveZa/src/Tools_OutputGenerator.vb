@@ -182,12 +182,12 @@ Public Class Tools_OutputGenerator
         For i As Integer = 0 To lvField.Items.Count - 1
             drMapping(i) = dsMappings.Tables("Mapping").NewRow
             drMapping(i)("OUTPUTMAPPING_Id") = iSelecteOutputMapping
-            Dim x As String = lvField.Items(i).Text
+            Dim sSource As String = lvField.Items(i).Text
             ' An unresolved placeholder is sent as an empty source.
-            If x.Equals("update me") Then
+            If sSource.Equals("update me") Then
                 drMapping(i)("Source") = ""
             Else
-                drMapping(i)("Source") = x
+                drMapping(i)("Source") = sSource
             End If
             drMapping(i)("Destination") = lvField.Items(i).SubItems(1).Text
         Next
