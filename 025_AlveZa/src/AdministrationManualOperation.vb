@@ -560,7 +560,7 @@ Public Class AdministrationManualOperation
         ' No selection is stored as an empty string, the same value the blank first entry stands
         ' for.
         If cboParmLookupList.SelectedItem IsNot Nothing Then
-            drOperationField("LookupList") = CStr(cboParmLookupList.SelectedItem.ToString)
+            drOperationField("LookupList") = cboParmLookupList.SelectedItem.ToString
         Else
             drOperationField("LookupList") = ""
         End If

@@ -16,7 +16,7 @@ Public Class DataDump
         Public Shared ReadOnly HostToRead = "localhost"
         Public Shared ReadOnly Display = "Local"
         Public Shared ReadOnly HostName = "localhost"
-        Public Shared ListenPort = CInt(19336)
+        Public Shared ListenPort = 19336
     End Class
 #End Region
 
