@@ -777,7 +777,7 @@ Public Class AdministrationIDLookups
     ''' the same description already exists, the imported items go into that list instead of a new
     ''' one.
     ''' </summary>
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles cmdImport.Click
+    Private Sub cmdImport_Click(sender As System.Object, e As System.EventArgs) Handles cmdImport.Click
         'show file picker dialog
         Dim ofd As OpenFileDialog = New OpenFileDialog()
         Dim filepath As String = ""
