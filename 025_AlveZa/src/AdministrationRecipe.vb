@@ -1184,7 +1184,7 @@ Public Class AdministrationRecipe
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ViewBtn.Click
+    Private Sub ViewBtn_Click(sender As Object, e As EventArgs) Handles ViewBtn.Click
         Try
             Dim frm As New Form
             Dim gr As New System.Windows.Controls.Grid

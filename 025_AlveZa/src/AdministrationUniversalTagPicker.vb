@@ -611,7 +611,7 @@ Public Class AdministrationUniversalTagPicker
     ''' Specials, 3 Flowmeters, 4 Inficons, 5 Table Fields, 6 Modbus, 7 Literal. Reordering the tabs
     ''' changes which branch runs.
     ''' </summary>
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim sSelection As String = ""
         If Me.tbMain.SelectedIndex = 0 Then
             If Me.lvTags.SelectedItems.Count = 1 Then

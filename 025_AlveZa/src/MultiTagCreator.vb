@@ -13,7 +13,7 @@ Public Class MultiTagCreator
         admin = parent
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles genbtn.Click
+    Private Sub genbtn_Click(sender As System.Object, e As System.EventArgs) Handles genbtn.Click
         Dim counter As Integer = 0
         ' Repeats until an empty name is entered; Cancel also returns an empty string, so it ends
         ' the loop too. Each failed row shows its error and the prompt repeats.
