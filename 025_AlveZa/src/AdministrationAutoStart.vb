@@ -52,7 +52,7 @@ Public Class AdministrationAutoStart
     ''' ListView raises this event with nothing selected while moving the selection. The PreviousLVI
     ''' check keeps the same item from being saved and reloaded.
     ''' </summary>
-    Private Sub ListView1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles NameView.SelectedIndexChanged
+    Private Sub NameView_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles NameView.SelectedIndexChanged
         If NameView.SelectedIndices.Count = 0 Then
             Exit Sub
         End If

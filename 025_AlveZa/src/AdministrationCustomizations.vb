@@ -93,7 +93,7 @@ Public Class AdministrationCustomizations
     ''' <summary>
     ''' A click anywhere in the list commits any open edit before a new one can start.
     ''' </summary>
-    Private Sub DataView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseDown
+    Private Sub ListView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseDown
 
         'Make sure the previously selected value has been saved.
         HideTextEditor()
@@ -102,7 +102,7 @@ Public Class AdministrationCustomizations
 
     'Translate subitem coordinates into form coordinates and display
     'the value for editing.
-    Private Sub List_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseDoubleClick
+    Private Sub ListView1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseDoubleClick
         Dim hti As ListViewHitTestInfo = ListView1.HitTest(e.X, e.Y)
 
         'Remember the subitem under the mouse, if any.

@@ -80,7 +80,7 @@ Public Class AdministrationEnvironment
         End Set
     End Property
 
-    Private Sub AdministrationEvnironment_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub AdministrationEnvironment_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
         ' Any difference in the full XML counts as a change. Cancel keeps the form open.
         If dsEnvironment.GetXml <> dsEnvironment_Original.GetXml Then
             Dim Result As MsgBoxResult = MsgBox("Environment information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")

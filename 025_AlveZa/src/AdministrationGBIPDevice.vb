@@ -78,7 +78,7 @@ Public Class AdministrationGBIPDevice
         End If
     End Sub
 
-    Private Sub AdministrationInficon_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub AdministrationGBIPDevice_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Change detection compares the whole XML text. Adding a row and then removing it leaves
         ' the text equal, so that counts as no change.
         If dsInficons.GetXml <> dsOriginal.GetXml() Then

@@ -1140,7 +1140,7 @@ Public Class AdministrationIDLookups
         HideTextEditor()
     End Sub
 
-    Private Sub DataView_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lvItem.MouseDoubleClick
+    Private Sub lvItem_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles lvItem.MouseDoubleClick
         Dim h As ListViewHitTestInfo = lvItem.HitTest(e.X, e.Y)
         _selectedLsi = h.SubItem
 

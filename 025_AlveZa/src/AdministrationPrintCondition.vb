@@ -49,11 +49,11 @@ Public Class AdministrationPrintCondition
         ShowDialog()
     End Sub
 
-    Private Sub cmdShowTags_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFillTags.Click
+    Private Sub cmdFillTags_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFillTags.Click
         FillTags()
     End Sub
 
-    Private Sub cmdEnvironment_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFillEnvironment.Click
+    Private Sub cmdFillEnvironment_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdFillEnvironment.Click
         FillEnvironment()
     End Sub
 

@@ -187,7 +187,7 @@ Public Class AdministrationPrintLink
     End Sub
 
 
-    Private Sub AdministratioPrintLink_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub AdministrationPrintLink_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not Me.dsPrintLink.GetXml = Me.dsPrintLink_Original.GetXml Then
             Dim ReturnValue As MsgBoxResult = MsgBox("Print Link information has changed, would you like to save now?", MsgBoxStyle.YesNoCancel, "Save Changes?")
             If ReturnValue = MsgBoxResult.Yes Then

@@ -100,7 +100,7 @@ Public Class AdministrationWatchdog
         End If
     End Sub
 
-    Private Sub RuleConfiguration_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub AdministrationWatchdog_Load(sender As Object, e As EventArgs) Handles Me.Load
         Analytics.Instance.Form(Me.Text)
     End Sub
 
@@ -712,7 +712,7 @@ Public Class AdministrationWatchdog
 
     End Sub
 
-    Private Sub lvException_MouseUp(sender As Object, e As MouseEventArgs) Handles lvExceptions.MouseUp
+    Private Sub lvExceptions_MouseUp(sender As Object, e As MouseEventArgs) Handles lvExceptions.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             mnuDeleteException.Enabled = lvExceptions.SelectedItems.Count = 1
             mnuException.Show(lvExceptions, e.Location)

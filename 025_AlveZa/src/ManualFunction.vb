@@ -79,11 +79,11 @@ Public Class ManualFunction
     End Sub
 
 
-    Private Sub DataView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles fparam.MouseDown
+    Private Sub fparam_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles fparam.MouseDown
         HideTextEditor()
     End Sub
 
-    Private Sub List_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles fparam.MouseDoubleClick
+    Private Sub fparam_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles fparam.MouseDoubleClick
         Dim info As ListViewHitTestInfo = fparam.HitTest(e.X, e.Y)
         _selectedLsi = info.SubItem
         If (Not _selectedLsi Is Nothing) Then

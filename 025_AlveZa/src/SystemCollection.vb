@@ -50,7 +50,7 @@ Public Class SystemCollection
         Show()
     End Sub
 
-    Private Sub AdministrationEvnironment_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub SystemCollection_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         'If something has changed on the form, ask the user if he/she would like to save
         If Not dsSystems.GetXml = dsSystems_Original.GetXml Then

@@ -29,7 +29,7 @@ Public Class Tools_TablePicker
         lvi.Tag = dr
     End Sub
 
-    Private Sub lvTags_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvTable.MouseDoubleClick
+    Private Sub lvTable_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvTable.MouseDoubleClick
         If Me.lvTable.SelectedItems.Count = 1 Then
             RaiseEvent TableSelected(Me, Me.lvTable.SelectedItems.Item(0).Tag)
         End If

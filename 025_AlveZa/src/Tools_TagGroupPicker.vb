@@ -34,7 +34,7 @@ Public Class Tools_TagGroupPicker
         lvi.Tag = dr
     End Sub
 
-    Private Sub lvTags_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvGroups.MouseDoubleClick
+    Private Sub lvGroups_MouseDoubleClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles lvGroups.MouseDoubleClick
         If Me.lvGroups.SelectedItems.Count = 1 Then
             RaiseEvent TagGroupSelected(Me, Me.lvGroups.SelectedItems.Item(0).Tag)
         End If
