@@ -90,9 +90,7 @@ Partial Public Class AdministrationCircuit
                 Next
 
                 If Not bFound Then
-                    Dim comboitem As ObjectComboItem = New ObjectComboItem(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"), dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT"))
-
-                    cboPrintLinks.Items.Add(comboitem)
+                    cboPrintLinks.Items.Add(New ObjectComboItem(dsPrintLink.Tables("PRINTLINK").Rows(i).Item("NAME"), dsPrintLink.Tables("PRINTLINK").Rows(i).Item("LAYOUT")))
                 End If
             Next
         End If
@@ -211,9 +209,7 @@ Partial Public Class AdministrationCircuit
             Next
 
             If Not bFound Then
-                Dim comboitem As ObjectComboItem = New ObjectComboItem(dsOutputMappings.Tables("OUTPUTMAPPING").Rows(i).Item("Display"), dsOutputMappings.Tables("OUTPUTMAPPING").Rows(i).Item("Name"))
-
-                cboOutputMappings.Items.Add(comboitem)
+                cboOutputMappings.Items.Add(New ObjectComboItem(dsOutputMappings.Tables("OUTPUTMAPPING").Rows(i).Item("Display"), dsOutputMappings.Tables("OUTPUTMAPPING").Rows(i).Item("Name")))
             End If
 
         Next

@@ -353,8 +353,7 @@ Public Class AdministrationLeakPrompts
         If ofd.ShowDialog = DialogResult.OK Then
             Try
                 Using img As Image = Image.FromFile(ofd.FileName)
-                    Dim s As String = SerializeToBase64(img)
-                    ImageTB.Text = s
+                    ImageTB.Text = SerializeToBase64(img)
                 End Using
             Catch ex As Exception
                 MessageBox.Show(String.Format("Error Loading Image. Message: {0}", ex.Message))

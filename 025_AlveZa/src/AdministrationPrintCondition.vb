@@ -58,13 +58,11 @@ Public Class AdministrationPrintCondition
     End Sub
 
     Private Sub FillEnvironment()
-        Dim adrItems As DataRow() = dsEnvironment.Tables("ENVIRONMENTITEM").Select
-        Functions.FillObjectCombo(cboSource, adrItems, "not a value")
+        Functions.FillObjectCombo(cboSource, dsEnvironment.Tables("ENVIRONMENTITEM").Select, "not a value")
     End Sub
 
     Private Sub FillTags()
-        Dim adrTag As DataRow() = dsTags.Tables("TAG").Select
-        Functions.FillObjectCombo(cboSource, adrTag, "still not a thing")
+        Functions.FillObjectCombo(cboSource, dsTags.Tables("TAG").Select, "still not a thing")
     End Sub
 
     Private Sub lvConditions_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvConditions.SelectedIndexChanged

@@ -336,8 +336,7 @@ Public Class AdministrationPrintLink
         Me.cboPrinter.Items.Add(New ObjectComboItem("Printer Not Present", "NOTAVAILABLE"))
 
         For i As Integer = 0 To System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count - 1
-            Dim s As New ObjectComboItem(System.Drawing.Printing.PrinterSettings.InstalledPrinters(i), System.Drawing.Printing.PrinterSettings.InstalledPrinters(i))
-            Me.cboPrinter.Items.Add(s)
+            Me.cboPrinter.Items.Add(New ObjectComboItem(System.Drawing.Printing.PrinterSettings.InstalledPrinters(i), System.Drawing.Printing.PrinterSettings.InstalledPrinters(i)))
         Next
         For x As Integer = 0 To Me.dsPrintLink.Tables("PRINTLINK").Rows.Count - 1
             Dim drPrintLink As DataRow = Me.dsPrintLink.Tables("PRINTLINK").Rows(x)

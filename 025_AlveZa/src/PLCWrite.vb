@@ -82,8 +82,7 @@ Public Class PLCWrite
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim frm As New AdministrationUniversalTagPicker
-        Dim configPath As String = [Global].Configuration.ConfigurationDataPath
-        frm.DisplayForm(configPath)
+        frm.DisplayForm([Global].Configuration.ConfigurationDataPath)
     End Sub
     Private Sub source_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles source.Leave
         If last IsNot Nothing Then
