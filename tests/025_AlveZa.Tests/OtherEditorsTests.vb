@@ -31,7 +31,7 @@ Public Class OtherEditorsTests
         If sEditor = "AdministrationTask" Then
             CType(editor.Controls.Find("ListView1", True)(0), ListView).Items(0).Selected = True
             editor.Controls.Find("display", True)(0).Text = "7"
-            EditorsGroupBTests.AnswerMessage("Yes")
+            TagTaskAndCalibrationEditorsTests.AnswerMessage("Yes")
             editor.Close()
         Else
             CType(editor.Controls.Find("sivData", True)(0), AlveZa.FenbeTro.FenbeTroControls.Serv_I_View).Items(0).SubItems(1).Text = "7"

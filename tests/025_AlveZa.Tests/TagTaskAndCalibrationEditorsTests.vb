@@ -7,7 +7,7 @@ Imports Xunit
 ''' by the example's host on a copy of its Config folder; their dialogs are answered from a timer
 ''' while they are shown, and each test reads back the file the editor saved.
 ''' </summary>
-Public Class EditorsGroupBTests
+Public Class TagTaskAndCalibrationEditorsTests
     Implements IDisposable
 
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "025b_" & Guid.NewGuid.ToString("N"))

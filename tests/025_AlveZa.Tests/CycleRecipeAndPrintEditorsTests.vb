@@ -8,7 +8,7 @@ Imports Xunit
 ''' menu, each opened the way the program joins it (the example's host, or the editor that opens
 ''' it) on a copy of the example's Config folder; each test checks what the save wrote.
 ''' </summary>
-Public Class EditorsGroupATests
+Public Class CycleRecipeAndPrintEditorsTests
     Implements IDisposable
 
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "025a_" & Guid.NewGuid.ToString("N"))
@@ -262,7 +262,7 @@ Public Class EditorsGroupATests
         Dim txt As TextBox = Item(Of TextBox)(editor, "txtName")
         txt.Focus()
         txt.Text = "Leak Check"
-        EditorsGroupBTests.AnswerMessage("OK")
+        TagTaskAndCalibrationEditorsTests.AnswerMessage("OK")
         Item(Of ListView)(editor, "lvCycle").Focus()
 
         Assert.Contains(".Leak Check.", File.ReadAllText(Path.Combine(folder, AlveZa.Files.SCREEN)))

@@ -7,7 +7,7 @@ Imports Xunit
 ''' example's host on a copy of the example's Config folder, edited through its controls and saved
 ''' its own way.
 ''' </summary>
-Public Class EditorsGroupCTests
+Public Class DeviceLookupAndBackupEditorsTests
     Private Shared ReadOnly Config As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config")
 
     Friend Shared Function NewFolder() As String

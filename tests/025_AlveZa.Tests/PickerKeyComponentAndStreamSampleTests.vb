@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
-Imports B = AlveZa.Tests.EditorsGroupBTests
-Imports C = AlveZa.Tests.EditorsGroupCTests
+Imports B = AlveZa.Tests.TagTaskAndCalibrationEditorsTests
+Imports C = AlveZa.Tests.DeviceLookupAndBackupEditorsTests
 
 ''' <summary>
 ''' The colour editor behind the colour picker, the tag group and table pickers of the manual
@@ -9,7 +9,7 @@ Imports C = AlveZa.Tests.EditorsGroupCTests
 ''' edited through their own controls; each opened by the example's host on a copy of its Config
 ''' folder and saved its own way.
 ''' </summary>
-Public Class EditorsGroupDTests
+Public Class PickerKeyComponentAndStreamSampleTests
     Private Shared Function Rows(ByVal sFolder As String, ByVal sFile As String, ByVal sTable As String) As DataRowCollection
         Return C.ReadXml(Path.Combine(sFolder, sFile)).Tables(sTable).Rows
     End Function
