@@ -93,7 +93,7 @@ Public Class AdministrationEnvironment
         End If
     End Sub
 
-    Private Sub AdministrationEvnironment_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+    Private Sub AdministrationEnvironment_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         DataservAnalytics.Analytics.Instance.Form(Me.Text)
         ' The order matters here. DataPath must be set before Load because InitData reads lookups
         ' from it. Columns must exist before items are filled. The handler is attached last so

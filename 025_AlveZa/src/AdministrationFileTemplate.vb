@@ -1121,7 +1121,7 @@ Public Class AdministrationFileTemplate
             For Each docItem In items
 
                 'Select TemplateMapping is TemplateMapping.FileTemplate_Id = selectedtemplateid AND mapping.destination = docItem
-                Dim matchingTempalteItem = From dr As DataRow In drOriginalTemplateDefinitions
+                Dim matchingTemplateItem = From dr As DataRow In drOriginalTemplateDefinitions
                                            Where (dr("FileTemplate_Id").Equals(drTemplateID) AndAlso dr("DestinationIdentifier").Equals(docItem))
                                            Select dr
 
@@ -1129,9 +1129,9 @@ Public Class AdministrationFileTemplate
                 ' placeholder exactly, including case. Its values, and its FileTemplate_Id, are
                 ' copied into a new row.
                 Dim oFoundItem As DataRow
-                If matchingTempalteItem.Count > 0 Then
+                If matchingTemplateItem.Count > 0 Then
                     oFoundItem = Me.dsFileTemplates.Tables("TemplateMapping").NewRow()
-                    oFoundItem.ItemArray = CType(matchingTempalteItem(0).ItemArray.Clone, Object())
+                    oFoundItem.ItemArray = CType(matchingTemplateItem(0).ItemArray.Clone, Object())
                 Else
                     ' A new placeholder gets a mapping whose source, identifier and destination
                     ' are all the placeholder name. DecimalPlaces is -1, meaning unchanged.

@@ -13,7 +13,7 @@ Public Class Tools_OutputGenerator
     Private dsTaglist As DataSet = Nothing
     Private dsMappings As DataSet = Nothing
     Private drTags() As DataRow = Nothing
-    Private iSelecteOutputMapping As Integer
+    Private iSelectedOutputMapping As Integer
     Private sReleventCircuit As String = ""
     Private sReleventCycle As String = ""
     Private dsScanItems As DataSet = Nothing
@@ -45,7 +45,7 @@ Public Class Tools_OutputGenerator
         drTags = dsTagList.Tables("TAG").Select
         [Global].Functions.AppendSpecialTags(drTags, sDataPath)
         Dim drTable As DataRow() = dsTable.Tables("Table").Select("Name='" & sTable & "'")
-        iSelecteOutputMapping = iMappingID
+        iSelectedOutputMapping = iMappingID
         If drTable.Length = 0 Then
             MsgBox("Invalid Table Name supplied by Calling Routine", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Interface Error")
             Me.Close()
@@ -181,7 +181,7 @@ Public Class Tools_OutputGenerator
         Dim drMapping(lvField.Items.Count - 1) As DataRow
         For i As Integer = 0 To lvField.Items.Count - 1
             drMapping(i) = dsMappings.Tables("Mapping").NewRow
-            drMapping(i)("OUTPUTMAPPING_Id") = iSelecteOutputMapping
+            drMapping(i)("OUTPUTMAPPING_Id") = iSelectedOutputMapping
             Dim sSource As String = lvField.Items(i).Text
             ' An unresolved placeholder is sent as an empty source.
             If sSource.Equals("update me") Then
