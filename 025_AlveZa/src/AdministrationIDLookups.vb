@@ -1062,37 +1062,37 @@ Public Class AdministrationIDLookups
     ''' gives white on blue, and 2 gives yellow on dark red. Any other type returns Nothing.
     ''' </summary>
     Private Function GetColor(ByVal type As Integer, ByVal Foreground As Boolean) As Object
-        Dim nr As Object
+        Dim colorArgb As Object
 
         Select Case type
             Case 0 'normal
                 If Foreground Then
-                    nr = Color.Black.ToArgb
+                    colorArgb = Color.Black.ToArgb
                 Else
-                    nr = Color.FromKnownColor(KnownColor.Control).ToArgb
+                    colorArgb = Color.FromKnownColor(KnownColor.Control).ToArgb
                 End If
 
             Case 1 'green
                 If Foreground Then
-                    nr = Color.White.ToArgb
+                    colorArgb = Color.White.ToArgb
                 Else
-                    nr = Color.Blue.ToArgb
+                    colorArgb = Color.Blue.ToArgb
                 End If
             Case 2 'red
                 If Foreground Then
-                    nr = Color.Yellow.ToArgb
+                    colorArgb = Color.Yellow.ToArgb
                 Else
-                    nr = Color.DarkRed.ToArgb
+                    colorArgb = Color.DarkRed.ToArgb
                 End If
             Case 3
                 If Foreground Then
-                    nr = Color.Black.ToArgb
+                    colorArgb = Color.Black.ToArgb
                 Else
-                    nr = Color.FromKnownColor(KnownColor.Control).ToArgb
+                    colorArgb = Color.FromKnownColor(KnownColor.Control).ToArgb
                 End If
         End Select
 
-        Return nr
+        Return colorArgb
     End Function
 
 #End Region
