@@ -1220,23 +1220,23 @@ Public Class AdministrationManualOperation
         ChooseTag("ReadTag")
     End Sub
     Private Sub CopyToClipboard(sender As Object, e As EventArgs)
-        Dim lvy As ListView = DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, ListView)
-        If lvy.SelectedItems.Count = 1 Then
-            Clipboard.SetText(lvy.SelectedItems(0).SubItems(0).Text)
+        Dim sourceList As ListView = DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, ListView)
+        If sourceList.SelectedItems.Count = 1 Then
+            Clipboard.SetText(sourceList.SelectedItems(0).SubItems(0).Text)
         End If
     End Sub
     Private Sub MapField(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The clicked item's parent is the "Map to..." entry, whose Tag is the write-tag list; the
         ' clicked item's own Tag is the field row.
-        Dim lvy As ListView = DirectCast(DirectCast(sender, ToolStripMenuItem).OwnerItem.Tag, ListView)
-        If lvy.SelectedItems.Count = 1 Then
+        Dim writeTagList As ListView = DirectCast(DirectCast(sender, ToolStripMenuItem).OwnerItem.Tag, ListView)
+        If writeTagList.SelectedItems.Count = 1 Then
             ' Destination becomes the selected write tag's name. If that field is also open, the
             ' text box is updated too, which rewrites the field row again through
             ' SetOperationFieldRow.
-            DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, DataRow)("Destination") = lvy.SelectedItems(0).SubItems(0).Text
+            DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, DataRow)("Destination") = writeTagList.SelectedItems(0).SubItems(0).Text
             If lvOperationFields.SelectedItems.Count = 1 AndAlso DirectCast(lvOperationFields.SelectedItems(0).Tag, DataRow) Is DirectCast(DirectCast(sender, ToolStripMenuItem).Tag, DataRow) Then
                 'We need to update the field controls if we also have that item hilighted
-                txtParmDestination.Text = lvy.SelectedItems(0).SubItems(0).Text
+                txtParmDestination.Text = writeTagList.SelectedItems(0).SubItems(0).Text
             End If
 
         End If
