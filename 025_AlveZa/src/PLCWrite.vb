@@ -65,11 +65,11 @@ Public Class PLCWrite
         ' The new row stays detached unless clipboard text is present, so an empty clipboard
         ' leaves the table unchanged.
         Dim row As DataRow = parentData.Table.DataSet.Tables("PLCWriteTag").NewRow
-        Dim tgn As String = My.Computer.Clipboard.GetText
-        If tgn <> Nothing And Not tgn.Equals(String.Empty) Then
+        Dim sTagName As String = My.Computer.Clipboard.GetText
+        If sTagName <> Nothing And Not sTagName.Equals(String.Empty) Then
             row.Item("PLCWriteValueSource") = ""
             ' The whole clipboard text becomes one tag, so a multi-line paste is not split.
-            row.Item("Tag") = tgn
+            row.Item("Tag") = sTagName
             row.Item("Task_Id") = parentData.Item("Task_Id")
             ' The row joins the table before the list item is created, so the item always refers
             ' to a stored row.
