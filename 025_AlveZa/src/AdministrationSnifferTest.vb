@@ -127,14 +127,14 @@ Public Class AdministrationSnifferTest
     ''' </summary>
     Private Sub AddField(ByVal tableDr As DataRow, ByVal name As String, ByVal dataType As String)
 
-        Dim f As DataRow = dsTableDataset.Tables("Field").NewRow
+        Dim drField As DataRow = dsTableDataset.Tables("Field").NewRow
 
-        f("Table_Id") = tableDr("Table_Id")
-        f("Display") = name
-        f("DataType") = dataType
-        f("Name") = name
+        drField("Table_Id") = tableDr("Table_Id")
+        drField("Display") = name
+        drField("DataType") = dataType
+        drField("Name") = name
 
-        dsTableDataset.Tables("Field").Rows.Add(f)
+        dsTableDataset.Tables("Field").Rows.Add(drField)
     End Sub
 
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
