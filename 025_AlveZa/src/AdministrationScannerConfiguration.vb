@@ -622,11 +622,11 @@ Public Partial Class AdministrationScannerConfiguration
             Dim selectedScan As Object = Nothing
 
             If lvItem.SelectedItems.Count > 0 Then
-                Dim I As ListViewItem = lvItem.SelectedItems(0)
+                Dim lviSelected As ListViewItem = lvItem.SelectedItems(0)
 
-                If I.Selected Then
+                If lviSelected.Selected Then
 
-                    selectedScan = CType(I.Tag, DataRow).Item("Name")
+                    selectedScan = CType(lviSelected.Tag, DataRow).Item("Name")
                 End If
             End If
 
