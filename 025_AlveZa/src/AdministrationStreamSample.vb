@@ -365,8 +365,8 @@ Public Class AdministrationStreamSample
             Dim dr As DataRow = CType(Me.lvOutput.SelectedItems(0).Tag, DataRow)
             ' The combo entry is rebuilt from the catalog, so the mapping's Name must still exist
             ' in OutputMapping.xml.
-            Dim drf As DataRow() = Me.dsOutputMappings.Tables("OUTPUTMAPPING").Select("name='" & dr.Item("Name") & "'")
-            Dim O As New ObjectComboItem(drf(0).Item("Display"), drf(0).Item("Name"))
+            Dim drMappings As DataRow() = Me.dsOutputMappings.Tables("OUTPUTMAPPING").Select("name='" & dr.Item("Name") & "'")
+            Dim comboItem As New ObjectComboItem(drMappings(0).Item("Display"), drMappings(0).Item("Name"))
             ' Rows.Remove takes the row out of the table entirely, so it no longer appears in
             ' GetXml and the change is detected.
             Me.dsStreamSampleDataset.Tables("OUTPUTMAPPING").Rows.Remove(dr)
@@ -374,7 +374,7 @@ Public Class AdministrationStreamSample
             If Me.lvOutput.Items.Count = 0 Then
                 Me.lvOutput.Enabled = False
             End If
-            Me.cboOutputMappings.Items.Add(O)
+            Me.cboOutputMappings.Items.Add(comboItem)
             Me.cboOutputMappings.Enabled = True
         End If
     End Sub
