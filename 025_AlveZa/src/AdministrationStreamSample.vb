@@ -170,8 +170,7 @@ Public Class AdministrationStreamSample
                 End If
             Next
             If Not bFound Then
-                Dim O As New ObjectComboItem(Me.dsOutputMappings.Tables("OUTPUTMAPPING").Rows(x).Item("Display"), Me.dsOutputMappings.Tables("OUTPUTMAPPING").Rows(x).Item("Name"))
-                Me.cboOutputMappings.Items.Add(O)
+                Me.cboOutputMappings.Items.Add(New ObjectComboItem(Me.dsOutputMappings.Tables("OUTPUTMAPPING").Rows(x).Item("Display"), Me.dsOutputMappings.Tables("OUTPUTMAPPING").Rows(x).Item("Name")))
             End If
         Next x
         If Me.cboOutputMappings.Items.Count = 0 Then
