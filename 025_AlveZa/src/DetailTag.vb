@@ -24,15 +24,15 @@ Public Class DetailTag
 
         txtName.Text = drTag("Name")
 
-        Dim tg As Tag.Tag_Type
+        Dim tagType As Tag.Tag_Type
         Dim bit As Object
 
         'Lay out the drop-down lists
         FillObjectCombo(cboGroup, dsGroup.Tables("TAGGROUP").Select(), drTag("GroupName"))
         txtSource.Text = dr("Source")
 
-        tg = DirectCast(dr("TagType"), Tag.Tag_Type)
-        FillEnumCombo(cboType, tg, CType(dr("TagType"), Integer))
+        tagType = DirectCast(dr("TagType"), Tag.Tag_Type)
+        FillEnumCombo(cboType, tagType, CType(dr("TagType"), Integer))
 
         bit = dr("BitPos")
         ' NumericUpDown throws when Value is outside 0..15, so a stored bit position is clamped
