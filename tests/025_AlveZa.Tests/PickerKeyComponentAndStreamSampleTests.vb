@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
-Imports B = AlveZa.Tests.TagTaskAndCalibrationEditorsTests
-Imports C = AlveZa.Tests.DeviceLookupAndBackupEditorsTests
+Imports TagEditors = AlveZa.Tests.TagTaskAndCalibrationEditorsTests
+Imports DeviceEditors = AlveZa.Tests.DeviceLookupAndBackupEditorsTests
 
 ''' <summary>
 ''' The colour editor behind the colour picker, the tag group and table pickers of the manual
@@ -11,7 +11,7 @@ Imports C = AlveZa.Tests.DeviceLookupAndBackupEditorsTests
 ''' </summary>
 Public Class PickerKeyComponentAndStreamSampleTests
     Private Shared Function Rows(ByVal sFolder As String, ByVal sFile As String, ByVal sTable As String) As DataRowCollection
-        Return C.ReadXml(Path.Combine(sFolder, sFile)).Tables(sTable).Rows
+        Return DeviceEditors.ReadXml(Path.Combine(sFolder, sFile)).Tables(sTable).Rows
     End Function
 
     ''' <summary>
@@ -21,28 +21,28 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub ColourBackgroundChosenInTheColourEditorIsSaved()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationIDLookups", folder)
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationIDLookups", folder)
         Dim offered As String() = Nothing
-        C.Find(Of ListView)(editor, "lvList").Items(0).Selected = True
-        C.Find(Of ListView)(editor, "lvItem").Items(0).Selected = True
-        C.WhenShown(Function(f) TypeOf f Is AlveZa.Tools_ColorPicker,
+        DeviceEditors.Find(Of ListView)(editor, "lvList").Items(0).Selected = True
+        DeviceEditors.Find(Of ListView)(editor, "lvItem").Items(0).Selected = True
+        DeviceEditors.WhenShown(Function(f) TypeOf f Is AlveZa.Tools_ColorPicker,
                     Sub(picker)
-                        C.Find(Of Button)(picker, "Button1").PerformClick()
+                        DeviceEditors.Find(Of Button)(picker, "Button1").PerformClick()
                         Dim colours As Form = Application.OpenForms.OfType(Of AlveZa.AdministrationColor).Single
-                        C.Find(Of ListView)(colours, "lvColor").Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Error").Selected = True
-                        C.WhenShown(Function(f) f.GetType.Name = "DialogForm",
+                        DeviceEditors.Find(Of ListView)(colours, "lvColor").Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Error").Selected = True
+                        DeviceEditors.WhenShown(Function(f) f.GetType.Name = "DialogForm",
                                     Sub(f)
-                                        Dim dlg As ColorDialog = CType(C.Member(f, "owner"), ColorDialog)
+                                        Dim dlg As ColorDialog = CType(DeviceEditors.Member(f, "owner"), ColorDialog)
                                         dlg.Color = Color.FromArgb(0, 128, 0)
-                                        CType(C.Member(dlg, "okButton"), Button).PerformClick()
+                                        CType(DeviceEditors.Member(dlg, "okButton"), Button).PerformClick()
                                     End Sub)
-                        C.Find(Of Button)(colours, "cmdBack").PerformClick()
-                        C.Find(Of Button)(colours, "cmdAccept").PerformClick()
-                        offered = C.Find(Of ComboBox)(picker, "cboColor").Items.Cast(Of AlveZa.ObjectComboItem).Select(Function(i) i.Display).ToArray
-                        C.Find(Of Button)(picker, "cmdSelectDefault").PerformClick()
+                        DeviceEditors.Find(Of Button)(colours, "cmdBack").PerformClick()
+                        DeviceEditors.Find(Of Button)(colours, "cmdAccept").PerformClick()
+                        offered = DeviceEditors.Find(Of ComboBox)(picker, "cboColor").Items.Cast(Of AlveZa.ObjectComboItem).Select(Function(i) i.Display).ToArray
+                        DeviceEditors.Find(Of Button)(picker, "cmdSelectDefault").PerformClick()
                     End Sub)
-        CType(C.Member(editor, "_mnuEditItemColors"), ToolStripMenuItem).PerformClick()
+        CType(DeviceEditors.Member(editor, "_mnuEditItemColors"), ToolStripMenuItem).PerformClick()
         editor.Dispose()
         Dim saved As DataRow = Rows(folder, "LookupColor.xml", "LookupColor").Cast(Of DataRow).Single(Function(r) r("Name") = "Error")
         Assert.Equal({"-1", Color.FromArgb(0, 128, 0).ToArgb.ToString}, {saved("Foreground").ToString, saved("Background").ToString})
@@ -57,22 +57,22 @@ Public Class PickerKeyComponentAndStreamSampleTests
     <InlineData("lvReadGroups", "lvGroups", "Line1 Tags", "ReadTagGroup", "TAGGROUP::Line1 Tags")>
     <InlineData("lvTables", "lvTable", "Models", "Table", "Models")>
     Public Sub EntryPickedForAManualOperationIsSaved(sList As String, sPicks As String, sPick As String, sTable As String, sSaved As String)
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationManualOperation", folder)
-        C.Find(Of ListView)(editor, "lvSequence").Items(0).Selected = True
-        C.Find(Of ListView)(editor, "lvOperations").Items(0).Selected = True
-        B.Raise(C.Find(Of ListView)(editor, sList), "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
-        C.WhenShown(Function(f) f.GetType.Name.StartsWith("Tools_Ta"),
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationManualOperation", folder)
+        DeviceEditors.Find(Of ListView)(editor, "lvSequence").Items(0).Selected = True
+        DeviceEditors.Find(Of ListView)(editor, "lvOperations").Items(0).Selected = True
+        TagEditors.Raise(DeviceEditors.Find(Of ListView)(editor, sList), "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+        DeviceEditors.WhenShown(Function(f) f.GetType.Name.StartsWith("Tools_Ta"),
                     Sub(picker)
-                        Dim picks As ListView = C.Find(Of ListView)(picker, sPicks)
+                        Dim picks As ListView = DeviceEditors.Find(Of ListView)(picker, sPicks)
                         picks.Items.Cast(Of ListViewItem).First(Function(i) i.Text = sPick).Selected = True
-                        B.Raise(picks, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
+                        TagEditors.Raise(picks, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0))
                         picker.Close()
                     End Sub)
-        CType(C.Member(editor, "_mnuPopUp"), ContextMenuStrip).Items(0).PerformClick()
-        C.Find(Of Button)(editor, "cmdSave").PerformClick()
+        CType(DeviceEditors.Member(editor, "_mnuPopUp"), ContextMenuStrip).Items(0).PerformClick()
+        DeviceEditors.Find(Of Button)(editor, "cmdSave").PerformClick()
         editor.Dispose()
-        Dim ds As DataSet = C.ReadXml(Path.Combine(folder, "ManualOperation.xml"))
+        Dim ds As DataSet = DeviceEditors.ReadXml(Path.Combine(folder, "ManualOperation.xml"))
         Dim start As Object = ds.Tables("OPERATION").Select("Name='Start'")(0)("OPERATION_Id")
         Assert.Equal({sSaved}, ds.Tables(sTable).Select("OPERATION_Id=" & start.ToString).Select(Function(r) r("Name").ToString).Except({"Demo"}))
     End Sub
@@ -83,16 +83,16 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub KeyComponentEditedInItsDialogIsSavedOnClose()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationKeyComponent", folder)
-        C.Find(Of ListView)(editor, "lvComponents").Items(0).Selected = True
-        C.WhenShown(Function(f) TypeOf f Is AlveZa.DetailComponent,
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationKeyComponent", folder)
+        DeviceEditors.Find(Of ListView)(editor, "lvComponents").Items(0).Selected = True
+        DeviceEditors.WhenShown(Function(f) TypeOf f Is AlveZa.DetailComponent,
                     Sub(dlg)
-                        B.GetAll(dlg).OfType(Of TextBox).First(Function(t) t.Text = "Inlet valve").Text = "Outlet valve"
-                        B.GetAll(dlg).OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
+                        TagEditors.GetAll(dlg).OfType(Of TextBox).First(Function(t) t.Text = "Inlet valve").Text = "Outlet valve"
+                        TagEditors.GetAll(dlg).OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
                     End Sub)
-        C.Find(Of Button)(editor, "cmdEditComponent").PerformClick()
-        C.Answer("Yes")
+        DeviceEditors.Find(Of Button)(editor, "cmdEditComponent").PerformClick()
+        DeviceEditors.Answer("Yes")
         editor.Close()
         Assert.Equal("Outlet valve", Rows(folder, "KeyComponent.xml", "COMPONENT")(0)("DISPLAY"))
     End Sub
@@ -103,15 +103,15 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub CustomizationDescriptionEditedInPlaceIsSavedOnClose()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationCustomizations", folder)
-        Dim list As ListView = C.Find(Of ListView)(editor, "ListView1")
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationCustomizations", folder)
+        Dim list As ListView = DeviceEditors.Find(Of ListView)(editor, "ListView1")
         Dim cell As Rectangle = list.Items(0).SubItems(1).Bounds
-        B.Raise(list, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 5, cell.Y + 5, 0))
-        Dim box As TextBox = C.Find(Of TextBox)(editor, "TxtEdit")
+        TagEditors.Raise(list, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, cell.X + 5, cell.Y + 5, 0))
+        Dim box As TextBox = DeviceEditors.Find(Of TextBox)(editor, "TxtEdit")
         box.Text = "Clock on the operator screen"
-        B.Raise(box, "OnKeyUp", New KeyEventArgs(Keys.Enter))
-        C.Answer("Yes")
+        TagEditors.Raise(box, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+        DeviceEditors.Answer("Yes")
         editor.Close()
         Assert.Equal("Clock on the operator screen", Rows(folder, "Customizations.xml", "Customization")(0)("Description"))
     End Sub
@@ -122,11 +122,11 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub StreamSampleTriggerValueIsSaved()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationStreamSample", folder)
-        C.Find(Of ListView)(editor, "lvSample").Items(0).Selected = True
-        C.Find(Of TextBox)(editor, "txtTriggerValue").Text = "0"
-        C.Find(Of Button)(editor, "cmdSave").PerformClick()
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationStreamSample", folder)
+        DeviceEditors.Find(Of ListView)(editor, "lvSample").Items(0).Selected = True
+        DeviceEditors.Find(Of TextBox)(editor, "txtTriggerValue").Text = "0"
+        DeviceEditors.Find(Of Button)(editor, "cmdSave").PerformClick()
         editor.Dispose()
         Assert.Equal("0", Rows(folder, "StreamSampling.xml", "SAMPLING")(0)("TriggerValue"))
     End Sub
@@ -137,11 +137,11 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub StreamSampleTriggerTagIsSaved()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationStreamSample", folder)
-        C.Find(Of ListView)(editor, "lvSample").Items(0).Selected = True
-        C.Find(Of TextBox)(editor, "TriggerTagTB").Text = "TAGGROUP::Line1 Tags::TAG::Pump_Run"
-        C.Find(Of Button)(editor, "cmdSave").PerformClick()
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationStreamSample", folder)
+        DeviceEditors.Find(Of ListView)(editor, "lvSample").Items(0).Selected = True
+        DeviceEditors.Find(Of TextBox)(editor, "TriggerTagTB").Text = "TAGGROUP::Line1 Tags::TAG::Pump_Run"
+        DeviceEditors.Find(Of Button)(editor, "cmdSave").PerformClick()
         editor.Dispose()
         Assert.Equal("TAGGROUP::Line1 Tags::TAG::Pump_Run", Rows(folder, "StreamSampling.xml", "SAMPLING")(0)("TriggerTag"))
     End Sub
@@ -152,11 +152,11 @@ Public Class PickerKeyComponentAndStreamSampleTests
     ''' </summary>
     <Fact>
     Public Sub IdLookupsAreSavedToTheFileTheEngineReads()
-        Dim folder As String = C.NewFolder()
-        Dim editor As Form = C.Open("AdministrationIDLookups", folder)
-        C.Find(Of ListView)(editor, "lvList").Items(0).Selected = True
-        C.Find(Of TextBox)(editor, "txtUnknown").Text = "Not read"
-        C.Answer("Yes")
+        Dim folder As String = DeviceEditors.NewFolder()
+        Dim editor As Form = DeviceEditors.Open("AdministrationIDLookups", folder)
+        DeviceEditors.Find(Of ListView)(editor, "lvList").Items(0).Selected = True
+        DeviceEditors.Find(Of TextBox)(editor, "txtUnknown").Text = "Not read"
+        DeviceEditors.Answer("Yes")
         editor.Close()
         Dim lookups = Directory.GetFiles(folder).Select(AddressOf Path.GetFileName).Where(Function(n) n.Equals(AlveZa.Files.IDLOOKUPS, StringComparison.OrdinalIgnoreCase))
         Assert.Equal({"IDLookups.xml"}, lookups)
