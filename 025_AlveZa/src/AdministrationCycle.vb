@@ -931,16 +931,16 @@ Public Class AdministrationCycle
     ''' therefore runs once per edit, not on every keystroke.
     ''' </summary>
     Private Sub NameEnter() Handles txtName.Enter
-        tempString = txtName.Text
+        nameOnEnter = txtName.Text
     End Sub
 
     Private Sub NameLeave() Handles txtName.Leave
-        NameChanged(tempString, txtName.Text)
+        NameChanged(nameOnEnter, txtName.Text)
     End Sub
     ''' <summary>
     ''' This holds the cycle name as it was when txtName received focus.
     ''' </summary>
-    Dim tempString = ""
+    Dim nameOnEnter = ""
 
     Private Sub NameChanged(old As String, current As String)
         ' Cascading renames work only on file paths. Here the check ignores case, like the

@@ -238,12 +238,12 @@ Partial Public Class AdministrationOutputMapping
 
     Private Sub NameEnter() Handles txtName.Enter
         'log old record
-        tempString = txtName.Text
+        nameOnEnter = txtName.Text
     End Sub
 
     Private Sub NameLeave() Handles txtName.Leave
         'log old record
-        NameChanged(CType(tempString, String), txtName.Text)
+        NameChanged(CType(nameOnEnter, String), txtName.Text)
     End Sub
 
     Private Sub NameChanged(ByVal old As String, ByVal current As String)
@@ -269,7 +269,7 @@ Partial Public Class AdministrationOutputMapping
             Files.WriteLocalDataSet(Files.CIRCUIT, circuit)
         End If
     End Sub
-    Private tempString As Object = ""
+    Private nameOnEnter As Object = ""
 
     Private Function HasCircuitMapping(arg As String)
         If circuit Is Nothing OrElse circuit.Tables("OUTPUTMAPPING") Is Nothing OrElse circuit.Tables("OUTPUTMAPPING").Rows Is Nothing Then
