@@ -370,11 +370,11 @@ Public Class AdministrationPLC
         If lvPLC.SelectedItems.Count = 0 Then Exit Sub
         ' Propagate copies the first selected PLC's IP to every other selected PLC, updating both
         ' the row and the IP column.
-        Dim k As Object = DirectCast(Me.lvPLC.SelectedItems(0).Tag, DataRow).Item("IP")
+        Dim firstIP As Object = DirectCast(Me.lvPLC.SelectedItems(0).Tag, DataRow).Item("IP")
         For X As Integer = 1 To Me.lvPLC.SelectedItems.Count - 1
             Dim dataRow As DataRow = DirectCast(Me.lvPLC.SelectedItems(X).Tag, DataRow)
-            lvPLC.SelectedItems(X).SubItems(3).Text = k
-            dataRow.Item("IP") = k
+            lvPLC.SelectedItems(X).SubItems(3).Text = firstIP
+            dataRow.Item("IP") = firstIP
         Next
     End Sub
 
