@@ -134,9 +134,9 @@ Public Class AdministrationPrintMapping
                 Dim sFile As String = IO.Path.GetTempFileName
                 dsPrintMapping.WriteXml(sFile)
 
-                Dim f As New BeltaDorFile(sFile)
-                f.Name = "PrintMapping.xml"
-                Dim sURL As String = uri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(f)
+                Dim mappingFile As New BeltaDorFile(sFile)
+                mappingFile.Name = "PrintMapping.xml"
+                Dim sURL As String = uri.Scheme & "://" & sHost & ":" & sPort & "/PutFile?File=" & AlveZa.Global.Functions.SerializeToBase64(mappingFile)
                 Dim dsStatus As New DataSet
                 Try
                     dsStatus.ReadXml(sURL)
