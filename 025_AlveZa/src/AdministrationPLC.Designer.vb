@@ -33,8 +33,8 @@ Partial Class AdministrationPLC
         Me.EditToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CopyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ConsolidateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.PropagateToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.XxxToolStripMenuItem = New System.Windows.Forms.ToolStripSeparator()
         Me.DeleteToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.cmdDelete = New System.Windows.Forms.Button()
@@ -81,7 +81,7 @@ Partial Class AdministrationPLC
         '
         'mnuPLC
         '
-        Me.mnuPLC.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddToolStripMenuItem, Me.EditToolStripMenuItem, Me.CopyToolStripMenuItem, Me.ToolStripSeparator2, Me.AddProcessSimulatorToolStripMenuItem, Me.ToolStripSeparator1, Me.ToolStripMenuItem2, Me.ToolStripMenuItem1, Me.XxxToolStripMenuItem, Me.DeleteToolStripMenuItem})
+        Me.mnuPLC.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddToolStripMenuItem, Me.EditToolStripMenuItem, Me.CopyToolStripMenuItem, Me.ToolStripSeparator2, Me.AddProcessSimulatorToolStripMenuItem, Me.ToolStripSeparator1, Me.ConsolidateToolStripMenuItem, Me.PropagateToolStripMenuItem, Me.XxxToolStripMenuItem, Me.DeleteToolStripMenuItem})
         Me.mnuPLC.Name = "mnuPLC"
         Me.mnuPLC.Size = New System.Drawing.Size(194, 198)
         '
@@ -108,17 +108,17 @@ Partial Class AdministrationPLC
         Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.ToolStripSeparator1.Size = New System.Drawing.Size(190, 6)
         '
-        'ToolStripMenuItem2
+        'ConsolidateToolStripMenuItem
         '
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(193, 22)
-        Me.ToolStripMenuItem2.Text = "Consolidate"
+        Me.ConsolidateToolStripMenuItem.Name = "ConsolidateToolStripMenuItem"
+        Me.ConsolidateToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
+        Me.ConsolidateToolStripMenuItem.Text = "Consolidate"
         '
-        'ToolStripMenuItem1
+        'PropagateToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(193, 22)
-        Me.ToolStripMenuItem1.Text = "Propagate"
+        Me.PropagateToolStripMenuItem.Name = "PropagateToolStripMenuItem"
+        Me.PropagateToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
+        Me.PropagateToolStripMenuItem.Text = "Propagate"
         '
         'XxxToolStripMenuItem
         '
@@ -211,8 +211,8 @@ Partial Class AdministrationPLC
     Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConsolidateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PropagateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents AddProcessSimulatorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 End Class

@@ -299,7 +299,7 @@ Public Class AdministrationPLC
         End If
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub ConsolidateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ConsolidateToolStripMenuItem.Click
         If lvPLC.SelectedItems.Count = 0 Then Exit Sub
 
         ' Moves all tags/tag groups from one PLC to another. The selected PLC retains its name and status
@@ -366,7 +366,7 @@ Public Class AdministrationPLC
         ds.WriteXml([Global].Configuration.ConfigurationDataPath & "TagGroup.XML")
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub PropagateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PropagateToolStripMenuItem.Click
         If lvPLC.SelectedItems.Count = 0 Then Exit Sub
         ' Propagate copies the first selected PLC's IP to every other selected PLC, updating both
         ' the row and the IP column.
