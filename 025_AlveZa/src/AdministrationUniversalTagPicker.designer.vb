@@ -42,26 +42,26 @@ Partial Class AdministrationUniversalTagPicker
         Me.lvSpecial = New System.Windows.Forms.ListView()
         Me.ColumnHeader3 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.mnuSpecials = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.CopyToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuCopySpecial = New System.Windows.Forms.ToolStripMenuItem()
         Me.TabPage4 = New System.Windows.Forms.TabPage()
         Me.tvFlowmeters = New System.Windows.Forms.TreeView()
         Me.lvFlowTags = New System.Windows.Forms.ListView()
         Me.ColumnHeader5 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.mnuFlowmeters = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.CopyToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuCopyFlowTag = New System.Windows.Forms.ToolStripMenuItem()
         Me.TabPage5 = New System.Windows.Forms.TabPage()
         Me.tvInficons = New System.Windows.Forms.TreeView()
         Me.lvInficonTags = New System.Windows.Forms.ListView()
         Me.ColumnHeader6 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.mnuInficons = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.CopyToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuCopyInficonTag = New System.Windows.Forms.ToolStripMenuItem()
         Me.TabPage6 = New System.Windows.Forms.TabPage()
         Me.lvTables = New System.Windows.Forms.ListView()
         Me.ColumnHeader8 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.lvColumns = New System.Windows.Forms.ListView()
         Me.ColumnHeader7 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.mnuTable = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.CopyToolStripMenuItem3 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuCopyColumn = New System.Windows.Forms.ToolStripMenuItem()
         Me.TabPage7 = New System.Windows.Forms.TabPage()
         Me.TreeView1 = New System.Windows.Forms.TreeView()
         Me.ListView1 = New System.Windows.Forms.ListView()
@@ -252,15 +252,15 @@ Partial Class AdministrationUniversalTagPicker
         '
         'mnuSpecials
         '
-        Me.mnuSpecials.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CopyToolStripMenuItem})
+        Me.mnuSpecials.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCopySpecial})
         Me.mnuSpecials.Name = "mnuSpecials"
         Me.mnuSpecials.Size = New System.Drawing.Size(103, 26)
         '
-        'CopyToolStripMenuItem
+        'mnuCopySpecial
         '
-        Me.CopyToolStripMenuItem.Name = "CopyToolStripMenuItem"
-        Me.CopyToolStripMenuItem.Size = New System.Drawing.Size(102, 22)
-        Me.CopyToolStripMenuItem.Text = "Copy"
+        Me.mnuCopySpecial.Name = "mnuCopySpecial"
+        Me.mnuCopySpecial.Size = New System.Drawing.Size(102, 22)
+        Me.mnuCopySpecial.Text = "Copy"
         '
         'TabPage4
         '
@@ -302,15 +302,15 @@ Partial Class AdministrationUniversalTagPicker
         '
         'mnuFlowmeters
         '
-        Me.mnuFlowmeters.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CopyToolStripMenuItem1})
+        Me.mnuFlowmeters.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCopyFlowTag})
         Me.mnuFlowmeters.Name = "mnuFlowmeters"
         Me.mnuFlowmeters.Size = New System.Drawing.Size(103, 26)
         '
-        'CopyToolStripMenuItem1
+        'mnuCopyFlowTag
         '
-        Me.CopyToolStripMenuItem1.Name = "CopyToolStripMenuItem1"
-        Me.CopyToolStripMenuItem1.Size = New System.Drawing.Size(102, 22)
-        Me.CopyToolStripMenuItem1.Text = "Copy"
+        Me.mnuCopyFlowTag.Name = "mnuCopyFlowTag"
+        Me.mnuCopyFlowTag.Size = New System.Drawing.Size(102, 22)
+        Me.mnuCopyFlowTag.Text = "Copy"
         '
         'TabPage5
         '
@@ -352,15 +352,15 @@ Partial Class AdministrationUniversalTagPicker
         '
         'mnuInficons
         '
-        Me.mnuInficons.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CopyToolStripMenuItem2})
+        Me.mnuInficons.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCopyInficonTag})
         Me.mnuInficons.Name = "mnuInficons"
         Me.mnuInficons.Size = New System.Drawing.Size(103, 26)
         '
-        'CopyToolStripMenuItem2
+        'mnuCopyInficonTag
         '
-        Me.CopyToolStripMenuItem2.Name = "CopyToolStripMenuItem2"
-        Me.CopyToolStripMenuItem2.Size = New System.Drawing.Size(102, 22)
-        Me.CopyToolStripMenuItem2.Text = "Copy"
+        Me.mnuCopyInficonTag.Name = "mnuCopyInficonTag"
+        Me.mnuCopyInficonTag.Size = New System.Drawing.Size(102, 22)
+        Me.mnuCopyInficonTag.Text = "Copy"
         '
         'TabPage6
         '
@@ -413,15 +413,15 @@ Partial Class AdministrationUniversalTagPicker
         '
         'mnuTable
         '
-        Me.mnuTable.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CopyToolStripMenuItem3})
+        Me.mnuTable.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuCopyColumn})
         Me.mnuTable.Name = "mnuTable"
         Me.mnuTable.Size = New System.Drawing.Size(103, 26)
         '
-        'CopyToolStripMenuItem3
+        'mnuCopyColumn
         '
-        Me.CopyToolStripMenuItem3.Name = "CopyToolStripMenuItem3"
-        Me.CopyToolStripMenuItem3.Size = New System.Drawing.Size(102, 22)
-        Me.CopyToolStripMenuItem3.Text = "Copy"
+        Me.mnuCopyColumn.Name = "mnuCopyColumn"
+        Me.mnuCopyColumn.Size = New System.Drawing.Size(102, 22)
+        Me.mnuCopyColumn.Text = "Copy"
         '
         'TabPage7
         '
@@ -567,13 +567,13 @@ Partial Class AdministrationUniversalTagPicker
     Friend WithEvents lvColumns As System.Windows.Forms.ListView
     Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
     Friend WithEvents mnuSpecials As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopySpecial As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuFlowmeters As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents CopyToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopyFlowTag As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuInficons As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents CopyToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopyInficonTag As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuTable As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents CopyToolStripMenuItem3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCopyColumn As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents TabPage7 As System.Windows.Forms.TabPage
     Friend WithEvents TreeView1 As System.Windows.Forms.TreeView

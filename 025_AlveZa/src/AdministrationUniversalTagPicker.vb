@@ -580,25 +580,25 @@ Public Class AdministrationUniversalTagPicker
         End If
     End Sub
 
-    Private Sub CopyToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem.Click
+    Private Sub mnuCopySpecial_Click(sender As Object, e As EventArgs) Handles mnuCopySpecial.Click
         If Me.lvSpecial.SelectedItems.Count = 1 Then
             Clipboard.SetText(DirectCast(lvSpecial.SelectedItems(0).Tag, String))
         End If
     End Sub
 
-    Private Sub CopyToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem1.Click
+    Private Sub mnuCopyFlowTag_Click(sender As Object, e As EventArgs) Handles mnuCopyFlowTag.Click
         If Me.lvFlowTags.SelectedItems.Count = 1 Then
             Clipboard.SetText(DirectCast(lvFlowTags.SelectedItems(0).Tag, String))
         End If
     End Sub
 
-    Private Sub CopyToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem2.Click
+    Private Sub mnuCopyInficonTag_Click(sender As Object, e As EventArgs) Handles mnuCopyInficonTag.Click
         If Me.lvInficonTags.SelectedItems.Count = 1 Then
             Clipboard.SetText("TAGGROUP::" & DirectCast(lvInficonTags.SelectedItems(0).Tag, String))
         End If
     End Sub
 
-    Private Sub CopyToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles CopyToolStripMenuItem3.Click
+    Private Sub mnuCopyColumn_Click(sender As Object, e As EventArgs) Handles mnuCopyColumn.Click
         If Me.lvColumns.SelectedItems.Count = 1 Then
             ' Needs a table still selected as well as a column. lvColumns is filled only while a
             ' table is selected.
