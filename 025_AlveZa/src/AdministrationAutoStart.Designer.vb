@@ -24,9 +24,9 @@ Partial Class AdministrationAutoStart
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.NameView = New System.Windows.Forms.ListView()
-        Me.ContextMenuStrip3 = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AddToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.RemoveToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.NameViewContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.AddSourceToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.RemoveSourceToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ETag = New System.Windows.Forms.TextBox()
         Me.EVal = New System.Windows.Forms.TextBox()
         Me.TTag = New System.Windows.Forms.TextBox()
@@ -39,27 +39,27 @@ Partial Class AdministrationAutoStart
         Me.WriteBack = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
-        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AddItemToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.RemoveToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.WriteBackContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.AddWriteBackToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.RemoveWriteBackToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ScanItem = New System.Windows.Forms.ListView()
         Me.ColumnHeader3 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ColumnHeader4 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.ScanItemContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AddItemToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
-        Me.RemoveToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AddScanItemToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.RemoveScanItemToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.TxtEdit = New System.Windows.Forms.TextBox()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
         Me.ScanItemAssignmentCB = New System.Windows.Forms.ComboBox()
-        Me.ContextMenuStrip3.SuspendLayout()
-        Me.ContextMenuStrip1.SuspendLayout()
+        Me.NameViewContextMenu.SuspendLayout()
+        Me.WriteBackContextMenu.SuspendLayout()
         Me.ScanItemContextMenu.SuspendLayout()
         Me.SuspendLayout()
         '
         'NameView
         '
-        Me.NameView.ContextMenuStrip = Me.ContextMenuStrip3
+        Me.NameView.ContextMenuStrip = Me.NameViewContextMenu
         Me.NameView.HideSelection = False
         Me.NameView.Location = New System.Drawing.Point(13, 13)
         Me.NameView.Name = "NameView"
@@ -68,23 +68,23 @@ Partial Class AdministrationAutoStart
         Me.NameView.UseCompatibleStateImageBehavior = False
         Me.NameView.View = System.Windows.Forms.View.List
         '
-        'ContextMenuStrip3
+        'NameViewContextMenu
         '
-        Me.ContextMenuStrip3.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddToolStripMenuItem, Me.RemoveToolStripMenuItem2})
-        Me.ContextMenuStrip3.Name = "ContextMenuStrip3"
-        Me.ContextMenuStrip3.Size = New System.Drawing.Size(118, 48)
+        Me.NameViewContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddSourceToolStripMenuItem, Me.RemoveSourceToolStripMenuItem})
+        Me.NameViewContextMenu.Name = "NameViewContextMenu"
+        Me.NameViewContextMenu.Size = New System.Drawing.Size(118, 48)
         '
-        'AddToolStripMenuItem
+        'AddSourceToolStripMenuItem
         '
-        Me.AddToolStripMenuItem.Name = "AddToolStripMenuItem"
-        Me.AddToolStripMenuItem.Size = New System.Drawing.Size(117, 22)
-        Me.AddToolStripMenuItem.Text = "Add"
+        Me.AddSourceToolStripMenuItem.Name = "AddSourceToolStripMenuItem"
+        Me.AddSourceToolStripMenuItem.Size = New System.Drawing.Size(117, 22)
+        Me.AddSourceToolStripMenuItem.Text = "Add"
         '
-        'RemoveToolStripMenuItem2
+        'RemoveSourceToolStripMenuItem
         '
-        Me.RemoveToolStripMenuItem2.Name = "RemoveToolStripMenuItem2"
-        Me.RemoveToolStripMenuItem2.Size = New System.Drawing.Size(117, 22)
-        Me.RemoveToolStripMenuItem2.Text = "Remove"
+        Me.RemoveSourceToolStripMenuItem.Name = "RemoveSourceToolStripMenuItem"
+        Me.RemoveSourceToolStripMenuItem.Size = New System.Drawing.Size(117, 22)
+        Me.RemoveSourceToolStripMenuItem.Text = "Remove"
         '
         'ETag
         '
@@ -162,7 +162,7 @@ Partial Class AdministrationAutoStart
         'WriteBack
         '
         Me.WriteBack.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2})
-        Me.WriteBack.ContextMenuStrip = Me.ContextMenuStrip1
+        Me.WriteBack.ContextMenuStrip = Me.WriteBackContextMenu
         Me.WriteBack.FullRowSelect = True
         Me.WriteBack.LabelEdit = True
         Me.WriteBack.Location = New System.Drawing.Point(13, 220)
@@ -182,23 +182,23 @@ Partial Class AdministrationAutoStart
         Me.ColumnHeader2.Text = "Write Back Value"
         Me.ColumnHeader2.Width = 336
         '
-        'ContextMenuStrip1
+        'WriteBackContextMenu
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddItemToolStripMenuItem, Me.RemoveToolStripMenuItem})
-        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
-        Me.ContextMenuStrip1.Size = New System.Drawing.Size(124, 48)
+        Me.WriteBackContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddWriteBackToolStripMenuItem, Me.RemoveWriteBackToolStripMenuItem})
+        Me.WriteBackContextMenu.Name = "WriteBackContextMenu"
+        Me.WriteBackContextMenu.Size = New System.Drawing.Size(124, 48)
         '
-        'AddItemToolStripMenuItem
+        'AddWriteBackToolStripMenuItem
         '
-        Me.AddItemToolStripMenuItem.Name = "AddItemToolStripMenuItem"
-        Me.AddItemToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
-        Me.AddItemToolStripMenuItem.Text = "Add Item"
+        Me.AddWriteBackToolStripMenuItem.Name = "AddWriteBackToolStripMenuItem"
+        Me.AddWriteBackToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
+        Me.AddWriteBackToolStripMenuItem.Text = "Add Item"
         '
-        'RemoveToolStripMenuItem
+        'RemoveWriteBackToolStripMenuItem
         '
-        Me.RemoveToolStripMenuItem.Name = "RemoveToolStripMenuItem"
-        Me.RemoveToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
-        Me.RemoveToolStripMenuItem.Text = "Remove "
+        Me.RemoveWriteBackToolStripMenuItem.Name = "RemoveWriteBackToolStripMenuItem"
+        Me.RemoveWriteBackToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
+        Me.RemoveWriteBackToolStripMenuItem.Text = "Remove "
         '
         'ScanItem
         '
@@ -225,21 +225,21 @@ Partial Class AdministrationAutoStart
         '
         'ScanItemContextMenu
         '
-        Me.ScanItemContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddItemToolStripMenuItem1, Me.RemoveToolStripMenuItem1})
+        Me.ScanItemContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddScanItemToolStripMenuItem, Me.RemoveScanItemToolStripMenuItem})
         Me.ScanItemContextMenu.Name = "ContextMenuStrip2"
         Me.ScanItemContextMenu.Size = New System.Drawing.Size(124, 48)
         '
-        'AddItemToolStripMenuItem1
+        'AddScanItemToolStripMenuItem
         '
-        Me.AddItemToolStripMenuItem1.Name = "AddItemToolStripMenuItem1"
-        Me.AddItemToolStripMenuItem1.Size = New System.Drawing.Size(123, 22)
-        Me.AddItemToolStripMenuItem1.Text = "Add Item"
+        Me.AddScanItemToolStripMenuItem.Name = "AddScanItemToolStripMenuItem"
+        Me.AddScanItemToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
+        Me.AddScanItemToolStripMenuItem.Text = "Add Item"
         '
-        'RemoveToolStripMenuItem1
+        'RemoveScanItemToolStripMenuItem
         '
-        Me.RemoveToolStripMenuItem1.Name = "RemoveToolStripMenuItem1"
-        Me.RemoveToolStripMenuItem1.Size = New System.Drawing.Size(123, 22)
-        Me.RemoveToolStripMenuItem1.Text = "Remove"
+        Me.RemoveScanItemToolStripMenuItem.Name = "RemoveScanItemToolStripMenuItem"
+        Me.RemoveScanItemToolStripMenuItem.Size = New System.Drawing.Size(123, 22)
+        Me.RemoveScanItemToolStripMenuItem.Text = "Remove"
         '
         'TxtEdit
         '
@@ -298,8 +298,8 @@ Partial Class AdministrationAutoStart
         Me.Controls.Add(Me.NameView)
         Me.Name = "AdministrationAutoStart"
         Me.Text = "AdministrationAutoStart"
-        Me.ContextMenuStrip3.ResumeLayout(False)
-        Me.ContextMenuStrip1.ResumeLayout(False)
+        Me.NameViewContextMenu.ResumeLayout(False)
+        Me.WriteBackContextMenu.ResumeLayout(False)
         Me.ScanItemContextMenu.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -322,15 +322,15 @@ Partial Class AdministrationAutoStart
     Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
     Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
     Friend WithEvents TxtEdit As System.Windows.Forms.TextBox
-    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents AddItemToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents RemoveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WriteBackContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddWriteBackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoveWriteBackToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ScanItemContextMenu As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents AddItemToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents RemoveToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ContextMenuStrip3 As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents AddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents RemoveToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddScanItemToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoveScanItemToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NameViewContextMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents AddSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoveSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
     Friend WithEvents ScanItemAssignmentCB As System.Windows.Forms.ComboBox

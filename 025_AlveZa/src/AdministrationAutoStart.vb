@@ -360,7 +360,7 @@ Public Class AdministrationAutoStart
     ''' A mapping needs a shown source. The new row is appended to the view instead of reloading the
     ''' list.
     ''' </summary>
-    Private Sub AddItemToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AddItemToolStripMenuItem.Click
+    Private Sub AddWriteBackToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AddWriteBackToolStripMenuItem.Click
         If PreviousLVI Is Nothing Then
             Exit Sub
         End If
@@ -384,7 +384,7 @@ Public Class AdministrationAutoStart
         SetView(WriteBack, New DataRow() {dr})
     End Sub
 
-    Private Sub RemoveToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RemoveToolStripMenuItem.Click
+    Private Sub RemoveWriteBackToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RemoveWriteBackToolStripMenuItem.Click
         If WriteBack.SelectedItems.Count = 0 Then
             Exit Sub
         End If
@@ -395,7 +395,7 @@ Public Class AdministrationAutoStart
         WriteBack.Items.Remove(LVI)
     End Sub
 
-    Private Sub AddItemToolStripMenuItem1_Click(sender As System.Object, e As System.EventArgs) Handles AddItemToolStripMenuItem1.Click
+    Private Sub AddScanItemToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AddScanItemToolStripMenuItem.Click
         If PreviousLVI Is Nothing Then
             Exit Sub
         End If
@@ -417,7 +417,7 @@ Public Class AdministrationAutoStart
         SetView(ScanItem, New DataRow() {dr})
     End Sub
 
-    Private Sub RemoveToolStripMenuItem1_Click(sender As System.Object, e As System.EventArgs) Handles RemoveToolStripMenuItem1.Click
+    Private Sub RemoveScanItemToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RemoveScanItemToolStripMenuItem.Click
         If ScanItem.SelectedItems.Count = 0 Then
             Exit Sub
         End If
@@ -430,7 +430,7 @@ Public Class AdministrationAutoStart
     ''' Cancelling the InputBox yields an empty string, and the source is still added with that
     ''' name.
     ''' </summary>
-    Private Sub AddToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AddToolStripMenuItem.Click
+    Private Sub AddSourceToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AddSourceToolStripMenuItem.Click
         Dim dr As DataRow = Data.Tables("AUTOSTARTSOURCE").NewRow()
 
         dr("Name") = InputBox("Enter Display Name")
@@ -454,7 +454,7 @@ Public Class AdministrationAutoStart
     ''' PreviousLVI is cleared first so that SavePreviousLVI never writes the editor fields into a
     ''' row that has been removed from the table.
     ''' </summary>
-    Private Sub RemoveToolStripMenuItem2_Click(sender As System.Object, e As System.EventArgs) Handles RemoveToolStripMenuItem2.Click
+    Private Sub RemoveSourceToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RemoveSourceToolStripMenuItem.Click
         If NameView.SelectedItems.Count <= 0 Then
             Exit Sub
         End If

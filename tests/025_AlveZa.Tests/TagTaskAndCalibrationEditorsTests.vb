@@ -471,13 +471,13 @@ Public Class TagTaskAndCalibrationEditorsTests
                                                      Part(Of TextBox)(dlg, "ValueTB").Text = "1"
                                                      Part(Of Button)(dlg, "AcceptButton").PerformClick()
                                                  End Sub)
-        Part(Of ListView)(editor, "WriteBack").ContextMenuStrip.Items("AddItemToolStripMenuItem").PerformClick()
+        Part(Of ListView)(editor, "WriteBack").ContextMenuStrip.Items("AddWriteBackToolStripMenuItem").PerformClick()
         WhenShown("DetailAutoStartScanMapping", Sub(dlg)
                                                     Part(Of ComboBox)(dlg, "ScanCB").SelectedItem = "Lot"
                                                     Part(Of TextBox)(dlg, "SourceTB").Text = "TAG:Lot"
                                                     Part(Of Button)(dlg, "AcceptButton").PerformClick()
                                                 End Sub)
-        Part(Of ListView)(editor, "ScanItem").ContextMenuStrip.Items("AddItemToolStripMenuItem1").PerformClick()
+        Part(Of ListView)(editor, "ScanItem").ContextMenuStrip.Items("AddScanItemToolStripMenuItem").PerformClick()
         editor.Close()
 
         Dim ds As DataSet = Saved("AutoStart.xml")
@@ -496,7 +496,7 @@ Public Class TagTaskAndCalibrationEditorsTests
                                                      Part(Of Button)(dlg, "SelectButton").PerformClick()
                                                      Part(Of Button)(dlg, "AcceptButton").PerformClick()
                                                  End Sub)
-        Part(Of ListView)(editor, "WriteBack").ContextMenuStrip.Items("AddItemToolStripMenuItem").PerformClick()
+        Part(Of ListView)(editor, "WriteBack").ContextMenuStrip.Items("AddWriteBackToolStripMenuItem").PerformClick()
 
         Assert.Empty(Application.OpenForms.OfType(Of AlveZa.AdministrationUniversalTagPicker).Except(earlier))
     End Sub
