@@ -35,9 +35,9 @@ Partial Class AdministrationKeyComponent
         Me.lvParts = New System.Windows.Forms.ListView()
         Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.mnuPart = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.AddToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AddPartNumberToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.XxxToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
-        Me.DeleteToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.DeletePartNumberToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.cmdAddPartNumber = New System.Windows.Forms.Button()
         Me.cmdDeletePartNumber = New System.Windows.Forms.Button()
@@ -130,26 +130,26 @@ Partial Class AdministrationKeyComponent
         '
         'mnuPart
         '
-        Me.mnuPart.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddToolStripMenuItem1, Me.XxxToolStripMenuItem1, Me.DeleteToolStripMenuItem1})
+        Me.mnuPart.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.AddPartNumberToolStripMenuItem, Me.XxxToolStripMenuItem1, Me.DeletePartNumberToolStripMenuItem})
         Me.mnuPart.Name = "ContextMenuStrip1"
         Me.mnuPart.Size = New System.Drawing.Size(108, 54)
         '
-        'AddToolStripMenuItem1
+        'AddPartNumberToolStripMenuItem
         '
-        Me.AddToolStripMenuItem1.Name = "AddToolStripMenuItem1"
-        Me.AddToolStripMenuItem1.Size = New System.Drawing.Size(107, 22)
-        Me.AddToolStripMenuItem1.Text = "Add"
+        Me.AddPartNumberToolStripMenuItem.Name = "AddPartNumberToolStripMenuItem"
+        Me.AddPartNumberToolStripMenuItem.Size = New System.Drawing.Size(107, 22)
+        Me.AddPartNumberToolStripMenuItem.Text = "Add"
         '
         'XxxToolStripMenuItem1
         '
         Me.XxxToolStripMenuItem1.Name = "XxxToolStripMenuItem1"
         Me.XxxToolStripMenuItem1.Size = New System.Drawing.Size(104, 6)
         '
-        'DeleteToolStripMenuItem1
+        'DeletePartNumberToolStripMenuItem
         '
-        Me.DeleteToolStripMenuItem1.Name = "DeleteToolStripMenuItem1"
-        Me.DeleteToolStripMenuItem1.Size = New System.Drawing.Size(107, 22)
-        Me.DeleteToolStripMenuItem1.Text = "Delete"
+        Me.DeletePartNumberToolStripMenuItem.Name = "DeletePartNumberToolStripMenuItem"
+        Me.DeletePartNumberToolStripMenuItem.Size = New System.Drawing.Size(107, 22)
+        Me.DeletePartNumberToolStripMenuItem.Text = "Delete"
         '
         'Label1
         '
@@ -239,8 +239,8 @@ Partial Class AdministrationKeyComponent
     Friend WithEvents mnuPart As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents AddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AddToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents DeleteToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddPartNumberToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeletePartNumberToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents cmdAddPartNumber As System.Windows.Forms.Button
     Friend WithEvents cmdDeletePartNumber As System.Windows.Forms.Button
     Friend WithEvents cmdAddComponent As System.Windows.Forms.Button

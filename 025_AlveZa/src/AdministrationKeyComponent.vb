@@ -112,7 +112,7 @@ Public Class AdministrationKeyComponent
         Next
     End Sub
 
-    Private Sub AddPartNumber(sender As Object, e As EventArgs) Handles cmdAddPartNumber.Click, AddToolStripMenuItem1.Click
+    Private Sub AddPartNumber(sender As Object, e As EventArgs) Handles cmdAddPartNumber.Click, AddPartNumberToolStripMenuItem.Click
         If lvComponents.SelectedItems.Count = 1 Then
             Dim iId As Integer = CType(lvComponents.SelectedItems(0).Tag, DataRow)("COMPONENT_Id")
             Dim drNew As DataRow = dsKeyComponent.Tables("PARTNUMBER").NewRow
@@ -125,7 +125,7 @@ Public Class AdministrationKeyComponent
         End If
     End Sub
 
-    Private Sub DeletePartNumber(sender As Object, e As EventArgs) Handles cmdDeletePartNumber.Click, DeleteToolStripMenuItem1.Click
+    Private Sub DeletePartNumber(sender As Object, e As EventArgs) Handles cmdDeletePartNumber.Click, DeletePartNumberToolStripMenuItem.Click
         For i = lvParts.Items.Count - 1 To 0 Step -1
             If lvParts.Items.Item(i).Selected Then
                 dsKeyComponent.Tables("PARTNUMBER").Rows.Remove(lvParts.Items(i).Tag)
