@@ -1060,7 +1060,7 @@ Public Class AdministrationCycle
                 Return boolGenerateWatchdogRule
             End If
 
-            Dim boolTest As Boolean = False
+            Dim boolLocationAdded As Boolean = False
 
             dr = dt.NewRow
             dr.Item("Name") = String.Format("PromptBeforeReprocessing_{0}", cycle)
@@ -1152,7 +1152,7 @@ Public Class AdministrationCycle
                                 drParamModel.Item("DataType") = "System.String"
                                 dtParam.Rows.Add(drParamModel)
 
-                                boolTest = True
+                                boolLocationAdded = True
                             End If
                         End If
                     End If
@@ -1162,7 +1162,7 @@ Public Class AdministrationCycle
 
             ' With no table qualifying, the rule row is removed and the file is still written
             ' below without it.
-            If boolTest = False Then
+            If boolLocationAdded = False Then
                 dt.Rows.Remove(dr)
                 MessageBox.Show("Watchdog Not Added, Check if Table(s) have Code Field Set.")
             Else
