@@ -679,10 +679,10 @@ Partial Public Class AdministrationOutputMapping
             Dim dtFields() As DataRow = dsTable.Tables("Field").Select("Table_Id=" & drTable(0).Item("Table_Id"))
 
             'name, circuit, cycle, tags(add source reference field)
-            Dim oog As New Tools_OutputGenerator
+            Dim generator As New Tools_OutputGenerator
             ' The generator reports its choice through MappingsSelected, and ReplaceMappings
             ' closes it.
-            AddHandler oog.MappingsSelected, AddressOf ReplaceMappings
+            AddHandler generator.MappingsSelected, AddressOf ReplaceMappings
             Dim sCircuit As String = ""
             Dim sCycle As String = ""
             ' Circuit and cycle stay empty when the name has no circuit row or the lookup fails.
@@ -703,7 +703,7 @@ Partial Public Class AdministrationOutputMapping
             Catch ex As Exception
 
             End Try
-            oog.DisplayDialog(dsOutputMapping, dsTable, dsTag, CType(cboTable.SelectedItem, ObjectComboItem).Value.ToString, lngOPID, sDataPath, sCircuit, sCycle, dsScanItem)
+            generator.DisplayDialog(dsOutputMapping, dsTable, dsTag, CType(cboTable.SelectedItem, ObjectComboItem).Value.ToString, lngOPID, sDataPath, sCircuit, sCycle, dsScanItem)
         End If
 
     End Sub
@@ -846,11 +846,11 @@ Partial Public Class AdministrationOutputMapping
     Private Sub EditOutputMappingField(ByVal dr As DataRow)
         ' Editing a field needs a table to be chosen first.
         If cboTable.SelectedIndex >= 0 Then
-            Dim fsm As New DetailOutputMappingField
-            AddHandler fsm.OutputMapping_Field_Updated, AddressOf HandleFieldUpdate
-            fsm.OutputMappingField = dr
-            fsm.DataPath = DataPath
-            fsm.DisplayDialog()
+            Dim fieldDialog As New DetailOutputMappingField
+            AddHandler fieldDialog.OutputMapping_Field_Updated, AddressOf HandleFieldUpdate
+            fieldDialog.OutputMappingField = dr
+            fieldDialog.DataPath = DataPath
+            fieldDialog.DisplayDialog()
         End If
     End Sub
 
