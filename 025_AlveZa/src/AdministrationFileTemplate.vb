@@ -520,9 +520,9 @@ Public Class AdministrationFileTemplate
 
                 ' Host and port come from the HTTP data path. No Path is sent, so the file is
                 ' identified only by the name FileTemplate.xml.
-                Dim u As New Uri(Me.sDataPath)
-                Dim sHost As String = u.Host
-                Dim sPort As String = u.Port
+                Dim oUri As New Uri(Me.sDataPath)
+                Dim sHost As String = oUri.Host
+                Dim sPort As String = oUri.Port
 
                 Dim sTempFile As String = System.IO.Path.GetTempFileName
                 Me.dsFileTemplates.WriteXml(sTempFile)
@@ -722,13 +722,13 @@ Public Class AdministrationFileTemplate
 
                 Try
 
-                    Dim u As New Uri(Me.sDataPath)
-                    Dim sHost As String = u.Host
-                    Dim sPort As String = u.Port
+                    Dim oUri As New Uri(Me.sDataPath)
+                    Dim sHost As String = oUri.Host
+                    Dim sPort As String = oUri.Port
 
                     ' The remote file comes back as a Base64 serialized file object inside
                     ' ObjectData.
-                    dsReturn.ReadXml(u.Scheme & "://" & sHost & ":" & sPort & "/GetFile?Path=" & Me.txtTemplateFilePath.Text)
+                    dsReturn.ReadXml(oUri.Scheme & "://" & sHost & ":" & sPort & "/GetFile?Path=" & Me.txtTemplateFilePath.Text)
 
                     Dim dsfFile As BeltaDorFile = [Global].Functions.DeserializeFromBase64(dsReturn.Tables(0).Rows(0).Item("ObjectData"))
 
@@ -773,9 +773,9 @@ Public Class AdministrationFileTemplate
             Try
                 ' The edited text goes through a temp file because the serialized file object is
                 ' built from a path.
-                Dim u As New Uri(Me.sDataPath)
-                Dim sHost As String = u.Host
-                Dim sPort As String = u.Port
+                Dim oUri As New Uri(Me.sDataPath)
+                Dim sHost As String = oUri.Host
+                Dim sPort As String = oUri.Port
 
                 Dim sTempFile As String = Path.GetTempFileName
                 File.WriteAllText(sTempFile, sReturn)
@@ -982,9 +982,9 @@ Public Class AdministrationFileTemplate
 
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
 
-                Dim u As New Uri(Me.sDataPath)
-                Dim sHost As String = u.Host
-                Dim sPort As String = u.Port
+                Dim oUri As New Uri(Me.sDataPath)
+                Dim sHost As String = oUri.Host
+                Dim sPort As String = oUri.Port
 
                 Dim sTempFile As String = System.IO.Path.GetTempFileName
                 ds.WriteXml(sTempFile)

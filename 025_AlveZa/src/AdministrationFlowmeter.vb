@@ -92,15 +92,15 @@ Public Class AdministrationFlowmeter
         ' An unchanged dataset writes nothing and raises no event.
         If Me.FlowMeterDataSet.GetXml <> flowmeterDataSet_original.GetXml Then
             If DataPath.ToUpper.StartsWith("HTTP") Then
-                Dim u As New Uri(DataPath)
-                Dim strHost As String = u.Host
+                Dim oUri As New Uri(DataPath)
+                Dim strHost As String = oUri.Host
                 ' Uri.Port gives the scheme default, such as 80, when DataPath has no port.
-                Dim strPort As String = u.Port
+                Dim strPort As String = oUri.Port
                 Dim filename As String = Path.GetTempFileName
                 Me.FlowMeterDataSet.WriteXml(filename)
                 Dim amFile = New BeltaDorFile(filename)
                 amFile.Name = "Flowmeter.xml"
-                Dim hREQ As String = u.Scheme + "://" + strHost + ":" + strPort + "/PutFile?File=" + Functions.SerializeToBase64(amFile)
+                Dim hREQ As String = oUri.Scheme + "://" + strHost + ":" + strPort + "/PutFile?File=" + Functions.SerializeToBase64(amFile)
                 Dim responseData As New DataSet
                 Try
                     responseData.ReadXml(hREQ)

@@ -97,9 +97,9 @@ Public Class AdministrationGBIPDevice
         If dsInficons.GetXml <> dsOriginal.GetXml() Then
             ' Data is changed write out to disk.
             If sDataPath.ToUpper().StartsWith("HTTP") Then
-                Dim u As Uri = New Uri(sDataPath)
-                Dim host As String = u.Host
-                Dim port As String = u.Port
+                Dim oUri As Uri = New Uri(sDataPath)
+                Dim host As String = oUri.Host
+                Dim port As String = oUri.Port
 
                 Dim tmpFile As String = System.IO.Path.GetTempFileName()
                 dsInficons.WriteXml(tmpFile)
@@ -107,7 +107,7 @@ Public Class AdministrationGBIPDevice
                 dsf.Name = "Inficon.xml"
                 ' The whole file is Base64 encoded into the query string, so the URL grows with
                 ' the dataset.
-                Dim url As String = u.Scheme & "://" & host & ":" & port & "/PutFile?File=" & Functions.SerializeToBase64(dsf)
+                Dim url As String = oUri.Scheme & "://" & host & ":" & port & "/PutFile?File=" & Functions.SerializeToBase64(dsf)
                 ' Get status tables.
                 Dim dsResponse As DataSet = New DataSet()
                 Try

@@ -861,9 +861,9 @@ Public Class AdministrationIDLookups
         If dsIDLookups.GetXml <> dsIDLookups_Original.GetXml Then
             If sDataPath.ToUpper.StartsWith("HTTP") Then
                 'Upload to server
-                Dim u As New Uri(sDataPath)
-                Dim remote_name As String = u.Host
-                Dim remote_port As String = u.Port
+                Dim oUri As New Uri(sDataPath)
+                Dim remote_name As String = oUri.Host
+                Dim remote_port As String = oUri.Port
                 Dim remote_temp_file_path = IO.Path.GetTempFileName
                 ' The dataset goes through a temporary file, which is deleted afterwards whether
                 ' or not the upload worked.

@@ -212,9 +212,9 @@ Public Class AdministrationPLC
             'Do the write...
             'Check the PITDatapath to figure out 1. File or 2. TCP
             If sDataPath.ToUpper.StartsWith("HTTP") Then
-                Dim u As Uri = New Uri(sDataPath)
-                Dim strHostname As String = u.Host
-                Dim strHostport As String = u.Port
+                Dim oUri As Uri = New Uri(sDataPath)
+                Dim strHostname As String = oUri.Host
+                Dim strHostport As String = oUri.Port
 
                 Dim tmpFileName As String = Path.GetTempFileName
                 dsPLCDataset.WriteXml(tmpFileName)
@@ -223,7 +223,7 @@ Public Class AdministrationPLC
 
                 ' The whole file travels base64-encoded in the query string, and ReadXml performs
                 ' the request.
-                Dim strUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(df)
+                Dim strUrl As String = oUri.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(df)
 
                 Dim dsResult As New DataSet
                 Try
@@ -427,9 +427,9 @@ Public Class AdministrationPLC
             Dim fFailed As Boolean = False
             'Check the PITDatapath to figure out 1. File or 2. TCP
             If Me.sDataPath.ToUpper.StartsWith("HTTP") Then
-                Dim u As Uri = New Uri(sDataPath)
-                Dim strHostname As String = u.Host
-                Dim strHostport As String = u.Port
+                Dim oUri As Uri = New Uri(sDataPath)
+                Dim strHostname As String = oUri.Host
+                Dim strHostport As String = oUri.Port
 
                 'Do the Script
                 Dim tmpFileName As String = Path.GetTempFileName
@@ -440,7 +440,7 @@ Public Class AdministrationPLC
                 df.Name = String.Format("ProcessSimulator-{0}.cs", simulatorName)
                 ' The script goes to /CONFIG/SCRIPTS/ through the PATH argument. Cycle and circuit
                 ' uploads below carry no PATH.
-                Dim strUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?PATH=/CONFIG/SCRIPTS/&File=" & [Global].Functions.SerializeToBase64(df)
+                Dim strUrl As String = oUri.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?PATH=/CONFIG/SCRIPTS/&File=" & [Global].Functions.SerializeToBase64(df)
 
                 Dim dsResult As New DataSet
                 Try
@@ -467,7 +467,7 @@ Public Class AdministrationPLC
                 cycleDataset.WriteXml(tmpFileName)
                 Dim dfCycle As New BeltaDorFile(tmpFileName)
                 dfCycle.Name = CYCLE
-                Dim strCycleUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCycle)
+                Dim strCycleUrl As String = oUri.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCycle)
 
                 Dim dsResultCycle As New DataSet
                 Try
@@ -492,7 +492,7 @@ Public Class AdministrationPLC
                 circuitDataset.WriteXml(tmpFileName)
                 Dim dfCircuit As New BeltaDorFile(tmpFileName)
                 dfCircuit.Name = CIRCUIT
-                Dim strCircuitUrl As String = u.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCircuit)
+                Dim strCircuitUrl As String = oUri.Scheme & "://" & strHostname & ":" & strHostport & "/PutFile?File=" & [Global].Functions.SerializeToBase64(dfCircuit)
 
                 Dim dsResultCircuit As New DataSet
                 Try
