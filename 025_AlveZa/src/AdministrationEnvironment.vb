@@ -804,8 +804,7 @@ Public Class AdministrationEnvironment
         ' An emptied location tab is removed along with its view and key. The Generic tab always
         ' stays.
         If Not sivCurrent Is sivData AndAlso sivCurrent.Items.Count <= 0 Then
-            Dim sRemoveLocation As String = Me.TabControl1.SelectedTab.Text
-            ViewCol.Remove(sRemoveLocation)
+            ViewCol.Remove(Me.TabControl1.SelectedTab.Text)
             Me.TabControl1.TabPages.Remove(Me.TabControl1.SelectedTab)
             sivCurrent.Dispose()
 

@@ -603,8 +603,7 @@ Public Partial Class AdministrationScannerConfiguration
                                               "LASTINDEXINCLUDING(string)"}
         ' The empty first element makes the join begin with a line break, giving "SubString
         ' Functions:" followed by one function per line.
-        Dim messageOutput As String = "SubString Functions:" & String.Join(Environment.NewLine, substringFunctions)
-        MessageBox.Show(messageOutput)
+        MessageBox.Show("SubString Functions:" & String.Join(Environment.NewLine, substringFunctions))
     End Sub
 
     Private Sub txtStop_Enter(sender As Object, e As EventArgs) Handles txtStop.Enter

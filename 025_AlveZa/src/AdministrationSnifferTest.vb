@@ -188,9 +188,7 @@ Public Class AdministrationSnifferTest
         CheckBox1.Checked = GetEnabled()
         LoadTables()
 
-        Dim fileShare As String = GetFileShare()
-
-        FileShareTextBox.Text = If(fileShare, "")
+        FileShareTextBox.Text = If(GetFileShare(), "")
 
         loading = False
     End Sub
