@@ -570,7 +570,7 @@ Public Class AdministrationEnvironment
     ''' always the Value cell of the same item.
     ''' </summary>
     Private Sub SetValidationType(ByVal si As Serv_I_View_Subitem)
-        Dim SIV As Serv_I_View = GetReleventSIV(si.Parent.Tag)
+        Dim SIV As Serv_I_View = GetRelevantSIV(si.Parent.Tag)
         For i As Integer = 0 To SIV.Items.Count - 1
             For j As Integer = 0 To SIV.Items(i).SubItems.Count - 1
                 If SIV.Items(i).SubItems(j) Is si Then
@@ -654,7 +654,7 @@ Public Class AdministrationEnvironment
     ''' <summary>
     ''' Uses the same location rule as AddRowToServIView and creates the tab if it is missing.
     ''' </summary>
-    Private Function GetReleventSIV(ByVal itemRow As DataRow) As Serv_I_View
+    Private Function GetRelevantSIV(ByVal itemRow As DataRow) As Serv_I_View
         Dim ItemLocation As String = "Generic"
         If itemRow.Table.Columns.Contains("Location") AndAlso Not IsDBNull(itemRow("Location")) Then
             ItemLocation = CType(itemRow("Location"), String)

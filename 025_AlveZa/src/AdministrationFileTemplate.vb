@@ -397,7 +397,7 @@ Public Class AdministrationFileTemplate
 
     End Sub
 
-    Private Sub UpdateMappping(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSource.TextChanged, udDestinationIndex.ValueChanged, txtDestination.TextChanged, txtSample.TextChanged, txtIdentifier.TextChanged, CanDisableChkBox.CheckedChanged, CanUserOverrideChkBox.CheckedChanged
+    Private Sub UpdateMapping(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSource.TextChanged, udDestinationIndex.ValueChanged, txtDestination.TextChanged, txtSample.TextChanged, txtIdentifier.TextChanged, CanDisableChkBox.CheckedChanged, CanUserOverrideChkBox.CheckedChanged
 
         If Not bFormChanging Then
 
@@ -1097,7 +1097,7 @@ Public Class AdministrationFileTemplate
 
     Private Sub UpdateMappings(ByVal items As List(Of String))
 
-        ' Suppresses UpdateMappping while the list is rebuilt.
+        ' Suppresses UpdateMapping while the list is rebuilt.
         bFormChanging = True
 
         'This will wipe out the mappings and recreate them if any are edited...

@@ -347,8 +347,8 @@ Partial Public Class AdministrationTable
 
 
         ValidateIdentityChange()
-        SetAllIdentiesAsKeyFields()
-        ' ValidateIdentityChange and SetAllIdentiesAsKeyFields run first, so their edits count
+        SetAllIdentitiesAsKeyFields()
+        ' ValidateIdentityChange and SetAllIdentitiesAsKeyFields run first, so their edits count
         ' toward this comparison. Nothing is written when the XML matches the last saved snapshot.
         If dsTableDataset.GetXml <> dsTableDataset_Original.GetXml Then
             ' The save only goes ahead while the name box has its normal White or Window

@@ -334,7 +334,7 @@ Partial Public Class AdministrationTable
 
         ' Both calls run before the comparison, so any changes they make count toward the save.
         ValidateIdentityChange()
-        SetAllIdentiesAsKeyFields()
+        SetAllIdentitiesAsKeyFields()
 
         ' When the dataset's XML equals the last saved copy, nothing is written and no event is
         ' raised.
@@ -424,7 +424,7 @@ Partial Public Class AdministrationTable
     ''' <summary>
     ''' Every table's identity column is also one of its key fields.
     ''' </summary>
-    Private Sub SetAllIdentiesAsKeyFields()
+    Private Sub SetAllIdentitiesAsKeyFields()
         For Each drTable As DataRow In dsTableDataset.Tables("Table").Rows
             Dim sIdentity As String = drTable("IdentityColumn").ToString
             If sIdentity <> "" AndAlso dsTableDataset.Tables("KeyField").Select("Table_Id=" & drTable("Table_Id") & " AND Name='" & sIdentity.Replace("'", "''") & "'").Length = 0 Then

@@ -173,10 +173,10 @@ Public Class DetailTag
         End Sub
 
         Public Sub [remove](ByVal source As Object, ByVal e As Object)
-            RemoveWatermak()
+            RemoveWatermark()
         End Sub
 
-        Public Sub RemoveWatermak()
+        Public Sub RemoveWatermark()
             If WatermarkActive = True Then
                 WatermarkActive = False
                 Text = ""
