@@ -608,7 +608,7 @@ Public Partial Class AdministrationScannerConfiguration
 
     Private Sub txtStop_Enter(sender As Object, e As EventArgs) Handles txtStop.Enter
         Dim substringType As Integer = CType(cboSubstringType.SelectedItem, ComboItem).Value
-        If substringType = 0 OrElse substringType = 1 Then
+        If substringType = ScanItem.ScanItemSubstringTypes.Fixed OrElse substringType = ScanItem.ScanItemSubstringTypes.Delimeted Then
             ' The form's components container disposes of the tip with the form.
             If stopToolTip Is Nothing Then stopToolTip = New ToolTip(components)
             stopToolTip.Show("TIP: Use 'END' to capture the rest of the string.", txtStop, 2000)
