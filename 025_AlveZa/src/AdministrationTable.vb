@@ -468,7 +468,7 @@ Partial Public Class AdministrationTable
                 Select Case dr("StorageType")
                     ' Storage type 1 goes through the SQL interface and 2 through an XML file.
                     ' Other types remove only the configuration row.
-                    Case 1
+                    Case Table.DataStoreType.SQL
                         ' "Remote" means only that the connection string does not contain
                         ' "localhost". Declining here cancels the whole delete, including the
                         ' configuration row.
@@ -491,7 +491,7 @@ Partial Public Class AdministrationTable
                                 MsgBox("Table was Not deleted From SQL: '" & ex.Message & "'")
                             End Try
                         End If
-                    Case 2
+                    Case Table.DataStoreType.XML
                         ' The token is matched in any letter case; the file name keeps its own.
                         Dim sFile As String = Replace(dr("ConnectionString").ToString, "%%SPECIAL::CONFIGURATIONDATAPATH%%", sDataPath, Compare:=CompareMethod.Text)
                         Dim _
