@@ -718,9 +718,9 @@ Public Class AdministrationCycle
         Dim name As String
         For i As Integer = lvSniffers.Items.Count - 1 To 0 Step -1
             If lvSniffers.Items.Item(i).Selected = True Then
-                Dim drTemp As DataRow = lvSniffers.Items.Item(i).Tag
-                name = drTemp.Item("Name")
-                dsCycleDataset.Tables("BELTADORINFICON").Rows.Remove(drTemp)
+                Dim drSniffer As DataRow = lvSniffers.Items.Item(i).Tag
+                name = drSniffer.Item("Name")
+                dsCycleDataset.Tables("BELTADORINFICON").Rows.Remove(drSniffer)
                 lvSniffers.Items.Item(i).Remove()
                 cboSniffers.Items.Add(name)
             End If
@@ -778,12 +778,12 @@ Public Class AdministrationCycle
     ''' <param name="e"></param>
     Private Sub cmdAddSniffer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAddSniffer.Click
         If cboSniffers.SelectedItem Is Nothing Or cboSniffers.SelectedItem Is Nothing Then Exit Sub
-        Dim drTemp As DataRow
-        drTemp = dsCycleDataset.Tables("BELTADORINFICON").NewRow
-        drTemp("CYCLE_Id") = CType(lvCycle.SelectedItems(0).Tag, DataRow).Item("CYCLE_Id")
-        drTemp("Name") = cboSniffers.SelectedItem.ToString
-        dsCycleDataset.Tables("BELTADORINFICON").Rows.Add(drTemp)
-        lvSniffers.Items.Add(drTemp("Name")).Tag = drTemp
+        Dim drSniffer As DataRow
+        drSniffer = dsCycleDataset.Tables("BELTADORINFICON").NewRow
+        drSniffer("CYCLE_Id") = CType(lvCycle.SelectedItems(0).Tag, DataRow).Item("CYCLE_Id")
+        drSniffer("Name") = cboSniffers.SelectedItem.ToString
+        dsCycleDataset.Tables("BELTADORINFICON").Rows.Add(drSniffer)
+        lvSniffers.Items.Add(drSniffer("Name")).Tag = drSniffer
         ' The sniffer leaves the available list so it cannot be attached twice to the same cycle.
         cboSniffers.Items.Remove(cboSniffers.SelectedItem)
     End Sub
