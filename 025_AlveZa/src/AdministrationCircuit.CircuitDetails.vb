@@ -45,9 +45,9 @@ Partial Public Class AdministrationCircuit
             txtName.BackColor = System.Drawing.SystemColors.Window
             Dim replaced As Integer = 0
             For Each dr As DataRow In outputData.Tables("Mapping").Rows
-                Dim tempArray() As String = DirectCast(dr("Source"), String).Split(":")
-                If tempArray.Any(Function(x) x = old) Then
-                    dr("Source") = String.Join(":", tempArray.Select(Function(x) If(x = old, current, x)))
+                Dim sourceParts() As String = DirectCast(dr("Source"), String).Split(":")
+                If sourceParts.Any(Function(x) x = old) Then
+                    dr("Source") = String.Join(":", sourceParts.Select(Function(x) If(x = old, current, x)))
                     replaced += 1
                 End If
             Next
@@ -66,8 +66,8 @@ Partial Public Class AdministrationCircuit
     ''' </summary>
     Private Function HasOutputMapping(arg As String)
         For Each dr As DataRow In outputData.Tables("Mapping").Rows
-            Dim tempArray() As String = DirectCast(dr("Source"), String).Split(":")
-            If tempArray.Any(Function(x) x = arg) Then
+            Dim sourceParts() As String = DirectCast(dr("Source"), String).Split(":")
+            If sourceParts.Any(Function(x) x = arg) Then
                 Return True
             End If
         Next
