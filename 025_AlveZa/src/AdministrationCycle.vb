@@ -622,9 +622,9 @@ Public Class AdministrationCycle
                     Dim procURL As New Uri(sDataPath)
                     Dim remoteIP As String = procURL.Host
                     Dim remotePort As String = procURL.Port
-                    Dim temp As String = System.IO.Path.GetTempFileName
-                    dsCycleDataset.WriteXml(temp)
-                    Dim cycleFile As New BeltaDorFile(temp)
+                    Dim sTempFile As String = System.IO.Path.GetTempFileName
+                    dsCycleDataset.WriteXml(sTempFile)
+                    Dim cycleFile As New BeltaDorFile(sTempFile)
                     cycleFile.Name = "Cycle.xml"
                     ' The whole serialized file goes into the URL, so the request grows with the
                     ' size of the cycle file.
@@ -647,7 +647,7 @@ Public Class AdministrationCycle
                     End Try
                     ' The temp file is deleted whatever the outcome. Delete errors are ignored.
                     Try
-                        System.IO.File.Delete(temp)
+                        System.IO.File.Delete(sTempFile)
                     Catch ex As Exception
                     End Try
                 Else
@@ -1174,9 +1174,9 @@ Public Class AdministrationCycle
                 Dim procURL As New Uri(sDataPath)
                 Dim remoteIP As String = procURL.Host
                 Dim remotePort As String = procURL.Port
-                Dim temp As String = System.IO.Path.GetTempFileName
-                dsWatchdog.WriteXml(temp)
-                Dim watchdogFile As New BeltaDorFile(temp)
+                Dim sTempFile As String = System.IO.Path.GetTempFileName
+                dsWatchdog.WriteXml(sTempFile)
+                Dim watchdogFile As New BeltaDorFile(sTempFile)
                 watchdogFile.Name = Files.WATCHDOG
                 Dim serializedFile As String = procURL.Scheme & "://" & remoteIP & ":" & remotePort & "/PutFile?File=" & SerializeToBase64(watchdogFile)
                 Dim ds As New DataSet
@@ -1190,7 +1190,7 @@ Public Class AdministrationCycle
                     MsgBox("Failed to write Watchdog Dataset: " & ex.Message, MsgBoxStyle.Exclamation, "Write Failure")
                 End Try
                 Try
-                    System.IO.File.Delete(temp)
+                    System.IO.File.Delete(sTempFile)
                 Catch ex As Exception
                 End Try
             Else

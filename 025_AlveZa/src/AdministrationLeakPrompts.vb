@@ -374,18 +374,18 @@ Public Class AdministrationLeakPrompts
                 ' Uri.Port gives the scheme default, 80 for http, when the path has no port.
                 Dim port As String = uri.Port
 
-                Dim temp As String = Path.GetTempFileName
+                Dim sTempFile As String = Path.GetTempFileName
                 ' The XML goes through a temporary file, which is deleted afterwards. A failed
                 ' delete is ignored.
-                dsLeakPrompt.WriteXml(temp)
+                dsLeakPrompt.WriteXml(sTempFile)
 
-                Dim lpf As New BeltaDorFile(temp)
-                lpf.Name = "LEAKPROMPT.XML"
+                Dim leakPromptFile As New BeltaDorFile(sTempFile)
+                leakPromptFile.Name = "LEAKPROMPT.XML"
 
                 Dim ds As New DataSet
                 Try
                     ' The whole file is base64-encoded into the query string.
-                    ds.ReadBeltadorEngineXML(host, port, "PutFile?File=" & SerializeToBase64(lpf), 0)
+                    ds.ReadBeltadorEngineXML(host, port, "PutFile?File=" & SerializeToBase64(leakPromptFile), 0)
                     ' The snapshot is renewed only on status 1, so a failed upload still counts as
                     ' unsaved.
                     If ds.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
@@ -398,7 +398,7 @@ Public Class AdministrationLeakPrompts
                 End Try
 
                 Try
-                    File.Delete(temp)
+                    File.Delete(sTempFile)
                 Catch ex As Exception
                 End Try
             Else
