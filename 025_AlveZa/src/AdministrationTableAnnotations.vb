@@ -351,11 +351,11 @@ Public Class AdministrationTableAnnotations
                 Dim port As String = uri.Port
                 Dim tempfile As String = System.IO.Path.GetTempFileName
                 dsTableAnnotations.WriteXml(tempfile)
-                Dim ds As New BeltaDorFile(tempfile)
-                ds.Name = Files.TABLEANNOTATIONS
+                Dim annotationsFile As New BeltaDorFile(tempfile)
+                annotationsFile.Name = Files.TABLEANNOTATIONS
                 Dim responseDS As New DataSet
                 Try
-                    responseDS.ReadBeltadorEngineXML(host, port, "PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(ds))
+                    responseDS.ReadBeltadorEngineXML(host, port, "PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(annotationsFile))
                     ' Only a status of 1 moves the baseline, so a failed upload keeps the changes
                     ' pending for the close prompt.
                     If responseDS.Tables(0).Rows(0)("ResponseStatus") = 1 Then 'good
