@@ -381,7 +381,7 @@ Public Class AdministrationEnvironment
             AddHandler .SubItems(2).SubItemChanged, AddressOf NameChanged
 
             'Data Type Field
-            Dim dsDataTypesView As DataRow() = dsDataTypes.Tables("DATATYPE").Select
+            Dim drDataTypes As DataRow() = dsDataTypes.Tables("DATATYPE").Select
             'Add sensitivity for new types (if not in available types, and already set to current data type
 
             Dim sDataType As String = drEnvironment("DataType").ToString
@@ -394,7 +394,7 @@ Public Class AdministrationEnvironment
                     .SubItems(3).BackColor = Color.Beige
                 End If
             Else
-                .SubItems.Add(dsDataTypesView, "Value", "Display", Array.IndexOf(sDataTypes, sDataType), siviADD)
+                .SubItems.Add(drDataTypes, "Value", "Display", Array.IndexOf(sDataTypes, sDataType), siviADD)
                 .SubItems(3).ReadOnly = Array.IndexOf(CalveVelItem.REQUIRED_ENVIRONMENT_ITEMS, drEnvironment("Name")) > -1
 
             End If

@@ -191,7 +191,7 @@ Partial Public Class AdministrationPrintLayout
         Dim drLayout As DataRow = dsPrintLayout.Tables("LAYOUT").Select("LAYOUT_Id=" & iLayoutId.ToString).FirstOrDefault
         Dim idxLayout As Integer = dsPrintLayout.Tables("LAYOUT").Rows.IndexOf(drLayout)
         Dim dResult As Object = Nothing
-        Dim dt As Object() = {New GridTemplate(), New SummaryTemplate()}
+        Dim templates As Object() = {New GridTemplate(), New SummaryTemplate()}
 
         ' The preview size is the layout size times dpi plus a 100 pixel margin. For example, a
         ' width of 4 at 200 dpi gives a form 900 pixels wide.
@@ -202,7 +202,7 @@ Partial Public Class AdministrationPrintLayout
 
         Dim tabs As New TabControl With {.Dock = DockStyle.Fill}
 
-        For Each gt As IPrintTemplate In dt
+        For Each gt As IPrintTemplate In templates
             Dim tp As New TabPage(gt.Name)
             Dim pnl As New Panel With {.Dock = DockStyle.Fill}
 

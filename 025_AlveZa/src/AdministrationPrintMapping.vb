@@ -90,9 +90,9 @@ Public Class AdministrationPrintMapping
                     drField("source") = "LITERAL::" & drVar("sampletext")
                     drField("PRINTMAPPING_Id") = DirectCast(lvPrintMappings.SelectedItems(0).Tag, DataRow).Item("PRINTMAPPING_Id")
                     dsPrintMapping.Tables("FIELD").Rows.Add(drField)
-                    Dim drLViw As ListViewItem = lvFields.Items.Add(drField("variable"))
-                    drLViw.SubItems.Add(drField("source"))
-                    drLViw.Tag = drField
+                    Dim lviField As ListViewItem = lvFields.Items.Add(drField("variable"))
+                    lviField.SubItems.Add(drField("source"))
+                    lviField.Tag = drField
                 End If
             Next
 

@@ -570,11 +570,11 @@ Public Class AdministrationStreamSample
             Dim tables As New List(Of String)
             Dim drfOutputMapping As DataRow() = Me.dsStreamSampleDataset.Tables("OUTPUTMAPPING").Select($"SAMPLING_Id={drs!SAMPLING_Id}")
             For Each dro In drfOutputMapping
-                Dim dsmDr As DataRow() = Me.dsOutputMappings.Tables("OUTPUTMAPPING").Select($"Name='{dro("Name")}'")
+                Dim drCatalogMappings As DataRow() = Me.dsOutputMappings.Tables("OUTPUTMAPPING").Select($"Name='{dro("Name")}'")
                 ' Only mappings with exactly one catalog entry contribute a table. Mappings
                 ' missing from the catalog are skipped.
-                If dsmDr.Count = 1 Then
-                    Dim curTable As String = dsmDr(0)("Table")
+                If drCatalogMappings.Count = 1 Then
+                    Dim curTable As String = drCatalogMappings(0)("Table")
                     ' Two mappings onto the same table produce a single layout file.
                     If Not tables.Contains(curTable) Then tables.Add(curTable)
                 End If
