@@ -151,7 +151,7 @@ Partial Class AdministrationPrintLayout
         Me.Label47 = New System.Windows.Forms.Label()
         Me.CheckBox1 = New System.Windows.Forms.CheckBox()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmdTemplates = New System.Windows.Forms.Button()
         Me.pnlPreview = New SeldaVex.BeltadorPanel()
         Me.doLayout = New SeldaVex.DisplayObject()
         Me.mnuVariable.SuspendLayout()
@@ -1599,14 +1599,14 @@ Partial Class AdministrationPrintLayout
         '
         Me.Timer1.Enabled = True
         '
-        'Button1
+        'cmdTemplates
         '
-        Me.Button1.Location = New System.Drawing.Point(15, 585)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
-        Me.Button1.TabIndex = 106
-        Me.Button1.Text = "Templates"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdTemplates.Location = New System.Drawing.Point(15, 585)
+        Me.cmdTemplates.Name = "cmdTemplates"
+        Me.cmdTemplates.Size = New System.Drawing.Size(75, 23)
+        Me.cmdTemplates.TabIndex = 106
+        Me.cmdTemplates.Text = "Templates"
+        Me.cmdTemplates.UseVisualStyleBackColor = True
         '
         'pnlPreview
         '
@@ -1652,7 +1652,7 @@ Partial Class AdministrationPrintLayout
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1076, 620)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdTemplates)
         Me.Controls.Add(Me.CheckBox1)
         Me.Controls.Add(Me.Label47)
         Me.Controls.Add(Me.NumericUpDown1)

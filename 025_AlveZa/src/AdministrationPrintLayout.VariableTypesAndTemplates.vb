@@ -181,7 +181,7 @@ Partial Public Class AdministrationPrintLayout
     ''' Builds a preview dialog with one tab per template. The real dataset changes only if a
     ''' template's Select button is clicked; closing the dialog any other way leaves it untouched.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub cmdTemplates_Click(sender As Object, e As EventArgs) Handles cmdTemplates.Click
         If lvLayouts.SelectedItems.Count = 0 Then
             MessageBox.Show("Select a layout!")
             Return

@@ -44,7 +44,7 @@ Partial Public Class AdministrationPrintLayout
     Friend WithEvents NormalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TitleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdTemplates As System.Windows.Forms.Button
     Friend WithEvents SerialToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ModelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
 
