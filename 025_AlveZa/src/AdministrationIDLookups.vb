@@ -1136,7 +1136,7 @@ Public Class AdministrationIDLookups
     ''' <summary>
     ''' Every mouse press on the item view commits any open inline edit first.
     ''' </summary>
-    Private Sub DataView_MouseDown(sender As Object, e As MouseEventArgs) Handles lvItem.MouseDown
+    Private Sub HideTextEditorOnItemMouseDown(sender As Object, e As MouseEventArgs) Handles lvItem.MouseDown
         HideTextEditor()
     End Sub
 
