@@ -143,7 +143,7 @@ Partial Public Class AdministrationTag
         frm.DisplayDialog(dsTagGroupDataset, dsTaglistDataset, sDataPath)
     End Sub
 
-    Private Sub cmdImportAliased_Click(sender As Object, e As EventArgs) Handles AliasImportBtn.Click
+    Private Sub OpenAliasImport(sender As Object, e As EventArgs) Handles AliasImportBtn.Click
         Dim frm As New AdministrationTag_Import_Alias
         AddHandler frm.TaglistUpdated, AddressOf ImportFinished
         AddHandler frm.TagGroupsUpdated, AddressOf TagGroupsUpdated
