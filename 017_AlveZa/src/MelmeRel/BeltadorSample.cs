@@ -38,18 +38,18 @@ namespace MelmeRel
             {
                 string strOp = (string)drOutputMapping[sOP]["Name"];
                 //Now get the values from the Data Set 
-                foreach (DataRow dr1 in dsOutputMappings.Tables["OUTPUTMAPPING"].Rows)
+                foreach (DataRow drOutputMappingDef in dsOutputMappings.Tables["OUTPUTMAPPING"].Rows)
                 {
                     // Only the first OUTPUTMAPPING row with a matching name is used; the break
                     // below skips any later duplicates.
-                    if ((string)dr1["Name"] == strOp)
+                    if ((string)drOutputMappingDef["Name"] == strOp)
                     {
                         // Picks this mapping's rows from the Mapping table by the parent row's id,
                         // so each output mapping gets only its own column mappings.
-                        DataRow[] drMapping = dsOutputMappings.Tables["Mapping"].Select("OUTPUTMAPPING_Id=" + ((int)dr1["OUTPUTMAPPING_Id"]).ToString());
+                        DataRow[] drMapping = dsOutputMappings.Tables["Mapping"].Select("OUTPUTMAPPING_Id=" + ((int)drOutputMappingDef["OUTPUTMAPPING_Id"]).ToString());
                         // The table indexer is passed the name from the Table column; what it
                         // returns for an unknown name depends on TableCollection.
-                        OutputMappings.Add(new OutputMapping(AllBeltadorTables[(string) dr1["Table"]] , (string)dr1["Name"], drMapping));
+                        OutputMappings.Add(new OutputMapping(AllBeltadorTables[(string) drOutputMappingDef["Table"]] , (string)drOutputMappingDef["Name"], drMapping));
                         break;
                     }
                 }
