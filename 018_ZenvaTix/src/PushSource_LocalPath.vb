@@ -60,13 +60,13 @@ Public Class PushSource_LocalPath
         For Each sField As String In strArray
             ' Splits at the first colon only, so "SourcePath:C:\data\a.csv" keeps its drive colon
             ' in the value.
-            Dim sStatic() As String = sField.Split(New Char() {":"c}, 2, StringSplitOptions.RemoveEmptyEntries)
-            Select Case sStatic(0)
+            Dim sKeyValue() As String = sField.Split(New Char() {":"c}, 2, StringSplitOptions.RemoveEmptyEntries)
+            Select Case sKeyValue(0)
                 Case "SourcePath"
                     ' "SourcePath:" with no value leaves the path unchanged. Unknown keys are
                     ' skipped.
-                    If sStatic.Length > 1 Then
-                        Me.Path = sStatic(1)
+                    If sKeyValue.Length > 1 Then
+                        Me.Path = sKeyValue(1)
                     End If
             End Select
         Next
