@@ -5,10 +5,8 @@ Public Class SequenceCollection
     Private objSyncLock As Object
     Default Public Overridable Overloads Property Item(ByVal index As Integer) As Sequence
         Get
-            Dim colSequences As SequenceCollection = Me
-
             SyncLock objSyncLock
-                Return CType(colSequences.List(index), Sequence)
+                Return CType(Me.List(index), Sequence)
             End SyncLock
         End Get
         Set(ByVal Value As Sequence)
@@ -132,10 +130,8 @@ Public Class SpawnOperationCollection
 
     Default Public Overridable Overloads Property Item(ByVal index As Integer) As SpawnOperation
         Get
-            Dim colSpawnOperations As SpawnOperationCollection = Me
-
             SyncLock objSyncLock
-                Return CType(colSpawnOperations.List(index), SpawnOperation)
+                Return CType(Me.List(index), SpawnOperation)
             End SyncLock
         End Get
         Set(ByVal Value As SpawnOperation)
