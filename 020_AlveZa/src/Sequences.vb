@@ -105,12 +105,12 @@ Public Class Sequence
         sEntryPoint = dr.Item("EntryPoint").ToString
         ' The row must belong to a DataSet that also holds an "OPERATION" table. The filter is
         ' built as text, so an id of 7 gives "SEQUENCE_Id=7". No sort expression is given.
-        Dim row() As DataRow = dr.Table.DataSet.Tables("OPERATION").Select("SEQUENCE_Id=" & dr.Item("SEQUENCE_Id").ToString)
-        Dim I As Integer = -1
-        For ii = 0 To row.Length - 1
-            I = colOperations.Add(New Operation(row(ii)))
+        Dim drOperations() As DataRow = dr.Table.DataSet.Tables("OPERATION").Select("SEQUENCE_Id=" & dr.Item("SEQUENCE_Id").ToString)
+        Dim iAdded As Integer = -1
+        For ii = 0 To drOperations.Length - 1
+            iAdded = colOperations.Add(New Operation(drOperations(ii)))
             ' Stamps each step with its owning sequence name, using the index returned by Add.
-            colOperations.Item(I).Sequence = sName
+            colOperations.Item(iAdded).Sequence = sName
         Next
     End Sub
 
