@@ -35,10 +35,10 @@ Public Class BaseServer
             listener.Stop()
 
             ' A copy of the connections, as CloseClient removes each one from the table.
-            For Each sockish As UserConnection In New ArrayList(clients.Values)
-                CloseClient(sockish)
-                sockish.client.Close()
-                clients.Remove(sockish)
+            For Each cConnection As UserConnection In New ArrayList(clients.Values)
+                CloseClient(cConnection)
+                cConnection.client.Close()
+                clients.Remove(cConnection)
             Next
 
             RaiseEvent StatusUpdate("Server stopped")
