@@ -47,8 +47,7 @@ Public Class BaseServer
 
     Public Sub CloseClient(ByVal cUserConnection As UserConnection)
         On Error Resume Next
-        Dim s As NetworkStream = cUserConnection.client.GetStream()
-        s.Close()
+        cUserConnection.client.GetStream().Close()
         cUserConnection.client.Close()
         clients.Remove(cUserConnection)
         OnClientDisconnect(cUserConnection)
