@@ -23,10 +23,10 @@ Public Class UserConnection
 
     Public Sub SendData(ByVal Data As String)
         Dim btData() As Byte = Encoding.UTF8.GetBytes(Data)
-        Dim s As NetworkStream = client.GetStream()
-        SyncLock s
-            s.Write(btData, 0, btData.Length)
-            s.Flush()
+        Dim nsStream As NetworkStream = client.GetStream()
+        SyncLock nsStream
+            nsStream.Write(btData, 0, btData.Length)
+            nsStream.Flush()
         End SyncLock
     End Sub
 
