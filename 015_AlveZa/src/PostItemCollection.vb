@@ -41,7 +41,7 @@ Public Class PostItemCollection
         End Get
         Set(ByVal Value As PostItem)
             SyncLock objSyncLock
-                Me.List.Item(index) = CType(Value, PostItem)
+                Me.List.Item(index) = Value
             End SyncLock
         End Set
     End Property
