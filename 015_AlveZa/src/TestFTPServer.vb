@@ -13,10 +13,10 @@ Public Class TestFTPServer
             Dim hostAddress As IPAddress = If(My.Settings.FTPAddress = "", Dns.GetHostEntry(Dns.GetHostName()).AddressList(0), IPAddress.Parse(My.Settings.FTPAddress))
             Dim port As String = My.Settings.FTPPort
             Dim endPoint As IPEndPoint = New IPEndPoint(hostAddress, Int32.Parse(port))
-            Dim m_listener As TcpListener = New TcpListener(hostAddress, Int32.Parse(port))
-            m_listener.Start()
+            Dim listener As TcpListener = New TcpListener(hostAddress, Int32.Parse(port))
+            listener.Start()
             Console.WriteLine("FTP Server started at: " & hostAddress.ToString() & ":" & port)
-            Dim sess As FTPSession = New FTPSession(m_listener)
+            Dim sess As FTPSession = New FTPSession(listener)
             Dim sessionThread As Thread = New Thread(AddressOf sess.ProcessThread)
             sessionThread.Start()
         Catch ex As Exception
