@@ -382,25 +382,25 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
             };
             string requestString = "http://" + Host + ":" + Port + "/GetData?Table=" + SelectedTable.Name + "&Criteria=" +
                                    Functions.SerializeToBase64(criteria) + "&SortField=" + SelectedTable.DateField;
-            DataSet data1 = new DataSet();
-            data1.ReadXmlSchema(new StringReader(
+            DataSet responseSet = new DataSet();
+            responseSet.ReadXmlSchema(new StringReader(
                 "<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"BeltaDor_Response\">    <xs:complexType>      <xs:sequence>        <xs:element name=\"Response\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"OriginalRequest\" type=\"xs:string\" />              <xs:element name=\"RequestGUID\" type=\"xs:string\" />              <xs:element name=\"ResponseStatus\" type=\"xs:int\" />              <xs:element name=\"ObjectClass\" type=\"xs:string\" nillable=\"true\" />              <xs:element name=\"ObjectVersion\" type=\"xs:decimal\" nillable=\"true\" />              <xs:element name=\"ObjectData\" type=\"xs:string\" />              <xs:element name=\"ObjectCompressed\" type=\"xs:boolean\" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
             using (XmlReader reader = XmlReader.Create(requestString, new XmlReaderSettings { DtdProcessing = DtdProcessing.Prohibit }))
             {
-                data1.ReadXml(reader);
+                responseSet.ReadXml(reader);
             }
-            if ((int)data1.Tables[0].Rows[0]["ResponseStatus"] == 1)
+            if ((int)responseSet.Tables[0].Rows[0]["ResponseStatus"] == 1)
             {
-                DataSet data2 = new DataSet();
-                string? objectData = data1.Tables[0].Rows[0]["ObjectData"] as string;
-                if ((bool)data1.Tables[0].Rows[0]["ObjectCompressed"])
-                    data2 = Functions.DeserializeCompressedObjectFromBase64(objectData) as DataSet;
+                DataSet recordSet = new DataSet();
+                string? objectData = responseSet.Tables[0].Rows[0]["ObjectData"] as string;
+                if ((bool)responseSet.Tables[0].Rows[0]["ObjectCompressed"])
+                    recordSet = Functions.DeserializeCompressedObjectFromBase64(objectData) as DataSet;
                 else
-                    data2 = Functions.DeserializeFromBase64(objectData) as DataSet;
+                    recordSet = Functions.DeserializeFromBase64(objectData) as DataSet;
 
-                if (data2 != null)
+                if (recordSet != null)
                 {
-                    var rows = data2.Tables[0]?.Rows;
+                    var rows = recordSet.Tables[0]?.Rows;
                     if (rows == null) return;
 
                     foreach(var item in rows.Cast<DataRow>().Select(row => new SnifferDataRecord()
