@@ -104,13 +104,13 @@ namespace MeldeNor.HMI.Tag {
       /// so matching ignores case. Each difference is halved with integer division, for example a
       /// name difference of 31 and a value difference of -11 give 15 + -5 = 10.
       /// </summary>
-      private int CompareTags(TagElement x1, TagElement y1) {
+      private int CompareTags(TagElement x, TagElement y) {
          string searchString = SearchText.ToLower();
-         int score1 = (y1.Name == null ? 0 : Fuzz.PartialTokenSortRatio(y1.Name.ToLower(), searchString)) - 
-                      (x1.Name == null ? 0 : Fuzz.PartialTokenSortRatio(x1.Name.ToLower(), searchString));
-         int score2 = (y1.Value == null ? 0 : Fuzz.PartialTokenSortRatio(y1.Value.ToString().ToLower(), searchString)) - 
-                      (x1.Value == null ? 0 : Fuzz.PartialTokenSortRatio(x1.Value.ToString().ToLower(), searchString));
-         return score1 / 2 + score2 / 2;
+         int nameScore = (y.Name == null ? 0 : Fuzz.PartialTokenSortRatio(y.Name.ToLower(), searchString)) - 
+                      (x.Name == null ? 0 : Fuzz.PartialTokenSortRatio(x.Name.ToLower(), searchString));
+         int valueScore = (y.Value == null ? 0 : Fuzz.PartialTokenSortRatio(y.Value.ToString().ToLower(), searchString)) - 
+                      (x.Value == null ? 0 : Fuzz.PartialTokenSortRatio(x.Value.ToString().ToLower(), searchString));
+         return nameScore / 2 + valueScore / 2;
       }
 
       public string SearchText {
