@@ -2,7 +2,7 @@ using System;
 
 namespace MeldeNor.HMI.Tag
 {
-    public static class Extentions
+    public static class Extensions
     {
         /// <summary>
         /// Compares a string to be empty, this is used to speed up false comparisons in Tags
