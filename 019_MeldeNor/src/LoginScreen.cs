@@ -49,8 +49,8 @@ namespace MeldeNor
       private int _warningX = 132;
       private int _warningY = 407;
 
-      private int _xx = 572;
-      private int _xy = 3;
+      private int _closeX = 572;
+      private int _closeY = 3;
 
       private Bitmap Screen;
 
@@ -138,7 +138,7 @@ namespace MeldeNor
          PassArea = new Rectangle(BoundsX + PassX, BoundsY + PassY, TextBoxWidth, TextBoxHeight);
          // The close area runs from the "x" to the panel's right edge, for example 600 - 572 = 28
          // pixels wide at factor 1.
-         XArea = new Rectangle(BoundsX + Xx, BoundsY + Xy, BoundsWidth - Xx, 20 * resolutionFactor);
+         XArea = new Rectangle(BoundsX + CloseX, BoundsY + CloseY, BoundsWidth - CloseX, 20 * resolutionFactor);
          TextFont = new Font("Arial", 14 * resolutionFactor, FontStyle.Bold);
          UpdateTimer.Tick += Tick;
          ImageAnimator.Animate(Clock, null);
@@ -173,8 +173,8 @@ namespace MeldeNor
       public int PassY { get => _passY * resolutionFactor; set => _passY = value; }
       public int WarningX { get => _warningX * resolutionFactor; set => _warningX = value; }
       public int WarningY { get => _warningY * resolutionFactor; set => _warningY = value; }
-      public int Xx { get => _xx * resolutionFactor; set => _xx = value; }
-      public int Xy { get => _xy * resolutionFactor; set => _xy = value; }
+      public int CloseX { get => _closeX * resolutionFactor; set => _closeX = value; }
+      public int CloseY { get => _closeY * resolutionFactor; set => _closeY = value; }
       private void Tick( object source, EventArgs e)
       {
          // With the 20 ms timer interval this repaints the panel about 50 times a second. That
