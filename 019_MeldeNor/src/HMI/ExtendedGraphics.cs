@@ -16,12 +16,7 @@ namespace MeldeNor.HMI
         /// </summary>
         public static void FillRoundRectangle(this Graphics g, Brush brush, int x, int y, int width, int height, int radius)
         {
-            var gX = Convert.ToSingle(x);
-            var gY = Convert.ToSingle(y);
-            var gWidth = Convert.ToSingle(width);
-            var gHeight = Convert.ToSingle(height);
-            var gRadius = Convert.ToSingle(radius);
-            g.FillRoundRectangle(brush, gX, gY, gWidth, gHeight, gRadius);
+            g.FillRoundRectangle(brush, Convert.ToSingle(x), Convert.ToSingle(y), Convert.ToSingle(width), Convert.ToSingle(height), Convert.ToSingle(radius));
         }
 
         public static void FillRoundRectangle(this Graphics g, Brush brush, float x, float y, float width, float height,
@@ -33,12 +28,7 @@ namespace MeldeNor.HMI
 
         public static void DrawRoundRectangle(this Graphics g, Pen pen, int x, int y, int width, int height, int radius)
         {
-            var gX = Convert.ToSingle(x);
-            var gY = Convert.ToSingle(y);
-            var gWidth = Convert.ToSingle(width);
-            var gHeight = Convert.ToSingle(height);
-            var gRadius = Convert.ToSingle(radius);
-            g.DrawRoundRectangle(pen, gX, gY, gWidth, gHeight, gRadius);
+            g.DrawRoundRectangle(pen, Convert.ToSingle(x), Convert.ToSingle(y), Convert.ToSingle(width), Convert.ToSingle(height), Convert.ToSingle(radius));
         }
 
         public static void DrawRoundRectangle(this Graphics g, Pen pen, float x, float y, float width, float height,
