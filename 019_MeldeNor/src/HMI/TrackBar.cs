@@ -337,11 +337,11 @@ namespace MeldeNor.HMI
         /// </summary>
         private Rectangle GetArea()
         {
-            var y = PaddingSize;
             var x = PaddingSize;
+            var y = PaddingSize;
             const int lineOffset = 0;
 
-            return new Rectangle(y + lineOffset, x + lineOffset,
+            return new Rectangle(x + lineOffset, y + lineOffset,
                 BarWidth - PaddingSize * 2 - lineOffset * 2, BarHeight - PaddingSize * 2 - lineOffset * 2);
         }
 
