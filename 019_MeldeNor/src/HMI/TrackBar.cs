@@ -156,9 +156,7 @@ namespace MeldeNor.HMI
             {
                 bitmap = new Bitmap(Width, Height);
 
-                var currentTime = DateTime.Now;
-                var ts = currentTime.Subtract(LastRender);
-                if (ts.TotalMilliseconds < 250)
+                if (DateTime.Now.Subtract(LastRender).TotalMilliseconds < 250)
                 {
                     bitmap.Dispose();
                     return null;
