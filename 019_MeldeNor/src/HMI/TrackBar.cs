@@ -255,14 +255,14 @@ namespace MeldeNor.HMI
                     fontBrush, new PointF(maxEnd.X + (OrientationHorizontal ? backOffSet : offSet), maxEnd.Y + (OrientationHorizontal ? offSet : backOffSet)));
 
                 // Triangle
-                var s = Math.Min(BarWidth, BarHeight) - (PaddingSize / 0.65f);
-                var width = OrientationHorizontal ? s * 1.15f : s;
-                var height = OrientationHorizontal ? s : s * 1.15f;
+                var triangleSize = Math.Min(BarWidth, BarHeight) - (PaddingSize / 0.65f);
+                var width = OrientationHorizontal ? triangleSize * 1.15f : triangleSize;
+                var height = OrientationHorizontal ? triangleSize : triangleSize * 1.15f;
 
                 // Centred on Percent of the whole bar length rather than the inset area, and set
                 // half a padding in from the edge.
-                var x = OrientationHorizontal ? BarWidth * Percent - (s / 2) : PaddingSize / 2f;
-                var y = OrientationHorizontal ? PaddingSize / 2f : BarHeight * Percent - (s / 2);
+                var x = OrientationHorizontal ? BarWidth * Percent - (triangleSize / 2) : PaddingSize / 2f;
+                var y = OrientationHorizontal ? PaddingSize / 2f : BarHeight * Percent - (triangleSize / 2);
 
                 var points = GetTriangle(new RectangleF(x, y, width, height));
 
