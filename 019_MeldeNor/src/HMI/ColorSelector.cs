@@ -213,10 +213,7 @@ namespace MeldeNor.HMI
                 return;
 
             // The sliders' Maximum is 255 in the designer, so these values need no clamping.
-            int r = redTracker.Value;
-            int g = greenTracker.Value;
-            int b = blueTracker.Value;
-            Color = Color.FromArgb(r, g, b);
+            Color = Color.FromArgb(redTracker.Value, greenTracker.Value, blueTracker.Value);
         }
 
         private void button1_Click(object sender, EventArgs e)
