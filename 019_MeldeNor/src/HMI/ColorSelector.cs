@@ -250,8 +250,7 @@ namespace MeldeNor.HMI
             LoadPalletSelectors();
 
             if (!File.Exists(FilePath)) return;
-            string[] cs = File.ReadAllLines(FilePath);
-            foreach (string line in cs)
+            foreach (string line in File.ReadAllLines(FilePath))
             {
                 int comma = line.LastIndexOf(',');
                 if (comma < 0)
