@@ -23,10 +23,10 @@ namespace MeldeNor.HMI
         private System.Windows.Forms.Label label1;
         private System.Windows.Forms.TextBox hexBox;
         private System.Windows.Forms.GroupBox groupBox2;
-        private MatteTile RENSANORPalletTile;
-        private MatteTile CustomPalletTile;
-        private MatteTile IndustrialPalletTile;
-        private MatteTile MaterialPalletTile;
+        private MatteTile RENSANORPaletteTile;
+        private MatteTile CustomPaletteTile;
+        private MatteTile IndustrialPaletteTile;
+        private MatteTile MaterialPaletteTile;
         private System.Windows.Forms.Panel DarkenPanel;
         private System.Windows.Forms.Panel LightenPanel;
         private System.Windows.Forms.Button button3;
@@ -69,10 +69,10 @@ namespace MeldeNor.HMI
             this.redTracker = new System.Windows.Forms.TrackBar();
             this.ColorPanel = new System.Windows.Forms.Panel();
             this.groupBox2 = new System.Windows.Forms.GroupBox();
-            this.CustomPalletTile = new MeldeNor.HMI.MatteTile();
-            this.IndustrialPalletTile = new MeldeNor.HMI.MatteTile();
-            this.MaterialPalletTile = new MeldeNor.HMI.MatteTile();
-            this.RENSANORPalletTile = new MeldeNor.HMI.MatteTile();
+            this.CustomPaletteTile = new MeldeNor.HMI.MatteTile();
+            this.IndustrialPaletteTile = new MeldeNor.HMI.MatteTile();
+            this.MaterialPaletteTile = new MeldeNor.HMI.MatteTile();
+            this.RENSANORPaletteTile = new MeldeNor.HMI.MatteTile();
             this.button2 = new System.Windows.Forms.Button();
             this.button3 = new System.Windows.Forms.Button();
             this.LightenPanel = new System.Windows.Forms.Panel();
@@ -264,10 +264,10 @@ namespace MeldeNor.HMI
             // 
             // groupBox2
             // 
-            this.groupBox2.Controls.Add(this.CustomPalletTile);
-            this.groupBox2.Controls.Add(this.IndustrialPalletTile);
-            this.groupBox2.Controls.Add(this.MaterialPalletTile);
-            this.groupBox2.Controls.Add(this.RENSANORPalletTile);
+            this.groupBox2.Controls.Add(this.CustomPaletteTile);
+            this.groupBox2.Controls.Add(this.IndustrialPaletteTile);
+            this.groupBox2.Controls.Add(this.MaterialPaletteTile);
+            this.groupBox2.Controls.Add(this.RENSANORPaletteTile);
             this.groupBox2.Dock = System.Windows.Forms.DockStyle.Top;
             this.groupBox2.Font = new System.Drawing.Font("Arial", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.groupBox2.Location = new System.Drawing.Point(0, 0);
@@ -277,41 +277,41 @@ namespace MeldeNor.HMI
             this.groupBox2.TabStop = false;
             this.groupBox2.Text = "Color Groups";
             // 
-            // CustomPalletTile
+            // CustomPaletteTile
             // 
-            this.CustomPalletTile.InnerText = "Test";
-            this.CustomPalletTile.Location = new System.Drawing.Point(408, 14);
-            this.CustomPalletTile.Name = "CustomPalletTile";
-            this.CustomPalletTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.CustomPalletTile.Size = new System.Drawing.Size(100, 35);
-            this.CustomPalletTile.TabIndex = 3;
+            this.CustomPaletteTile.InnerText = "Test";
+            this.CustomPaletteTile.Location = new System.Drawing.Point(408, 14);
+            this.CustomPaletteTile.Name = "CustomPaletteTile";
+            this.CustomPaletteTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.CustomPaletteTile.Size = new System.Drawing.Size(100, 35);
+            this.CustomPaletteTile.TabIndex = 3;
             // 
-            // IndustrialPalletTile
+            // IndustrialPaletteTile
             // 
-            this.IndustrialPalletTile.InnerText = "Test";
-            this.IndustrialPalletTile.Location = new System.Drawing.Point(302, 14);
-            this.IndustrialPalletTile.Name = "IndustrialPalletTile";
-            this.IndustrialPalletTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.IndustrialPalletTile.Size = new System.Drawing.Size(100, 35);
-            this.IndustrialPalletTile.TabIndex = 2;
+            this.IndustrialPaletteTile.InnerText = "Test";
+            this.IndustrialPaletteTile.Location = new System.Drawing.Point(302, 14);
+            this.IndustrialPaletteTile.Name = "IndustrialPaletteTile";
+            this.IndustrialPaletteTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.IndustrialPaletteTile.Size = new System.Drawing.Size(100, 35);
+            this.IndustrialPaletteTile.TabIndex = 2;
             // 
-            // MaterialPalletTile
+            // MaterialPaletteTile
             // 
-            this.MaterialPalletTile.InnerText = "Test";
-            this.MaterialPalletTile.Location = new System.Drawing.Point(196, 14);
-            this.MaterialPalletTile.Name = "MaterialPalletTile";
-            this.MaterialPalletTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.MaterialPalletTile.Size = new System.Drawing.Size(100, 35);
-            this.MaterialPalletTile.TabIndex = 1;
+            this.MaterialPaletteTile.InnerText = "Test";
+            this.MaterialPaletteTile.Location = new System.Drawing.Point(196, 14);
+            this.MaterialPaletteTile.Name = "MaterialPaletteTile";
+            this.MaterialPaletteTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.MaterialPaletteTile.Size = new System.Drawing.Size(100, 35);
+            this.MaterialPaletteTile.TabIndex = 1;
             // 
-            // RENSANORPalletTile
+            // RENSANORPaletteTile
             // 
-            this.RENSANORPalletTile.InnerText = "Test";
-            this.RENSANORPalletTile.Location = new System.Drawing.Point(90, 14);
-            this.RENSANORPalletTile.Name = "RENSANORPalletTile";
-            this.RENSANORPalletTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
-            this.RENSANORPalletTile.Size = new System.Drawing.Size(100, 35);
-            this.RENSANORPalletTile.TabIndex = 0;
+            this.RENSANORPaletteTile.InnerText = "Test";
+            this.RENSANORPaletteTile.Location = new System.Drawing.Point(90, 14);
+            this.RENSANORPaletteTile.Name = "RENSANORPaletteTile";
+            this.RENSANORPaletteTile.OutlineColor = System.Drawing.Color.FromArgb(((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))), ((int)(((byte)(0)))));
+            this.RENSANORPaletteTile.Size = new System.Drawing.Size(100, 35);
+            this.RENSANORPaletteTile.TabIndex = 0;
             // 
             // button2
             // 

@@ -84,7 +84,7 @@ namespace MeldeNor.HMI
             new Tuple<string, Color>("Asbestos", Color.FromArgb(127, 140, 141))
         };
 
-        private List<Tuple<string, Color>> RENSANORPallet { get; } = new List<Tuple<string, Color>>
+        private List<Tuple<string, Color>> RENSANORPalette { get; } = new List<Tuple<string, Color>>
         {
             new Tuple<string, Color>("RENSANOR Blue", Color.FromArgb(51, 153, 204)),
             new Tuple<string, Color>("Gray", Color.FromArgb(201, 211, 216)),
@@ -128,7 +128,7 @@ namespace MeldeNor.HMI
             InitializeComponent();
             DisableScrollonTrackBars();
             LoadColors();
-            _selectedColorList = RENSANORPallet;
+            _selectedColorList = RENSANORPalette;
         }
 
         public ColorSelector(Color start)
@@ -136,7 +136,7 @@ namespace MeldeNor.HMI
             InitializeComponent();
             DisableScrollonTrackBars();
             LoadColors();
-            _selectedColorList = RENSANORPallet;
+            _selectedColorList = RENSANORPalette;
             // Set after LoadColors so ContainsColor already sees the saved custom colours when it
             // picks the group title.
             Color = start;
@@ -231,7 +231,7 @@ namespace MeldeNor.HMI
                     CustomColors.Remove(ContainsName(name));
                 CustomColors.Add(new Tuple<string, Color>(name, Color));
                 // Switches the view to the Custom palette so the new tile is shown.
-                PalletSelect_Click(CustomPalletTile, null);
+                PaletteSelect_Click(CustomPaletteTile, null);
             }
 
             // Runs whether or not anything was added; the file is rewritten from CustomColors each
@@ -247,7 +247,7 @@ namespace MeldeNor.HMI
         /// </summary>
         private void LoadColors()
         {
-            LoadPalletSelectors();
+            LoadPaletteSelectors();
 
             if (!File.Exists(FilePath)) return;
             foreach (string line in File.ReadAllLines(FilePath))
@@ -265,48 +265,48 @@ namespace MeldeNor.HMI
             }
         }
 
-        private void LoadPalletSelectors()
+        private void LoadPaletteSelectors()
         {
-            // These texts are the keys that PalletSelect_Click switches on, and they replace the
+            // These texts are the keys that PaletteSelect_Click switches on, and they replace the
             // designer's placeholder text.
-            RENSANORPalletTile.InnerText = "RENSANOR";
-            IndustrialPalletTile.InnerText = "Industrial";
-            MaterialPalletTile.InnerText = "Material";
-            CustomPalletTile.InnerText = "Custom";
-            SetPalletsUnselect();
+            RENSANORPaletteTile.InnerText = "RENSANOR";
+            IndustrialPaletteTile.InnerText = "Industrial";
+            MaterialPaletteTile.InnerText = "Material";
+            CustomPaletteTile.InnerText = "Custom";
+            SetPalettesUnselect();
 
-            RENSANORPalletTile.Click += PalletSelect_Click;
-            IndustrialPalletTile.Click += PalletSelect_Click;
-            MaterialPalletTile.Click += PalletSelect_Click;
-            CustomPalletTile.Click += PalletSelect_Click;
+            RENSANORPaletteTile.Click += PaletteSelect_Click;
+            IndustrialPaletteTile.Click += PaletteSelect_Click;
+            MaterialPaletteTile.Click += PaletteSelect_Click;
+            CustomPaletteTile.Click += PaletteSelect_Click;
 
-            PalletSelect_Click(RENSANORPalletTile, null);
+            PaletteSelect_Click(RENSANORPaletteTile, null);
         }
 
-        private void SetPalletsUnselect()
+        private void SetPalettesUnselect()
         {
-            RENSANORPalletTile.BackColor = Color.FromArgb(44, 62, 80);
-            RENSANORPalletTile.ForeColor = Color.FromArgb(236, 240, 241);
-            IndustrialPalletTile.BackColor = Color.FromArgb(44, 62, 80);
-            IndustrialPalletTile.ForeColor = Color.FromArgb(236, 240, 241);
-            MaterialPalletTile.BackColor = Color.FromArgb(44, 62, 80);
-            MaterialPalletTile.ForeColor = Color.FromArgb(236, 240, 241);
-            CustomPalletTile.BackColor = Color.FromArgb(44, 62, 80);
-            CustomPalletTile.ForeColor = Color.FromArgb(236, 240, 241);
+            RENSANORPaletteTile.BackColor = Color.FromArgb(44, 62, 80);
+            RENSANORPaletteTile.ForeColor = Color.FromArgb(236, 240, 241);
+            IndustrialPaletteTile.BackColor = Color.FromArgb(44, 62, 80);
+            IndustrialPaletteTile.ForeColor = Color.FromArgb(236, 240, 241);
+            MaterialPaletteTile.BackColor = Color.FromArgb(44, 62, 80);
+            MaterialPaletteTile.ForeColor = Color.FromArgb(236, 240, 241);
+            CustomPaletteTile.BackColor = Color.FromArgb(44, 62, 80);
+            CustomPaletteTile.ForeColor = Color.FromArgb(236, 240, 241);
         }
 
-        private void PalletSelect_Click(object sender, EventArgs e)
+        private void PaletteSelect_Click(object sender, EventArgs e)
         {
             if (sender is MatteTile tile)
             {
-                SetPalletsUnselect();
+                SetPalettesUnselect();
                 tile.ForeColor = Color.FromArgb(44, 62, 80);
                 tile.BackColor = Color.FromArgb(236, 240, 241);
                 // A tile with any other InnerText keeps the previous list, which is then redrawn.
                 switch (tile.InnerText)
                 {
                     case "RENSANOR":
-                        _selectedColorList = RENSANORPallet;
+                        _selectedColorList = RENSANORPalette;
                         break;
                     case "Material":
                         _selectedColorList = MaterialColors;
@@ -343,7 +343,7 @@ namespace MeldeNor.HMI
         /// </summary>
         private bool ContainsColor(Color c)
         {
-            return RENSANORPallet.Any(color => color.Item2.Equals(c)) ||
+            return RENSANORPalette.Any(color => color.Item2.Equals(c)) ||
                    CustomColors.Any(color => color.Item2.Equals(c)) ||
                    MaterialColors.Any(color => color.Item2.Equals(c)) || IndustrialColors.Any(color => color.Item2.Equals(c));
         }
