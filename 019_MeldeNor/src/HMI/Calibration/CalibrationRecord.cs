@@ -39,9 +39,7 @@ namespace MeldeNor.HMI.Calibration {
       public override string ToString() {
          StringBuilder text = new StringBuilder();
          foreach(PropertyInfo property in GetType().GetProperties()) {
-            string propName = property.Name;
-            object propValue = property.GetValue(this);
-            text.Append($"{propName}={propValue},");
+            text.Append($"{property.Name}={property.GetValue(this)},");
          }
          return text.Remove(text.Length-1, 1).ToString();
       }
