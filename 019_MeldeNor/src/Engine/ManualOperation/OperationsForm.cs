@@ -148,10 +148,8 @@ namespace MeldeNor.Engine.ManualOperation
                     break;
 
                 case UIOperation op:
-                    var opOp = op as UIOperation;
-
-                    ShowSequence(opOp.Parent);
-                    ShowOperation(opOp);
+                    ShowSequence(op.Parent);
+                    ShowOperation(op);
                     break;
 
                 case UISequence seq:
