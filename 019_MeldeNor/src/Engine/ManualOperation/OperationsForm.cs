@@ -140,7 +140,7 @@ namespace MeldeNor.Engine.ManualOperation
                 case string name:
                     // A spawn node's Tag holds only the name. The spawn shown is taken from the
                     // first operation, across all sequences, that spawns that name.
-                    var owner = result.Sequences.Select(seq => seq.Operations.Find(o => o.SpawnOperation?.Name == name as string)).FirstOrDefault(match => match != null);
+                    var owner = result.Sequences.Select(seq => seq.Operations.Find(o => o.SpawnOperation?.Name == name)).FirstOrDefault(match => match != null);
                     if (owner != null)
                     {
                         ShowSpawnOperation(owner.SpawnOperation);
