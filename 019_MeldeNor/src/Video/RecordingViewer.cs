@@ -113,10 +113,10 @@ namespace MeldeNor.Video
                 Task t = new Task(
                     () =>
                     {
-                        string sRetreivalCommand = Address + "/STARTRECORDING";
+                        string sRetrievalCommand = Address + "/STARTRECORDING";
                         DataSet dsGetStarted = new DataSet();
                         dsGetStarted.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                        dsGetStarted.ReadXml(sRetreivalCommand);
+                        dsGetStarted.ReadXml(sRetrievalCommand);
 
                         if (dsGetStarted == null || ((int)dsGetStarted.Tables["Response"].Rows[0]["ResponseStatus"] == 0))
                         {
@@ -229,10 +229,10 @@ namespace MeldeNor.Video
                     {
                         await Task.Run(() =>
                         {
-                            string sRetreivalCommand = Address + "/STOPRECORDING";
+                            string sRetrievalCommand = Address + "/STOPRECORDING";
                             DataSet dsGetStarted = new DataSet();
                             dsGetStarted.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                            dsGetStarted.ReadXml(sRetreivalCommand);
+                            dsGetStarted.ReadXml(sRetrievalCommand);
 
                             VideoDesigner_Load(null, null);
                         });
@@ -277,10 +277,10 @@ namespace MeldeNor.Video
 
                 if (this.DataPath.StartsWith("HTTP"))
                 {
-                    string sRetreivalHTTPCommand = Address + "/GETDIRECTORYINFO?PATH=C:\\rensanor\\DSE 3.0\\videos\\&TYPE=System";
+                    string sRetrievalHTTPCommand = Address + "/GETDIRECTORYINFO?PATH=C:\\rensanor\\DSE 3.0\\videos\\&TYPE=System";
                     DataSet dsGetDirInfo = new DataSet();
                     dsGetDirInfo.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                    dsGetDirInfo.ReadXml(sRetreivalHTTPCommand);
+                    dsGetDirInfo.ReadXml(sRetrievalHTTPCommand);
 
                     List<FileInfo> files = AlveZa.Global.Functions.DeserializeFromBase64(dsGetDirInfo.Tables[0].Rows[0]["OBJECTDATA"].ToString()) as List<FileInfo>;
                     string systemName = Address.Replace("HTTP://", "").Replace(":", "_");
@@ -369,7 +369,7 @@ namespace MeldeNor.Video
             }
         }
 
-        public byte[] FetchFile(string sRetreivalCommand, DataSet dsGetFile = null)
+        public byte[] FetchFile(string sRetrievalCommand, DataSet dsGetFile = null)
         {
             if (dsGetFile == null)
             {
@@ -377,7 +377,7 @@ namespace MeldeNor.Video
                 dsGetFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
             }
 
-            WebRequest reqFP = WebRequest.Create(sRetreivalCommand);
+            WebRequest reqFP = WebRequest.Create(sRetrievalCommand);
             reqFP.Timeout = 120000; //timeout 120s
 
             System.Xml.XmlReader xmlreader = System.Xml.XmlReader.Create(reqFP.GetResponse().GetResponseStream());
@@ -388,11 +388,11 @@ namespace MeldeNor.Video
 
         public static string GetConfigurationDataPath(string address)
         {
-            string sRetreivalCommand = address + "/GETSPECIALTAG?SPECIALTAG=CONFIGURATIONDATAPATH";
+            string sRetrievalCommand = address + "/GETSPECIALTAG?SPECIALTAG=CONFIGURATIONDATAPATH";
             DataSet dsGetFile = new DataSet();
             dsGetFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
 
-            Extensions.ReadBeltadorEngineXML(dsGetFile, sRetreivalCommand);
+            Extensions.ReadBeltadorEngineXML(dsGetFile, sRetrievalCommand);
             return dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string;
         }
 
@@ -446,10 +446,10 @@ namespace MeldeNor.Video
                             {
                                 file = @"C:\rensanor\DSE 3.0\videos\" + Path.GetFileName(file);
 
-                                string sRetreivalCommand = Address + "/REMOVEFILE?PATH=" + file + "&PERMANENT=TRUE";
+                                string sRetrievalCommand = Address + "/REMOVEFILE?PATH=" + file + "&PERMANENT=TRUE";
                                 DataSet dsFile = new DataSet();
                                 dsFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                                ExtensionMethods.ReadBeltadorEngineXML(dsFile, sRetreivalCommand);
+                                ExtensionMethods.ReadBeltadorEngineXML(dsFile, sRetrievalCommand);
                             }
                             catch { }
                         });
@@ -474,10 +474,10 @@ namespace MeldeNor.Video
                         BeltaDorFile xmlFile = new BeltaDorFile(tpFile);
                         xmlFile.Name = "Video.xml";
 
-                        string sRetreivalCommand = Address + "/PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(xmlFile);
+                        string sRetrievalCommand = Address + "/PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(xmlFile);
                         DataSet dsFile = new DataSet();
                         dsFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                        Extensions.ReadBeltadorEngineXML(dsFile, sRetreivalCommand);
+                        Extensions.ReadBeltadorEngineXML(dsFile, sRetrievalCommand);
 
                         File.Delete(tpFile);
                     });
@@ -584,10 +584,10 @@ namespace MeldeNor.Video
                             {
                                 file = @"C:\rensanor\DSE 3.0\videos\" + Path.GetFileName(file);
 
-                                string sRetreivalCommand = Address + "/RENAMEFILE?PATH=" + file + "&RENAME=" + newValue;
+                                string sRetrievalCommand = Address + "/RENAMEFILE?PATH=" + file + "&RENAME=" + newValue;
                                 DataSet dsFile = new DataSet();
                                 dsFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                                ExtensionMethods.ReadBeltadorEngineXML(dsFile, sRetreivalCommand);
+                                ExtensionMethods.ReadBeltadorEngineXML(dsFile, sRetrievalCommand);
                             }
                             catch { }
                         });
