@@ -326,11 +326,11 @@ namespace MeldeNor.Video
                     foreach (FileInfo f in d.GetFiles().OrderByDescending(p => p.CreationTime))
                     {
                         Size += f.Length;
-                        string tpFile = Path.GetFileNameWithoutExtension(f.FullName);
-                        tpFile = Path.Combine(@"C:\rensanor\DSE 3.0\videos\thumb\", tpFile + ".jpg");
+                        string thumbFile = Path.GetFileNameWithoutExtension(f.FullName);
+                        thumbFile = Path.Combine(@"C:\rensanor\DSE 3.0\videos\thumb\", thumbFile + ".jpg");
 
-                        Image img = (File.Exists(tpFile)) ? Bitmap.FromFile(tpFile) : GetThumbnail(f.FullName, tpFile);
-                        found.Add(tpFile);
+                        Image img = (File.Exists(thumbFile)) ? Bitmap.FromFile(thumbFile) : GetThumbnail(f.FullName, thumbFile);
+                        found.Add(thumbFile);
 
                         if (img != null)
                         {
@@ -468,10 +468,10 @@ namespace MeldeNor.Video
                 {
                     Task.Run(() =>
                     {
-                        string tpFile = Path.GetTempFileName();
-                        dataSet.WriteXml(tpFile);
+                        string tempFile = Path.GetTempFileName();
+                        dataSet.WriteXml(tempFile);
 
-                        BeltaDorFile xmlFile = new BeltaDorFile(tpFile);
+                        BeltaDorFile xmlFile = new BeltaDorFile(tempFile);
                         xmlFile.Name = "Video.xml";
 
                         string sRetrievalCommand = Address + "/PutFile?File=" + AlveZa.Global.Functions.SerializeToBase64(xmlFile);
@@ -479,7 +479,7 @@ namespace MeldeNor.Video
                         dsFile.ReadXmlSchema(new StringReader(DSEResponseSchema));
                         Extensions.ReadBeltadorEngineXML(dsFile, sRetrievalCommand);
 
-                        File.Delete(tpFile);
+                        File.Delete(tempFile);
                     });
                 }
                 else
