@@ -28,7 +28,7 @@ namespace MeldeNor.Video
         private Stopwatch watch;
         private DataSet dataSet;
         private string DataPath;
-        private MeldeNor.Toasts.ToastNotification cache;
+        private MeldeNor.Toasts.ToastNotification recordingToast;
         private bool CloseRan;
         private bool ClosePending;
 
@@ -173,8 +173,8 @@ namespace MeldeNor.Video
             watch.Start();
             label1.ForeColor = Color.Red;
 
-            cache = new MeldeNor.Toasts.ToastNotification(this, "Recording Screen") { IconType = MeldeNor.Toasts.NotificationType.Video };
-            MeldeNor.Toasts.ToastManager.AddToast(cache);
+            recordingToast = new MeldeNor.Toasts.ToastNotification(this, "Recording Screen") { IconType = MeldeNor.Toasts.NotificationType.Video };
+            MeldeNor.Toasts.ToastManager.AddToast(recordingToast);
         }
 
         private void Stop(bool reload = true)
@@ -220,10 +220,10 @@ namespace MeldeNor.Video
                 timer1?.Stop();
                 watch?.Stop();
 
-                if (cache != null && cache.IsHandleCreated && IsHandleCreated)
+                if (recordingToast != null && recordingToast.IsHandleCreated && IsHandleCreated)
                 {
-                    cache.IconType = MeldeNor.Toasts.NotificationType.Informative;
-                    cache.Message = "Recording Stopped";
+                    recordingToast.IconType = MeldeNor.Toasts.NotificationType.Informative;
+                    recordingToast.Message = "Recording Stopped";
 
                     if (Address.StartsWith("HTTP"))
                     {
