@@ -230,9 +230,9 @@ namespace MeldeNor.Video
                         await Task.Run(() =>
                         {
                             string sRetrievalCommand = Address + "/STOPRECORDING";
-                            DataSet dsGetStarted = new DataSet();
-                            dsGetStarted.ReadXmlSchema(new StringReader(DSEResponseSchema));
-                            dsGetStarted.ReadXml(sRetrievalCommand);
+                            DataSet dsGetStopped = new DataSet();
+                            dsGetStopped.ReadXmlSchema(new StringReader(DSEResponseSchema));
+                            dsGetStopped.ReadXml(sRetrievalCommand);
 
                             VideoDesigner_Load(null, null);
                         });
