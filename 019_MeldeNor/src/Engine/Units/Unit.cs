@@ -163,8 +163,7 @@ namespace MeldeNor.Engine.Units
         {
             // Index 1 is the "(x.)" form of the first variant and exists whenever at least one
             // variant was given, so "gpm" gives "12 (gpm.)".
-            string best_variant = unit.Variants[1];
-            return toAdd + " " + best_variant;
+            return toAdd + " " + unit.Variants[1];
         }
 
         public static string AddUnit(string toAdd, string variant)
