@@ -101,9 +101,9 @@ namespace MeldeNor.Engine.ManualOperation
         {
             ClearListView();
 
-            var txt = textBox5.Text.ToLower();
+            var searchText = textBox5.Text.ToLower();
 
-            lock (txt)
+            lock (searchText)
             {
                 if (TagList != null)
                 {
@@ -116,15 +116,15 @@ namespace MeldeNor.Engine.ManualOperation
                                 // Each tag lands under the first column whose lower-cased text
                                 // contains the search: name or alias, then group, then value. A
                                 // null alias or value throws, and that skips only this tag.
-                                if (t.Name.ToLower().Contains(txt) || t.Alias.ToLower().Contains(txt))
+                                if (t.Name.ToLower().Contains(searchText) || t.Alias.ToLower().Contains(searchText))
                                 {
                                     AddToTagView(t, 0, ListView1);
                                 }
-                                else if (t.GroupName.ToLower().Contains(txt))
+                                else if (t.GroupName.ToLower().Contains(searchText))
                                 {
                                     AddToTagView(t, 1, ListView1);
                                 }
-                                else if (t.Value.ToString().ToLower().Contains(txt))
+                                else if (t.Value.ToString().ToLower().Contains(searchText))
                                 {
                                     AddToTagView(t, 2, ListView1);
                                 }
