@@ -100,8 +100,8 @@ namespace MeldeNor.Engine.ManualOperation
             this.operationTree.Name = "operationTree";
             this.operationTree.Size = new System.Drawing.Size(485, 712);
             this.operationTree.TabIndex = 0;
-            this.operationTree.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.treeView1_AfterSelect);
-            this.operationTree.MouseClick += new System.Windows.Forms.MouseEventHandler(this.treeView1_MouseClick);
+            this.operationTree.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.operationTree_AfterSelect);
+            this.operationTree.MouseClick += new System.Windows.Forms.MouseEventHandler(this.operationTree_MouseClick);
             // 
             // TreeMenuStrip
             // 

@@ -132,7 +132,7 @@ namespace MeldeNor.Engine.ManualOperation
             AddSpawnOperations(root, node, next?.SpawnOperation?.Name);
         }
 
-        private void treeView1_AfterSelect(object sender, TreeViewEventArgs e)
+        private void operationTree_AfterSelect(object sender, TreeViewEventArgs e)
         {
             var item = e.Node;
             switch(item.Tag)
@@ -436,7 +436,7 @@ namespace MeldeNor.Engine.ManualOperation
             }
         }
 
-        private void treeView1_MouseClick(object sender, MouseEventArgs e)
+        private void operationTree_MouseClick(object sender, MouseEventArgs e)
         {
             if (e.Button != MouseButtons.Right) 
                 return;
