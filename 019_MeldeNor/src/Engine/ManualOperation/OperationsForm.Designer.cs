@@ -141,7 +141,7 @@ namespace MeldeNor.Engine.ManualOperation
             this.quickOperationToolStripMenuItem.Name = "quickOperationToolStripMenuItem";
             this.quickOperationToolStripMenuItem.Size = new System.Drawing.Size(161, 22);
             this.quickOperationToolStripMenuItem.Text = "Quick Operation";
-            this.quickOperationToolStripMenuItem.Click += new System.EventHandler(this.quickOperationToolStripMenuItem_Click_1);
+            this.quickOperationToolStripMenuItem.Click += new System.EventHandler(this.quickOperationToolStripMenuItem_Click);
             // 
             // removeToolStripMenuItem
             // 

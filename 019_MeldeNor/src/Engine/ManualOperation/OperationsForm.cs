@@ -781,7 +781,7 @@ namespace MeldeNor.Engine.ManualOperation
             box.SelectedIndex = initialIndex;
         }
 
-        private void quickOperationToolStripMenuItem_Click_1(object sender, EventArgs e)
+        private void quickOperationToolStripMenuItem_Click(object sender, EventArgs e)
         {
             QuickCreate quickCreate = new QuickCreate();
 
