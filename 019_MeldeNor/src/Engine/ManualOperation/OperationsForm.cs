@@ -379,8 +379,8 @@ namespace MeldeNor.Engine.ManualOperation
                         continue;
 
                     op.SpawnOperation = null;
-                    var node = operationTree.Nodes.Find(operationName, true);
-                    foreach(var n in node)
+                    var nodes = operationTree.Nodes.Find(operationName, true);
+                    foreach(var n in nodes)
                         n.Remove();
                 }
             }
@@ -401,11 +401,11 @@ namespace MeldeNor.Engine.ManualOperation
                     if (op.SpawnOperation.Name == oldName)
                     {
                         op.SpawnOperation.Name = newName;
-                        var node = operationTree.Nodes.Find(oldName, true);
-                        for (var i = node.Length - 1; i >= 0; i--)
+                        var nodes = operationTree.Nodes.Find(oldName, true);
+                        for (var i = nodes.Length - 1; i >= 0; i--)
                         {
-                            node[i].Text = "Spawn: " + newName;
-                            node[i].Name = newName;
+                            nodes[i].Text = "Spawn: " + newName;
+                            nodes[i].Name = newName;
                         }
                     }
                 }
@@ -425,11 +425,11 @@ namespace MeldeNor.Engine.ManualOperation
                     if (op.Name == oldName)
                     {
                         op.Name = newName;
-                        var node = operationTree.Nodes.Find(oldName, true);
-                        for (var i = node.Length - 1; i >= 0; i--)
+                        var nodes = operationTree.Nodes.Find(oldName, true);
+                        for (var i = nodes.Length - 1; i >= 0; i--)
                         {
-                            node[i].Text = newName;
-                            node[i].Name = newName;
+                            nodes[i].Text = newName;
+                            nodes[i].Name = newName;
                         }
                     }
                 }
