@@ -323,8 +323,7 @@ namespace MeldeNor.Engine.ManualOperation
             if (node == null)
                 return;
 
-            var tag = node.Tag;
-            switch (tag)
+            switch (node.Tag)
             {
                 case string spawn:
                     // The owner is the operation node above the spawn, or for a chained spawn the
