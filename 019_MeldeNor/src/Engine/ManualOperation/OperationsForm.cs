@@ -649,7 +649,7 @@ namespace MeldeNor.Engine.ManualOperation
             {
                 // Every operation that spawns this name shares the edit, so all spawns with one
                 // name stay identical.
-                operations.AddRange(seq.Operations.FindAll(o => o.SpawnOperation?.Name == name as string));
+                operations.AddRange(seq.Operations.FindAll(o => o.SpawnOperation?.Name == name));
             }
 
             operations.ForEach(op =>
