@@ -640,8 +640,7 @@ namespace MeldeNor.Engine.ManualOperation
                 return;
 
             TreeNode node = operationTree.SelectedNode;
-            var tag = node.Tag;
-            if (!(tag is string name))
+            if (!(node.Tag is string name))
                 return;
 
             List<UIOperation> operations = new List<UIOperation>();
