@@ -84,7 +84,7 @@ namespace MeldeNor.Engine.ManualOperation
             }
             else {
                 // Write Times The Tag Equals The Value
-                var pathOp = new UIOperation {
+                var tagTriggeredOp = new UIOperation {
                     Name = "QuickOperation"+suffix,
                     Display = "QuickOperation"+suffix,
                     Type = ((int) OperationType.PLCWrite).ToString(),
@@ -99,20 +99,20 @@ namespace MeldeNor.Engine.ManualOperation
                     Name = "QuickWriteOperation"+suffix,
                     Display = "QuickWriteOperation"+suffix,
                     Destination = textBox3.Text,
-                    Parent = pathOp,
+                    Parent = tagTriggeredOp,
                     Direction = ((int) OperationFieldDirection.Output).ToString(),
                     Source = textBox4.Text,
                     DataType = "System.Int32",
                     Required = "true"
                 };
 
-                pathOp.WriteTags.Add(new UIWriteTag {
+                tagTriggeredOp.WriteTags.Add(new UIWriteTag {
                     Name = textBox4.Text
                 });
 
-                pathOp.OperationFields.Add(writeOp);
+                tagTriggeredOp.OperationFields.Add(writeOp);
 
-                sequence.Operations.Add(pathOp);
+                sequence.Operations.Add(tagTriggeredOp);
             }
 
             return sequence;
