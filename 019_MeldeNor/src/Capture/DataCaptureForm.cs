@@ -76,8 +76,7 @@ namespace MeldeNor.Capture
                 }
                 ListViewItem item = this.CaptureView.Items.Add(file.Name);
                 item.SubItems.Add(file.CreationTime.ToString("M/dd/yy @ h:mm:ss"));
-                var timespan = TimeSpan.FromMilliseconds(header.ElapsedTime);
-                item.SubItems.Add(timespan.ToString("h'h 'm'm 's's'"));
+                item.SubItems.Add(TimeSpan.FromMilliseconds(header.ElapsedTime).ToString("h'h 'm'm 's's'"));
             }
         }
 
