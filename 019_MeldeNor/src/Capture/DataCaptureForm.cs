@@ -97,10 +97,7 @@ namespace MeldeNor.Capture
 
             WebRequest wrGETURL = WebRequest.Create(command);
             wrGETURL.Timeout = 120000;
-            Stream objStream = wrGETURL.GetResponse().GetResponseStream();
-            var xmlReader = XmlReader.Create(objStream);
-
-            dsGetFile.ReadXml(xmlReader);
+            dsGetFile.ReadXml(XmlReader.Create(wrGETURL.GetResponse().GetResponseStream()));
 
             return (byte[])AlveZa.Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string);
         }
