@@ -143,8 +143,8 @@ namespace MeldeNor.Capture
             var picked = this.CaptureView.SelectedIndices;
             if (picked.Count > 0)
             {
-                var reader = new DataCaptureView(File.ReadAllBytes(GetLocalHmiFilePath(FileList[picked[0]])));
-                reader.Show();
+                var view = new DataCaptureView(File.ReadAllBytes(GetLocalHmiFilePath(FileList[picked[0]])));
+                view.Show();
             }
         }
 
