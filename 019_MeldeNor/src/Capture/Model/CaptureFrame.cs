@@ -21,8 +21,7 @@ namespace MeldeNor.Capture.Model
             captureStream.Writer.Write(FrameNumber);
             // The time written is the moment of writing, not the Time property, so a read-back
             // frame carries its write time.
-            var time = DateTime.Now.ToBinary();
-            captureStream.Writer.Write(time);
+            captureStream.Writer.Write(DateTime.Now.ToBinary());
 
             // Write the number of values
             captureStream.Writer.Write(Values.Count);
@@ -45,20 +44,17 @@ namespace MeldeNor.Capture.Model
         {
             try
             {
-                var frameNumber = binaryReader.ReadUInt32();
-                var time = DateTime.FromBinary(binaryReader.ReadInt64());
                 var frame = new CaptureFrame
                 {
-                    FrameNumber = frameNumber,
-                    Time = time
+                    FrameNumber = binaryReader.ReadUInt32(),
+                    Time = DateTime.FromBinary(binaryReader.ReadInt64())
                 };
                 var valueCount = binaryReader.ReadInt32();
                 for (var i = 0; i < valueCount; i++)
                 {
                     // Arguments are evaluated left to right, so the name is read before the value,
                     // matching WriteFrame.
-                    var value = new CaptureValue(binaryReader.ReadString(), binaryReader.ReadString(), frame);
-                    frame.Values.Add(value);
+                    frame.Values.Add(new CaptureValue(binaryReader.ReadString(), binaryReader.ReadString(), frame));
                 }
                 return frame;
             }
