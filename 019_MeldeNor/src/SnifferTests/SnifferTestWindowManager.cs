@@ -69,7 +69,7 @@ public partial class SnifferTestWindowManager
             });
             
             // Reload current test just in case we made some changes
-            OnReloadRequsted(null);
+            OnReloadRequested(null);
         }
         catch (Exception exception)
         {
@@ -127,5 +127,5 @@ public partial class SnifferTestWindowManager
 
     public static event EventHandler ReloadRequestEvent;
 
-    protected static void OnReloadRequsted(EventArgs e) => ReloadRequestEvent?.Invoke(null, e);
+    protected static void OnReloadRequested(EventArgs e) => ReloadRequestEvent?.Invoke(null, e);
 }
