@@ -560,8 +560,7 @@ namespace MeldeNor.SnifferTests.Ui
             if (CanEdit && InEdit && _activePoint != null)
             {
                 var point = args.GetPosition(PART_Image);
-                var clampedPoint = new Point(point.X / PART_Image.ActualWidth, point.Y / PART_Image.ActualHeight);
-                _activePoint.Location = clampedPoint;
+                _activePoint.Location = new Point(point.X / PART_Image.ActualWidth, point.Y / PART_Image.ActualHeight);
             }
         }
 
