@@ -702,9 +702,7 @@ namespace MeldeNor.SnifferTests.Ui
                 var currentPoint = Test.CurrentPoint;
                 var currentPointSize = GetOffsetPoint(new Point(PART_PointDisplay.ActualWidth, PART_PointDisplay.ActualHeight));
                 var left = Math.Max(0, currentPoint.Location.X - currentPointSize.X / 2);
-                var offsetLeft = Math.Min(1 - currentPointSize.X, left);
-
-                return offsetLeft;
+                return Math.Min(1 - currentPointSize.X, left);
             }
         }
 
