@@ -23,7 +23,7 @@ namespace MeldeNor.SnifferTests.Ui
             {
                 // For example, 5 becomes 5.5, and 0 stays 0. In WholeNumberMode, 2.7 becomes 3.
                 var value = WholeNumberMode ? Math.Truncate((double)Value + 1) : Math.Round(((double)Value) * 1.1, 6);
-                Value = Math.Min(double.MaxValue, Math.Max(0, (double)value));
+                Value = Math.Min(double.MaxValue, Math.Max(0, value));
             }
 
 
@@ -34,7 +34,7 @@ namespace MeldeNor.SnifferTests.Ui
             if (Value is double)
             {
                 var value = WholeNumberMode ? Math.Truncate((double)Value - 1) : Math.Round(((double)Value) * 0.9, 6);
-                Value = Math.Min(double.MaxValue, Math.Max(0, (double)value));
+                Value = Math.Min(double.MaxValue, Math.Max(0, value));
             }
 
         }
