@@ -30,7 +30,7 @@ namespace MeldeNor.SnifferTests.Ui
             Height = height - TopMargin - 50;
         }
 
-        private int top = 266;
+        private int topMargin = 266;
 
         private SnifferTest test;
 
@@ -51,16 +51,16 @@ namespace MeldeNor.SnifferTests.Ui
 
         public int TopMargin
         {
-            get => top;
+            get => topMargin;
 
             set
             {
-                if (top == value)
+                if (topMargin == value)
                 {
                     return;
                 }
 
-                top = value;
+                topMargin = value;
             }
         }
     }
