@@ -66,9 +66,9 @@ namespace MeldeNor.SnifferTests.Viewer
                 // selector.
                 ds.ReadXml($"http://{PART_Selector.Host}:{PART_Selector.Port}/%%SPECIAL::CONFIGURATIONDATAPATH%%Table.xml");
 
-                DataSet tr = new DataSet();
-                tr.ReadXmlSchema(new StringReader("<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"BeltaDorTableRelations\">    <xs:complexType>      <xs:sequence>        <xs:element maxOccurs=\"unbounded\" name=\"TableRelation\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"ParentTable\" type=\"xs:string\" />              <xs:element name=\"ChildTable\" type=\"xs:string\" />              <xs:element name=\"Field\">                <xs:complexType>                  <xs:sequence>                    <xs:element name=\"ParentField\" type=\"xs:string\" />                    <xs:element name=\"ChildField\" type=\"xs:string\" />                  </xs:sequence>                </xs:complexType>              </xs:element>            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
-                tr.ReadXml($"http://{PART_Selector.Host}:{PART_Selector.Port}/%%SPECIAL::CONFIGURATIONDATAPATH%%TableRelation.xml");
+                DataSet tableRelations = new DataSet();
+                tableRelations.ReadXmlSchema(new StringReader("<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"BeltaDorTableRelations\">    <xs:complexType>      <xs:sequence>        <xs:element maxOccurs=\"unbounded\" name=\"TableRelation\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"ParentTable\" type=\"xs:string\" />              <xs:element name=\"ChildTable\" type=\"xs:string\" />              <xs:element name=\"Field\">                <xs:complexType>                  <xs:sequence>                    <xs:element name=\"ParentField\" type=\"xs:string\" />                    <xs:element name=\"ChildField\" type=\"xs:string\" />                  </xs:sequence>                </xs:complexType>              </xs:element>            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"));
+                tableRelations.ReadXml($"http://{PART_Selector.Host}:{PART_Selector.Port}/%%SPECIAL::CONFIGURATIONDATAPATH%%TableRelation.xml");
 
                  // The comparison with 'True' works because the schema types IsSnifferTable as
                  // boolean. The result is null only when the document produced no Table table.
@@ -82,7 +82,7 @@ namespace MeldeNor.SnifferTests.Viewer
 
                 // Only the first sniffer table is used to find a relation. Single quotes are
                 // doubled for the Select filter, so O'Brien becomes 'O''Brien'.
-                DataRow[] OutputTableRelation = tr.Tables["TableRelation"]?.Select(string.Format("ChildTable='{0}'", tables[0]["Name"]?.ToString().Replace("'", "''")));
+                DataRow[] OutputTableRelation = tableRelations.Tables["TableRelation"]?.Select(string.Format("ChildTable='{0}'", tables[0]["Name"]?.ToString().Replace("'", "''")));
 
                 // Check we have a relation
                 if (OutputTableRelation != null && OutputTableRelation.Length > 0)
