@@ -91,7 +91,7 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
             ExcelChart maxChart = chart.PlotArea.ChartTypes.Add(eChartType.Line);
             maxChart.Series.Add(table.Offset(1, 4, table.End.Row - 1, 1), table.Offset(1, 1, table.End.Row - 1, 1)).Header =
                 "Maximum Individual Leak Rate";
-            ConversionExtention.SetLineChartColor(maxChart, 1, Colors.IndianRed);
+            ConversionExtension.SetLineChartColor(maxChart, 1, Colors.IndianRed);
             if (SelectedRecord.PresetGlobalLeakRate > -1f)
             {
                 var globalLeakRecords = orderedRecords.Select(r => new { MaxGlobalLeakRate = SelectedRecord.PresetGlobalLeakRate, GlobalLeakRate = orderedRecords.Sum(@record => @record.Index <= r.Index ? @record.ActualRate : 0) }).ToList();
@@ -108,7 +108,7 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
                 worksheet.Cells[worksheet.Dimension.Address].AutoFitColumns();
                 ExcelChart maxGlobal = chart.PlotArea.ChartTypes.Add(eChartType.Line);
                 maxGlobal.Series.Add(globalTable.Offset(1, 0, globalTable.End.Row - 1, 1), table.Offset(1, 1, table.End.Row - 1, 1)).Header = "Maximum Global Leak Rate";
-                ConversionExtention.SetLineChartColor(maxGlobal, 2, Colors.Orange);
+                ConversionExtension.SetLineChartColor(maxGlobal, 2, Colors.Orange);
                 ExcelChart global = chart.PlotArea.ChartTypes.Add(eChartType.Line);
                 global.Series.Add(globalTable.Offset(1, 1, globalTable.End.Row - 1, 1), table.Offset(1, 1, table.End.Row - 1, 1)).Header = "Global Point Leak Rate";
             }
@@ -451,7 +451,7 @@ public partial class RecordViewer : UserControl, INotifyPropertyChanged
     public static SolidColorBrush Fail => (SolidColorBrush)(new BrushConverter().ConvertFrom("#0FEE0A0A"));
 }
 
-public static class ConversionExtention
+public static class ConversionExtension
 {
     public static SnifferExcelRecord ToExcelRecord(this SnifferDataRecord sr)
     {
