@@ -202,7 +202,7 @@ namespace MeldeNor.SnifferTests.Recipe
                     Height = 600,
                     Width = 800
                 };
-                var tooltip = new ToolTip()
+                imgSender.ToolTip = new ToolTip()
                 {
                     Content = map,
                     Height = 600,
@@ -210,8 +210,6 @@ namespace MeldeNor.SnifferTests.Recipe
                     HasDropShadow = true,
                     Placement = System.Windows.Controls.Primitives.PlacementMode.Bottom
                 };
-
-                imgSender.ToolTip = tooltip;
             }
         }
     }
