@@ -539,7 +539,7 @@ namespace MeldeNor
          }
 
          Font font = new Font("Arial", 18*resolutionFactor, FontStyle.Regular);
-         g.DrawString("x", font, Brushes.Black, 572*resolutionFactor, 3*resolutionFactor);
+         g.DrawString("x", font, Brushes.Black, CloseX, CloseY);
          //--USERNAME--
          g.DrawString(Username, TextFont, Brushes.White, UserX+5 * resolutionFactor, UserY+10 * resolutionFactor);
 
