@@ -602,11 +602,11 @@ namespace MeldeNor
       private string DrawPassword(Graphics g, string pw, Font font, Brush brush, int x, int y)
       {
          // The bullet string is returned so the caret measures exactly what was drawn.
-         string Password = "";
+         string dots = "";
          for (int i = 0; i < pw.Length; i++)
-            Password += "•";
-         g.DrawString(Password, font, brush, x, y);
-         return Password;
+            dots += "•";
+         g.DrawString(dots, font, brush, x, y);
+         return dots;
       }
 
       private void DrawCenteredWarning (Graphics g, string text, Font font, Brush brush)
