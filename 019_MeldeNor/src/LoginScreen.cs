@@ -730,7 +730,7 @@ class SelectableText
        int resolutionFactor = highRes ? 2 : 1;
        g.TextRenderingHint = TextRenderingHint.AntiAlias;
        g.SmoothingMode = SmoothingMode.AntiAlias;
-       Point bounds = this.bounds.Location;
+       Point origin = this.bounds.Location;
        char[] chars = text.ToCharArray();
 
        Rectangle[] letters = new Rectangle[chars.Length];
@@ -744,7 +744,7 @@ class SelectableText
          // later box starts at the right edge of the one before and shares its Y. For example,
          // with factor 1 and a field at (400,300), the first box starts at (405,310).
          if (letters[0].Equals(Rectangle.Empty))
-            letters[0] = new Rectangle(5*resolutionFactor + bounds.X, 10*resolutionFactor + bounds.Y, (int)size.Width+resolutionFactor, (int)size.Height+5* resolutionFactor);
+            letters[0] = new Rectangle(5*resolutionFactor + origin.X, 10*resolutionFactor + origin.Y, (int)size.Width+resolutionFactor, (int)size.Height+5* resolutionFactor);
          else
             letters[i] = new Rectangle(letters[i - 1].X + letters[i - 1].Width, letters[i - 1].Y, (int)size.Width+ resolutionFactor, (int)size.Height+5*resolutionFactor);
       }
