@@ -622,9 +622,9 @@ namespace MeldeNor
       private Bitmap GetScreenAsImage ()
       {
          Screen screen = System.Windows.Forms.Screen.FromPoint(new Point(Cursor.Position.X, Cursor.Position.Y));
-         Bitmap b = new Bitmap(screen.Bounds.Width, screen.Bounds.Height, PixelFormat.Format32bppArgb);
-         Graphics.FromImage(b).CopyFromScreen(screen.Bounds.X, screen.Bounds.Y, 0, 0, screen.Bounds.Size, CopyPixelOperation.SourceCopy);
-         return b;
+         Bitmap screenshot = new Bitmap(screen.Bounds.Width, screen.Bounds.Height, PixelFormat.Format32bppArgb);
+         Graphics.FromImage(screenshot).CopyFromScreen(screen.Bounds.X, screen.Bounds.Y, 0, 0, screen.Bounds.Size, CopyPixelOperation.SourceCopy);
+         return screenshot;
       }
 
       //Used to create a fade for the warning to appear smoother.
