@@ -343,7 +343,7 @@ namespace MeldeNor.Video
                         }
                     }
 
-                    if (Size > (long)10000000000)
+                    if (Size > 10000000000)
                     {
                         Toasts.ToastManager.AddToast(new Toasts.ToastNotification(this, "Video storage is nearly full"));
                     }
@@ -365,7 +365,7 @@ namespace MeldeNor.Video
             }
             catch (Exception ex)
             {
-                Log.GetInstance().AddLogItem(ex.Message, LogItem.BeltadorEvents.InternalError, (int)50, LogLevel.BeltadorDebug_SevereError);
+                Log.GetInstance().AddLogItem(ex.Message, LogItem.BeltadorEvents.InternalError, 50, LogLevel.BeltadorDebug_SevereError);
             }
         }
 
