@@ -348,8 +348,8 @@ namespace MeldeNor.Video
                         Toasts.ToastManager.AddToast(new Toasts.ToastNotification(this, "Video storage is nearly full"));
                     }
 
-                    DirectoryInfo tp = new DirectoryInfo(@"C:\rensanor\DSE 3.0\videos\thumb\");
-                    foreach (FileInfo f in tp.GetFiles())
+                    DirectoryInfo thumbFolder = new DirectoryInfo(@"C:\rensanor\DSE 3.0\videos\thumb\");
+                    foreach (FileInfo f in thumbFolder.GetFiles())
                     {
                         if (!found.Contains(f.FullName))
                         {
