@@ -380,9 +380,7 @@ namespace MeldeNor.Video
             WebRequest reqFP = WebRequest.Create(sRetrievalCommand);
             reqFP.Timeout = 120000; //timeout 120s
 
-            System.Xml.XmlReader xmlreader = System.Xml.XmlReader.Create(reqFP.GetResponse().GetResponseStream());
-
-            dsGetFile.ReadXml(xmlreader);
+            dsGetFile.ReadXml(System.Xml.XmlReader.Create(reqFP.GetResponse().GetResponseStream()));
             return AlveZa.Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string) as byte[];
         }
 
