@@ -406,9 +406,7 @@ namespace MeldeNor.Video
         static long DirSize(DirectoryInfo d)
         {
             long Size = d.GetFiles().Sum(fi => fi.Length);
-            DirectoryInfo[] dis = d.GetDirectories();
-
-            return Size + dis.Sum(di => DirSize(di));
+            return Size + d.GetDirectories().Sum(di => DirSize(di));
         }
 
         static string SizeSuffix(long value, int decimalPlaces = 1)
