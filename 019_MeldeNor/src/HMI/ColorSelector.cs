@@ -348,10 +348,10 @@ namespace MeldeNor.HMI
                    MaterialColors.Any(color => color.Item2.Equals(c)) || IndustrialColors.Any(color => color.Item2.Equals(c));
         }
 
-        private Tuple<string, Color> ContainsName(string c)
+        private Tuple<string, Color> ContainsName(string name)
         {
             // Case-sensitive exact match; returns null when no custom colour has this name.
-            return CustomColors.FirstOrDefault(name => name.Item1.Equals(c));
+            return CustomColors.FirstOrDefault(color => color.Item1.Equals(name));
         }
 
         static string ToHex(Color c)
