@@ -524,8 +524,8 @@ End Class
         Get
             ' The result has no leading dot and is based on the current Name, e.g. "a.tar.gz"
             ' gives "gz". A name with no dot returns the whole name.
-            Dim sa() As String = Split(Me.sName, ".")
-            Return sa(sa.Length - 1)
+            Dim sParts() As String = Split(Me.sName, ".")
+            Return sParts(sParts.Length - 1)
         End Get
     End Property
 End Class
