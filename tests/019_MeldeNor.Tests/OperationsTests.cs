@@ -55,10 +55,10 @@ public class OperationsTests
             form.Show();
             using (Support.WhenShown<QuickCreate>(q =>
             {
-                Support.Field<CheckBox>(q, "checkBox1").Checked = true;
-                Support.Field<TextBox>(q, "textBox3").Text = "TAGGROUP::Demo::TAG::Setpoint";
-                Support.Field<TextBox>(q, "textBox4").Text = "TAGGROUP::Demo::TAG::Counter";
-                Support.Field<Button>(q, "button1").PerformClick();
+                Support.Field<CheckBox>(q, "createPromptCheckBox").Checked = true;
+                Support.Field<TextBox>(q, "writeTagBox").Text = "TAGGROUP::Demo::TAG::Setpoint";
+                Support.Field<TextBox>(q, "writeValueBox").Text = "TAGGROUP::Demo::TAG::Counter";
+                Support.Field<Button>(q, "doneButton").PerformClick();
             }))
                 Support.Field<ToolStripMenuItem>(form, "quickOperationToolStripMenuItem").PerformClick();
             Support.Field<Button>(form, "button1").PerformClick();
@@ -112,8 +112,8 @@ public class OperationsTests
         using (var dialog = new QuickCreate())
         using (Support.WhenShown<QuickCreate>(q =>
         {
-            Support.Field<CheckBox>(q, "checkBox1").Checked = true;
-            Support.Field<Button>(q, "button1").PerformClick();
+            Support.Field<CheckBox>(q, "createPromptCheckBox").Checked = true;
+            Support.Field<Button>(q, "doneButton").PerformClick();
         }))
             quick = dialog.GetSequence();
         Assert.Equal(quick.Operations[0].Name, quick.EntryPoint);

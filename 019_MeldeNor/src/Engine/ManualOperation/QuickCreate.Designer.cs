@@ -12,12 +12,12 @@ namespace MeldeNor.Engine.ManualOperation
         private Label label4;
         private Label label5;
         private Label label6;
-        private Button button1;
-        private CheckBox checkBox1;
-        private TagTextBox textBox1;
-        private TagTextBox textBox2;
-        private TagTextBox textBox3;
-        private TagTextBox textBox4;
+        private Button doneButton;
+        private CheckBox createPromptCheckBox;
+        private TagTextBox readTagBox;
+        private TagTextBox readEqualsBox;
+        private TagTextBox writeTagBox;
+        private TagTextBox writeValueBox;
 
         protected override void Dispose(bool disposing)
         {
@@ -30,51 +30,51 @@ namespace MeldeNor.Engine.ManualOperation
 
         private void InitializeComponent()
         {
-            this.textBox1 = new TagTextBox();
-            this.textBox2 = new TagTextBox();
-            this.textBox3 = new TagTextBox();
-            this.textBox4 = new TagTextBox();
+            this.readTagBox = new TagTextBox();
+            this.readEqualsBox = new TagTextBox();
+            this.writeTagBox = new TagTextBox();
+            this.writeValueBox = new TagTextBox();
             this.label1 = new Label();
             this.label2 = new Label();
             this.label3 = new Label();
             this.label4 = new Label();
             this.label5 = new Label();
             this.label6 = new Label();
-            this.button1 = new Button();
-            this.checkBox1 = new CheckBox();
+            this.doneButton = new Button();
+            this.createPromptCheckBox = new CheckBox();
             this.SuspendLayout();
             // 
-            // textBox1
+            // readTagBox
             // 
-            this.textBox1.Location = new Point(91, 72);
-            this.textBox1.Name = "textBox1";
-            this.textBox1.Size = new Size(344, 20);
-            this.textBox1.TabIndex = 0;
-            this.textBox1.Leave += new System.EventHandler(this.textBox1_Leave);
+            this.readTagBox.Location = new Point(91, 72);
+            this.readTagBox.Name = "readTagBox";
+            this.readTagBox.Size = new Size(344, 20);
+            this.readTagBox.TabIndex = 0;
+            this.readTagBox.Leave += new System.EventHandler(this.fieldBox_Leave);
             // 
-            // textBox2
+            // readEqualsBox
             // 
-            this.textBox2.Location = new Point(91, 118);
-            this.textBox2.Name = "textBox2";
-            this.textBox2.Size = new Size(344, 20);
-            this.textBox2.TabIndex = 1;
-            this.textBox2.Leave += new System.EventHandler(this.textBox1_Leave);
+            this.readEqualsBox.Location = new Point(91, 118);
+            this.readEqualsBox.Name = "readEqualsBox";
+            this.readEqualsBox.Size = new Size(344, 20);
+            this.readEqualsBox.TabIndex = 1;
+            this.readEqualsBox.Leave += new System.EventHandler(this.fieldBox_Leave);
             // 
-            // textBox3
+            // writeTagBox
             // 
-            this.textBox3.Location = new Point(91, 214);
-            this.textBox3.Name = "textBox3";
-            this.textBox3.Size = new Size(344, 20);
-            this.textBox3.TabIndex = 2;
-            this.textBox3.Leave += new System.EventHandler(this.textBox1_Leave);
+            this.writeTagBox.Location = new Point(91, 214);
+            this.writeTagBox.Name = "writeTagBox";
+            this.writeTagBox.Size = new Size(344, 20);
+            this.writeTagBox.TabIndex = 2;
+            this.writeTagBox.Leave += new System.EventHandler(this.fieldBox_Leave);
             // 
-            // textBox4
+            // writeValueBox
             // 
-            this.textBox4.Location = new Point(91, 258);
-            this.textBox4.Name = "textBox4";
-            this.textBox4.Size = new Size(344, 20);
-            this.textBox4.TabIndex = 3;
-            this.textBox4.Leave += new System.EventHandler(this.textBox1_Leave);
+            this.writeValueBox.Location = new Point(91, 258);
+            this.writeValueBox.Name = "writeValueBox";
+            this.writeValueBox.Size = new Size(344, 20);
+            this.writeValueBox.TabIndex = 3;
+            this.writeValueBox.Leave += new System.EventHandler(this.fieldBox_Leave);
             // 
             // label1
             // 
@@ -132,45 +132,45 @@ namespace MeldeNor.Engine.ManualOperation
             this.label6.TabIndex = 8;
             this.label6.Text = "Tag:";
             // 
-            // button1
+            // doneButton
             // 
-            this.button1.DialogResult = DialogResult.OK;
-            this.button1.Location = new Point(360, 297);
-            this.button1.Name = "button1";
-            this.button1.Size = new Size(75, 23);
-            this.button1.TabIndex = 10;
-            this.button1.Text = "Done";
-            this.button1.UseVisualStyleBackColor = true;
-            this.button1.Click += new System.EventHandler(this.button1_Click);
+            this.doneButton.DialogResult = DialogResult.OK;
+            this.doneButton.Location = new Point(360, 297);
+            this.doneButton.Name = "doneButton";
+            this.doneButton.Size = new Size(75, 23);
+            this.doneButton.TabIndex = 10;
+            this.doneButton.Text = "Done";
+            this.doneButton.UseVisualStyleBackColor = true;
+            this.doneButton.Click += new System.EventHandler(this.doneButton_Click);
             // 
-            // checkBox1
+            // createPromptCheckBox
             // 
-            this.checkBox1.AutoSize = true;
-            this.checkBox1.Location = new Point(91, 301);
-            this.checkBox1.Name = "checkBox1";
-            this.checkBox1.Size = new Size(93, 17);
-            this.checkBox1.TabIndex = 11;
-            this.checkBox1.Text = "Create Prompt";
-            this.checkBox1.UseVisualStyleBackColor = true;
-            this.checkBox1.CheckedChanged += new System.EventHandler(this.checkBox1_CheckedChanged);
+            this.createPromptCheckBox.AutoSize = true;
+            this.createPromptCheckBox.Location = new Point(91, 301);
+            this.createPromptCheckBox.Name = "createPromptCheckBox";
+            this.createPromptCheckBox.Size = new Size(93, 17);
+            this.createPromptCheckBox.TabIndex = 11;
+            this.createPromptCheckBox.Text = "Create Prompt";
+            this.createPromptCheckBox.UseVisualStyleBackColor = true;
+            this.createPromptCheckBox.CheckedChanged += new System.EventHandler(this.createPromptCheckBox_CheckedChanged);
             // 
             // QuickCreate
             // 
             this.AutoScaleDimensions = new SizeF(6F, 13F);
             this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(459, 341);
-            this.Controls.Add(this.checkBox1);
-            this.Controls.Add(this.button1);
+            this.Controls.Add(this.createPromptCheckBox);
+            this.Controls.Add(this.doneButton);
             this.Controls.Add(this.label5);
             this.Controls.Add(this.label6);
             this.Controls.Add(this.label4);
             this.Controls.Add(this.label3);
             this.Controls.Add(this.label2);
             this.Controls.Add(this.label1);
-            this.Controls.Add(this.textBox4);
-            this.Controls.Add(this.textBox3);
-            this.Controls.Add(this.textBox2);
-            this.Controls.Add(this.textBox1);
+            this.Controls.Add(this.writeValueBox);
+            this.Controls.Add(this.writeTagBox);
+            this.Controls.Add(this.readEqualsBox);
+            this.Controls.Add(this.readTagBox);
             this.Name = "QuickCreate";
             this.Text = "QuickCreate";
             this.ResumeLayout(false);

@@ -32,7 +32,7 @@ namespace MeldeNor.Engine.ManualOperation
             };
 
             // Write Prompt...
-            if (checkBox1.Checked) {
+            if (createPromptCheckBox.Checked) {
                 // First we create a prompt:
                 var prompt = new UIOperation {
                     Name = "QuickPrompt"+suffix,
@@ -54,19 +54,19 @@ namespace MeldeNor.Engine.ManualOperation
                 var writeOp = new UIOperationField {
                     Name = "QuickWriteOperation"+suffix,
                     Display = "QuickWriteOperation"+suffix,
-                    Destination = textBox3.Text,
+                    Destination = writeTagBox.Text,
                     Parent = prompt,
                     Direction = ((int) OperationFieldDirection.Input).ToString(),
 
-                    Source = textBox4.Text,
+                    Source = writeValueBox.Text,
                     DataType = "System.Int32",
                     Required = "true"
                 };
 
-                // The value box (textBox4) serves both as the field's Source and as the write tag
+                // The value box (writeValueBox) serves both as the field's Source and as the write tag
                 // name.
                 spawn.WriteTags.Add(new UIWriteTag {
-                    Name = textBox4.Text
+                    Name = writeValueBox.Text
                 });
 
                 spawn.OperationFields.Add(writeOp);
@@ -88,9 +88,9 @@ namespace MeldeNor.Engine.ManualOperation
                     Name = "QuickOperation"+suffix,
                     Display = "QuickOperation"+suffix,
                     Type = ((int) OperationType.PLCWrite).ToString(),
-                    Trigger = textBox1.Text,
+                    Trigger = readTagBox.Text,
                     TriggerType = ((int) TriggerTypes.PLCValue).ToString(), //Tag Event
-                    TriggerValue = textBox2.Text,
+                    TriggerValue = readEqualsBox.Text,
                     OperationFields = new List<UIOperationField>(),
                     WriteTags = new List<UIWriteTag>()
                 };
@@ -98,16 +98,16 @@ namespace MeldeNor.Engine.ManualOperation
                 var writeOp = new UIOperationField {
                     Name = "QuickWriteOperation"+suffix,
                     Display = "QuickWriteOperation"+suffix,
-                    Destination = textBox3.Text,
+                    Destination = writeTagBox.Text,
                     Parent = tagTriggeredOp,
                     Direction = ((int) OperationFieldDirection.Output).ToString(),
-                    Source = textBox4.Text,
+                    Source = writeValueBox.Text,
                     DataType = "System.Int32",
                     Required = "true"
                 };
 
                 tagTriggeredOp.WriteTags.Add(new UIWriteTag {
-                    Name = textBox4.Text
+                    Name = writeValueBox.Text
                 });
 
                 tagTriggeredOp.OperationFields.Add(writeOp);
@@ -121,26 +121,26 @@ namespace MeldeNor.Engine.ManualOperation
         /// <summary>
         /// Closing the modal dialog lets GetSequence carry on with building.
         /// </summary>
-        private void button1_Click(object sender, EventArgs e)
+        private void doneButton_Click(object sender, EventArgs e)
         {
             DialogResult = DialogResult.OK;
         }
 
-        private void textBox1_Leave(object sender, EventArgs e)
+        private void fieldBox_Leave(object sender, EventArgs e)
         {
         }
 
         /// <summary>
         /// Prompt mode hides the read tag and equals inputs, since only the tag-triggered branch
-        /// reads textBox1 and textBox2.
+        /// reads readTagBox and readEqualsBox.
         /// </summary>
-        private void checkBox1_CheckedChanged(object sender, EventArgs e)
+        private void createPromptCheckBox_CheckedChanged(object sender, EventArgs e)
         {
-            label1.Visible = !checkBox1.Checked;
-            label3.Visible = !checkBox1.Checked;
-            label4.Visible = !checkBox1.Checked;
-            textBox1.Visible = !checkBox1.Checked;
-            textBox2.Visible = !checkBox1.Checked;
+            label1.Visible = !createPromptCheckBox.Checked;
+            label3.Visible = !createPromptCheckBox.Checked;
+            label4.Visible = !createPromptCheckBox.Checked;
+            readTagBox.Visible = !createPromptCheckBox.Checked;
+            readEqualsBox.Visible = !createPromptCheckBox.Checked;
         }
     }
 }
