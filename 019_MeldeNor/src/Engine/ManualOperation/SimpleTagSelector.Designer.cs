@@ -6,12 +6,12 @@ namespace MeldeNor.Engine.ManualOperation
     partial class SimpleTagSelector
     {
         private System.ComponentModel.IContainer components;
-        internal ListView ListView1;
+        internal ListView tagView;
         internal ColumnHeader ColumnHeader1;
         internal ColumnHeader ColumnHeader2;
         internal ColumnHeader ColumnHeader3;
         internal Label label7;
-        internal TextBox textBox5;
+        internal TextBox searchBox;
         private Timer searchTimer;
 
         protected override void Dispose(bool disposing)
@@ -26,31 +26,31 @@ namespace MeldeNor.Engine.ManualOperation
         private void InitializeComponent()
         {
             this.components = new System.ComponentModel.Container();
-            this.ListView1 = new ListView();
+            this.tagView = new ListView();
             this.ColumnHeader1 = new ColumnHeader();
             this.ColumnHeader2 = new ColumnHeader();
             this.ColumnHeader3 = new ColumnHeader();
             this.label7 = new Label();
-            this.textBox5 = new TextBox();
+            this.searchBox = new TextBox();
             this.searchTimer = new Timer(this.components);
             this.SuspendLayout();
             // 
-            // ListView1
+            // tagView
             // 
-            this.ListView1.BackColor = Color.White;
-            this.ListView1.BorderStyle = BorderStyle.None;
-            this.ListView1.Columns.AddRange(new ColumnHeader[] {
+            this.tagView.BackColor = Color.White;
+            this.tagView.BorderStyle = BorderStyle.None;
+            this.tagView.Columns.AddRange(new ColumnHeader[] {
             this.ColumnHeader1,
             this.ColumnHeader2,
             this.ColumnHeader3});
-            this.ListView1.FullRowSelect = true;
-            this.ListView1.Location = new Point(17, 69);
-            this.ListView1.Name = "ListView1";
-            this.ListView1.Size = new Size(455, 320);
-            this.ListView1.TabIndex = 16;
-            this.ListView1.UseCompatibleStateImageBehavior = false;
-            this.ListView1.View = View.Details;
-            this.ListView1.DoubleClick += new System.EventHandler(this.ListView1_DoubleClick);
+            this.tagView.FullRowSelect = true;
+            this.tagView.Location = new Point(17, 69);
+            this.tagView.Name = "tagView";
+            this.tagView.Size = new Size(455, 320);
+            this.tagView.TabIndex = 16;
+            this.tagView.UseCompatibleStateImageBehavior = false;
+            this.tagView.View = View.Details;
+            this.tagView.DoubleClick += new System.EventHandler(this.tagView_DoubleClick);
             // 
             // ColumnHeader1
             // 
@@ -77,17 +77,17 @@ namespace MeldeNor.Engine.ManualOperation
             this.label7.TabIndex = 15;
             this.label7.Text = "Search Text:";
             // 
-            // textBox5
+            // searchBox
             // 
-            this.textBox5.BackColor = Color.White;
-            this.textBox5.BorderStyle = BorderStyle.None;
-            this.textBox5.Font = new Font("Microsoft Sans Serif", 9.75F, FontStyle.Regular, GraphicsUnit.Point, ((byte)(0)));
-            this.textBox5.Location = new Point(17, 34);
-            this.textBox5.Multiline = true;
-            this.textBox5.Name = "textBox5";
-            this.textBox5.Size = new Size(455, 22);
-            this.textBox5.TabIndex = 14;
-            this.textBox5.TextChanged += new System.EventHandler(this.textBox5_TextChanged);
+            this.searchBox.BackColor = Color.White;
+            this.searchBox.BorderStyle = BorderStyle.None;
+            this.searchBox.Font = new Font("Microsoft Sans Serif", 9.75F, FontStyle.Regular, GraphicsUnit.Point, ((byte)(0)));
+            this.searchBox.Location = new Point(17, 34);
+            this.searchBox.Multiline = true;
+            this.searchBox.Name = "searchBox";
+            this.searchBox.Size = new Size(455, 22);
+            this.searchBox.TabIndex = 14;
+            this.searchBox.TextChanged += new System.EventHandler(this.searchBox_TextChanged);
             // 
             // searchTimer
             // 
@@ -98,9 +98,9 @@ namespace MeldeNor.Engine.ManualOperation
             this.AutoScaleDimensions = new SizeF(6F, 13F);
             this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(490, 405);
-            this.Controls.Add(this.ListView1);
+            this.Controls.Add(this.tagView);
             this.Controls.Add(this.label7);
-            this.Controls.Add(this.textBox5);
+            this.Controls.Add(this.searchBox);
             this.Name = "SimpleTagSelector";
             this.Text = "SimpleTagSelector";
             this.ResumeLayout(false);

@@ -26,14 +26,14 @@ namespace MeldeNor.Engine.ManualOperation
                     foreach(Tag tag in group.Tags.Values)
                     {
                         // The first fill highlights the value column (index 2) for every tag.
-                        AddToTagView(tag, 2, ListView1);
+                        AddToTagView(tag, 2, tagView);
                     }
                 }
             }
 
             TagList = taglist;
 
-            // Searching runs on the timer tick rather than on each keystroke. textBox5_TextChanged
+            // Searching runs on the timer tick rather than on each keystroke. searchBox_TextChanged
             // restarts the 500 ms interval, so only a pause in typing starts a search.
             searchTimer.Tick += TextAltered;
         }
@@ -58,22 +58,22 @@ namespace MeldeNor.Engine.ManualOperation
             return ret;
         }
 
-        private void ListView1_DoubleClick(object sender, EventArgs e)
+        private void tagView_DoubleClick(object sender, EventArgs e)
         {
-            if (ListView1.SelectedItems.Count > 0)
+            if (tagView.SelectedItems.Count > 0)
             {
-                selected = (Tag)ListView1.SelectedItems[0].Tag;
+                selected = (Tag)tagView.SelectedItems[0].Tag;
                 DialogResult = DialogResult.OK;
             }
         }
         protected void ClearListView()
         {
-            if (ListView1.InvokeRequired)
+            if (tagView.InvokeRequired)
             {
-                ListView1.BeginInvoke(new Action(() => ListView1.Items.Clear()));
+                tagView.BeginInvoke(new Action(() => tagView.Items.Clear()));
                 return;
             }
-            ListView1.Items.Clear();
+            tagView.Items.Clear();
         }
 
         private void AddToTagView(Tag t, int matchIdx, ListView view)
@@ -101,7 +101,7 @@ namespace MeldeNor.Engine.ManualOperation
         {
             ClearListView();
 
-            var searchText = textBox5.Text.ToLower();
+            var searchText = searchBox.Text.ToLower();
 
             lock (searchText)
             {
@@ -118,15 +118,15 @@ namespace MeldeNor.Engine.ManualOperation
                                 // null alias or value throws, and that skips only this tag.
                                 if (t.Name.ToLower().Contains(searchText) || t.Alias.ToLower().Contains(searchText))
                                 {
-                                    AddToTagView(t, 0, ListView1);
+                                    AddToTagView(t, 0, tagView);
                                 }
                                 else if (t.GroupName.ToLower().Contains(searchText))
                                 {
-                                    AddToTagView(t, 1, ListView1);
+                                    AddToTagView(t, 1, tagView);
                                 }
                                 else if (t.Value.ToString().ToLower().Contains(searchText))
                                 {
-                                    AddToTagView(t, 2, ListView1);
+                                    AddToTagView(t, 2, tagView);
                                 }
                             }
                             catch (Exception)
@@ -142,7 +142,7 @@ namespace MeldeNor.Engine.ManualOperation
             searchTimer.Stop();
         }
 
-        private void textBox5_TextChanged(object sender, EventArgs e)
+        private void searchBox_TextChanged(object sender, EventArgs e)
         {
             searchTimer.Stop();
             searchTimer.Start();
