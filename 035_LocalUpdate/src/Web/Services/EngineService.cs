@@ -6,7 +6,7 @@ using System.IO.Compression;
 using System.Linq;
 using System.Security.Principal;
 using System.Threading.Tasks;
-using LocalUpdate.Utiltity;
+using LocalUpdate.Utility;
 
 namespace LocalUpdate.Web.Services
 {

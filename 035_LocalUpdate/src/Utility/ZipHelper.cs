@@ -3,7 +3,7 @@ using System.IO;
 using System.IO.Compression;
 using System.Text;
 
-namespace LocalUpdate.Utiltity
+namespace LocalUpdate.Utility
 {
 	public static class ZipHelper
 	{
