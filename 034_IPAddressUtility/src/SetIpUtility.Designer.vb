@@ -36,7 +36,7 @@ Partial Class SetIpUtility
         Me.UpdateGatewayTextBox = New System.Windows.Forms.TextBox()
         Me.CurrentGatewayLabel = New System.Windows.Forms.Label()
         Me.Label9 = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.ApplyButton = New System.Windows.Forms.Button()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.InterfaceComboBox = New System.Windows.Forms.ComboBox()
         Me.SuspendLayout()
@@ -175,15 +175,15 @@ Partial Class SetIpUtility
         Me.Label9.TabIndex = 10
         Me.Label9.Text = "Current Gateway IP:"
         '
-        'Button1
+        'ApplyButton
         '
-        Me.Button1.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(197, 427)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(89, 32)
-        Me.Button1.TabIndex = 14
-        Me.Button1.Text = "Apply"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.ApplyButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ApplyButton.Location = New System.Drawing.Point(197, 427)
+        Me.ApplyButton.Name = "ApplyButton"
+        Me.ApplyButton.Size = New System.Drawing.Size(89, 32)
+        Me.ApplyButton.TabIndex = 14
+        Me.ApplyButton.Text = "Apply"
+        Me.ApplyButton.UseVisualStyleBackColor = True
         '
         'Label5
         '
@@ -212,7 +212,7 @@ Partial Class SetIpUtility
         Me.ClientSize = New System.Drawing.Size(298, 463)
         Me.Controls.Add(Me.InterfaceComboBox)
         Me.Controls.Add(Me.Label5)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.ApplyButton)
         Me.Controls.Add(Me.Label7)
         Me.Controls.Add(Me.UpdateGatewayTextBox)
         Me.Controls.Add(Me.CurrentGatewayLabel)
@@ -248,7 +248,7 @@ Partial Class SetIpUtility
     Friend WithEvents UpdateGatewayTextBox As System.Windows.Forms.TextBox
     Friend WithEvents CurrentGatewayLabel As System.Windows.Forms.Label
     Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents ApplyButton As System.Windows.Forms.Button
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents InterfaceComboBox As System.Windows.Forms.ComboBox
 

@@ -316,7 +316,7 @@ Public Class SetIpUtility
         If IPV4_SUBNET <> "" Then UpdateSubnetTextBox.Text = IPV4_SUBNET
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub ApplyButton_Click(sender As Object, e As EventArgs) Handles ApplyButton.Click
         ' The selected adapter's current IP identifies which adapter to change.
         ChangeIPv4(UpdateIPTextBox.Text, UpdateSubnetTextBox.Text, UpdateGatewayTextBox.Text, CurrentIPLabel.Text)
         ' Reloads the list so the labels show the values now in effect.

@@ -89,7 +89,7 @@ Public Class SetIpUtilityTests
         SetArgs()
         Using frm = Start()
             Find(Of TextBox)(frm, "UpdateIPTextBox").Text = "192.0.2"
-            Dim texts = Messages(Sub() Find(Of Button)(frm, "Button1").PerformClick())
+            Dim texts = Messages(Sub() Find(Of Button)(frm, "ApplyButton").PerformClick())
             Assert.Contains("Update IP is not a valid IP address.", Assert.Single(texts))
         End Using
     End Sub
