@@ -52,7 +52,7 @@ Public Class SetIpUtility
         End Try
     End Sub
 
-    Private Sub Me_Showing(obj As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub SetIpUtility_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         If ArgFail Then
             Me.Visible = False
             Me.Close()
@@ -101,26 +101,26 @@ Public Class SetIpUtility
         Dim networkConfigMng As ManagementClass = New ManagementClass("Win32_NetworkAdapterConfiguration")
         Dim networkConfigs As ManagementObjectCollection = networkConfigMng.GetInstances()
 
-        For Each Mobject As ManagementObject In networkConfigs
-            If CBool(Mobject("IPEnabled")) = True Then
+        For Each adapterConfig As ManagementObject In networkConfigs
+            If CBool(adapterConfig("IPEnabled")) = True Then
                 ' With no target IP, every IP-enabled adapter receives the same static address,
                 ' mask and gateway.
                 If iptochange <> "" Then
-                    Dim ipL As New List(Of String)
-                    ipL.AddRange(CType(Mobject("IPAddress"), String()))
+                    Dim adapterIPs As New List(Of String)
+                    adapterIPs.AddRange(CType(adapterConfig("IPAddress"), String()))
                     ' Any 169.254.x.x target matches an adapter holding any 169.254.x.x address,
                     ' not only that exact address.
                     If iptochange.StartsWith("169.254.") Then
                         Dim isAutoSetIp As Boolean = False
-                        For Each ip1 In ipL
-                            If ip1.StartsWith("169.254.") Then isAutoSetIp = True
+                        For Each adapterIP In adapterIPs
+                            If adapterIP.StartsWith("169.254.") Then isAutoSetIp = True
                         Next
                         If isAutoSetIp = True Then
                             'found auto-set address to change. proceed...
                         Else
                             Continue For
                         End If
-                    ElseIf Not ipL.Contains(iptochange) Then
+                    ElseIf Not adapterIPs.Contains(iptochange) Then
                         Continue For
                     End If
                 End If
@@ -130,16 +130,16 @@ Public Class SetIpUtility
                     Dim newGateway As ManagementBaseObject = Nothing
                     Dim newIP As ManagementBaseObject = Nothing
 
-                    newIP = Mobject.GetMethodParameters("EnableStatic")
-                    newGateway = Mobject.GetMethodParameters("SetGateways")
+                    newIP = adapterConfig.GetMethodParameters("EnableStatic")
+                    newGateway = adapterConfig.GetMethodParameters("SetGateways")
                     ' SetGateways takes parallel arrays, so there is one cost metric for the one
                     ' gateway.
                     newGateway("DefaultIPGateway") = New String() {gate}
                     newGateway("GatewayCostMetric") = New Integer() {1}
                     newIP("IPAddress") = New String() {ip}
                     newIP("SubnetMask") = New String() {snet}
-                    Mobject.InvokeMethod("EnableStatic", newIP, Nothing)
-                    If gate <> "" Then Mobject.InvokeMethod("SetGateways", newGateway, Nothing)
+                    adapterConfig.InvokeMethod("EnableStatic", newIP, Nothing)
+                    If gate <> "" Then adapterConfig.InvokeMethod("SetGateways", newGateway, Nothing)
 
                     Dim p As New MessageDisplay("Updated IPAddress", "Updated IPAddress, SubnetMask and Default Gateway!", Theme.Themes.Success, ButtonType.Okay)
                 Catch ex As Exception
@@ -159,24 +159,24 @@ Public Class SetIpUtility
         Dim m As Match = reg.Match(check)
 
         If m.Success Then
-            Dim bin As String = ""
+            Dim bits As String = ""
             For i As Integer = 1 To m.Groups.Count - 1
                 Dim groupVal As String = m.Groups(i).Value
-                Dim dec As Integer = Nothing
-                If Integer.TryParse(groupVal, dec) Then
+                Dim octet As Integer = Nothing
+                If Integer.TryParse(groupVal, octet) Then
                     ' The pattern allows up to three digits, so values such as 300 or 999 reach
                     ' this point and are refused here.
-                    If dec >= 256 Then Return False
-                    If dec < 0 Then Return False
-                    ' Each octet is padded to 8 bits, so bin is always 32 characters. For example,
+                    If octet >= 256 Then Return False
+                    If octet < 0 Then Return False
+                    ' Each octet is padded to 8 bits, so bits is always 32 characters. For example,
                     ' 10 becomes 00001010.
-                    bin = bin & Convert.ToString(dec, 2).PadLeft(8, "0")
+                    bits = bits & Convert.ToString(octet, 2).PadLeft(8, "0")
                 Else
                     Return False
                 End If
             Next
             ' A mask is a run of 1 bits followed only by 0 bits.
-            If asMask AndAlso Not Regex.IsMatch(bin, "^1*0*$") Then Return False
+            If asMask AndAlso Not Regex.IsMatch(bits, "^1*0*$") Then Return False
         Else
             Return False
         End If
@@ -271,21 +271,21 @@ Public Class SetIpUtility
 
         Dim block As List(Of IPInfo) = GetCurrentIPv4Info()
 
-        For Each mac In block
+        For Each info In block
             ' These strings must match IPInfo property names. Renaming a property breaks the
             ' display without a compile error.
             InterfaceComboBox.DisplayMember = "InterfaceName"
             InterfaceComboBox.ValueMember = "IPAddress"
-            InterfaceComboBox.Items.Add(mac)
+            InterfaceComboBox.Items.Add(info)
         Next
 
         If InterfaceComboBox.Items.Count > 0 Then
             If IPV4_CURRENTIPTOCHANGE <> "" Then
                 For i As Integer = 0 To InterfaceComboBox.Items.Count - 1
-                    Dim c As IPInfo = InterfaceComboBox.Items(i)
+                    Dim item As IPInfo = InterfaceComboBox.Items(i)
                     ' This is an exact text match. If no entry matches, nothing is selected and
                     ' the labels keep their placeholder text.
-                    If c.IPAddress = IPV4_CURRENTIPTOCHANGE Then
+                    If item.IPAddress = IPV4_CURRENTIPTOCHANGE Then
                         InterfaceComboBox.SelectedIndex = i
                     End If
                 Next
@@ -305,11 +305,11 @@ Public Class SetIpUtility
             Return
         End If
 
-        Dim obj As IPInfo = InterfaceComboBox.Items(InterfaceComboBox.SelectedIndex)
-        SetComputerNameLabel.Text = obj.HostName
-        CurrentGatewayLabel.Text = obj.Gateway
-        CurrentIPLabel.Text = obj.IPAddress
-        CurrentSubnetLabel.Text = obj.SubnetMask
+        Dim selected As IPInfo = InterfaceComboBox.Items(InterfaceComboBox.SelectedIndex)
+        SetComputerNameLabel.Text = selected.HostName
+        CurrentGatewayLabel.Text = selected.Gateway
+        CurrentIPLabel.Text = selected.IPAddress
+        CurrentSubnetLabel.Text = selected.SubnetMask
         ' Values from the command line overwrite the text boxes each time the selection changes.
         If IPV4_IP <> "" Then UpdateIPTextBox.Text = IPV4_IP
         If IPV4_GATEWAY <> "" Then UpdateGatewayTextBox.Text = IPV4_GATEWAY
