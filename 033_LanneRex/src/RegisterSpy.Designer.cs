@@ -30,7 +30,7 @@ namespace LanneRex {
 			this.Address = new System.Windows.Forms.TextBox();
 			this.ValueButton = new System.Windows.Forms.Button();
 			this.RegisterValue = new System.Windows.Forms.Label();
-			this.checkBox1 = new System.Windows.Forms.CheckBox();
+			this.FloatData = new System.Windows.Forms.CheckBox();
 			this.groupBox1.SuspendLayout();
 			this.SuspendLayout();
 			// 
@@ -106,22 +106,22 @@ namespace LanneRex {
 			this.RegisterValue.Size = new System.Drawing.Size(0, 25);
 			this.RegisterValue.TabIndex = 3;
 			// 
-			// checkBox1
+			// FloatData
 			// 
-			this.checkBox1.AutoSize = true;
-			this.checkBox1.Location = new System.Drawing.Point(12, 163);
-			this.checkBox1.Name = "checkBox1";
-			this.checkBox1.Size = new System.Drawing.Size(81, 17);
-			this.checkBox1.TabIndex = 4;
-			this.checkBox1.Text = "Float Data?";
-			this.checkBox1.UseVisualStyleBackColor = true;
+			this.FloatData.AutoSize = true;
+			this.FloatData.Location = new System.Drawing.Point(12, 163);
+			this.FloatData.Name = "FloatData";
+			this.FloatData.Size = new System.Drawing.Size(81, 17);
+			this.FloatData.TabIndex = 4;
+			this.FloatData.Text = "Float Data?";
+			this.FloatData.UseVisualStyleBackColor = true;
 			// 
 			// RegisterSpy
 			// 
 			this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
 			this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
 			this.ClientSize = new System.Drawing.Size(420, 186);
-			this.Controls.Add(this.checkBox1);
+			this.Controls.Add(this.FloatData);
 			this.Controls.Add(this.RegisterValue);
 			this.Controls.Add(this.ValueButton);
 			this.Controls.Add(this.Address);
@@ -141,6 +141,6 @@ namespace LanneRex {
 		private System.Windows.Forms.TextBox Address;
 		private System.Windows.Forms.Button ValueButton;
 		private System.Windows.Forms.Label RegisterValue;
-		private System.Windows.Forms.CheckBox checkBox1;
+		private System.Windows.Forms.CheckBox FloatData;
 	}
 }

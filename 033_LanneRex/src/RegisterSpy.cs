@@ -18,7 +18,7 @@ namespace LanneRex {
 				
 					RegisterValue.Text = address + ": " + FlowmeterTools.ReadCoil(address);
 
-				} else if (checkBox1.Checked) {
+				} else if (FloatData.Checked) {
 					
 					RegisterValue.Text = address + ": " + FlowmeterTools.ToFloat(FlowmeterTools.ReadElement(address, true));
 

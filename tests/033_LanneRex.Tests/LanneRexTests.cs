@@ -170,7 +170,7 @@ public class LanneRexTests
             {
                 Get<RadioButton>(spy, type).Checked = true;
                 Get<TextBox>(spy, "Address").Text = address;
-                Get<CheckBox>(spy, "checkBox1").Checked = asFloat;
+                Get<CheckBox>(spy, "FloatData").Checked = asFloat;
                 Get<Button>(spy, "ValueButton").PerformClick();
                 return Get<Label>(spy, "RegisterValue").Text;
             }
