@@ -40,11 +40,11 @@ namespace LanneRex {
 			bool failure = false;
 			_flowItems.ForEach(item => {
 				
-				ListViewItem lvr = new ListViewItem(new[] { item.Description, item.Read().ToString() }) { Tag = item };
-				DataView.Items.Add(lvr);
+				ListViewItem row = new ListViewItem(new[] { item.Description, item.Read().ToString() }) { Tag = item };
+				DataView.Items.Add(row);
 
 				// An empty cell means that item's Read failed.
-				if (lvr.SubItems[1].Text.Equals("")) {
+				if (row.SubItems[1].Text.Equals("")) {
 					failure = true;
 				}
 			});
@@ -73,12 +73,12 @@ namespace LanneRex {
 		private void WriteAll() {
 			foreach(ListViewItem lvi in DataView.Items) {
 				if (lvi.Tag is FlowDataItem fdi && !lvi.SubItems[1].Text.Equals("")) { 
-					string s = lvi.SubItems[1].Text.ToLower();
+					string text = lvi.SubItems[1].Text.ToLower();
 					object value;
-					if (s.Equals("true") || s.Equals("false")) {
-						value = bool.Parse(s);
+					if (text.Equals("true") || text.Equals("false")) {
+						value = bool.Parse(text);
 					} else {
-						value = fdi.DefaultValue is float ? (object) Convert.ToSingle(s) : Convert.ToUInt16(s);
+						value = fdi.DefaultValue is float ? (object) Convert.ToSingle(text) : Convert.ToUInt16(text);
 					}
 					fdi.Write(value);
 				}
@@ -106,13 +106,13 @@ namespace LanneRex {
 		private void SetColors() {
 			foreach(ListViewItem lvi in DataView.Items) {
 				if (lvi.Tag is FlowDataItem fdi) {
-					string s = lvi.SubItems[1].Text.ToLower();
+					string text = lvi.SubItems[1].Text.ToLower();
 					object value;
-					if (s.Equals("true") || s.Equals("false")) {
-						value = bool.Parse(s);
+					if (text.Equals("true") || text.Equals("false")) {
+						value = bool.Parse(text);
 						lvi.BackColor = Convert.ToBoolean(fdi.DefaultValue).Equals(value) ? System.Drawing.Color.SeaGreen : System.Drawing.Color.Tomato;
 					} else {
-						lvi.BackColor = double.TryParse(s, out double number) && Convert.ToDouble(fdi.DefaultValue).Equals(number) ? System.Drawing.Color.White : System.Drawing.Color.Tomato;
+						lvi.BackColor = double.TryParse(text, out double number) && Convert.ToDouble(fdi.DefaultValue).Equals(number) ? System.Drawing.Color.White : System.Drawing.Color.Tomato;
 					}
 
 				}
@@ -138,7 +138,7 @@ namespace LanneRex {
 			if(_selectedLsi != null && !txt.Equals(string.Empty)) { 	// Validate Input
 				// Accepts only the ASCII digits 0 to 9, up to 65535 outside a float row. Signs and
 				// decimal points are rejected, and the cell keeps its old text.
-				if (txt.Select(c => (int) c).All(iN => iN <= 57 && iN >= 48) && (ushort.TryParse(txt, out _) ||
+				if (txt.Select(c => (int) c).All(code => code <= 57 && code >= 48) && (ushort.TryParse(txt, out _) ||
 					DataView.Items.Cast<ListViewItem>().Any(i => i.SubItems.Contains(_selectedLsi) && ((FlowDataItem) i.Tag).DefaultValue is float))) {
 					_selectedLsi.Text = TxtEdit.Text;
 				}

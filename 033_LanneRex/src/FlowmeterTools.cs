@@ -91,17 +91,17 @@ namespace LanneRex {
 		/// arrives as {0x0000, 0x44C8}.
 		/// </summary>
 		public static float ToFloat(ushort[] data) {
-			byte[] b = new byte[4];
-			System.Buffer.BlockCopy(data, 0, b, 0, 4);
-			return BitConverter.ToSingle(b, 0);
+			byte[] bytes = new byte[4];
+			System.Buffer.BlockCopy(data, 0, bytes, 0, 4);
+			return BitConverter.ToSingle(bytes, 0);
 		}
 
 		/// <summary>
 		/// This is the inverse of ToFloat: the first register carries the float's low two bytes.
 		/// </summary>
 		public static ushort[] ToArray(float data) {
-			byte[] b = BitConverter.GetBytes(data);
-			return new ushort[] { (ushort)(b[1] << 8 | b[0]), (ushort)(b[3] << 8 | b[2]) };
+			byte[] bytes = BitConverter.GetBytes(data);
+			return new ushort[] { (ushort)(bytes[1] << 8 | bytes[0]), (ushort)(bytes[3] << 8 | bytes[2]) };
 		}
 	}
 }
