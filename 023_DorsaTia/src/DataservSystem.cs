@@ -72,7 +72,7 @@ namespace DorsaTia {
                 return SystemData_SQLite(TableName, "ALL", "1");
             }
 
-            CachedSystemDataTable c = new CachedSystemDataTable();
+            CachedSystemDataTable cached = new CachedSystemDataTable();
 
             // PathInFolder throws ArgumentException for a table name that would escape DataCache.
             // That exception is raised outside the try, so it reaches the caller.
@@ -81,24 +81,24 @@ namespace DorsaTia {
             if (fi.Exists) {
                 try {
                     DataSet ds = GetCachedData(fi.FullName);
-                    c.DataSet = ds;
+                    cached.DataSet = ds;
                     if (ds == null) {
-                        c.CacheDate = new DateTime();
-                        c.HasValidData = false;
+                        cached.CacheDate = new DateTime();
+                        cached.HasValidData = false;
                     }
                     else {
-                        c.CacheDate = fi.LastWriteTime;
-                        c.HasValidData = true;
+                        cached.CacheDate = fi.LastWriteTime;
+                        cached.HasValidData = true;
                     }
                 }
                 catch {
-                    c.HasValidData = false;
+                    cached.HasValidData = false;
                 }
             }
             else
-                c.HasValidData = false;
+                cached.HasValidData = false;
 
-            return c;
+            return cached;
         }
 
         public struct CachedSystemDataTable_SQLite {
@@ -114,7 +114,7 @@ namespace DorsaTia {
         /// </summary>
         public CachedSystemDataTable SystemData_SQLite(string TableName, string NumberOfRows = "1000", string PageID = "1") {
 
-            CachedSystemDataTable c = new CachedSystemDataTable();
+            CachedSystemDataTable cached = new CachedSystemDataTable();
             System.IO.FileInfo fi = new System.IO.FileInfo(Path.Combine(CachePath, "DataCache", TableName + ".db3"));
 
             if (!Directory.Exists(Path.Combine(CachePath, "DataCache"))) {
@@ -124,30 +124,30 @@ namespace DorsaTia {
             if (CacheTables.ContainsKey(TableName)) {
                 try {
                     DataSet ds = GetCachedData_SQLite(TableName, NumberOfRows, PageID);
-                    c.DataSet = ds;
+                    cached.DataSet = ds;
                     if (ds == null) {
-                        c.CacheDate = new DateTime();
-                        c.HasValidData = false;
+                        cached.CacheDate = new DateTime();
+                        cached.HasValidData = false;
                     }
                     else {
                         try {
-                            c.CacheDate = fi.LastWriteTime;
+                            cached.CacheDate = fi.LastWriteTime;
                         }
                         catch (Exception) {
-                            c.CacheDate = new DateTime();
+                            cached.CacheDate = new DateTime();
                         }
-                        c.HasValidData = true;
+                        cached.HasValidData = true;
                     }
                 }
                 catch {
-                    c.HasValidData = false;
+                    cached.HasValidData = false;
                 }
             }
             else {
-                c.HasValidData = false;
+                cached.HasValidData = false;
             }
 
-            return c;
+            return cached;
         }
 
         /// <summary>
@@ -594,8 +594,8 @@ namespace DorsaTia {
                     // column that DataSet creates for nested schema elements.
                     DataRow[] drFields = dsTables.Tables["Field"].Select("Table_Id=" + iTable_Id.ToString());
                     DataRow[] drKeyFields = dsTables.Tables["KeyField"].Select("Table_Id=" + iTable_Id.ToString());
-                    AlveZa.FenbeTro.Table t = new AlveZa.FenbeTro.Table(drTable, drFields, drKeyFields);
-                    this.dtcTables.Add(t);
+                    AlveZa.FenbeTro.Table table = new AlveZa.FenbeTro.Table(drTable, drFields, drKeyFields);
+                    this.dtcTables.Add(table);
 
                     //make a copy of this data and point it to a cache table
                     DataRow drCacheTable = dsTables.Tables["Table"].NewRow();
@@ -615,7 +615,7 @@ namespace DorsaTia {
                     AlveZa.FenbeTro.Table CacheTableDefs = new AlveZa.FenbeTro.Table(drCacheTable, drFields, drKeyFields);
                     // Dictionary.Add throws on a duplicate name within one read; the schema's
                     // unique constraint already prevents duplicates within a single file.
-                    CacheTables.Add(t.Name, CacheTableDefs);
+                    CacheTables.Add(table.Name, CacheTableDefs);
                     // StorageType was just set to SQLite, so only that branch is reached from
                     // here. The switch attaches the matching database interface to the cache
                     // definition.
@@ -811,8 +811,8 @@ namespace DorsaTia {
         /// null when the code is hosted from unmanaged code.
         /// </summary>
         private string GetVersionString() {
-            Version v = System.Reflection.Assembly.GetEntryAssembly().GetName().Version;
-            return String.Format("{0}.{1}.{2}", v.Major, v.Minor, v.Build);
+            Version version = System.Reflection.Assembly.GetEntryAssembly().GetName().Version;
+            return String.Format("{0}.{1}.{2}", version.Major, version.Minor, version.Build);
         }
 
         /// <summary>
@@ -885,11 +885,11 @@ namespace DorsaTia {
             DataSet cachedDS = new DataSet();
 
             if (CacheTables.ContainsKey(TableName)) {
-                AlveZa.FenbeTro.Table t = CacheTables[TableName];
+                AlveZa.FenbeTro.Table table = CacheTables[TableName];
                 string sError = "";
-                if ((t.Database == null)
-                        || (!t.Database.CanConnect(ref sError))
-                        || !t.Database.TableExists(t.DatabaseName)) {
+                if ((table.Database == null)
+                        || (!table.Database.CanConnect(ref sError))
+                        || !table.Database.TableExists(table.DatabaseName)) {
                     return null;
                 }
                 // Paging is fixed at page 1 with 1000 rows. The NumberofRows and PageIndex
@@ -901,42 +901,42 @@ namespace DorsaTia {
                 // a number, gets the fixed 1000-row page.
                 if (NumberofRows.Equals("All", StringComparison.CurrentCultureIgnoreCase)) {
                     string sTime = "";
-                    if (t.DateField != null && t.DateField != "" && t.Fields[t.DateField] != null) {
-                        sTime = t.Fields[t.DateField].Name;
-                        DataTable newDataTable = t.Database.GetData(t, sTime, ListSortDirection.Descending);
+                    if (table.DateField != null && table.DateField != "" && table.Fields[table.DateField] != null) {
+                        sTime = table.Fields[table.DateField].Name;
+                        DataTable newDataTable = table.Database.GetData(table, sTime, ListSortDirection.Descending);
                         cachedDS.Tables.Add(newDataTable);
 
                     }
-                    else if (t.IdentityColumn != null && t.IdentityColumn != "" && t.Fields[t.IdentityColumn] != null) {
-                        sTime = t.Fields[t.IdentityColumn].Name;
-                        DataTable newDataTable = t.Database.GetData(t, sTime, ListSortDirection.Descending);
+                    else if (table.IdentityColumn != null && table.IdentityColumn != "" && table.Fields[table.IdentityColumn] != null) {
+                        sTime = table.Fields[table.IdentityColumn].Name;
+                        DataTable newDataTable = table.Database.GetData(table, sTime, ListSortDirection.Descending);
 
                         cachedDS.Tables.Add(newDataTable);
                     }
                     else {
                         // With no date or identity column, the first field is the sort key. A
                         // table with no fields throws here.
-                        sTime = t.Fields[0].Name;
-                        DataTable newDataTable = t.Database.GetData(t, sTime, ListSortDirection.Descending);
+                        sTime = table.Fields[0].Name;
+                        DataTable newDataTable = table.Database.GetData(table, sTime, ListSortDirection.Descending);
                         cachedDS.Tables.Add(newDataTable);
                     }
                 }
                 else {
                     string sTime = "";
-                    if (t.DateField != null && t.DateField != "" && t.Fields[t.DateField] != null) {
-                        sTime = t.Fields[t.DateField].Name;
-                        DataTable newDataTable = t.Database.GetData(t, nRows, pageIndex, sTime, ListSortDirection.Descending);
+                    if (table.DateField != null && table.DateField != "" && table.Fields[table.DateField] != null) {
+                        sTime = table.Fields[table.DateField].Name;
+                        DataTable newDataTable = table.Database.GetData(table, nRows, pageIndex, sTime, ListSortDirection.Descending);
                         cachedDS.Tables.Add(newDataTable);
                     }
-                    else if (t.IdentityColumn != null && t.IdentityColumn != "" && t.Fields[t.IdentityColumn] != null) {
-                        sTime = t.Fields[t.IdentityColumn].Name;
-                        DataTable newDataTable = t.Database.GetData(t, nRows, pageIndex, sTime, ListSortDirection.Descending);
+                    else if (table.IdentityColumn != null && table.IdentityColumn != "" && table.Fields[table.IdentityColumn] != null) {
+                        sTime = table.Fields[table.IdentityColumn].Name;
+                        DataTable newDataTable = table.Database.GetData(table, nRows, pageIndex, sTime, ListSortDirection.Descending);
 
                         cachedDS.Tables.Add(newDataTable);
                     }
                     else {
-                        sTime = t.Fields[0].Name;
-                        DataTable newDataTable = t.Database.GetData(t, nRows, pageIndex, sTime, ListSortDirection.Descending);
+                        sTime = table.Fields[0].Name;
+                        DataTable newDataTable = table.Database.GetData(table, nRows, pageIndex, sTime, ListSortDirection.Descending);
                         cachedDS.Tables.Add(newDataTable);
                     }
                 }

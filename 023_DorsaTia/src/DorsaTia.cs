@@ -532,7 +532,7 @@ namespace DorsaTia
         {
             // The row is built only from Name, Display, DataType and Value. The optional Location
             // and range columns stay empty for settings added at runtime.
-            CalveVelSetting s = (CalveVelSetting)e.Data;
+            CalveVelSetting setting = (CalveVelSetting)e.Data;
             DataSet previous = dsEnvironment.Copy();
             switch (e.Event)
             {
@@ -540,23 +540,23 @@ namespace DorsaTia
                     try
                     {
                         DataRow row = dsEnvironment.Tables["ENVIRONMENTITEM"].NewRow();
-                        row["Name"] = s.Name;
-                        row["Display"] = s.Display;
-                        row["DataType"] = s.DataType.ToString();
+                        row["Name"] = setting.Name;
+                        row["Display"] = setting.Display;
+                        row["DataType"] = setting.DataType.ToString();
                         // Value is stored as text, since the schema declares every environment
                         // column as a string. A null Value throws here, and the exception is
                         // caught and printed below.
-                        row["Value"] = s.Value.ToString();
+                        row["Value"] = setting.Value.ToString();
                         dsEnvironment.Tables["ENVIRONMENTITEM"].Rows.Add(row);
-                        s.DataRow = row; // this needs to happen before last line to not cause nullpointer inside event handler
-                        s.PropertyChanged += new PropertyChangedEventHandler(PropertyChanged);
+                        setting.DataRow = row; // this needs to happen before last line to not cause nullpointer inside event handler
+                        setting.PropertyChanged += new PropertyChangedEventHandler(PropertyChanged);
                     }
                     catch (Exception ex) { Console.WriteLine(ex.Message + " " + ex.StackTrace); }
                     break;
                 case CollectionChangedEventArgs.ChangeEvent.Remove:
                     // Removal assumes the setting already has a row. A setting added while the Add
                     // branch failed would have no row to remove.
-                    dsEnvironment.Tables["ENVIRONMENTITEM"].Rows.Remove(s.DataRow);
+                    dsEnvironment.Tables["ENVIRONMENTITEM"].Rows.Remove(setting.DataRow);
                     break;
             }
 
