@@ -1284,8 +1284,7 @@ namespace DorsaTia {
             this.PercentCached = 0;
             this.isCaching = true;
 
-            List<AlveZa.FenbeTro.Table> temp = dtcTables.Tables.Cast<AlveZa.FenbeTro.Table>().ToList();
-            List<AlveZa.FenbeTro.Table> noPrintTables = temp.FindAll(t => t.Name.ToUpper() != "PRINTEDITEM");
+            List<AlveZa.FenbeTro.Table> noPrintTables = dtcTables.Tables.Cast<AlveZa.FenbeTro.Table>().ToList().FindAll(t => t.Name.ToUpper() != "PRINTEDITEM");
             Task.Run(() => {
                 // The queue checks and Dequeue run outside the lock, so two systems can interleave
                 // here. Only Enqueue is locked.

@@ -97,44 +97,36 @@ namespace DorsaTia
                 Console.WriteLine(ex.Message);
             }
 
-            CalveVelSetting temp;
-
             // Defaults are added after the handlers are attached, so each Add goes through
             // CollectionChanged_EnvironmentItem and is written to DashboardEnvironment.xml at
             // once. That means one file write per missing setting.
             if (EnvironmentItems["SecurityTimeout"] == null)
             {
-                temp = new CalveVelSetting("SecurityTimeout", 300000, "Security Timeout (milliseconds)", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SecurityTimeout", 300000, "Security Timeout (milliseconds)", "System.Int32"));
             }
             if (EnvironmentItems["AutoCacheData"] == null)
             {
-                temp = new CalveVelSetting("AutoCacheData", true, "Auto-Cache Table Data?", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("AutoCacheData", true, "Auto-Cache Table Data?", "System.Boolean"));
             }
 
             if (EnvironmentItems["SystemIconSize"] == null)
             {
-                temp = new CalveVelSetting("SystemIconSize", 38, "Menu Item Icon Size", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SystemIconSize", 38, "Menu Item Icon Size", "System.Int32"));
             }
 
             if (EnvironmentItems["SingleInstance"] == null)
             {
-                temp = new CalveVelSetting("SingleInstance", false, "Single Dashboard Instance", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SingleInstance", false, "Single Dashboard Instance", "System.Boolean"));
             }
 
             if (EnvironmentItems["LiveFPS"] == null)
             {
-                temp = new CalveVelSetting("LiveFPS", 4, "LiveFPS", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("LiveFPS", 4, "LiveFPS", "System.Int32"));
             }
 
             if (EnvironmentItems["IgnoreVersion"] == null)
             {
-                temp = new CalveVelSetting("IgnoreVersion", false, "IgnoreVersion", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("IgnoreVersion", false, "IgnoreVersion", "System.Boolean"));
             }
 
             // By this point the six settings above are always present, so on construction this
@@ -1100,52 +1092,42 @@ namespace DorsaTia
         /// </summary>
         private void CheckAdditionalDefaultEnvironmentItems()
         {
-            CalveVelSetting temp;
-
             if (EnvironmentItems["SecurityTimeout"] == null)
             {
-                temp = new CalveVelSetting("SecurityTimeout", 300000, "Security Timeout (milliseconds)", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SecurityTimeout", 300000, "Security Timeout (milliseconds)", "System.Int32"));
             }
             if (EnvironmentItems["AutoCacheData"] == null)
             {
-                temp = new CalveVelSetting("AutoCacheData", true, "Auto-Cache Table Data?", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("AutoCacheData", true, "Auto-Cache Table Data?", "System.Boolean"));
             }
 
             if (EnvironmentItems["SystemIconSize"] == null)
             {
-                temp = new CalveVelSetting("SystemIconSize", 38, "Menu Item Icon Size", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SystemIconSize", 38, "Menu Item Icon Size", "System.Int32"));
             }
 
             if (EnvironmentItems["SingleInstance"] == null)
             {
-                temp = new CalveVelSetting("SingleInstance", false, "Single Dashboard Instance", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("SingleInstance", false, "Single Dashboard Instance", "System.Boolean"));
             }
 
             if (EnvironmentItems["LiveFPS"] == null)
             {
-                temp = new CalveVelSetting("LiveFPS", 4, "LiveFPS", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("LiveFPS", 4, "LiveFPS", "System.Int32"));
             }
 
             if (EnvironmentItems["IgnoreVersion"] == null)
             {
-                temp = new CalveVelSetting("IgnoreVersion", false, "IgnoreVersion", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("IgnoreVersion", false, "IgnoreVersion", "System.Boolean"));
             }
             if (EnvironmentItems["CacheUseSQLite"] == null)
             {
-                temp = new CalveVelSetting("CacheUseSQLite", true, "Use SQLite", "System.Boolean");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("CacheUseSQLite", true, "Use SQLite", "System.Boolean"));
             }
 
             if (EnvironmentItems["CacheMonthsToKeep"] == null)
             {
-                temp = new CalveVelSetting("CacheMonthsToKeep", 3, "Months To Keep", "System.Int32");
-                EnvironmentItems.Add(temp);
+                EnvironmentItems.Add(new CalveVelSetting("CacheMonthsToKeep", 3, "Months To Keep", "System.Int32"));
             }
         }
 
