@@ -169,14 +169,14 @@ Partial Public Class Constants
         ' Only the ends are trimmed, so inner '_' runs stay: "#WO 12/A#" gives "WO_12_A". Distinct
         ' ids can collapse to one name. "A/1" and "A 1" both give "A_1", so those two work orders
         ' would share one OPEN tag.
-        Dim s As String = sb.ToString().Trim("_"c)
+        Dim tagPart As String = sb.ToString().Trim("_"c)
         ' Truncation runs after the trim, so the cut can leave a trailing '_'. For example, 79
         ' letters followed by "/x" becomes 79 letters plus "_".
-        If s.Length > 80 Then s = s.Substring(0, 80)
+        If tagPart.Length > 80 Then tagPart = tagPart.Substring(0, 80)
         ' This is reached when every character was replaced and then trimmed away. For example,
         ' "###" is empty at this point and falls back to "WO".
-        If String.IsNullOrEmpty(s) Then Return "WO"
-        Return s
+        If String.IsNullOrEmpty(tagPart) Then Return "WO"
+        Return tagPart
     End Function
 
     ' Returns the Tag.Name (relative within TAGGROUP::WorkOrder) for a

@@ -31,9 +31,9 @@ Public Class Functions
         cbo.ValueMember = "Value"
         cbo.Items.Clear()
         For Each enumTypeMember In [Enum].GetValues(theEnum.GetType)
-            Dim ci = cbo.Items.Add(New ComboItem(GetEnumDescription(CType(enumTypeMember, [Enum])), CInt(enumTypeMember)))
-            If CType(cbo.Items(ci), ComboItem).Value = value Then
-                cbo.SelectedIndex = ci
+            Dim index = cbo.Items.Add(New ComboItem(GetEnumDescription(CType(enumTypeMember, [Enum])), CInt(enumTypeMember)))
+            If CType(cbo.Items(index), ComboItem).Value = value Then
+                cbo.SelectedIndex = index
             End If
         Next
     End Sub
@@ -641,42 +641,42 @@ Public Class Functions
     End Function
 
     Private Shared Function ByteStringToByte(bs As String) As Byte
-        Dim b As Integer = 0
+        Dim value As Integer = 0
         Select Case bs.ToUpper.ToCharArray()(0)
             Case "0", "1", "2", "3", "4", "5", "6", "7", "8", "9"
-                b = CInt(String.Format("{0:D}", bs.ToCharArray()(0))) * 16
+                value = CInt(String.Format("{0:D}", bs.ToCharArray()(0))) * 16
             Case "A"
-                b += 160
+                value += 160
             Case "B"
-                b += 176
+                value += 176
             Case "C"
-                b += 192
+                value += 192
             Case "D"
-                b += 208
+                value += 208
             Case "E"
-                b += 224
+                value += 224
             Case "F"
-                b += 240
+                value += 240
         End Select
 
         Select Case bs.ToUpper.ToCharArray()(1)
             Case "0", "1", "2", "3", "4", "5", "6", "7", "8", "9"
-                b += CInt(String.Format("{0:D}", bs.ToCharArray()(1)))
+                value += CInt(String.Format("{0:D}", bs.ToCharArray()(1)))
             Case "A"
-                b += 10
+                value += 10
             Case "B"
-                b += 11
+                value += 11
             Case "C"
-                b += 12
+                value += 12
             Case "D"
-                b += 13
+                value += 13
             Case "E"
-                b += 14
+                value += 14
             Case "F"
-                b += 15
+                value += 15
         End Select
 
-        Return CType(b, Byte)
+        Return CType(value, Byte)
     End Function
 
 
@@ -1730,16 +1730,16 @@ Public Class Functions
         sBuild.Append(vbNewLine)
         For Each ni In networkInterfaces
             Try
-                Dim p As Net.NetworkInformation.IPInterfaceProperties = ni.GetIPProperties()
+                Dim properties As Net.NetworkInformation.IPInterfaceProperties = ni.GetIPProperties()
                 sBuild.Append(String.Format(" - {0}", ni.Description))
                 sBuild.Append(vbNewLine)
                 sBuild.Append(String.Format("   - {0}", ni.OperationalStatus.ToString()))
                 sBuild.Append(vbNewLine)
-                sBuild.Append(String.Format("   - {0}", String.Join(";", p.UnicastAddresses.Select(Function(x) x.Address.ToString()))))
+                sBuild.Append(String.Format("   - {0}", String.Join(";", properties.UnicastAddresses.Select(Function(x) x.Address.ToString()))))
                 sBuild.Append(vbNewLine)
-                If p.GetIPv4Properties IsNot Nothing Then
-                    sBuild.Append(String.Format("   - {0} - DHCP: {1}", ni.NetworkInterfaceType.ToString(), p.GetIPv4Properties.IsDhcpEnabled))
-                ElseIf p.GetIPv6Properties IsNot Nothing Then
+                If properties.GetIPv4Properties IsNot Nothing Then
+                    sBuild.Append(String.Format("   - {0} - DHCP: {1}", ni.NetworkInterfaceType.ToString(), properties.GetIPv4Properties.IsDhcpEnabled))
+                ElseIf properties.GetIPv6Properties IsNot Nothing Then
                     sBuild.Append(String.Format("   - {0}", ni.NetworkInterfaceType.ToString()))
                 Else
                     sBuild.Append(String.Format("   - {0}", ni.NetworkInterfaceType.ToString()))
