@@ -830,8 +830,7 @@ Public Class Functions
     ''' deserlaizes the content of a file to an object
     ''' </summary>
     Public Shared Function DeserializeFromFile(ByVal sFileName As String) As Object
-        Dim b As Byte() = File.ReadAllBytes(sFileName)
-        Return DeserializeFromBytes(b)
+        Return DeserializeFromBytes(File.ReadAllBytes(sFileName))
     End Function
 
     Public Shared Function DeserializeFromBytes(btBytes As Byte()) As Object
