@@ -294,8 +294,8 @@ Public Class SecurityManager
                                                        Try
                                                            Using wClient As New WebClient()
                                                                Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(wClient.DownloadString(remoteServerLogStatus)))
-                                                               Dim d As New DataSet()
-                                                               d.ReadXml(xml)
+                                                               Dim logResult As New DataSet()
+                                                               logResult.ReadXml(xml)
                                                            End Using
                                                        Catch ex As Exception
 
@@ -308,24 +308,24 @@ Public Class SecurityManager
         Dim bUserHasPermissions As Boolean = False
 
 #Region "Verify Engine Version for Version Based Encryption of password"
-        Dim remV As String = ""
-        remV = "http://" & sRemoteHost & ":" & iRemotePort & "/Status?Type=DASHBOARD&AssemblyVersion=" & VersionString()
+        Dim statusUrl As String = ""
+        statusUrl = "http://" & sRemoteHost & ":" & iRemotePort & "/Status?Type=DASHBOARD&AssemblyVersion=" & VersionString()
         Try
 
             Using wClient As New WebClient()
-                Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(wClient.DownloadString(remV)))
-                Dim d As New DataSet()
-                d.ReadXml(xml)
-                If CInt(d.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(d.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then
-                    Dim sClean As String = d.Tables(0).Rows(0)("ObjectData")
+                Dim xml As System.Xml.XmlReader = System.Xml.XmlReader.Create(New StringReader(wClient.DownloadString(statusUrl)))
+                Dim status As New DataSet()
+                status.ReadXml(xml)
+                If CInt(status.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(status.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then
+                    Dim sClean As String = status.Tables(0).Rows(0)("ObjectData")
                     Select Case sClean
                         Case Else
-                            Dim presp As String() = sClean.Split("&")
-                            Dim versionPart As String = presp(presp.Length - 1)
-                            Dim ud As String() = versionPart.Split(":")
-                            Select Case ud(0)
+                            Dim responseFields As String() = sClean.Split("&")
+                            Dim versionPart As String = responseFields(responseFields.Length - 1)
+                            Dim versionField As String() = versionPart.Split(":")
+                            Select Case versionField(0)
                                 Case "AssemblyVersion"
-                                    AssemblyVersion = ud(1)
+                                    AssemblyVersion = versionField(1)
                                 Case Else
                             End Select
                     End Select
@@ -496,7 +496,7 @@ Public Class SecurityManager
         TryConnection()
 
         Dim wResponse As List(Of String) = Nothing
-        Dim d As Byte() = New Byte(130000) {}
+        Dim buffer As Byte() = New Byte(130000) {}
         Dim subResponse As New List(Of Byte)
 
         Try
@@ -510,7 +510,7 @@ Public Class SecurityManager
             ConnectionBusy = True
 
             Do
-                Dim iar As IAsyncResult = Me.ConnectionStream.BeginRead(d, 0, d.Length, Nothing, Nothing)
+                Dim iar As IAsyncResult = Me.ConnectionStream.BeginRead(buffer, 0, buffer.Length, Nothing, Nothing)
                 Dim br As System.Threading.WaitHandle = iar.AsyncWaitHandle
                 Dim bSignaled As Boolean = br.WaitOne(3000, True)
                 br.Close()
@@ -525,22 +525,22 @@ Public Class SecurityManager
                                 bytes = Me.ConnectionStream.EndRead(iar)
 
                                 For i As Integer = 0 To bytes - 1
-                                    subResponse.Add(d(i))
+                                    subResponse.Add(buffer(i))
                                 Next
 
-                                d = New Byte(130000) {}
+                                buffer = New Byte(130000) {}
 
-                                If bytes >= d.Length Then
+                                If bytes >= buffer.Length Then
                                     'There may be more data to read, buffer is full.
-                                    iar = Me.ConnectionStream.BeginRead(d, 0, d.Length, Nothing, Nothing)
+                                    iar = Me.ConnectionStream.BeginRead(buffer, 0, buffer.Length, Nothing, Nothing)
                                     br = iar.AsyncWaitHandle
                                     bSignaled = br.WaitOne(30000, True)
                                     br.Close()
                                 End If
 
-                            Loop While bytes >= d.Length
+                            Loop While bytes >= buffer.Length
 
-                            d = subResponse.ToArray
+                            buffer = subResponse.ToArray
 
                             If bytes = 0 Then
                                 SecurityLog("Security response read was empty for some reason.", LogItem.BeltadorEvents.critical_error)
@@ -569,7 +569,7 @@ Public Class SecurityManager
                             Return Nothing
                         End Try
 
-                        Dim sResp As String = System.Text.Encoding.UTF8.GetString(d, 0, d.Length)
+                        Dim sResp As String = System.Text.Encoding.UTF8.GetString(buffer, 0, buffer.Length)
 
                         Dim responses As New StringBuilder
 
@@ -852,23 +852,23 @@ Public Class SecurityManager
         ElseIf lMode = Location_Mode.Remote Then
             ResetForRemote()
             'Get a session token, and parent session information from the engine.
-            Dim remV As String = ""
-            remV = "http://" & sRemoteHost & ":" & iRemotePort & "/Status?Type=DASHBOARD&AssemblyVersion=" & VersionString()
+            Dim statusUrl As String = ""
+            statusUrl = "http://" & sRemoteHost & ":" & iRemotePort & "/Status?Type=DASHBOARD&AssemblyVersion=" & VersionString()
             Try
                 Using wClient As New WebClient()
-                    Dim xml As XmlReader = XmlReader.Create(New StringReader(wClient.DownloadString(remV)))
-                    Dim d As New DataSet()
-                    d.ReadXml(xml)
-                    If CInt(d.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(d.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then
-                        Dim sClean As String = d.Tables(0).Rows(0)("ObjectData")
+                    Dim xml As XmlReader = XmlReader.Create(New StringReader(wClient.DownloadString(statusUrl)))
+                    Dim status As New DataSet()
+                    status.ReadXml(xml)
+                    If CInt(status.Tables(0).Rows(0)("ResponseStatus")) = 1 AndAlso CStr(status.Tables(0).Rows(0)("ObjectData")).StartsWith("StatusMessageResponse") Then
+                        Dim sClean As String = status.Tables(0).Rows(0)("ObjectData")
                         Select Case sClean
                             Case Else
-                                Dim presp As String() = sClean.Split("&")
-                                Dim versionPart As String = presp(presp.Length - 1)
-                                Dim ud As String() = versionPart.Split(":")
-                                Select Case ud(0)
+                                Dim responseFields As String() = sClean.Split("&")
+                                Dim versionPart As String = responseFields(responseFields.Length - 1)
+                                Dim versionField As String() = versionPart.Split(":")
+                                Select Case versionField(0)
                                     Case "AssemblyVersion"
-                                        AssemblyVersion = ud(1)
+                                        AssemblyVersion = versionField(1)
                                     Case Else
                                 End Select
                         End Select
@@ -1006,11 +1006,11 @@ Public Class SecurityManager
         ElseIf lMode = Location_Mode.Remote Then
 
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveUser?USERNAME={0}&GUID={1}", username, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveUser?USERNAME={0}&GUID={1}", username, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1022,11 +1022,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().UpdateUserName(oldusername, newusername)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserName?OLDUSERNAME={0}&NEWUSERNAME={1}&GUID={2}", oldusername, newusername, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserName?OLDUSERNAME={0}&NEWUSERNAME={1}&GUID={2}", oldusername, newusername, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1038,11 +1038,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().UpdateUserAdmin(username, isadmin)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserAdmin?USERNAME={0}&ISADMIN={1}&GUID={2}", username, CStr(isadmin), Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserAdmin?USERNAME={0}&ISADMIN={1}&GUID={2}", username, CStr(isadmin), Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1054,11 +1054,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().UpdateUserPassword(username, newpassword)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserPassword?USERNAME={0}&NEWPASSWORD={1}&GUID={2}&URI=TRUE", username, IIf(New Version(AssemblyVersion).Build < 5, newpassword, IIf(New Version(AssemblyVersion).Build < 1088, Encrypt(newpassword), String.Format("{0}&URI=TRUE", Uri.EscapeDataString(Encrypt(newpassword))))), Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserPassword?USERNAME={0}&NEWPASSWORD={1}&GUID={2}&URI=TRUE", username, IIf(New Version(AssemblyVersion).Build < 5, newpassword, IIf(New Version(AssemblyVersion).Build < 1088, Encrypt(newpassword), String.Format("{0}&URI=TRUE", Uri.EscapeDataString(Encrypt(newpassword))))), Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1070,11 +1070,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().UpdateUserDescriptor(username, descriptor)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserDescriptor?USERNAME={0}&DESCRIPTOR={1}&GUID={2}", username, descriptor, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserDescriptor?USERNAME={0}&DESCRIPTOR={1}&GUID={2}", username, descriptor, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1086,11 +1086,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().AddUserToGroup(username, groupname)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityAddUserToGroup?USERNAME={0}&GROUPNAME={1}&GUID={2}", username, groupname, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityAddUserToGroup?USERNAME={0}&GROUPNAME={1}&GUID={2}", username, groupname, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1102,11 +1102,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().RemoveUserFromGroup(username, groupname)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveUserFromGroup?USERNAME={0}&GROUPNAME={1}&GUID={2}", username, groupname, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveUserFromGroup?USERNAME={0}&GROUPNAME={1}&GUID={2}", username, groupname, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1118,11 +1118,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().CreateNewGroup(groupname)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityCreateNewGroup?GROUPNAME={0}&GUID={1}", groupname, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityCreateNewGroup?GROUPNAME={0}&GUID={1}", groupname, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1134,11 +1134,11 @@ Public Class SecurityManager
             Return SQLiteSecurityConnector.getInstance().RemoveGroup(groupname)
         ElseIf lMode = Location_Mode.Remote Then
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveGroup?GROUPNAME={0}&GUID={1}", groupname, Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityRemoveGroup?GROUPNAME={0}&GUID={1}", groupname, Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1155,11 +1155,11 @@ Public Class SecurityManager
         ElseIf lMode = Location_Mode.Remote Then
 
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserPermissions?USERNAME={0}&PERMISSION={1}&ALLOWED={2}&GUID={3}", username, permission, CStr(allowed), Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateUserPermissions?USERNAME={0}&PERMISSION={1}&ALLOWED={2}&GUID={3}", username, permission, CStr(allowed), Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
@@ -1176,11 +1176,11 @@ Public Class SecurityManager
         ElseIf lMode = Location_Mode.Remote Then
 
 
-            Dim sRemove As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateGroupPermissions?GROUPNAME={0}&PERMISSION={1}&ALLOWED={2}&GUID={3}", groupname, permission, CStr(allowed), Guid.NewGuid.ToString), GetType(String).ToString))
-            If sRemove Is Nothing Then
+            Dim sResult As String = CStr(WriteAndGetResult(String.Format("SecurityUpdateGroupPermissions?GROUPNAME={0}&PERMISSION={1}&ALLOWED={2}&GUID={3}", groupname, permission, CStr(allowed), Guid.NewGuid.ToString), GetType(String).ToString))
+            If sResult Is Nothing Then
                 Return "Unknown Failure"
             Else
-                Return sRemove
+                Return sResult
             End If
         Else
             Return "Unknown Failure"
