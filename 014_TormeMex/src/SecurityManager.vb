@@ -304,7 +304,7 @@ Public Class SecurityManager
         End If
     End Sub
 
-    Public Function CheckUserPermissiosn_NoPersistence(user As String, password As String, permissions As String) As Boolean
+    Public Function CheckUserPermissions_NoPersistence(user As String, password As String, permissions As String) As Boolean
         Dim bUserHasPermissions As Boolean = False
 
 #Region "Verify Engine Version for Version Based Encryption of password"

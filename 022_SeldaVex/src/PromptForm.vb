@@ -229,7 +229,7 @@ Public Class PromptForm
                 ' waits.
                 Dim uname As String = UserText.Text
                 Dim pwd As String = PasswordText.Text
-                Dim v As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissiosn_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
+                Dim v As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissions_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
                 ' The buttons are hidden during the check so a second click cannot start another
                 ' check.
                 ButtonPanel.Visible = False

@@ -182,7 +182,7 @@ Public Class frmPrompt
             ' Yes needs the CanAcceptPasswordPrompts right; No needs CanCancelPasswordPrompts.
             Dim uname As String = Me.LoginUsernameTB.Text
             Dim pwd As String = Me.LoginPasswordTB.Text
-            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
+            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissions_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
             ' The typed name is recorded whether or not the check passes.
             user = Me.LoginUsernameTB.Text
             If rst = True Then
@@ -210,7 +210,7 @@ Public Class frmPrompt
             EnableWaiting(True)
             Dim uname As String = Me.LoginUsernameTB.Text
             Dim pwd As String = Me.LoginPasswordTB.Text
-            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissiosn_NoPersistence(uname, pwd, "CanCancelPasswordPrompts"))
+            Dim rst As Boolean = Await Task.Run(Function() SecurityManager.getInstance().CheckUserPermissions_NoPersistence(uname, pwd, "CanCancelPasswordPrompts"))
             user = Me.LoginUsernameTB.Text
             If rst = True Then
                 result = DialogResult.No
