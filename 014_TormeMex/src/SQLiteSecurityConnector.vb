@@ -447,10 +447,10 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@hash", hash))
         cmd.Parameters.Add(New SQLiteParameter("@salt", salt))
         cmd.Parameters.Add(New SQLiteParameter("@isadmin", 0))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
         ' ExecuteNonQuery returns the number of rows affected. Only -1 is treated as failure.
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Creating new User: " & username & " failed."
@@ -485,7 +485,7 @@ Public Class SQLiteSecurityConnector
 
         cmd.CommandText = "DELETE FROM main.Security_Users WHERE id = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@userid", userid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
 
 
         CloseConnection(conn)
@@ -501,7 +501,7 @@ Public Class SQLiteSecurityConnector
         Else
             retstr &= "Successfully removed user from Groups."
         End If
-        If succ = -1 Then
+        If rowsAffected = -1 Then
             retstr &= "Failed to remove from Users Table." & vbCrLf
         Else
             retstr &= "Successfully removed user from Users."
@@ -557,9 +557,9 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@newsalt", salt))
         cmd.Parameters.Add(New SQLiteParameter("@newadmin", adminint))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Updating " & oldusername & " failed."
@@ -600,9 +600,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "UPDATE main.Security_Users SET username = @newusername WHERE id = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@newusername", newusername))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Updating " & oldusername & " failed."
@@ -632,10 +632,10 @@ Public Class SQLiteSecurityConnector
         cmd.Parameters.Add(New SQLiteParameter("@hash", hash))
         cmd.Parameters.Add(New SQLiteParameter("@salt", salt))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
 
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Updating " & oldusername & " failed."
@@ -669,9 +669,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "INSERT INTO main.Security_Groups (groupname, userid) VALUES (@groupname, @userid)"
         cmd.Parameters.Add(New SQLiteParameter("@groupname", groupname))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Successfully added User: " & username & " to Group: " & groupname & "."
         Else
             Return "Could not add User: " & username & " to Group: " & groupname & "."
@@ -735,9 +735,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "DELETE FROM main.Security_Groups WHERE groupname = @groupname AND userid = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@groupname", groupname))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Removing User: " & username & " from Group: " & groupname & " failed."
@@ -757,9 +757,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "DELETE FROM main.Security_Groups WHERE groupname = @groupname;"
         cmd.Parameters.Add(New SQLiteParameter("@groupname", groupname))
 
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Removing Group: " & groupname & " failed."
@@ -783,9 +783,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "INSERT INTO main.Security_Groups (groupname) VALUES (@groupname);"
         cmd.Parameters.Add(New SQLiteParameter("@groupname", groupname))
 
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Adding Group: " & groupname & " failed."
@@ -812,9 +812,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "DELETE FROM main.Permissions WHERE permissions_string = @permission AND userid = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@permission", permission))
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Removing Permission: " & permission & " from User: " & username & " failed."
@@ -830,9 +830,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "DELETE FROM main.Permissions WHERE permissions_string = @permission AND groupname = @groupname;"
         cmd.Parameters.Add(New SQLiteParameter("@permission", permission))
         cmd.Parameters.Add(New SQLiteParameter("@groupname", groupname))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Removing Permission: " & permission & " from Group: " & groupname & " failed."
@@ -863,9 +863,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "UPDATE main.Security_Users SET isadmin = @isadmin WHERE id = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
         cmd.Parameters.Add(New SQLiteParameter("@isadmin", adminint))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Updating admin status for User: " & username & " failed."
@@ -889,9 +889,9 @@ Public Class SQLiteSecurityConnector
         cmd.CommandText = "UPDATE main.Security_Users SET descriptor = @descriptor WHERE id = @userid;"
         cmd.Parameters.Add(New SQLiteParameter("@userid", oldid))
         cmd.Parameters.Add(New SQLiteParameter("@descriptor", descriptor))
-        Dim succ = cmd.ExecuteNonQuery()
+        Dim rowsAffected = cmd.ExecuteNonQuery()
         CloseConnection(conn)
-        If Not succ = -1 Then
+        If Not rowsAffected = -1 Then
             Return "Success."
         Else
             Return "Updating admin status for User: " & username & " failed."
