@@ -263,17 +263,17 @@ Public Class SecurityManager
                 Return
             End If
 
-            Dim u As BeltadorUser = SecurityManager.getInstance().GetUser(username)
+            Dim user As BeltadorUser = SecurityManager.getInstance().GetUser(username)
 
-            If u Is Nothing Then
+            If user Is Nothing Then
                 Return
             End If
 
-            If u.IsValidLogin(username, password) = False Then
+            If user.IsValidLogin(username, password) = False Then
                 Return
             End If
 
-            SecurityManager.getInstance().SetLoggedInUser(u)
+            SecurityManager.getInstance().SetLoggedInUser(user)
             bypass_timeout = True
         Catch ex As Exception
             SecurityLog("Failed to Static Login.", LogItem.BeltadorEvents.critical_error)

@@ -50,13 +50,13 @@ Public Class frmLoginLocal
             Return
         End If
 
-        Dim u As BeltadorUser = sm.GetUser(UsernameTB.Text)
-        If u Is Nothing OrElse u.IsValidLogin(UsernameTB.Text, PasswordTB.Text) = False Then
+        Dim user As BeltadorUser = sm.GetUser(UsernameTB.Text)
+        If user Is Nothing OrElse user.IsValidLogin(UsernameTB.Text, PasswordTB.Text) = False Then
             MessageLabel.Text = "Incorrect Username or Password."
-        ElseIf u.ChallengePermissions(sPermission) = False Then
+        ElseIf user.ChallengePermissions(sPermission) = False Then
             MessageLabel.Text = "User does not have the ability to '" & sPermission & "'."
         Else
-            sm.SetLoggedInUser(u)
+            sm.SetLoggedInUser(user)
             DialogResult = DialogResult.OK
         End If
     End Sub

@@ -33,12 +33,12 @@ Public Module modSecurityCustomizations
             Dim results() As DataRow = ds.Tables(0).Select("Username = '" & escapedScan & "' AND Password = '" & escapedScan & "'")
 
             If results.Length > 0 Then
-                Dim r As DataRow = results(0)
+                Dim userRow As DataRow = results(0)
 
                 Dim salt As String = GetFreshSalt()
-                Dim passhash As String = HashAndSalt(CStr(r("Password")), salt)
-                Dim gperms As PermissionLevels = Await SecurityManager.getInstance().GetGroupPermissions(CStr(r("GroupName")))
-                Return New BeltadorUser(CStr(r("Username")), passhash, salt, CBool(IIf(r("isAdmin").ToString().Equals("1", StringComparison.CurrentCultureIgnoreCase), True, False)), gperms)
+                Dim passhash As String = HashAndSalt(CStr(userRow("Password")), salt)
+                Dim gperms As PermissionLevels = Await SecurityManager.getInstance().GetGroupPermissions(CStr(userRow("GroupName")))
+                Return New BeltadorUser(CStr(userRow("Username")), passhash, salt, CBool(IIf(userRow("isAdmin").ToString().Equals("1", StringComparison.CurrentCultureIgnoreCase), True, False)), gperms)
             End If
         End If
 
