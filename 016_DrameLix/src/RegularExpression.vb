@@ -21,9 +21,9 @@ Public Class RegularExpression
                 End If
                 Dim sInsertToken As String = Mid(sBaseText, 1, lastIndex)
                 sBaseText = Mid(sBaseText, lastIndex + 3, sBaseText.Length - lastIndex - 2)
-                Dim temp As Object = Parse(sInsertToken)
-                If Not temp Is Nothing Then
-                    sbReturnVal.Append(temp.ToString)
+                Dim tokenValue As Object = Parse(sInsertToken)
+                If Not tokenValue Is Nothing Then
+                    sbReturnVal.Append(tokenValue.ToString)
                 Else
                     ' A placeholder that evaluates to Nothing appears as "[NULL]" in the message.
                     sbReturnVal.Append("[NULL]")
@@ -133,50 +133,50 @@ Public Class RegularExpression
 
     Public Function runLogic(ByVal op As String, ByVal sArgs() As String) As Object
         Dim parseVal As Object = Nothing
-        Dim a As Object = Parse(sArgs(0))
-        Dim b As Object = Parse(sArgs(1))
+        Dim leftOperand As Object = Parse(sArgs(0))
+        Dim rightOperand As Object = Parse(sArgs(1))
         Try
             ' If either conversion fails, both operands stay as parsed and the operator is applied
             ' late-bound to their original types.
-            a = CType(a, Boolean)
-            b = CType(b, Boolean)
+            leftOperand = CType(leftOperand, Boolean)
+            rightOperand = CType(rightOperand, Boolean)
         Catch ex As Exception
 
         End Try
         Select Case op
             Case "AND"
-                parseVal = a And b
+                parseVal = leftOperand And rightOperand
             Case "OR"
-                parseVal = a Or b
+                parseVal = leftOperand Or rightOperand
             Case "XOR"
-                parseVal = a Xor b
+                parseVal = leftOperand Xor rightOperand
         End Select
         Return parseVal
     End Function
 
     Public Function runMath(ByVal op As String, ByVal sArgs() As String) As Object
         Dim parseVal As Object = Nothing
-        Dim a As Object = Parse(sArgs(0))
-        Dim b As Object = Parse(sArgs(1))
+        Dim leftOperand As Object = Parse(sArgs(0))
+        Dim rightOperand As Object = Parse(sArgs(1))
         'A data source not read yet gives no number: the rule waits for the read
-        If (TypeOf a Is String AndAlso a = "CouldNotProcessValue") OrElse (TypeOf b Is String AndAlso b = "CouldNotProcessValue") Then
+        If (TypeOf leftOperand Is String AndAlso leftOperand = "CouldNotProcessValue") OrElse (TypeOf rightOperand Is String AndAlso rightOperand = "CouldNotProcessValue") Then
             Return "CouldNotProcessValue"
         End If
         Try
-            a = CType(a, Decimal)
-            b = CType(b, Decimal)
+            leftOperand = CType(leftOperand, Decimal)
+            rightOperand = CType(rightOperand, Decimal)
         Catch ex As Exception
         End Try
         Select Case op
             Case "ADD"
-                parseVal = a + b
+                parseVal = leftOperand + rightOperand
             Case "SUB"
-                parseVal = a - b
+                parseVal = leftOperand - rightOperand
             Case "MULTI"
-                parseVal = a * b
+                parseVal = leftOperand * rightOperand
             Case "DIV"
                 ' With both operands as Decimal, a zero divisor throws DivideByZeroException.
-                parseVal = a / b
+                parseVal = leftOperand / rightOperand
         End Select
         Return parseVal
     End Function
@@ -222,61 +222,61 @@ Public Class RegularExpression
         ' operators such as "<=" and "<>" survive: "5<=3" splits to "5", "", "3" and leaves "<=".
         Dim Op As String = Mid(exp, firstScore.Length + 1, Math.Max(0, exp.Length - firstScore.Length - lastScore.Length)).Trim()
 
-        Dim a As Object = Parse(firstScore)
-        Dim b As Object = Parse(lastScore)
+        Dim leftOperand As Object = Parse(firstScore)
+        Dim rightOperand As Object = Parse(lastScore)
         'Check to ensure that the values are not datasources
 
-        If TypeOf a Is String AndAlso a = "CouldNotProcessValue" Then
+        If TypeOf leftOperand Is String AndAlso leftOperand = "CouldNotProcessValue" Then
             Return False
-        ElseIf TypeOf b Is String AndAlso b = "CouldNotProcessValue" Then
+        ElseIf TypeOf rightOperand Is String AndAlso rightOperand = "CouldNotProcessValue" Then
             Return False
         End If
 
         'Convert boolean values to string for conditional evaluation
-        If TypeOf a Is Boolean Then
+        If TypeOf leftOperand Is Boolean Then
             ' Booleans become "True"/"False" so that IsNumeric treats both sides alike.
-            a = CType(a, String)
+            leftOperand = CType(leftOperand, String)
         End If
 
-        If TypeOf b Is Boolean Then
-            b = CType(b, String)
+        If TypeOf rightOperand Is Boolean Then
+            rightOperand = CType(rightOperand, String)
         End If
 
-        Dim t1 As Boolean = IsNumeric(a)
-        Dim t2 As Boolean = IsNumeric(b)
+        Dim leftIsNumeric As Boolean = IsNumeric(leftOperand)
+        Dim rightIsNumeric As Boolean = IsNumeric(rightOperand)
 
         ' A numeric operand against a non-numeric one yields False for every operator, "<>"
         ' included.
-        If Not t1 = t2 Then
+        If Not leftIsNumeric = rightIsNumeric Then
             Return False
         End If
 
         ' Two numbers compare by value; as text "9" would come after "36".
-        If t1 Then
-            a = CDbl(a)
-            b = CDbl(b)
+        If leftIsNumeric Then
+            leftOperand = CDbl(leftOperand)
+            rightOperand = CDbl(rightOperand)
         End If
 
 
         Select Case Op
             Case "="
-                returnValue = a = b
+                returnValue = leftOperand = rightOperand
             Case "<"
-                returnValue = a < b
+                returnValue = leftOperand < rightOperand
             Case "<="
-                returnValue = a <= b
+                returnValue = leftOperand <= rightOperand
             Case ">"
-                returnValue = a > b
+                returnValue = leftOperand > rightOperand
             Case ">="
-                returnValue = a >= b
+                returnValue = leftOperand >= rightOperand
             Case "<>"
-                returnValue = a <> b
+                returnValue = leftOperand <> rightOperand
             Case "&"
-                returnValue = a And b
+                returnValue = leftOperand And rightOperand
             Case "|"
-                returnValue = a Or b
+                returnValue = leftOperand Or rightOperand
             Case "^"
-                returnValue = a Xor b
+                returnValue = leftOperand Xor rightOperand
             Case Else
 
         End Select
@@ -314,12 +314,12 @@ Public Class RegularExpression
 
         'Check to see if the value is a datasource.
         If val.ToUpper().StartsWith("DATASOURCE::") Then
-            Dim tempStr As String = val.Substring("DATASOURCE::".Length)
+            Dim sourceText As String = val.Substring("DATASOURCE::".Length)
             ' Expected form is DATASOURCE::name::VALUENAME::query;
             ' "DATASOURCE::Plant::VALUENAME::SELECT x" gives dsName "Plant" and, after the leading
             ' "::" is removed, the query "SELECT x".
-            Dim dsName As String = tempStr.Substring(0, tempStr.IndexOf("::"))
-            Dim sql As String = tempStr.Substring(dsName.Length).Replace("VALUENAME::", "")
+            Dim dsName As String = sourceText.Substring(0, sourceText.IndexOf("::"))
+            Dim sql As String = sourceText.Substring(dsName.Length).Replace("VALUENAME::", "")
             sql = sql.Remove(0, 2)
 
             'The data source validation struct will give the value and hash of the value returned. 
