@@ -287,12 +287,12 @@ Public Class BasicRuleConfigForm
                     If Not FileDic.Keys.Contains(DSName & "_idlookups") Then
                         Try
                             Dim MSSQLDS As DataSourceDSE2_5 = DS
-                            Dim C As New Net.WebClient()
+                            Dim Client As New Net.WebClient()
                             Dim FilePath As String = "/beltador/data/IdLookups.xml"
-                            Dim FileData() As Byte = C.DownloadData(New Uri("http://" & MSSQLDS.DSEHost & ":" & MSSQLDS.DSEPort & FilePath))
-                            Dim DS2 As New DataSet
-                            DS2.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
-                            FileDic.Add(DSName & "_idlookups", DS2)
+                            Dim FileData() As Byte = Client.DownloadData(New Uri("http://" & MSSQLDS.DSEHost & ":" & MSSQLDS.DSEPort & FilePath))
+                            Dim IdLookupsSet As New DataSet
+                            IdLookupsSet.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
+                            FileDic.Add(DSName & "_idlookups", IdLookupsSet)
                         Catch ex As Exception
                             MsgBox("Failed to Auto-Generate Rule")
                             Exit Sub
@@ -335,7 +335,7 @@ Public Class BasicRuleConfigForm
                     If Not FileDic.Keys.Contains(DSName & "_idlookups") Then
                         Try
                             Dim MSSQLDS As DataSourceMSSQL = DS
-                            Dim C As New Net.WebClient()
+                            Dim Client As New Net.WebClient()
                             Dim FilePath As String = "/beltador/data/IdLookups.xml"
 
                             ' The host is taken from the connection string's SERVER= entry. If
@@ -350,10 +350,10 @@ Public Class BasicRuleConfigForm
                                 End If
                             Next
 
-                            Dim FileData() As Byte = C.DownloadData(New Uri("http://" & ServerName & ":80" & FilePath))
-                            Dim DS2 As New DataSet
-                            DS2.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
-                            FileDic.Add(DSName & "_idlookups", DS2)
+                            Dim FileData() As Byte = Client.DownloadData(New Uri("http://" & ServerName & ":80" & FilePath))
+                            Dim IdLookupsSet As New DataSet
+                            IdLookupsSet.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
+                            FileDic.Add(DSName & "_idlookups", IdLookupsSet)
 
                         Catch ex As Exception
                             MsgBox("Failed to Auto-Generate Rule")
@@ -441,7 +441,7 @@ Public Class BasicRuleConfigForm
 
                     If Not FileDic.Keys.Contains(MSDS.Name & "_idlookups") Then
                         Try
-                            Dim C As New Net.WebClient()
+                            Dim Client As New Net.WebClient()
                             Dim FilePath As String = "/beltador/data/IdLookups.xml"
 
                             Dim ConArr() As String = MSDS.ConnectionString.Split(New String() {";"}, StringSplitOptions.RemoveEmptyEntries)
@@ -453,10 +453,10 @@ Public Class BasicRuleConfigForm
                                 End If
                             Next
 
-                            Dim FileData() As Byte = C.DownloadData(New Uri("http://" & ServerName & ":80" & FilePath))
-                            Dim DS2 As New DataSet
-                            DS2.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
-                            FileDic.Add(MSDS.Name & "_idlookups", DS2)
+                            Dim FileData() As Byte = Client.DownloadData(New Uri("http://" & ServerName & ":80" & FilePath))
+                            Dim IdLookupsSet As New DataSet
+                            IdLookupsSet.ReadXml(New IO.StreamReader(New IO.MemoryStream(FileData)))
+                            FileDic.Add(MSDS.Name & "_idlookups", IdLookupsSet)
                         Catch ex As Exception
                             MsgBox("Failed to Generate Rules for " & MSDS.Name & "")
                             ' Exit Select gives up only on this data source; the loop goes on to
