@@ -12,14 +12,14 @@ Public Class DrameLixRuleCollection
     End Property
 
     Public Overloads Sub Remove(ByVal name As String)
-        Dim r As DrameLixRule = Item(name)
-        If r IsNot Nothing Then Remove(r)
+        Dim rule As DrameLixRule = Item(name)
+        If rule IsNot Nothing Then Remove(rule)
     End Sub
 
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim ret As New DrameLixRuleCollection
-        For Each r As DrameLixRule In Me
-            ret.Add(r.Clone)
+        For Each rule As DrameLixRule In Me
+            ret.Add(rule.Clone)
         Next
         Return ret
     End Function

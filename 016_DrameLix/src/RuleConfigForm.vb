@@ -128,8 +128,8 @@ Public Class RuleConfigForm
         ' The selected rule is reloaded so its condition is drawn in the view now shown. Unsaved
         ' condition edits in the other view are replaced.
         If RulesLV.SelectedItems.Count > 0 Then
-            Dim r As DrameLixRule = RulesLV.SelectedItems(0).Tag
-            LoadRule(r)
+            Dim rule As DrameLixRule = RulesLV.SelectedItems(0).Tag
+            LoadRule(rule)
         End If
 
         MoreFieldsBtn.TabIndex = 18
@@ -148,8 +148,8 @@ Public Class RuleConfigForm
 
         ModeToggleBtn.Text = "Simple"
         If RulesLV.SelectedItems.Count > 0 Then
-            Dim r As DrameLixRule = RulesLV.SelectedItems(0).Tag
-            LoadRule(r)
+            Dim rule As DrameLixRule = RulesLV.SelectedItems(0).Tag
+            LoadRule(rule)
         End If
         Me.ResumeLayout()
     End Sub
@@ -347,12 +347,12 @@ Public Class RuleConfigForm
     Private Sub RulesLV_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RulesLV.SelectedIndexChanged
         ' Deselecting also raises this event, so nothing is loaded when no item is selected.
         If RulesLV.SelectedItems.Count > 0 Then
-            Dim r As DrameLixRule = RulesLV.SelectedItems(0).Tag
-            LoadRule(r)
-            LoadMailList(r)
-            OneShotCkB.Checked = r.OneShot
-            EnabledCkB.Checked = r.Enabled
-            MessageTB.Text = r.Message
+            Dim rule As DrameLixRule = RulesLV.SelectedItems(0).Tag
+            LoadRule(rule)
+            LoadMailList(rule)
+            OneShotCkB.Checked = rule.OneShot
+            EnabledCkB.Checked = rule.Enabled
+            MessageTB.Text = rule.Message
         End If
     End Sub
 

@@ -433,12 +433,12 @@ Public Class RuleConfigForm_LowRes
     Private Sub RulesLV_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RulesLV.SelectedIndexChanged
         'grab selected rule
         If RulesLV.SelectedItems.Count > 0 Then
-            Dim r As DrameLixRule = CType(RulesLV.SelectedItems(0).Tag, DrameLixRule)
-            LoadRule(r)
-            LoadMailList(r)
-            OneShotCkB.Checked = r.OneShot
-            EnabledCkB.Checked = r.Enabled
-            MessageTB.Text = r.Message
+            Dim rule As DrameLixRule = CType(RulesLV.SelectedItems(0).Tag, DrameLixRule)
+            LoadRule(rule)
+            LoadMailList(rule)
+            OneShotCkB.Checked = rule.OneShot
+            EnabledCkB.Checked = rule.Enabled
+            MessageTB.Text = rule.Message
             ' Returns to the general tab so a newly picked rule is seen from its first page.
             TabControl1.SelectTab(0)
         End If
