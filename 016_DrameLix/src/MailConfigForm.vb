@@ -286,7 +286,7 @@ Public Class MailConfigForm
     ''' <summary>
     ''' Enter acts the same as the Add button.
     ''' </summary>
-    Private Sub NewGroupTextBox_KeyDwon(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles NewGroupTextBox.KeyDown
+    Private Sub NewGroupTextBox_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles NewGroupTextBox.KeyDown
         If e.KeyCode = Keys.Enter Then
             e.Handled = True
             AddGroup(sender, e)

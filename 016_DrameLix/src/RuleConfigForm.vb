@@ -360,7 +360,7 @@ Public Class RuleConfigForm
         MailList.Items.Remove(MailList.SelectedItem)
     End Sub
 
-    Private Sub SingleAddressTB_KeyDwon(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SingleAddressTB.KeyDown
+    Private Sub SingleAddressTB_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SingleAddressTB.KeyDown
         If (e.KeyCode = Keys.Enter) Then
             e.Handled = True 'Makes a sound without it
             AddToMailList(sender, e)

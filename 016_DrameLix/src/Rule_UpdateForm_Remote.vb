@@ -473,7 +473,7 @@ Public Class Rule_UpdateForm_Remote
         If Not MailList.SelectedItems.Count = 0 Then MailList.Items.Remove(MailList.SelectedItem)
     End Sub
 
-    Private Sub SingleAddressTB_KeyDwon(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SingleAddressTB.KeyDown
+    Private Sub SingleAddressTB_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles SingleAddressTB.KeyDown
         If e.KeyCode = Keys.Enter Then
             ' Handled stops further processing of the Enter key, and AddToMailList runs as if Add
             ' were clicked.
