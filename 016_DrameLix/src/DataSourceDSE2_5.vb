@@ -159,8 +159,8 @@ Public Class DataSourceDSE2_5 : Inherits DataSource
                     ' 1010) with BitPosition 1 gives 5, and 5 And 1 is 1, so the value is True. If
                     ' Source has no entry yet, the exception is swallowed and the tag keeps the
                     ' value it was read with.
-                    Dim fakeobject = dValues(t.Source) >> t.BitPosition
-                    t.Value = CBool(fakeobject And 1)
+                    Dim shiftedWord = dValues(t.Source) >> t.BitPosition
+                    t.Value = CBool(shiftedWord And 1)
                 End If
             Catch ex As Exception
 

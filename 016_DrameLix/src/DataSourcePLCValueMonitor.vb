@@ -62,8 +62,8 @@ Public Class DataSourcePLCValueMonitor
         tmr.Stop()
 
         If Not source Is Nothing Then
-            Dim v As Dictionary(Of String, Object) = source.GetAllValues()
-            If Not v Is Nothing Then
+            Dim values As Dictionary(Of String, Object) = source.GetAllValues()
+            If Not values Is Nothing Then
 
                 ' Only MSSQL sources skip a redraw when the hash is unchanged; other types refresh
                 ' every tick.
@@ -71,21 +71,21 @@ Public Class DataSourcePLCValueMonitor
                     'all values same :)
                 Else
                     previousrunhash = source.GetHash
-                    For Each i As String In v.Keys
+                    For Each valueName As String In values.Keys
                         ' Rows are keyed by value name (li.Name), so each value updates its
                         ' existing row in place.
-                        If ValueListView.Items.ContainsKey(i) Then
-                            ValueListView.Items.Item(i).SubItems.Item(1).Text = Convert.ToString(v.Item(i))
+                        If ValueListView.Items.ContainsKey(valueName) Then
+                            ValueListView.Items.Item(valueName).SubItems.Item(1).Text = Convert.ToString(values.Item(valueName))
                         Else
                             ' A null value gets no row until it first has a value.
-                            If Not v.Item(i) Is Nothing Then 'we've just created a tag notification
+                            If Not values.Item(valueName) Is Nothing Then 'we've just created a tag notification
                                 'add it to the list.
-                                Dim li As New ListViewItem(New String() {i, v.Item(i).ToString})
+                                Dim li As New ListViewItem(New String() {valueName, values.Item(valueName).ToString})
                                 ' Reference copied by Copy and returned by GetSelectedTagsTag,
                                 ' e.g. source "Line1", value "Temp" gives
                                 ' "DATASOURCE::Line1::VALUENAME::Temp".
-                                li.Tag = "DATASOURCE::" & source.Name & "::VALUENAME::" & i
-                                li.Name = i
+                                li.Tag = "DATASOURCE::" & source.Name & "::VALUENAME::" & valueName
+                                li.Name = valueName
                                 Try
                                     ValueListView.Items.Add(li)
                                 Catch ex As Exception
