@@ -282,8 +282,8 @@ Public Class DataSourceMSSQL
                 Else
                     cmdstring = "SELECT TOP 15 * FROM [" & r.Item("TABLE_NAME").ToString().Replace("]", "]]") & "] ORDER BY [" & IdentityNames.Replace("]", "]]") & "] desc;"
                 End If
-                Dim sqlcmd2 As New SqlCommand(cmdstring, conn)
-                Dim dataAdpt As New SqlDataAdapter(sqlcmd2)
+                Dim selectCommand As New SqlCommand(cmdstring, conn)
+                Dim dataAdpt As New SqlDataAdapter(selectCommand)
                 'Check if there is a table already.
                 Monitor.Enter(DSLock)
                 ' The schema is read only on first sight of a table; later refreshes clear the
@@ -294,15 +294,15 @@ Public Class DataSourceMSSQL
                     DatabaseSet.Tables.Add(dt)
                 End If
                 ' A clone shares the cached schema, so the fetched rows fit the cached table.
-                Dim tmp As DataTable = DatabaseSet.Tables(r.Item("TABLE_NAME")).Clone
-                dataAdpt.Fill(tmp)
+                Dim fetched As DataTable = DatabaseSet.Tables(r.Item("TABLE_NAME")).Clone
+                dataAdpt.Fill(fetched)
                 DatabaseSet.Tables(r.Item("TABLE_NAME")).rows.clear
                 ' The query returns newest first, and copying backwards stores oldest first,
                 ' so the newest row is always the last one. With ids 100 down to 86 fetched,
                 ' row 0 holds 86 and row 14 holds 100.
-                For i As Integer = tmp.Rows.Count - 1 To 0 Step -1
+                For i As Integer = fetched.Rows.Count - 1 To 0 Step -1
                     Dim drow As DataRow = DatabaseSet.Tables(r.Item("TABLE_NAME")).NewRow
-                    drow.ItemArray = tmp.Rows(i).ItemArray.Clone
+                    drow.ItemArray = fetched.Rows(i).ItemArray.Clone
                     DatabaseSet.Tables(r.Item("TABLE_Name")).Rows.Add(drow)
                 Next
                 Monitor.Pulse(DSLock)
@@ -356,9 +356,9 @@ Public Class DataSourceMSSQL
     Private Shared Function GetRange(ByVal str As String, ByVal dt As DataTable) As Integer()
         Dim result As New List(Of Integer)
         If str.Contains("LAST") AndAlso Not str.Contains("OUTOF") Then
-            Dim tmp As String = str.Replace("LAST", "").Trim
-            If tmp.Contains("-") Then
-                Dim splt As String() = Split(tmp, "-")
+            Dim rangeText As String = str.Replace("LAST", "").Trim
+            If rangeText.Contains("-") Then
+                Dim splt As String() = Split(rangeText, "-")
                 'The inPut is 1-0 or 1-2-x-x etc.
                 Dim lower As Integer
                 Dim upper As Integer
@@ -382,8 +382,8 @@ Public Class DataSourceMSSQL
                     result.Add(dt.Rows.Count - i)
                 Next
             Else
-                If Not tmp = "" Then
-                    result.Add(dt.Rows.Count - 1 - CInt(tmp))
+                If Not rangeText = "" Then
+                    result.Add(dt.Rows.Count - 1 - CInt(rangeText))
                 Else
                     result.Add(dt.Rows.Count - 1)
                 End If
