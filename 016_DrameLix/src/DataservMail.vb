@@ -416,9 +416,9 @@ Public Class DataservMail
             Loop While socket.Available = 0
 
             socket.Receive(bytes)
-            Dim s As String = System.Text.Encoding.ASCII.GetString(bytes)
-            DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
-            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.ServiceReady Then
+            Dim reply As String = System.Text.Encoding.ASCII.GetString(bytes)
+            DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & reply, DrameLix_Info.LogLevel.Debug, True)
+            If CInt(reply.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.ServiceReady Then
                 Return False
             End If
 
@@ -428,10 +428,10 @@ Public Class DataservMail
             Do
             Loop While socket.Available = 0
             socket.Receive(bytes)
-            s = System.Text.Encoding.ASCII.GetString(bytes)
-            DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & s, DrameLix_Info.LogLevel.Debug, True)
-            If CInt(s.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.Ok Then
-                If Not s.Contains("SMTP") Then
+            reply = System.Text.Encoding.ASCII.GetString(bytes)
+            DrameLix_Info.getInstance.LogEvent("recieved: " & vbCrLf & reply, DrameLix_Info.LogLevel.Debug, True)
+            If CInt(reply.Substring(0, 3)) <> Net.Mail.SmtpStatusCode.Ok Then
+                If Not reply.Contains("SMTP") Then
                     Return False
                 End If
             End If

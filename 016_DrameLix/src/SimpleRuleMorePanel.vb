@@ -23,12 +23,12 @@ Public Class SimpleRuleMorePanel
 
     Public Function GetConditional() As Tuple(Of String, String)
         ' Both combo boxes need a selection. The result is e.g. ("AND", "Temp > 5").
-        Dim cb As String = LogicCB.SelectedItem.ToString.Trim
-        Dim tb As String = ValueTB.Text.Trim + " " +
+        Dim logic As String = LogicCB.SelectedItem.ToString.Trim
+        Dim condition As String = ValueTB.Text.Trim + " " +
             OperatorCB.SelectedItem.ToString.Trim + " " +
             EvalTB.Text.Trim
 
-        Return New Tuple(Of String, String)(cb, tb)
+        Return New Tuple(Of String, String)(logic, condition)
     End Function
 
     Public Sub LoadConditionalParts(ByVal logicop As String, ByVal value As String, ByVal op As String, ByVal eval As String)
@@ -92,11 +92,11 @@ Public Class SimpleRuleMorePanel
     End Function
 
     Public Sub LoadConditionalParts(ByVal logicop As String, ByVal expression As String)
-        Dim f As String = ""
-        Dim i As Integer = FindOperator(expression, f)
+        Dim foundOperator As String = ""
+        Dim operatorIndex As Integer = FindOperator(expression, foundOperator)
 
         ' With no operator, the whole expression goes into ValueTB, which takes the full width.
-        If i = -1 Then
+        If operatorIndex = -1 Then
 
             SuspendLayout()
 
@@ -113,7 +113,7 @@ Public Class SimpleRuleMorePanel
         Else
             ' The character before the operator is dropped, expecting the space GetConditional
             ' writes. "Temp >= 5" gives "Temp", ">=", " 5".
-            LoadConditionalParts(logicop, expression.Substring(0, Math.Max(i - 1, 0)), f, expression.Substring(i + f.Length, expression.Length - (i + f.Length)))
+            LoadConditionalParts(logicop, expression.Substring(0, Math.Max(operatorIndex - 1, 0)), foundOperator, expression.Substring(operatorIndex + foundOperator.Length, expression.Length - (operatorIndex + foundOperator.Length)))
         End If
     End Sub
 
