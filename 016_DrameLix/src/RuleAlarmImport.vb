@@ -272,9 +272,9 @@ Public Class RuleAlarmImport
             Dim tempdir As String = IO.Path.GetTempPath()
             ' This path must name the file that SaveEncryptedXML writes for "Rules" in the temp
             ' folder. It is read back and later deleted by this name.
-            Dim temp As String = IO.Path.Combine(tempdir, "Rules.encrypted")
+            Dim tempFile As String = IO.Path.Combine(tempdir, "Rules.encrypted")
             SecurityManager.SaveEncryptedXML(dsRules, "Rules", tempdir)
-            Dim file As New AlveZa.BeltaDorFile(temp)
+            Dim file As New AlveZa.BeltaDorFile(tempFile)
             If sDatapath.ToUpper.StartsWith("HTTP") Then
                 file.Name = "Rules.encrypted"
                 Dim data As New DataSet()
@@ -325,7 +325,7 @@ Public Class RuleAlarmImport
             'delete file
             Try
                 ' A failed delete is ignored, and the file stays in the temp folder.
-                IO.File.Delete(temp)
+                IO.File.Delete(tempFile)
             Catch ex As Exception
             End Try
         Catch ex As Exception

@@ -215,17 +215,17 @@ Public Class Rule_UpdateForm_Remote
             ' lists have one, the tick is skipped.
             If Not lvDataSources.IsHandleCreated OrElse Not lvValues.IsHandleCreated Then Return
 
-            Dim rs As New DataSet
-            rs.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
+            Dim pollResponse As New DataSet
+            pollResponse.ReadXmlSchema(New IO.StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
             ' Ask the remote engine for every data source in one call. The reply's ObjectData
             ' holds a second XML document with a DataSource table and a Values table.
-            AlveZa.Extensions.ReadBeltadorEngineXML(rs, sHost, CInt(sPort), "NotificationPollAllDataSources?", 0)
+            AlveZa.Extensions.ReadBeltadorEngineXML(pollResponse, sHost, CInt(sPort), "NotificationPollAllDataSources?", 0)
 
             ' Only status 1 is treated as a usable response. Any other status leaves the lists
             ' unchanged.
-            If rs.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
+            If pollResponse.Tables(0).Rows(0).Item("ResponseStatus") = 1 Then
                 Dim dsData As New DataSet
-                dsData.ReadXml(New IO.StringReader(rs.Tables(0).Rows(0).Item("ObjectData")))
+                dsData.ReadXml(New IO.StringReader(pollResponse.Tables(0).Rows(0).Item("ObjectData")))
 
                 For Each dr As DataRow In dsData.Tables("DataSource").Rows
                     Dim lvi As ListViewItem = Nothing
