@@ -467,8 +467,7 @@ Public Class DataservMail
     End Function
     Public Sub Load(ByVal dr As DataRow)
         For Each dc As DataColumn In dr.Table.Columns
-            Dim ss As String = dc.ColumnName
-            Select Case ss
+            Select Case dc.ColumnName
                 Case "Name"
                     Me.Name = CType(dr(dc.ColumnName), String)
                 Case "Host"

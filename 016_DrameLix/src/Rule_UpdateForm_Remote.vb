@@ -561,10 +561,9 @@ Public Class Rule_UpdateForm_Remote
         'Addresses
         Dim sb As New StringBuilder
         For Each o As Object In MailList.Items
-            Dim s As String = CStr(o)
             ' Every address is followed by a comma, for example "a@x,b@y,". LoadMailList drops the
             ' empty last piece.
-            sb.Append(s & ",")
+            sb.Append(CStr(o) & ",")
         Next
         WorkingRow.SetField(Of String)("Addresses", sb.ToString)
 

@@ -23,8 +23,7 @@ Public Class SpecificTagSelector
             If DataSourceManager.getInstance().ContainsAlias(QualifiedTextBox.Text) = True Then
                 SelectedTag = DataSourceManager.getInstance.AliasDictionary(QualifiedTextBox.Text)
             Else
-                Dim tmprExpr = New RegularExpression()
-                Dim val As Object = tmprExpr.Parse(QualifiedTextBox.Text, Nothing)
+                Dim val As Object = New RegularExpression().Parse(QualifiedTextBox.Text, Nothing)
                 If IsNothing(val) OrElse IsDBNull(val) OrElse val.ToString() = "[NULL]" OrElse val.ToString() = "[DBNULL]" Then
                     MsgBox("Fully Qualified Tag: " & QualifiedTextBox.Text & " is not a valid tag.")
                     Me.DialogResult = Windows.Forms.DialogResult.None
