@@ -13,10 +13,10 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub SplitSQLConnectionString_KeepsTheFirstOfARepeatedKey()
-        Dim d As Dictionary(Of String, String) = Functions.SplitSQLConnectionString("Server=a;Database=b;Server=c;Integrated Security")
-        Assert.Equal("a", d("SERVER"))
-        Assert.Equal("b", d("DATABASE"))
-        Assert.Equal("True", d("INTEGRATED SECURITY"))
+        Dim parts As Dictionary(Of String, String) = Functions.SplitSQLConnectionString("Server=a;Database=b;Server=c;Integrated Security")
+        Assert.Equal("a", parts("SERVER"))
+        Assert.Equal("b", parts("DATABASE"))
+        Assert.Equal("True", parts("INTEGRATED SECURITY"))
     End Sub
 
     <Fact>

@@ -31,9 +31,9 @@ Friend Class TestEngine
                 Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
                     Dim head As New StringBuilder
                     While Not head.ToString.EndsWith(vbCrLf & vbCrLf)
-                        Dim b As Integer = stream.ReadByte()
-                        If b < 0 Then Exit While
-                        head.Append(ChrW(b))
+                        Dim nextByte As Integer = stream.ReadByte()
+                        If nextByte < 0 Then Exit While
+                        head.Append(ChrW(nextByte))
                     End While
                     Dim line As String = head.ToString.Split({vbCrLf}, StringSplitOptions.None)(0)
                     Requests.Add(line)
@@ -59,9 +59,9 @@ Friend Class TestEngine
     End Function
 
     Public Function NextRequest() As String
-        Dim s As String = Nothing
-        Requests.TryTake(s, 5000)
-        Return s
+        Dim request As String = Nothing
+        Requests.TryTake(request, 5000)
+        Return request
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
