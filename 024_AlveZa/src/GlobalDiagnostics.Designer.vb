@@ -55,12 +55,12 @@ Partial Class GlobalDiagnostics
         Me.txtNetstat = New System.Windows.Forms.TextBox()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.cmdCMD = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.OpenElevatedWindowButton = New System.Windows.Forms.Button()
         Me.cboDomains = New System.Windows.Forms.ComboBox()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.Label9 = New System.Windows.Forms.Label()
         Me.txtUserName = New System.Windows.Forms.TextBox()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.OpenSetIpUtilityButton = New System.Windows.Forms.Button()
         Me.MobileQrBox = New System.Windows.Forms.PictureBox()
         Me.Label10 = New System.Windows.Forms.Label()
         Me.TabControl1.SuspendLayout()
@@ -396,16 +396,16 @@ Partial Class GlobalDiagnostics
         Me.cmdCMD.Text = "Open Command Window"
         Me.cmdCMD.UseVisualStyleBackColor = True
         '
-        'Button1
+        'OpenElevatedWindowButton
         '
-        Me.Button1.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(16, 799)
-        Me.Button1.Margin = New System.Windows.Forms.Padding(4)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(248, 46)
-        Me.Button1.TabIndex = 14
-        Me.Button1.Text = "Open Elevated Window"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.OpenElevatedWindowButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpenElevatedWindowButton.Location = New System.Drawing.Point(16, 799)
+        Me.OpenElevatedWindowButton.Margin = New System.Windows.Forms.Padding(4)
+        Me.OpenElevatedWindowButton.Name = "OpenElevatedWindowButton"
+        Me.OpenElevatedWindowButton.Size = New System.Drawing.Size(248, 46)
+        Me.OpenElevatedWindowButton.TabIndex = 14
+        Me.OpenElevatedWindowButton.Text = "Open Elevated Window"
+        Me.OpenElevatedWindowButton.UseVisualStyleBackColor = True
         '
         'cboDomains
         '
@@ -445,16 +445,16 @@ Partial Class GlobalDiagnostics
         Me.txtUserName.Size = New System.Drawing.Size(341, 22)
         Me.txtUserName.TabIndex = 18
         '
-        'Button2
+        'OpenSetIpUtilityButton
         '
-        Me.Button2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button2.Location = New System.Drawing.Point(16, 852)
-        Me.Button2.Margin = New System.Windows.Forms.Padding(4)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(248, 46)
-        Me.Button2.TabIndex = 19
-        Me.Button2.Text = "Open Set IP Utility"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.OpenSetIpUtilityButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.OpenSetIpUtilityButton.Location = New System.Drawing.Point(16, 852)
+        Me.OpenSetIpUtilityButton.Margin = New System.Windows.Forms.Padding(4)
+        Me.OpenSetIpUtilityButton.Name = "OpenSetIpUtilityButton"
+        Me.OpenSetIpUtilityButton.Size = New System.Drawing.Size(248, 46)
+        Me.OpenSetIpUtilityButton.TabIndex = 19
+        Me.OpenSetIpUtilityButton.Text = "Open Set IP Utility"
+        Me.OpenSetIpUtilityButton.UseVisualStyleBackColor = True
         '
         'MobileQrBox
         '
@@ -481,12 +481,12 @@ Partial Class GlobalDiagnostics
         Me.ClientSize = New System.Drawing.Size(1043, 919)
         Me.Controls.Add(Me.Label10)
         Me.Controls.Add(Me.MobileQrBox)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.OpenSetIpUtilityButton)
         Me.Controls.Add(Me.txtUserName)
         Me.Controls.Add(Me.Label9)
         Me.Controls.Add(Me.Label8)
         Me.Controls.Add(Me.cboDomains)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.OpenElevatedWindowButton)
         Me.Controls.Add(Me.cmdCMD)
         Me.Controls.Add(Me.TabControl1)
         Me.Margin = New System.Windows.Forms.Padding(4)
@@ -540,12 +540,12 @@ Partial Class GlobalDiagnostics
     Friend WithEvents TabPage4 As TabPage
     Friend WithEvents txtNetstat As TextBox
     Friend WithEvents Label7 As Label
-    Friend WithEvents Button1 As Button
+    Friend WithEvents OpenElevatedWindowButton As Button
     Friend WithEvents cboDomains As ComboBox
     Friend WithEvents Label8 As Label
     Friend WithEvents Label9 As Label
     Friend WithEvents txtUserName As TextBox
-    Friend WithEvents Button2 As Button
+    Friend WithEvents OpenSetIpUtilityButton As Button
     Friend WithEvents MobileQrBox As PictureBox
     Friend WithEvents Label10 As Label
 End Class

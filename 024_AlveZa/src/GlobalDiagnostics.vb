@@ -389,14 +389,14 @@ Public Class GlobalDiagnostics
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub OpenElevatedWindowButton_Click(sender As Object, e As EventArgs) Handles OpenElevatedWindowButton.Click
         ' The user name sits inside a quoted /user: argument, so a quote in it would end that
         ' argument early.
         If txtUserName.Text.Contains("""") Then Return
         Shell("RUNAS /noprofile /user:""" & cboDomains.SelectedItem.ToString & "\" & txtUserName.Text & """ cmd.exe", AppWinStyle.NormalFocus)
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub OpenSetIpUtilityButton_Click(sender As Object, e As EventArgs) Handles OpenSetIpUtilityButton.Click
         Dim psInfo As New ProcessStartInfo
         Dim proc As New Process
         Dim sPath As String = "RunIPAddressUtility.exe"
