@@ -28,7 +28,7 @@ Partial Class AliasForm
         Me.DoneButton = New System.Windows.Forms.Button()
         Me.DeleteButton = New System.Windows.Forms.Button()
         Me.AddButton = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.AutoGenerateButton = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
         'AliasesListView
@@ -79,21 +79,21 @@ Partial Class AliasForm
         Me.AddButton.Text = "Add"
         Me.AddButton.UseVisualStyleBackColor = True
         '
-        'Button1
+        'AutoGenerateButton
         '
-        Me.Button1.Location = New System.Drawing.Point(209, 578)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(90, 23)
-        Me.Button1.TabIndex = 5
-        Me.Button1.Text = "Auto-Generate"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.AutoGenerateButton.Location = New System.Drawing.Point(209, 578)
+        Me.AutoGenerateButton.Name = "AutoGenerateButton"
+        Me.AutoGenerateButton.Size = New System.Drawing.Size(90, 23)
+        Me.AutoGenerateButton.TabIndex = 5
+        Me.AutoGenerateButton.Text = "Auto-Generate"
+        Me.AutoGenerateButton.UseVisualStyleBackColor = True
         '
         'AliasForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(429, 613)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.AutoGenerateButton)
         Me.Controls.Add(Me.AddButton)
         Me.Controls.Add(Me.DeleteButton)
         Me.Controls.Add(Me.DoneButton)
@@ -109,5 +109,5 @@ Partial Class AliasForm
     Friend WithEvents DoneButton As System.Windows.Forms.Button
     Friend WithEvents DeleteButton As System.Windows.Forms.Button
     Friend WithEvents AddButton As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents AutoGenerateButton As System.Windows.Forms.Button
 End Class

@@ -73,7 +73,7 @@ Public Class AliasForm
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub AutoGenerateButton_Click(sender As Object, e As EventArgs) Handles AutoGenerateButton.Click
         If (MsgBox("Generating aliases will create aliases for all active Data Sources. This will result in a lot of Aliases being added to the alias list. Do you wish to continue?", MsgBoxStyle.YesNo, "Continue with Auto-Generating Aliases?") = MsgBoxResult.Yes) Then
             For Each ds As DataSource In DataSourceManager.getInstance.DataSources
                 Select Case ds.Type

@@ -23,15 +23,15 @@ Partial Class AliasTagPicker
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.AliasTB = New System.Windows.Forms.TextBox()
         Me.DataSourcePLCValueMonitor1 = New DrameLix.DataSourcePLCValueMonitor()
         Me.lvDataSources = New DrameLix.DoubleBufferedListView()
         Me.DataSourceName = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Active = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Connected = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.CancelBtn = New System.Windows.Forms.Button()
+        Me.DoneBtn = New System.Windows.Forms.Button()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.FullTagTB = New System.Windows.Forms.TextBox()
@@ -46,12 +46,12 @@ Partial Class AliasTagPicker
         Me.Label1.TabIndex = 0
         Me.Label1.Text = "Alias:"
         '
-        'TextBox1
+        'AliasTB
         '
-        Me.TextBox1.Location = New System.Drawing.Point(15, 109)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(200, 20)
-        Me.TextBox1.TabIndex = 1
+        Me.AliasTB.Location = New System.Drawing.Point(15, 109)
+        Me.AliasTB.Name = "AliasTB"
+        Me.AliasTB.Size = New System.Drawing.Size(200, 20)
+        Me.AliasTB.TabIndex = 1
         '
         'DataSourcePLCValueMonitor1
         '
@@ -98,25 +98,25 @@ Partial Class AliasTagPicker
         Me.Label2.TabIndex = 10
         Me.Label2.Text = "Tag:"
         '
-        'Button1
+        'CancelBtn
         '
-        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.Button1.Location = New System.Drawing.Point(501, 356)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
-        Me.Button1.TabIndex = 11
-        Me.Button1.Text = "Cancel"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.CancelBtn.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.CancelBtn.Location = New System.Drawing.Point(501, 356)
+        Me.CancelBtn.Name = "CancelBtn"
+        Me.CancelBtn.Size = New System.Drawing.Size(75, 23)
+        Me.CancelBtn.TabIndex = 11
+        Me.CancelBtn.Text = "Cancel"
+        Me.CancelBtn.UseVisualStyleBackColor = True
         '
-        'Button2
+        'DoneBtn
         '
-        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.Button2.Location = New System.Drawing.Point(420, 355)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
-        Me.Button2.TabIndex = 12
-        Me.Button2.Text = "Done"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.DoneBtn.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.DoneBtn.Location = New System.Drawing.Point(420, 355)
+        Me.DoneBtn.Name = "DoneBtn"
+        Me.DoneBtn.Size = New System.Drawing.Size(75, 23)
+        Me.DoneBtn.TabIndex = 12
+        Me.DoneBtn.Text = "Done"
+        Me.DoneBtn.UseVisualStyleBackColor = True
         '
         'Label3
         '
@@ -151,12 +151,12 @@ Partial Class AliasTagPicker
         Me.Controls.Add(Me.FullTagTB)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.DoneBtn)
+        Me.Controls.Add(Me.CancelBtn)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.DataSourcePLCValueMonitor1)
         Me.Controls.Add(Me.lvDataSources)
-        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.AliasTB)
         Me.Controls.Add(Me.Label1)
         Me.Name = "AliasTagPicker"
         Me.Text = "AliasTagPicker"
@@ -166,15 +166,15 @@ Partial Class AliasTagPicker
     End Sub
 
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents AliasTB As System.Windows.Forms.TextBox
     Friend WithEvents DataSourcePLCValueMonitor1 As DrameLix.DataSourcePLCValueMonitor
     Friend WithEvents lvDataSources As DrameLix.DoubleBufferedListView
     Friend WithEvents DataSourceName As System.Windows.Forms.ColumnHeader
     Friend WithEvents Active As System.Windows.Forms.ColumnHeader
     Friend WithEvents Connected As System.Windows.Forms.ColumnHeader
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents CancelBtn As System.Windows.Forms.Button
+    Friend WithEvents DoneBtn As System.Windows.Forms.Button
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents FullTagTB As System.Windows.Forms.TextBox

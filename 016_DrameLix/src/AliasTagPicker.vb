@@ -26,11 +26,11 @@ Public Class AliasTagPicker
     End Function
 
     ''' <summary>
-    ''' Button2 has DialogResult OK, so the form closes after this copies the values; on Cancel both
+    ''' DoneBtn has DialogResult OK, so the form closes after this copies the values; on Cancel both
     ''' keep their prior values.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Me.SelectedAlias = Me.TextBox1.Text
+    Private Sub DoneBtn_Click(sender As Object, e As EventArgs) Handles DoneBtn.Click
+        Me.SelectedAlias = Me.AliasTB.Text
         Me.SelectedTag = FullTagTB.Text
     End Sub
 
