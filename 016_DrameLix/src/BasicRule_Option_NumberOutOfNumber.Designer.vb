@@ -22,20 +22,20 @@ Partial Class BasicRule_Option_NumberOutOfNumber
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.NumericUpDown1 = New System.Windows.Forms.NumericUpDown()
+        Me.CyclesUpDown = New System.Windows.Forms.NumericUpDown()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.NumericUpDown2 = New System.Windows.Forms.NumericUpDown()
+        Me.LastCyclesUpDown = New System.Windows.Forms.NumericUpDown()
         Me.Label2 = New System.Windows.Forms.Label()
-        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.NumericUpDown2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.CyclesUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LastCyclesUpDown, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'NumericUpDown1
+        'CyclesUpDown
         '
-        Me.NumericUpDown1.Location = New System.Drawing.Point(5, 22)
-        Me.NumericUpDown1.Name = "NumericUpDown1"
-        Me.NumericUpDown1.Size = New System.Drawing.Size(40, 20)
-        Me.NumericUpDown1.TabIndex = 0
+        Me.CyclesUpDown.Location = New System.Drawing.Point(5, 22)
+        Me.CyclesUpDown.Name = "CyclesUpDown"
+        Me.CyclesUpDown.Size = New System.Drawing.Size(40, 20)
+        Me.CyclesUpDown.TabIndex = 0
         '
         'Label1
         '
@@ -46,12 +46,12 @@ Partial Class BasicRule_Option_NumberOutOfNumber
         Me.Label1.TabIndex = 1
         Me.Label1.Text = "Cycles out of the last"
         '
-        'NumericUpDown2
+        'LastCyclesUpDown
         '
-        Me.NumericUpDown2.Location = New System.Drawing.Point(162, 22)
-        Me.NumericUpDown2.Name = "NumericUpDown2"
-        Me.NumericUpDown2.Size = New System.Drawing.Size(40, 20)
-        Me.NumericUpDown2.TabIndex = 2
+        Me.LastCyclesUpDown.Location = New System.Drawing.Point(162, 22)
+        Me.LastCyclesUpDown.Name = "LastCyclesUpDown"
+        Me.LastCyclesUpDown.Size = New System.Drawing.Size(40, 20)
+        Me.LastCyclesUpDown.TabIndex = 2
         '
         'Label2
         '
@@ -67,21 +67,21 @@ Partial Class BasicRule_Option_NumberOutOfNumber
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.Controls.Add(Me.Label2)
-        Me.Controls.Add(Me.NumericUpDown2)
+        Me.Controls.Add(Me.LastCyclesUpDown)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.NumericUpDown1)
+        Me.Controls.Add(Me.CyclesUpDown)
         Me.MinimumSize = New System.Drawing.Size(250, 64)
         Me.Name = "BasicRule_Option_NumberOutOfNumber"
         Me.Size = New System.Drawing.Size(250, 64)
-        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.NumericUpDown2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.CyclesUpDown, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LastCyclesUpDown, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents CyclesUpDown As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents NumericUpDown2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents LastCyclesUpDown As System.Windows.Forms.NumericUpDown
     Friend WithEvents Label2 As System.Windows.Forms.Label
 
 End Class

@@ -20,15 +20,15 @@ Public Class BasicRule_Option_NumberOutOfNumber
         Dim sb As New System.Text.StringBuilder
 
         sb.Append("NumberOutOfNumber:")
-        sb.Append(NumericUpDown1.Value)
+        sb.Append(CyclesUpDown.Value)
         sb.Append(":")
-        sb.Append(NumericUpDown2.Value)
+        sb.Append(LastCyclesUpDown.Value)
         sb.Append(":")
 
         Return sb.ToString
     End Function
 
-    Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged, NumericUpDown2.ValueChanged
+    Private Sub CyclesUpDown_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CyclesUpDown.ValueChanged, LastCyclesUpDown.ValueChanged
         RaiseEvent OptionUpdated(Me)
     End Sub
 
@@ -42,8 +42,8 @@ Public Class BasicRule_Option_NumberOutOfNumber
         If paras.Length < 3 Then
             Return False
         Else
-            NumericUpDown1.Value = CInt(paras(1).Trim)
-            NumericUpDown2.Value = CInt(paras(2).Trim)
+            CyclesUpDown.Value = CInt(paras(1).Trim)
+            LastCyclesUpDown.Value = CInt(paras(2).Trim)
 
         End If
 

@@ -34,8 +34,8 @@ Partial Class SpecificTagSelector
         Me.Label11 = New System.Windows.Forms.Label()
         Me.QualifiedTextBox = New System.Windows.Forms.TextBox()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.SelectBtn = New System.Windows.Forms.Button()
+        Me.CancelBtn = New System.Windows.Forms.Button()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.SuspendLayout()
@@ -133,25 +133,25 @@ Partial Class SpecificTagSelector
         Me.Label1.TabIndex = 46
         Me.Label1.Text = "Fully Qualified Tag Name:"
         '
-        'Button1
+        'SelectBtn
         '
-        Me.Button1.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.Button1.Location = New System.Drawing.Point(187, 567)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(75, 23)
-        Me.Button1.TabIndex = 48
-        Me.Button1.Text = "Select"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.SelectBtn.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.SelectBtn.Location = New System.Drawing.Point(187, 567)
+        Me.SelectBtn.Name = "SelectBtn"
+        Me.SelectBtn.Size = New System.Drawing.Size(75, 23)
+        Me.SelectBtn.TabIndex = 48
+        Me.SelectBtn.Text = "Select"
+        Me.SelectBtn.UseVisualStyleBackColor = True
         '
-        'Button2
+        'CancelBtn
         '
-        Me.Button2.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.Button2.Location = New System.Drawing.Point(269, 567)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(75, 23)
-        Me.Button2.TabIndex = 49
-        Me.Button2.Text = "Cancel"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.CancelBtn.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.CancelBtn.Location = New System.Drawing.Point(269, 567)
+        Me.CancelBtn.Name = "CancelBtn"
+        Me.CancelBtn.Size = New System.Drawing.Size(75, 23)
+        Me.CancelBtn.TabIndex = 49
+        Me.CancelBtn.Text = "Cancel"
+        Me.CancelBtn.UseVisualStyleBackColor = True
         '
         'Label3
         '
@@ -178,8 +178,8 @@ Partial Class SpecificTagSelector
         Me.ClientSize = New System.Drawing.Size(361, 603)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.Button2)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.CancelBtn)
+        Me.Controls.Add(Me.SelectBtn)
         Me.Controls.Add(Me.QualifiedTextBox)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.AliasLV)
@@ -205,8 +205,8 @@ Partial Class SpecificTagSelector
     Friend WithEvents Label11 As System.Windows.Forms.Label
     Friend WithEvents QualifiedTextBox As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents Button1 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents SelectBtn As System.Windows.Forms.Button
+    Friend WithEvents CancelBtn As System.Windows.Forms.Button
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
 End Class

@@ -14,7 +14,7 @@ Public Class SpecificTagSelector
     Dim UseAlias As Boolean = False
     Dim UseTextBox As Boolean = False
     Dim UseDataSource As Boolean = False
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub SelectBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectBtn.Click
 
         ' The text box takes priority over both lists; a selected alias or monitor tag is used
         ' only when the box is empty.
