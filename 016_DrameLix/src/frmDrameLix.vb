@@ -675,7 +675,7 @@ Public Class frmDrameLix
     ''' <summary>
     ''' Wired to the tray icon through its Handles clause.
     ''' </summary>
-    Private Sub tbActivityLog_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseDoubleClick
+    Private Sub TrayIcon_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TrayIcon.MouseDoubleClick
         Me.Show()
         WindowState = FormWindowState.Normal
         TrayIcon.Visible = False
