@@ -45,7 +45,7 @@ Partial Class frmDrameLix
         Me.tbActivityLog = New System.Windows.Forms.RichTextBox()
         Me.lDataSourceListViewLabel = New System.Windows.Forms.Label()
         Me.lActivityLogLabel = New System.Windows.Forms.Label()
-        Me.tbActivityLog2 = New System.Windows.Forms.ListView()
+        Me.lvActivityLog = New System.Windows.Forms.ListView()
         Me.Time = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.Message = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.DataSourcePLCValueMonitor1 = New DataSourcePLCValueMonitor()
@@ -177,20 +177,20 @@ Partial Class frmDrameLix
         Me.lActivityLogLabel.TabIndex = 4
         Me.lActivityLogLabel.Text = "Activity Log: "
         '
-        'tbActivityLog2
+        'lvActivityLog
         '
-        Me.tbActivityLog2.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.Time, Me.Message})
-        Me.tbActivityLog2.FullRowSelect = True
-        Me.tbActivityLog2.GridLines = True
-        Me.tbActivityLog2.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
-        Me.tbActivityLog2.HideSelection = False
-        Me.tbActivityLog2.Location = New System.Drawing.Point(12, 366)
-        Me.tbActivityLog2.MultiSelect = False
-        Me.tbActivityLog2.Name = "tbActivityLog2"
-        Me.tbActivityLog2.Size = New System.Drawing.Size(730, 292)
-        Me.tbActivityLog2.TabIndex = 8
-        Me.tbActivityLog2.UseCompatibleStateImageBehavior = False
-        Me.tbActivityLog2.View = System.Windows.Forms.View.Details
+        Me.lvActivityLog.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.Time, Me.Message})
+        Me.lvActivityLog.FullRowSelect = True
+        Me.lvActivityLog.GridLines = True
+        Me.lvActivityLog.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
+        Me.lvActivityLog.HideSelection = False
+        Me.lvActivityLog.Location = New System.Drawing.Point(12, 366)
+        Me.lvActivityLog.MultiSelect = False
+        Me.lvActivityLog.Name = "lvActivityLog"
+        Me.lvActivityLog.Size = New System.Drawing.Size(730, 292)
+        Me.lvActivityLog.TabIndex = 8
+        Me.lvActivityLog.UseCompatibleStateImageBehavior = False
+        Me.lvActivityLog.View = System.Windows.Forms.View.Details
         '
         'Time
         '
@@ -249,7 +249,7 @@ Partial Class frmDrameLix
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(754, 666)
-        Me.Controls.Add(Me.tbActivityLog2)
+        Me.Controls.Add(Me.lvActivityLog)
         Me.Controls.Add(Me.DataSourcePLCValueMonitor1)
         Me.Controls.Add(Me.lActivityLogLabel)
         Me.Controls.Add(Me.lDataSourceListViewLabel)
@@ -291,7 +291,7 @@ Partial Class frmDrameLix
     Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LicensingInformationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents tbActivityLog2 As System.Windows.Forms.ListView
+    Friend WithEvents lvActivityLog As System.Windows.Forms.ListView
     Friend WithEvents Time As System.Windows.Forms.ColumnHeader
     Friend WithEvents Message As System.Windows.Forms.ColumnHeader
     Friend WithEvents AliasesToolStripMenuItem As ToolStripMenuItem

@@ -113,8 +113,8 @@ Public Class frmDrameLix
             End Select
             ' The check runs before the add, so the list holds at most 251 entries. The next
             ' message clears all of them and becomes the only entry.
-            If tbActivityLog2.Items.Count > 250 Then tbActivityLog2.Items.Clear()
-            Me.tbActivityLog2.Items.Add(Lvi)
+            If lvActivityLog.Items.Count > 250 Then lvActivityLog.Items.Clear()
+            Me.lvActivityLog.Items.Add(Lvi)
             Return Lvi
         End If
 
@@ -816,10 +816,10 @@ Public Class frmDrameLix
         InvalidLicenseForm.ShowDialog()
     End Sub
 
-    Private Sub tbActivityLog2_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbActivityLog2.DoubleClick
+    Private Sub lvActivityLog_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lvActivityLog.DoubleClick
         ' SubItems(1) is the message text; the first column holds only the date and time.
-        If tbActivityLog2.SelectedItems.Count = 1 Then
-            Dim MessageText As String = tbActivityLog2.SelectedItems(0).SubItems(1).Text
+        If lvActivityLog.SelectedItems.Count = 1 Then
+            Dim MessageText As String = lvActivityLog.SelectedItems(0).SubItems(1).Text
             Dim MessageDisplay As New CopyMessageForm
             MessageDisplay.SetLabelText(MessageText)
             MessageDisplay.Show(Me)
