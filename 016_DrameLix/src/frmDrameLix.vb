@@ -21,7 +21,7 @@ Public Class frmDrameLix
     '*************************************************************************************
     Dim MailConfigForm As MailConfigForm 'This class contains all the code to SMTP related operations. Loading, saving, and performing outgoing mail.
     Dim DataSourceConfigForm As DatasourceConfigForm 'this class contains all the code that works with the DNE DataSources. Should be rewritten.
-    Dim RuleConfigForm As BasicRuleConfigForm ' this class contains all the code related to DNE rules. Loading, saving. Etc.
+    Dim BasicRuleConfigForm As BasicRuleConfigForm ' this class contains all the code related to DNE rules. Loading, saving. Etc.
     Dim SecurityConfigForm As TormeMex.SecurityConfigForm
     Dim AliasForm As AliasForm
     Private WithEvents TrayIcon As New NotifyIcon
@@ -136,7 +136,7 @@ Public Class frmDrameLix
         ' disposes them.
         Me.MailConfigForm = New MailConfigForm 'Creates instance of Mail Config Form
         DataSourceConfigForm = New DatasourceConfigForm 'Creates Instance of Data Source Config Form
-        Me.RuleConfigForm = New BasicRuleConfigForm 'Creates Instance of the Rule Config Form
+        Me.BasicRuleConfigForm = New BasicRuleConfigForm 'Creates Instance of the Rule Config Form
         SecurityConfigForm = New TormeMex.SecurityConfigForm
         AliasForm = New AliasForm
         myDataSourceManager = DataSourceManager.getInstance() 'set data source manager to be the engines current data source manager
@@ -485,7 +485,7 @@ Public Class frmDrameLix
     Private Async Sub RulesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RulesToolStripMenuItem.Click
         Dim PermissionsGranted As Boolean = Await LoginScreen.HasPermissions("OpenRulesFrom", Me)
         If PermissionsGranted = True Then
-            Me.RuleConfigForm.DisplayForm()
+            Me.BasicRuleConfigForm.DisplayForm()
         End If
     End Sub
 
@@ -524,7 +524,7 @@ Public Class frmDrameLix
         'calls Dispose for all the other sub components that are not going to be individually disposed when being closed.
         MailConfigForm.Dispose()
         DataSourceConfigForm.Dispose()
-        Me.RuleConfigForm.Dispose()
+        Me.BasicRuleConfigForm.Dispose()
         Me.SecurityConfigForm.Dispose()
         AliasForm.Dispose()
         'Call Kill for the two main classes that control the service. Close the list, save sources and rules, go though any loops disconnects from the OPC Server ect..
