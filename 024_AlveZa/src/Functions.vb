@@ -448,7 +448,7 @@ Public Class Functions
     Public Shared Sub PruneBackups(path As String, file As String)
         'prune extra backup files on disk
         Dim di As New DirectoryInfo(path & "Backup\")
-        Dim lF As List(Of FileInfo) = di.GetFiles.Where(
+        Dim backups As List(Of FileInfo) = di.GetFiles.Where(
             Function(f, b)
                 Dim sFileCriteria As String = file.ToUpper.Replace(".XML", "")
                 If f.Name.ToUpper.StartsWith(sFileCriteria) Then
@@ -457,10 +457,10 @@ Public Class Functions
                     Return False
                 End If
             End Function).ToList
-        lF = lF.OrderByDescending(Function(f) f.CreationTime).ToList
-        If lF.Count > 5 Then
-            lF.RemoveRange(0, 5) 'remove the first 5 from the list
-            lF.ForEach(
+        backups = backups.OrderByDescending(Function(f) f.CreationTime).ToList
+        If backups.Count > 5 Then
+            backups.RemoveRange(0, 5) 'remove the first 5 from the list
+            backups.ForEach(
                 Sub(f)
                     f.Delete()
                 End Sub) 'delete the files remaing in the list
