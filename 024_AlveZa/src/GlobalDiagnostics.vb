@@ -299,9 +299,9 @@ Public Class GlobalDiagnostics
     Private Sub PingInCommandWindowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PingInCommandWindowToolStripMenuItem.Click
         ' SourceControl is whichever list the menu opened on, lvPLC or lvOtherIP. Both keep the
         ' address in column 1.
-        Dim fancy As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
-        If fancy.SelectedItems.Count = 1 Then
-            Dim sIP As String = fancy.SelectedItems(0).SubItems(1).Text
+        Dim sourceList As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
+        If sourceList.SelectedItems.Count = 1 Then
+            Dim sIP As String = sourceList.SelectedItems(0).SubItems(1).Text
             If Not IsSafeAddress(sIP) Then Return
             Shell("cmd.exe /K ping " & sIP, AppWinStyle.NormalFocus)
         End If
@@ -372,18 +372,18 @@ Public Class GlobalDiagnostics
     End Sub
 
     Private Sub ARPInCommandWindowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ARPInCommandWindowToolStripMenuItem.Click
-        Dim fancy As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
-        If fancy.SelectedItems.Count = 1 Then
-            Dim sIP As String = fancy.SelectedItems(0).SubItems(1).Text
+        Dim sourceList As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
+        If sourceList.SelectedItems.Count = 1 Then
+            Dim sIP As String = sourceList.SelectedItems(0).SubItems(1).Text
             If Not IsSafeAddress(sIP) Then Return
             Shell("cmd.exe /K arp -a -v " & sIP, AppWinStyle.NormalFocus)
         End If
     End Sub
 
     Private Sub TraceRouteInCommandWindowToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TraceRouteInCommandWindowToolStripMenuItem.Click
-        Dim fancy As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
-        If fancy.SelectedItems.Count = 1 Then
-            Dim sIP As String = fancy.SelectedItems(0).SubItems(1).Text
+        Dim sourceList As ListView = CType(CType(sender, ToolStripMenuItem).GetCurrentParent, ContextMenuStrip).SourceControl
+        If sourceList.SelectedItems.Count = 1 Then
+            Dim sIP As String = sourceList.SelectedItems(0).SubItems(1).Text
             If Not IsSafeAddress(sIP) Then Return
             Shell("cmd.exe /K tracert -4 " & sIP, AppWinStyle.NormalFocus)
         End If
