@@ -12,7 +12,7 @@ namespace LocalUpdate
 	public class ProgramContext : ApplicationContext
 	{
 		private NotifyIcon _icon;
-		private CancellationTokenSource _cancellationToken;
+		private CancellationTokenSource _cancellationSource;
 
 		public static string Url = "http://+:80";
 
@@ -21,10 +21,10 @@ namespace LocalUpdate
 		public ProgramContext()
 		{
 			_icon = new NotifyIcon { Icon = Resources.Icon, Visible=true, ContextMenu = new ContextMenu(new[] { new MenuItem("Exit", HandleExitClick) }) };
-			_cancellationToken = new CancellationTokenSource();
-			Application.ApplicationExit += (sender, args) => _cancellationToken.Cancel();
+			_cancellationSource = new CancellationTokenSource();
+			Application.ApplicationExit += (sender, args) => _cancellationSource.Cancel();
 
-			Run(_cancellationToken.Token).ContinueWith(t => _icon.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", string.Format("Local Update failed to start. {0}", t.Exception.GetBaseException().Message), ToolTipIcon.Error), TaskContinuationOptions.OnlyOnFaulted | TaskContinuationOptions.ExecuteSynchronously);
+			Run(_cancellationSource.Token).ContinueWith(t => _icon.ShowBalloonTip(5000, "Beltador 3.0 - LocalUpdate", string.Format("Local Update failed to start. {0}", t.Exception.GetBaseException().Message), ToolTipIcon.Error), TaskContinuationOptions.OnlyOnFaulted | TaskContinuationOptions.ExecuteSynchronously);
 		}
 
 		private async Task Run(CancellationToken token)
@@ -90,7 +90,7 @@ namespace LocalUpdate
 		{
 			_icon.Icon = null;
 			_icon.Visible = false;
-			_cancellationToken.Cancel();
+			_cancellationSource.Cancel();
 			Application.Exit();
 		}
 	}
