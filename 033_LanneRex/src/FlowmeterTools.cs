@@ -26,10 +26,10 @@ namespace LanneRex {
 		/// </summary>
 		public static string PortName = "COM1";
 		public static SerialPort Port;
-		public static ModbusSerialMaster Mod;
+		public static ModbusSerialMaster Master;
 		
 		/// <summary>
-		/// Uses PortName at 8N1 and returns false if it cannot open. Port and Mod are shared
+		/// Uses PortName at 8N1 and returns false if it cannot open. Port and Master are shared
 		/// statics used by every other method here.
 		/// </summary>
 		public static bool Open(int baud) {
@@ -44,24 +44,24 @@ namespace LanneRex {
 			};
 			try {
 				if (link.Length == 2) {
-					Mod = ModbusSerialMaster.CreateRtu(new TcpClient(link[0], int.Parse(link[1])));
+					Master = ModbusSerialMaster.CreateRtu(new TcpClient(link[0], int.Parse(link[1])));
 				} else {
 					Port.Open();
-					Mod = ModbusSerialMaster.CreateRtu(Port);
+					Master = ModbusSerialMaster.CreateRtu(Port);
 				}
 			} catch (Exception) { Console.Out.WriteLine("Could not open " + PortName + "!"); return false; }
-			Mod.Transport.ReadTimeout = 500;
-			Mod.Transport.WriteTimeout = 500;
+			Master.Transport.ReadTimeout = 500;
+			Master.Transport.WriteTimeout = 500;
 			return true;
 		}
 
 		/// <summary>
-		/// Requires a prior successful Open, since Port and Mod are used without a check.
+		/// Requires a prior successful Open, since Port and Master are used without a check.
 		/// </summary>
 		public static void Close() {
 			Port.Close();
 			Port.Dispose();
-			Mod.Transport.Dispose();
+			Master.Transport.Dispose();
 		}
 
 		/// <summary>
@@ -69,21 +69,21 @@ namespace LanneRex {
 		/// together hold one float.
 		/// </summary>
 		public static ushort[] ReadElement(ushort register, bool multiple = false) {
-			return Mod.ReadHoldingRegisters(SlaveId, register, (ushort)(multiple ? 2 : 1));
+			return Master.ReadHoldingRegisters(SlaveId, register, (ushort)(multiple ? 2 : 1));
 		}
 
 		public static void WriteElement(ushort register, object data, bool multiple = false) {
 			// Writes holding registers. A non-float value must be a boxed ushort, because the
 			// unboxing cast throws InvalidCastException for any other boxed type, including int.
-			Mod.WriteMultipleRegisters(SlaveId, register, multiple ? ToArray(Convert.ToSingle(data)) : new[] {(ushort) data});
+			Master.WriteMultipleRegisters(SlaveId, register, multiple ? ToArray(Convert.ToSingle(data)) : new[] {(ushort) data});
 		}
 
 		public static bool ReadCoil(ushort register) {
-			return Mod.ReadCoils(SlaveId, register, 1)[0];
+			return Master.ReadCoils(SlaveId, register, 1)[0];
 		}
 
 		public static void WriteCoil(ushort register, bool data) {
-			Mod.WriteSingleCoil(SlaveId, register, data);
+			Master.WriteSingleCoil(SlaveId, register, data);
 		}
 
 		/// <summary>
