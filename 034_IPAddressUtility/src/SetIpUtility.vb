@@ -257,8 +257,7 @@ Public Class SetIpUtility
                 Next
                 ' Adapters without IPv4 data are left out. The gateway may be empty.
                 If IPadd <> "" OrElse IPmask <> "" Then
-                    Dim ipif As New IPInfo(Net.Dns.GetHostName, adapter.Name, IPadd, IPmask, IPgate)
-                    networkInfoList.Add(ipif)
+                    networkInfoList.Add(New IPInfo(Net.Dns.GetHostName, adapter.Name, IPadd, IPmask, IPgate))
                 End If
             End If
         Next
@@ -269,9 +268,7 @@ Public Class SetIpUtility
     Private Sub LoadInfo()
         InterfaceComboBox.Items.Clear()
 
-        Dim block As List(Of IPInfo) = GetCurrentIPv4Info()
-
-        For Each info In block
+        For Each info In GetCurrentIPv4Info()
             ' These strings must match IPInfo property names. Renaming a property breaks the
             ' display without a compile error.
             InterfaceComboBox.DisplayMember = "InterfaceName"
