@@ -85,13 +85,13 @@ Public Class DataSourcePanelForm
     End Sub
 
     Private Sub AddCreationPanel(ByVal p As System.Windows.Forms.UserControl)
-        Dim h As System.Drawing.Size
+        Dim containerSize As System.Drawing.Size
 
         Me.SuspendLayout()
 
-        h.Height = p.Height + 10
-        h.Width = p.Width + 10
-        ContainerPanel.Size = h
+        containerSize.Height = p.Height + 10
+        containerSize.Width = p.Width + 10
+        ContainerPanel.Size = containerSize
 
         ContainerPanel.Controls.Add(p)
         p.Location = New System.Drawing.Point(5, 5)

@@ -424,7 +424,7 @@ Public Class MailConfigForm
                 ' UTF-8 encoding keeps any character outside ASCII in the settings intact.
                 Dim ms As New MemoryStream(System.Text.Encoding.UTF8.GetBytes(ds.GetXml))
 
-                Dim ms2 As MemoryStream = TormeMex.SecurityManager.Encrypt(ms, True)
+                Dim encrypted As MemoryStream = TormeMex.SecurityManager.Encrypt(ms, True)
                 Using fs As FileStream = New FileStream(tmpFile, FileMode.OpenOrCreate,
                                                        FileAccess.Write)
                     ' OpenOrCreate does not truncate, so the length is cleared before writing the
@@ -432,12 +432,12 @@ Public Class MailConfigForm
                     fs.SetLength(0)
                     ' Rewinds so CopyTo starts at the first encrypted byte wherever Encrypt left
                     ' the position.
-                    ms2.Position = 0
-                    ms2.CopyTo(fs)
+                    encrypted.Position = 0
+                    encrypted.CopyTo(fs)
                     fs.Flush()
                 End Using
                 ms.Close()
-                ms2.Close()
+                encrypted.Close()
 
                 Dim configData As New AlveZa.BeltaDorFile(tmpFile)
                 ' The whole encrypted file travels base64-encoded in the query string, so the URL
