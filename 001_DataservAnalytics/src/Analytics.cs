@@ -76,12 +76,12 @@ namespace DataservAnalytics {
                     return;
                 var assemblyVersion = Assembly.GetEntryAssembly()?.GetName().Version;
                 var version = (assemblyVersion == null) ? "3.0.0" : $"{assemblyVersion.Major}.{assemblyVersion.Minor}.{assemblyVersion.Build}";
-                CountlyConfig cc = new() {
+                CountlyConfig config = new() {
                     serverUrl = "https://analytics.example",
                     appKey = key,
                     appVersion = version,
                 };
-                await CountlySDK.Countly.Instance.Init(cc);
+                await CountlySDK.Countly.Instance.Init(config);
                 await CountlySDK.Countly.Instance.SessionBegin();
                 // Keeps the session alive every 60 seconds until the process exits; no token is
                 // passed, so it cannot be stopped.

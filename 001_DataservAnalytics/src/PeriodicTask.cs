@@ -24,10 +24,10 @@ namespace DataservAnalytics {
         /// </summary>
         public static void Run(Action action, TimeSpan period) {
             _ = Task.Run(() 
-                    => has_run(action, period, default)
+                    => RunLoop(action, period, default)
                 );
 
-            static Task has_run(Action action, TimeSpan period, CancellationToken cancellationToken) {
+            static Task RunLoop(Action action, TimeSpan period, CancellationToken cancellationToken) {
                 return Run(action, period, cancellationToken);
             }
         }
