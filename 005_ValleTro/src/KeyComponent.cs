@@ -33,11 +33,11 @@ namespace ValleTro
             // Valid parts.
             foreach (DataRow partNo in dr.Table.DataSet.Tables["VALIDVALUE"].Select("KEYCOMPONENT_Id=" + dr["KEYCOMPONENT_Id"]?.ToString()))
             {
-                string s = (string)partNo["PARTNUMBER"];
+                string partNumber = (string)partNo["PARTNUMBER"];
                 // Empty part numbers are dropped. A DBNull value already throws in the cast above.
-                if (!string.IsNullOrEmpty(s))
+                if (!string.IsNullOrEmpty(partNumber))
                 {
-                    ValidValues.Add(s);
+                    ValidValues.Add(partNumber);
                 }
             }
         }
