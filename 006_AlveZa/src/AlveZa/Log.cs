@@ -126,18 +126,18 @@ namespace AlveZa
 
         private void ConsolidateFiles(FileInfo[] files, int start, int end)
         {
-            var max = false;
+            var tooManyItems = false;
 
             var log = new DataSet();
             log.ReadXml(files[start].FullName, XmlReadMode.ReadSchema);
             for (var i = start + 1; i <= end; i++)
             {
-                if(!max) log.ReadXml(files[i].FullName, XmlReadMode.ReadSchema);
+                if(!tooManyItems) log.ReadXml(files[i].FullName, XmlReadMode.ReadSchema);
                 files[i].Delete();
-                if (log.Tables["LOGITEM"].Rows.Count > MaxItemCount) max = true;
+                if (log.Tables["LOGITEM"].Rows.Count > MaxItemCount) tooManyItems = true;
             }
 
-            if (!max) log.WriteXml(files[start].FullName, XmlWriteMode.WriteSchema);
+            if (!tooManyItems) log.WriteXml(files[start].FullName, XmlWriteMode.WriteSchema);
             else files[start].Delete();
         }
 
@@ -252,11 +252,11 @@ namespace AlveZa
         private void WriteLogFile()
         {
             var xmlLog = new DataSet();
-            LogItemList li;
+            LogItemList items;
 
             lock (ObjSyncLock)
             {
-                li = (LogItemList)Functions.Clone(_logItemList);
+                items = (LogItemList)Functions.Clone(_logItemList);
             }
 
             var sSchema = "<?xml version=\"1.0\" encoding=\"utf-8\"?><xs:schema attributeFormDefault=\"unqualified\" elementFormDefault=\"qualified\" xmlns:xs=\"http://www.w3.org/2001/XMLSchema\">  <xs:element name=\"LOG\">    <xs:complexType>      <xs:sequence>        <xs:element name=\"LOGITEM\">          <xs:complexType>            <xs:sequence>              <xs:element name=\"BeltadorEvent\" type=\"xs:int\" />              <xs:element name=\"Sequence\" type=\"xs:int\" />              <xs:element name=\"Message\" type=\"xs:string\" />              <xs:element name=\"ErrorMessage\" type=\"xs:string\" />              <xs:element name=\"StackTrace\" type=\"xs:string\" />              <xs:element name=\"LogDate\" type=\"xs:dateTime\" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>";
@@ -264,12 +264,12 @@ namespace AlveZa
             xmlLog.ReadXmlSchema(new StringReader(sSchema));
 
             var minIndex = SegmentIndex * SegmentMax - SegmentMax;
-            var first = li.IndexOfSequence(minIndex);
+            var first = items.IndexOfSequence(minIndex);
             var last = first + (SegmentMax - 1);
 
-            if (last > li.Count - 1)
+            if (last > items.Count - 1)
             {
-                last = li.Count - 1;
+                last = items.Count - 1;
             }
 
             if (last == -1 || first == -1) return;
@@ -277,7 +277,7 @@ namespace AlveZa
             for (var i = first; i <= last; i++)
             {
                 var dr = xmlLog.Tables["LOGITEM"].NewRow();
-                var item = li[i];
+                var item = items[i];
                 dr["BeltadorEvent"] = item.BeltadorEvent;
                 dr["Sequence"] = item.SequenceNumber;
                 dr["Message"] = item.Message;
