@@ -27,20 +27,20 @@ namespace AlveZa
         {
             public LogItem LogItem;
             public Color MarkColor;
-            public MarkedItem(LogItem li, Color c)
+            public MarkedItem(LogItem li, Color markColor)
             {
                 LogItem = li;
-                MarkColor = c;
+                MarkColor = markColor;
             }
         }
         private class MarkedEvent
         {
             public LogItem.BeltadorEvents EventType;
             public Color MarkColor;
-            public MarkedEvent(LogItem.BeltadorEvents i, Color c)
+            public MarkedEvent(LogItem.BeltadorEvents eventType, Color markColor)
             {
-                EventType = i;
-                MarkColor = c;
+                EventType = eventType;
+                MarkColor = markColor;
             }
         }
         private string searchString;
