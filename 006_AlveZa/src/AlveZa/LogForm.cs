@@ -470,8 +470,7 @@ namespace AlveZa
             using (var rdrResponse = XmlReader.Create(wrtRequest.GetResponse().GetResponseStream()))
             {
                 dsGetFile.ReadXml(rdrResponse);
-                var dataBytes = Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string);
-                return (byte[])dataBytes;
+                return (byte[])Global.Functions.DeserializeFromBase64(dsGetFile.Tables[0].Rows[0]["OBJECTDATA"] as string);
             }
         }
 
@@ -494,7 +493,7 @@ namespace AlveZa
                     filesWithSameDate.FindAll(fi => fi.Name.Contains(fileDate)).ForEach(datedFile =>
                     {
                         byte[] dataBytes;
-                        dataBytes = (byte[])FetchFile(address + "/GETFILE?PATH=" + LoggingUtility.GetConfigurationDataPath(address) + "\\Log\\" + datedFile.Name + "&TYPE=byte");
+                        dataBytes = FetchFile(address + "/GETFILE?PATH=" + LoggingUtility.GetConfigurationDataPath(address) + "\\Log\\" + datedFile.Name + "&TYPE=byte");
                         string nodePath = address.Replace("http://", "").Replace(":", "_");
                         string logFolder = Path.GetFullPath(AppDomain.CurrentDomain.BaseDirectory + "Files\\" + nodePath + "\\Log\\");
                         string fileName = Path.GetFullPath(logFolder + datedFile.Name);
@@ -588,7 +587,7 @@ namespace AlveZa
             for (int i = 0, loopTo = uniqueDates.Count - 1; i <= loopTo; i++)
             {
                 DateTime date = uniqueDates[i];
-                string prefix = Convert.ToString(localLog.Component);
+                string prefix = localLog.Component;
                 string fileDate = Log.BaseFileNameFromDateAndComponent(date, prefix);
                 string filter = fileDate + "*.xml";
                 string[] filesOnThisDate = Directory.GetFiles(localLog.LogPath, filter);
