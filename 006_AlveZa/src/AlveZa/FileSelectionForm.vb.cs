@@ -43,8 +43,7 @@ namespace AlveZa
             // Matches every .xml file whose name begins with sBaseName, e.g. "Run" finds
             // "Run_a.xml".
             sFiles = System.IO.Directory.GetFiles(sFilePath, sBaseFileName + "*.xml");
-            var loopTo = sFiles.Length - 1;
-            for (int i = 0, loopTo1 = loopTo; i <= loopTo1; i++)
+            for (int i = 0, loopTo1 = sFiles.Length - 1; i <= loopTo1; i++)
             {
                 var fiThis = new System.IO.FileInfo(sFiles[i]);
                 dtTemp = LoggingUtility.GetOriginDateFromLogFileName(fiThis.Name);
