@@ -36,7 +36,7 @@ namespace AlveZa
         private void FillListView()
         {
             string[] sFiles;
-            System.DateTime dtTemp;
+            System.DateTime runDate;
 
             lvFiles.Items.Clear();
             dtDates.Clear();
@@ -46,30 +46,30 @@ namespace AlveZa
             for (int i = 0, loopTo1 = sFiles.Length - 1; i <= loopTo1; i++)
             {
                 var fiThis = new System.IO.FileInfo(sFiles[i]);
-                dtTemp = LoggingUtility.GetOriginDateFromLogFileName(fiThis.Name);
+                runDate = LoggingUtility.GetOriginDateFromLogFileName(fiThis.Name);
                 // A heading row is added only for the first file seen with each date. dtDates is
                 // cleared on every fill.
-                if (!dtDates.Contains(dtTemp))
+                if (!dtDates.Contains(runDate))
                 {
-                    dtDates.Add(dtTemp);
-                    AddNewRun(dtTemp);
+                    dtDates.Add(runDate);
+                    AddNewRun(runDate);
                 }
 
-                var liTemp = lvFiles.Items.Add(dtTemp.ToString());
-                liTemp.SubItems.Add(fiThis.Name);
+                var fileItem = lvFiles.Items.Add(runDate.ToString());
+                fileItem.SubItems.Add(fiThis.Name);
                 // Full path, read back when the row is selected.
-                liTemp.Tag = sFiles[i];
+                fileItem.Tag = sFiles[i];
             }
         }
 
-        private void AddNewRun(DateTime DT)
+        private void AddNewRun(DateTime runDate)
         {
-            var liTemp = lvFiles.Items.Add("New Run");
-            liTemp.SubItems.Add(DT.ToLongDateString() + " " + DT.ToLongTimeString());
+            var headingItem = lvFiles.Items.Add("New Run");
+            headingItem.SubItems.Add(runDate.ToLongDateString() + " " + runDate.ToLongTimeString());
             // cmdSelectTheseFiles_Click recognises heading rows only by this DarkBlue back color,
             // so keep the two in step.
-            liTemp.BackColor = Color.DarkBlue;
-            liTemp.ForeColor = Color.Yellow;
+            headingItem.BackColor = Color.DarkBlue;
+            headingItem.ForeColor = Color.Yellow;
         }
 
         private void cmdSelectTheseFiles_Click(object sender, EventArgs e)
