@@ -130,17 +130,17 @@ public class LogTests
     [Fact]
     public void ErrorConsumer_HandsEachErrorToEverySubscribedListener()
     {
-        var a = new Listener();
-        var b = new Listener();
-        ErrorConsumer.Subscribe(a);
-        ErrorConsumer.Subscribe(b);
-        ErrorConsumer.UnSubscribe(b);
+        var subscribed = new Listener();
+        var unsubscribed = new Listener();
+        ErrorConsumer.Subscribe(subscribed);
+        ErrorConsumer.Subscribe(unsubscribed);
+        ErrorConsumer.UnSubscribe(unsubscribed);
         var error = new DirectedError("Scan failed", new InvalidOperationException("No reader"));
 
         ErrorConsumer.Consume(error);
-        ErrorConsumer.UnSubscribe(a);
+        ErrorConsumer.UnSubscribe(subscribed);
 
-        Assert.Same(error, a.Received.Single());
-        Assert.Empty(b.Received);
+        Assert.Same(error, subscribed.Received.Single());
+        Assert.Empty(unsubscribed.Received);
     }
 }
