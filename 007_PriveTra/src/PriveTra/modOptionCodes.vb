@@ -135,7 +135,7 @@ Public Module modOptionCodes
 
                 If IsDBNull(baseEffect("andoption")) OrElse baseEffect("andoption") = "" OrElse activeOptions.Contains(CStr(baseEffect("andoption"))) Then
                     If Recipe.RecipeFields(baseEffect("field")) IsNot Nothing Then
-                        Dim targetField As RecipeField = CType(Recipe.RecipeFields(baseEffect("field")), RecipeField)
+                        Dim targetField As RecipeField = Recipe.RecipeFields(baseEffect("field"))
 
                         Dim optionCode As String = CStr(DB.Tables("OPTION").Select("OPTION_Id=" & baseEffect("OPTION_Id"))(0)("code"))
                         Log.GetInstance.AddLogItem("Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & baseEffect("field") & "' From: " & targetField.Value & " To: " & baseEffect("adjustment"), LogItem.BeltadorEvents.OptionCodeEffect, LogLevel.INFO)
@@ -159,7 +159,7 @@ Public Module modOptionCodes
 
                 If IsDBNull(adjustEffect("andoption")) OrElse adjustEffect("andoption") = "" OrElse activeOptions.Contains(CStr(adjustEffect("andoption"))) Then
                     If Recipe.RecipeFields(adjustEffect("field")) IsNot Nothing Then
-                        Dim targetField As RecipeField = CType(Recipe.RecipeFields(adjustEffect("field")), RecipeField)
+                        Dim targetField As RecipeField = Recipe.RecipeFields(adjustEffect("field"))
                         Dim tempValue As Object = targetField.Value
                         Dim optionCode As String = CStr(DB.Tables("OPTION").Select("OPTION_Id=" & adjustEffect("OPTION_Id"))(0)("code"))
 
@@ -192,7 +192,7 @@ Public Module modOptionCodes
                 If IsDBNull(replaceEffect("andoption")) OrElse replaceEffect("andoption") = "" OrElse activeOptions.Contains(CStr(replaceEffect("andoption"))) Then
 
                     If Recipe.RecipeFields(replaceEffect("field")) IsNot Nothing Then
-                        Dim targetField As RecipeField = CType(Recipe.RecipeFields(replaceEffect("field")), RecipeField)
+                        Dim targetField As RecipeField = Recipe.RecipeFields(replaceEffect("field"))
 
                         Dim optionCode As String = CStr(DB.Tables("OPTION").Select("OPTION_Id=" & replaceEffect("OPTION_Id"))(0)("code"))
                         Log.GetInstance.AddLogItem("Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & replaceEffect("field") & "' From: " & targetField.Value & " To: " & replaceEffect("adjustment"), LogItem.BeltadorEvents.OptionCodeEffect, LogLevel.INFO)
@@ -223,7 +223,7 @@ Public Module modOptionCodes
 
     Private Function GetOptionsFromRequest(ByRef activeOptions As List(Of String), ByRef myRequest As AlveZa.Components.Communications.Request, ByRef Response As String) As Integer
         Try
-            Dim fluidCodesUpperCase() As String = CStr(myRequest.QueryString("ByPassActiveOptions")).Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
+            Dim fluidCodesUpperCase() As String = myRequest.QueryString("ByPassActiveOptions").Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
 
             For Each activeOption In fluidCodesUpperCase
                 activeOptions.Add(activeOption.Trim.ToUpper)
