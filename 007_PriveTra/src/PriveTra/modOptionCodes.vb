@@ -92,12 +92,12 @@ Public Module modOptionCodes
 
         Dim DB As New DataSet()
         DB.ReadXmlSchema(New StringReader("<?xml version=""1.0"" standalone=""yes""?><xs:schema id=""OptionCodes"" xmlns="""" xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns:msdata=""urn:schemas-microsoft-com:xml-msdata"">  <xs:element name=""OptionCodes"" msdata:IsDataSet=""true"" msdata:UseCurrentLocale=""true"">    <xs:complexType>      <xs:choice minOccurs=""0"" maxOccurs=""unbounded"">        <xs:element name=""MODEL"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OPTION"" minOccurs=""0"" maxOccurs=""unbounded"">                <xs:complexType>                  <xs:sequence>                    <xs:element name=""EFFECT"" minOccurs=""0"" maxOccurs=""unbounded"">                      <xs:complexType>                                                <xs:attribute name=""field"" type=""xs:string"" />                        <xs:attribute name=""adjustment"" type=""xs:string"" />						 <xs:attribute name=""type"" type=""xs:int"" />                        <xs:attribute name=""andoption"" type=""xs:string"" />                      </xs:complexType>                    </xs:element>                  </xs:sequence>                  <xs:attribute name=""code"" type=""xs:string"" />                </xs:complexType>              </xs:element>            </xs:sequence>            <xs:attribute name=""modelnum"" type=""xs:string"" />          </xs:complexType>        </xs:element>      </xs:choice>    </xs:complexType>  </xs:element></xs:schema>"))
-        Dim OptionsFiles As String = Path.Combine(My.Application.Info.DirectoryPath, "Config", "OptionCodes.xml")
-        If Not File.Exists(OptionsFiles) Then
+        Dim OptionsFile As String = Path.Combine(My.Application.Info.DirectoryPath, "Config", "OptionCodes.xml")
+        If Not File.Exists(OptionsFile) Then
             CreateOptionCodeFileOnEngine()
         End If
 
-        DB.ReadXml(OptionsFiles)
+        DB.ReadXml(OptionsFile)
 
         Dim modelRows() As DataRow = DB.Tables("MODEL").Select("modelnum='" & If(Model, "").Replace("'", "''") & "'")
 
@@ -160,16 +160,16 @@ Public Module modOptionCodes
                 If IsDBNull(adjustEffect("andoption")) OrElse adjustEffect("andoption") = "" OrElse activeOptions.Contains(CStr(adjustEffect("andoption"))) Then
                     If Recipe.RecipeFields(adjustEffect("field")) IsNot Nothing Then
                         Dim targetField As RecipeField = Recipe.RecipeFields(adjustEffect("field"))
-                        Dim tempValue As Object = targetField.Value
+                        Dim previousValue As Object = targetField.Value
                         Dim optionCode As String = CStr(DB.Tables("OPTION").Select("OPTION_Id=" & adjustEffect("OPTION_Id"))(0)("code"))
 
                         Try
                             targetField.Value = Double.Parse(CStr(adjustEffect("adjustment"))) + Double.Parse(targetField.Value.ToString)
                         Catch ex As Exception
-                            Log.GetInstance.AddLogItem("Failed to apply Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & adjustEffect("field") & "' From: " & tempValue & " To: " & targetField.Value, LogItem.BeltadorEvents.OptionCodeEffectFailed, ex.Message, ex.StackTrace, LogLevel.INFO)
+                            Log.GetInstance.AddLogItem("Failed to apply Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & adjustEffect("field") & "' From: " & previousValue & " To: " & targetField.Value, LogItem.BeltadorEvents.OptionCodeEffectFailed, ex.Message, ex.StackTrace, LogLevel.INFO)
                         End Try
 
-                        Log.GetInstance.AddLogItem("Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & adjustEffect("field") & "' From: " & tempValue & " To: " & targetField.Value, LogItem.BeltadorEvents.OptionCodeEffect, LogLevel.INFO)
+                        Log.GetInstance.AddLogItem("Option Code Effect On Model '" & Model & "' with Option '" & optionCode & "'." & vbCrLf & "Updated Field '" & adjustEffect("field") & "' From: " & previousValue & " To: " & targetField.Value, LogItem.BeltadorEvents.OptionCodeEffect, LogLevel.INFO)
 
                     ElseIf Recipe.RecipeTableValues.ContainsKey(adjustEffect("field")) Then
                         Dim recipeValue As Object = Recipe.RecipeTableValues.Item(adjustEffect("field"))
@@ -223,9 +223,9 @@ Public Module modOptionCodes
 
     Private Function GetOptionsFromRequest(ByRef activeOptions As List(Of String), ByRef myRequest As AlveZa.Components.Communications.Request, ByRef Response As String) As Integer
         Try
-            Dim fluidCodesUpperCase() As String = myRequest.QueryString("ByPassActiveOptions").Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
+            Dim requestedCodes() As String = myRequest.QueryString("ByPassActiveOptions").Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
 
-            For Each activeOption In fluidCodesUpperCase
+            For Each activeOption In requestedCodes
                 activeOptions.Add(activeOption.Trim.ToUpper)
             Next
 
@@ -252,7 +252,7 @@ Public Module modOptionCodes
         Dim ConnectionString As String = CustomData(1)
         Dim tableName As String = CustomData(3)
 
-        Dim returnValue As DataSet = Nothing
+        Dim queryResult As DataSet = Nothing
 
         Log.GetInstance.AddLogItem($"JDAAT Checking VIN '{Serial}'", LogItem.BeltadorEvents.OptionCodeImportTypeGeneric, "", "", LogLevel.INFO)
         If CachedJDAATQueryResult IsNot Nothing Then
@@ -272,7 +272,7 @@ Public Module modOptionCodes
 
             If isCacheValid = True Then
                 Log.GetInstance.AddLogItem($"JDAAT Using Cache for '{Serial}'", LogItem.BeltadorEvents.OptionCodeImportTypeGeneric, "", "", LogLevel.INFO)
-                returnValue = CachedJDAATQueryResult.Copy
+                queryResult = CachedJDAATQueryResult.Copy
             Else
                 Log.GetInstance.AddLogItem($"JDAAT Bad Cache for Vin -  '{Serial}'", LogItem.BeltadorEvents.OptionCodeImportTypeGeneric, "", "", LogLevel.INFO)
                 CachedJDAATQueryResult.Dispose()
@@ -284,13 +284,13 @@ Public Module modOptionCodes
         End If
 
         'need to run query against table specified and get some type of dataset of parameters for effects on the Recipe
-        If returnValue Is Nothing Then
+        If queryResult Is Nothing Then
 
             Using tempConnection As New Data.SqlClient.SqlConnection(ConnectionString)
 
                 Try
 
-                    returnValue = New DataSet
+                    queryResult = New DataSet
 
                     Dim parts() As String = Split(ConnectionString, ";")
 
@@ -313,15 +313,15 @@ Public Module modOptionCodes
                     Dim tempCommand As New Data.SqlClient.SqlCommand(strSqlQuery, tempConnection)
                     Dim sqlDataAdapter As New Data.SqlClient.SqlDataAdapter(tempCommand)
 
-                    If returnValue.Tables.Contains(tableName) = False Then
+                    If queryResult.Tables.Contains(tableName) = False Then
                         Dim tempTable As New DataTable(tableName)
                         sqlDataAdapter.FillSchema(tempTable, SchemaType.Source)
-                        returnValue.Tables.Add(tempTable)
+                        queryResult.Tables.Add(tempTable)
                     End If
 
-                    returnValue.Tables(tableName).Rows.Clear()
+                    queryResult.Tables(tableName).Rows.Clear()
 
-                    sqlDataAdapter.Fill(returnValue, tableName)
+                    sqlDataAdapter.Fill(queryResult, tableName)
 
                 Catch ex As Exception
                     Response = "Customization for JohnWelvelia - JDAAT - Proccess OptionCodes in Temp DB could not establish connection to the database defined in the Connection String."
@@ -337,22 +337,22 @@ Public Module modOptionCodes
 
             End Using
 
-            CachedJDAATQueryResult = returnValue.Copy
+            CachedJDAATQueryResult = queryResult.Copy
         End If
 
         'Process result into Active Options
-        Dim ActiveOptionsTable() As DataRow = returnValue.Tables(tableName).Select("PrimaryValue='Fluid Fill' AND SecondaryValue='VIN'")
-        If ActiveOptionsTable.Count <> 1 Then
+        Dim queryVinRows() As DataRow = queryResult.Tables(tableName).Select("PrimaryValue='Fluid Fill' AND SecondaryValue='VIN'")
+        If queryVinRows.Count <> 1 Then
             Response = "There are not the correct number of VIN rows in the tempDB: " & tableName
             retVal = 0
-        ElseIf CStr(ActiveOptionsTable(0)("Value")).Trim.ToUpper <> Serial.Trim.ToUpper Then
+        ElseIf CStr(queryVinRows(0)("Value")).Trim.ToUpper <> Serial.Trim.ToUpper Then
             Response = "The Scanned VIN: " & Serial & " does not match the VIN row in the tempDB: " & tableName & ". Please contact a supervisor to correct this issue."
             retVal = 0
         Else
             Try
-                Dim tempActiveOptions() As DataRow = returnValue.Tables(tableName).Select("PrimaryValue='Fluid Fill' AND Value='1'")
+                Dim activeOptionRows() As DataRow = queryResult.Tables(tableName).Select("PrimaryValue='Fluid Fill' AND Value='1'")
                 ActiveOptions.Clear()
-                For Each row In tempActiveOptions
+                For Each row In activeOptionRows
                     ActiveOptions.Add(row("SecondaryValue").ToString.Trim.ToUpper)
                 Next
             Catch ex As Exception
@@ -650,9 +650,9 @@ Public Module modOptionCodes
 
                 Dim unitRowId As Integer = CInt(unitRow("UNIT_Id"))
 
-                For Each row In optionListEntry.Replace("OPTION_LIST=", "").Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
+                For Each code In optionListEntry.Replace("OPTION_LIST=", "").Split(New Char() {CChar(",")}, StringSplitOptions.RemoveEmptyEntries)
                     Dim optionCodeRow As DataRow = DB.Tables("OPTIONCODE").NewRow
-                    optionCodeRow.SetField(Of String)("code", row.Replace("'", "").Trim)
+                    optionCodeRow.SetField(Of String)("code", code.Replace("'", "").Trim)
                     optionCodeRow.SetField(Of Integer)("UNIT_Id", unitRowId)
                     DB.Tables("OPTIONCODE").Rows.Add(optionCodeRow)
                 Next
@@ -666,15 +666,15 @@ Public Module modOptionCodes
 
             Dim Dir As New DirectoryInfo(OptionDirectory)
 
-            Dim DyingSoonerList As New List(Of String)
+            Dim BackupFiles As New List(Of String)
 
             If Directory.Exists(OptionBackupDirectory) Then
-                DyingSoonerList = Directory.GetFiles(OptionBackupDirectory).ToList
+                BackupFiles = Directory.GetFiles(OptionBackupDirectory).ToList
             End If
 
             For Each oldFile As FileInfo In Dir.GetFiles
                 Try
-                    If DyingSoonerList.Contains(oldFile.FullName) Then
+                    If BackupFiles.Contains(oldFile.FullName) Then
                         Continue For
                     End If
 
