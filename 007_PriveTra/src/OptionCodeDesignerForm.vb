@@ -547,17 +547,15 @@ Public Class OptionCodeDesignerForm
                     Else
                         ' The baseline is not updated in this case, so the data still differs from
                         ' it and the next check prompts again.
-                        Dim sSavedFile As String = tmp
-                        MsgBox("Failed to Write File to DSE. File saved to '" & sSavedFile & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+                        MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
                         result = True
                     End If
                 End If
             End If
 
         Catch ex As Exception
-            Dim sSavedFile As String = tmp
 
-            MsgBox("Failed to Write File to DSE. File saved to '" & sSavedFile & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+            MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
 
             ' A False result keeps the form open when called from the closing handler, and keeps
             ' the current selection when called from the selection handler.
