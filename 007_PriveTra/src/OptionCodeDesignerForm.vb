@@ -521,16 +521,16 @@ Public Class OptionCodeDesignerForm
 
         ' The whole data set, all models included, goes to a fixed name in the temp folder and
         ' overwrites any earlier copy there.
-        Dim tmp As String = IO.Path.Combine(IO.Path.GetTempPath, "OptionCodes.xml")
-        dsOptionCodes.WriteXml(tmp)
+        Dim savedFile As String = IO.Path.Combine(IO.Path.GetTempPath, "OptionCodes.xml")
+        dsOptionCodes.WriteXml(savedFile)
 
-        Dim serf As New AlveZa.BeltaDorFile(tmp)
+        Dim engineFile As New AlveZa.BeltaDorFile(savedFile)
 
         Dim writeData As New DataSet
         Try
-            writeData.ReadBeltadorEngineXML(DSEHost, DSEPort, "PutFile?ToSisters=TRUE&File=" + Functions.SerializeToBase64(serf), 0)
+            writeData.ReadBeltadorEngineXML(DSEHost, DSEPort, "PutFile?ToSisters=TRUE&File=" + Functions.SerializeToBase64(engineFile), 0)
         Catch ex As Exception
-            MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+            MsgBox("Failed to Write File to DSE. File saved to '" & savedFile & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
             Return False
         End Try
 
@@ -547,7 +547,7 @@ Public Class OptionCodeDesignerForm
                     Else
                         ' The baseline is not updated in this case, so the data still differs from
                         ' it and the next check prompts again.
-                        MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+                        MsgBox("Failed to Write File to DSE. File saved to '" & savedFile & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
                         result = True
                     End If
                 End If
@@ -555,7 +555,7 @@ Public Class OptionCodeDesignerForm
 
         Catch ex As Exception
 
-            MsgBox("Failed to Write File to DSE. File saved to '" & tmp & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
+            MsgBox("Failed to Write File to DSE. File saved to '" & savedFile & "'. Please move the file manually, or contact the administrator.", MsgBoxStyle.Information, "Failed to Save.")
 
             ' A False result keeps the form open when called from the closing handler, and keeps
             ' the current selection when called from the selection handler.
