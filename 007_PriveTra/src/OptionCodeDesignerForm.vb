@@ -174,37 +174,37 @@ Public Class OptionCodeDesignerForm
 
                     For Each RField In RecipeFields
 
-                        Dim prop As New RecipeFieldInfo
+                        Dim fieldInfo As New RecipeFieldInfo
 
-                        prop.Source = RField("Source")
+                        fieldInfo.Source = RField("Source")
 
-                        Dim FieldRows = dsTable.Tables("Field").Select("Table_Id=" + SourceTable_Id + " AND Name='" + prop.Source + "'")
+                        Dim FieldRows = dsTable.Tables("Field").Select("Table_Id=" + SourceTable_Id + " AND Name='" + fieldInfo.Source + "'")
 
                         ' A recipe field is offered only when exactly one field of that name
                         ' exists in the source table. Otherwise it is dropped without a message.
                         If FieldRows.Count = 1 Then
-                            prop.Display = FieldRows(0)("Display")
-                            prop.Type = FieldRows(0)("DataType")
+                            fieldInfo.Display = FieldRows(0)("Display")
+                            fieldInfo.Type = FieldRows(0)("DataType")
 
-                            prop.IsCombo = False
+                            fieldInfo.IsCombo = False
                             ' For example, table Orders and field Qty give
                             ' "TABLE::Orders::FIELD::Qty". The field becomes a combo only when
                             ' exactly one lookup SOURCE has that path.
-                            Dim Path As String = "TABLE::" + SourceTable + "::FIELD::" + prop.Source
+                            Dim Path As String = "TABLE::" + SourceTable + "::FIELD::" + fieldInfo.Source
                             Dim Item = dsIDLookups.Tables("SOURCE").Select("path='" + Path + "'")
                             If Item.Count = 1 Then
-                                prop.IsCombo = True
+                                fieldInfo.IsCombo = True
                                 Dim Lookup_Id As String = Item(0)("LOOKUPLIST_Id")
                                 Dim ItemList = dsIDLookups.Tables("ITEM").Select("LOOKUPLIST_Id='" + Lookup_Id + "'")
                                 For Each Entry In ItemList
                                     ' The decimal value becomes the key text. A repeated value in
                                     ' one lookup list throws and ends the whole load in the outer
                                     ' handler.
-                                    prop.Lookups.Add(Entry("value"), Entry("display"))
+                                    fieldInfo.Lookups.Add(Entry("value"), Entry("display"))
                                 Next
                             End If
 
-                            ValidFields.Add(prop)
+                            ValidFields.Add(fieldInfo)
                         End If
                     Next
                 Next
@@ -215,24 +215,24 @@ Public Class OptionCodeDesignerForm
                     If Field("Name").ToString.ToUpper.Contains("ENABLE") Then
 
 
-                        Dim prop As New RecipeFieldInfo
-                        prop.Source = Field("Name")
-                        prop.Display = Field("Display")
-                        prop.Type = Field("DataType")
+                        Dim fieldInfo As New RecipeFieldInfo
+                        fieldInfo.Source = Field("Name")
+                        fieldInfo.Display = Field("Display")
+                        fieldInfo.Type = Field("DataType")
 
-                        prop.IsCombo = False
-                        Dim Path As String = "TABLE::" + SourceTable + "::FIELD::" + prop.Source
+                        fieldInfo.IsCombo = False
+                        Dim Path As String = "TABLE::" + SourceTable + "::FIELD::" + fieldInfo.Source
                         Dim Item = dsIDLookups.Tables("SOURCE").Select("path='" + Path + "'")
                         If Item.Count = 1 Then
-                            prop.IsCombo = True
+                            fieldInfo.IsCombo = True
                             Dim Lookup_Id As String = Item(0)("LOOKUPLIST_Id")
                             Dim ItemList = dsIDLookups.Tables("ITEM").Select("LOOKUPLIST_Id='" + Lookup_Id + "'")
                             For Each Entry In ItemList
-                                prop.Lookups.Add(Entry("value"), Entry("display"))
+                                fieldInfo.Lookups.Add(Entry("value"), Entry("display"))
                             Next
                         End If
 
-                        ValidFields.Add(prop)
+                        ValidFields.Add(fieldInfo)
 
 
                     End If
