@@ -30,7 +30,7 @@ Partial Class OptionCodeEffectPanel
         Me.Label3 = New System.Windows.Forms.Label()
         Me.SecondaryOptionCodeComboBox = New System.Windows.Forms.ComboBox()
         Me.Label4 = New System.Windows.Forms.Label()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.RemoveEffectButton = New System.Windows.Forms.Button()
         Me.AdjustmentTextBox = New System.Windows.Forms.TextBox()
         Me.SuspendLayout()
         '
@@ -115,15 +115,15 @@ Partial Class OptionCodeEffectPanel
         Me.Label4.TabIndex = 6
         Me.Label4.Text = "Secondary Required Option Code:"
         '
-        'Button1
+        'RemoveEffectButton
         '
-        Me.Button1.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(455, 118)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(126, 31)
-        Me.Button1.TabIndex = 8
-        Me.Button1.Text = "Remove Effect"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.RemoveEffectButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.RemoveEffectButton.Location = New System.Drawing.Point(455, 118)
+        Me.RemoveEffectButton.Name = "RemoveEffectButton"
+        Me.RemoveEffectButton.Size = New System.Drawing.Size(126, 31)
+        Me.RemoveEffectButton.TabIndex = 8
+        Me.RemoveEffectButton.Text = "Remove Effect"
+        Me.RemoveEffectButton.UseVisualStyleBackColor = True
         '
         'AdjustmentTextBox
         '
@@ -138,7 +138,7 @@ Partial Class OptionCodeEffectPanel
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.Controls.Add(Me.AdjustmentTextBox)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.RemoveEffectButton)
         Me.Controls.Add(Me.SecondaryOptionCodeComboBox)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.AdjustmentOptionComboBox)
@@ -162,6 +162,6 @@ Partial Class OptionCodeEffectPanel
     Friend WithEvents Label3 As Label
     Friend WithEvents SecondaryOptionCodeComboBox As ComboBox
     Friend WithEvents Label4 As Label
-    Friend WithEvents Button1 As Button
+    Friend WithEvents RemoveEffectButton As Button
     Friend WithEvents AdjustmentTextBox As TextBox
 End Class

@@ -226,7 +226,7 @@ Public Class OptionCodeEffectPanel
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub RemoveEffectButton_Click(sender As Object, e As EventArgs) Handles RemoveEffectButton.Click
         RaiseEvent RemoveEffectEvent(Me)
     End Sub
 
