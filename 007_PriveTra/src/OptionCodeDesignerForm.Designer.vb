@@ -34,9 +34,9 @@ Partial Class OptionCodeDesignerForm
         Me.OptionCodeEffectLabel = New System.Windows.Forms.Label()
         Me.AddEffectButton = New System.Windows.Forms.Button()
         Me.EffectSaveButton = New System.Windows.Forms.Button()
-        Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.OptionCodeContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.RenameOptionCodeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ContextMenuStrip1.SuspendLayout()
+        Me.OptionCodeContextMenu.SuspendLayout()
         Me.SuspendLayout()
         '
         'OptionCodeModelLabel
@@ -137,11 +137,11 @@ Partial Class OptionCodeDesignerForm
         Me.EffectSaveButton.Text = "Save Effects"
         Me.EffectSaveButton.UseVisualStyleBackColor = True
         '
-        'ContextMenuStrip1
+        'OptionCodeContextMenu
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RenameOptionCodeToolStripMenuItem})
-        Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
-        Me.ContextMenuStrip1.Size = New System.Drawing.Size(189, 26)
+        Me.OptionCodeContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RenameOptionCodeToolStripMenuItem})
+        Me.OptionCodeContextMenu.Name = "OptionCodeContextMenu"
+        Me.OptionCodeContextMenu.Size = New System.Drawing.Size(189, 26)
         '
         'RenameOptionCodeToolStripMenuItem
         '
@@ -166,7 +166,7 @@ Partial Class OptionCodeDesignerForm
         Me.Controls.Add(Me.OptionCodeModelLabel)
         Me.Name = "OptionCodeDesignerForm"
         Me.Text = "OptionCodeDesignerForm"
-        Me.ContextMenuStrip1.ResumeLayout(False)
+        Me.OptionCodeContextMenu.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -182,6 +182,6 @@ Partial Class OptionCodeDesignerForm
     Friend WithEvents AddEffectButton As Button
     Friend WithEvents EffectDisplayPanel As Panel
     Friend WithEvents EffectSaveButton As Button
-    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents OptionCodeContextMenu As ContextMenuStrip
     Friend WithEvents RenameOptionCodeToolStripMenuItem As ToolStripMenuItem
 End Class

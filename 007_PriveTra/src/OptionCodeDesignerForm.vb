@@ -680,7 +680,7 @@ Public Class OptionCodeDesignerForm
     Private Sub OptionCodesListView_ContextMenu(sender As Object, e As MouseEventArgs) Handles OptionCodesListView.MouseClick
         'Right Click
         If e.Button = MouseButtons.Right Then
-            ContextMenuStrip1.Show(OptionCodesListView, New Point(e.X, e.Y))
+            OptionCodeContextMenu.Show(OptionCodesListView, New Point(e.X, e.Y))
         End If
     End Sub
 
