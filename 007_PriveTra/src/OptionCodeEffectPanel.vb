@@ -184,7 +184,7 @@ Public Class OptionCodeEffectPanel
 
     Private Sub LoadType()
         Dim dummytype As Global.PriveTra.PriveTra.modOptionCodes.EffectType
-        Functions.FillEnumCombo(TypeComboBox, dummytype, 1)
+        Functions.FillEnumCombo(TypeComboBox, dummytype, Global.PriveTra.PriveTra.modOptionCodes.EffectType.Base)
         'Add a type tooltip
         If (TypeToolTip IsNot Nothing) Then TypeToolTip.Dispose() : TypeToolTip = Nothing
         TypeToolTip = New ToolTip()
@@ -213,7 +213,7 @@ Public Class OptionCodeEffectPanel
         If FieldComboBox.SelectedItem IsNot Nothing AndAlso DirectCast(FieldComboBox.SelectedItem, OptionCodeDesignerForm.RecipeFieldInfo).IsCombo Then
             Dim ItemToRemove As ComboItem = Nothing
             For Each combo As ComboItem In TypeComboBox.Items
-                If combo.Value = 2 Then
+                If combo.Value = Global.PriveTra.PriveTra.modOptionCodes.EffectType.Adjustment Then
                     ItemToRemove = combo
                 End If
             Next
