@@ -298,8 +298,8 @@ Public Class OptionCodeByPassForm
 
                 ' dsModels has no schema, so the first table comes from the response's structure.
                 ' A missing lookup column throws and falls back too.
-                For Each drX As DataRow In dsModels.Tables(0).Rows
-                    AvailableModels.Add(drX(sRecipeSourceTableLookupField))
+                For Each drModel As DataRow In dsModels.Tables(0).Rows
+                    AvailableModels.Add(drModel(sRecipeSourceTableLookupField))
                 Next
 
                 If AvailableModels.Count <> 0 Then
