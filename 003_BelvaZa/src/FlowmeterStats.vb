@@ -25,9 +25,9 @@ Public Class FlowmeterStats
                 Return False
             End If
 
-            Dim p As DataTag = DirectCast(obj, DataTag)
+            Dim other As DataTag = DirectCast(obj, DataTag)
 
-            Return Me.SystemData Is p.SystemData AndAlso Me.Station Is p.Station
+            Return Me.SystemData Is other.SystemData AndAlso Me.Station Is other.Station
         End Function
 
         Public Overrides Function GetHashCode() As Integer
@@ -55,21 +55,21 @@ Public Class FlowmeterStats
 #Region "Initialization"
 
     Private Sub Init()
-        For Each ds As DataservSystem In collection
-            If ds.Online Then
+        For Each station As DataservSystem In collection
+            If station.Online Then
 
                 'get old flow meters first
 
-                Dim fs As New DataSet
-                fs.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""FLOWMETERS"">    <xs:complexType>      <xs:sequence>        <xs:element name=""FLOWMETER"">          <xs:complexType>            <xs:sequence>              <xs:element name=""Display"" type=""xs:string"" />              <xs:element name=""NodeAddress"" type=""xs:byte"" />              <xs:element name=""CommPort"" type=""xs:int"" />              <xs:element name=""BaudRate"" type=""xs:int"" />              <xs:element name=""StopBits"" type=""xs:int"" />              <xs:element name=""DataBits"" type=""xs:int"" />              <xs:element name=""Parity"" type=""xs:int"" />              <xs:element name=""TagPrefix"" type=""xs:string"" />              <xs:element minOccurs=""0"" name=""Fluid"" type=""xs:int"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-                fs.ReadXml("http://" & ds.HostToRead & ":" & ds.ListenPort & "/%%SPECIAL::CONFIGURATIONDATAPATH%%flowmeter.xml")
+                Dim flowmeters As New DataSet
+                flowmeters.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""FLOWMETERS"">    <xs:complexType>      <xs:sequence>        <xs:element name=""FLOWMETER"">          <xs:complexType>            <xs:sequence>              <xs:element name=""Display"" type=""xs:string"" />              <xs:element name=""NodeAddress"" type=""xs:byte"" />              <xs:element name=""CommPort"" type=""xs:int"" />              <xs:element name=""BaudRate"" type=""xs:int"" />              <xs:element name=""StopBits"" type=""xs:int"" />              <xs:element name=""DataBits"" type=""xs:int"" />              <xs:element name=""Parity"" type=""xs:int"" />              <xs:element name=""TagPrefix"" type=""xs:string"" />              <xs:element minOccurs=""0"" name=""Fluid"" type=""xs:int"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
+                flowmeters.ReadXml("http://" & station.HostToRead & ":" & station.ListenPort & "/%%SPECIAL::CONFIGURATIONDATAPATH%%flowmeter.xml")
 
-                Dim dataTag As New DataTag(ds, fs)
-                meterList.Add(dataTag)
+                Dim flowmeterDataTag As New DataTag(station, flowmeters)
+                meterList.Add(flowmeterDataTag)
 
-                For Each dr As DataRow In fs.Tables("FLOWMETER").Rows
-                    Dim lvi As New ListViewItem(ds.Display)
-                    lvi.Tag = dataTag
+                For Each dr As DataRow In flowmeters.Tables("FLOWMETER").Rows
+                    Dim lvi As New ListViewItem(station.Display)
+                    lvi.Tag = flowmeterDataTag
                     lvi.SubItems.Add(dr("Display").ToString)
                     lvi.SubItems.Add("0")
                     ListView1.Items.Add(lvi)
@@ -77,16 +77,16 @@ Public Class FlowmeterStats
 
                 'then get new flowmeters
 
-                Dim fs2 As New DataSet
-                fs2.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""UTF-8""?><xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" elementFormDefault=""qualified"" attributeFormDefault=""unqualified"">       <xs:element name=""Devices"">              <xs:complexType>                     <xs:sequence>                            <xs:element name=""Device"">                                   <xs:complexType>                                          <xs:sequence>                                                 <xs:element name=""Name"" type=""xs:string""></xs:element>                                                 <xs:element name=""Prefix"" type=""xs:string""></xs:element>                                                 <xs:element name=""Port"" type=""xs:string""></xs:element>                                                 <xs:element name=""PortType"" type=""xs:int""></xs:element>                                                 <xs:element name=""DataBits"" type=""xs:int""></xs:element>                                                 <xs:element name=""StopBits"" type=""xs:int""></xs:element>                                                 <xs:element name=""Parity"" type=""xs:int""></xs:element>                                                 <xs:element name=""BaudRate"" type=""xs:int""></xs:element>                                                 <xs:element name=""SlaveId"" type=""xs:int""></xs:element>                                                 <xs:element name=""Registers"">                                                        <xs:complexType>                                                               <xs:sequence>                                                                      <xs:element name=""Register"">                                                                             <xs:complexType>                                                                                    <xs:sequence>                                                                                           <xs:element name=""Name"" type=""xs:string""></xs:element>                                                                                           <xs:element name=""Address"" type=""xs:int""></xs:element>                                                                                           <xs:element name=""Length"" type=""xs:int""></xs:element>                                                                                           <xs:element name=""Type"" type=""xs:string""></xs:element>                                                                                           <xs:element name=""ReadInterval"" type=""xs:int""></xs:element>                                                                                       </xs:sequence>                                                                                </xs:complexType>                                                                         </xs:element>                                                                  </xs:sequence>                                                           </xs:complexType>                                                    </xs:element>                                             </xs:sequence>                                      </xs:complexType>                               </xs:element>                        </xs:sequence>                 </xs:complexType>          </xs:element>   </xs:schema>"))
-                fs2.ReadXml("http://" & ds.HostToRead & ":" & ds.ListenPort & "/%%SPECIAL::CONFIGURATIONDATAPATH%%modbus.xml")
+                Dim modbusDevices As New DataSet
+                modbusDevices.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""UTF-8""?><xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" elementFormDefault=""qualified"" attributeFormDefault=""unqualified"">       <xs:element name=""Devices"">              <xs:complexType>                     <xs:sequence>                            <xs:element name=""Device"">                                   <xs:complexType>                                          <xs:sequence>                                                 <xs:element name=""Name"" type=""xs:string""></xs:element>                                                 <xs:element name=""Prefix"" type=""xs:string""></xs:element>                                                 <xs:element name=""Port"" type=""xs:string""></xs:element>                                                 <xs:element name=""PortType"" type=""xs:int""></xs:element>                                                 <xs:element name=""DataBits"" type=""xs:int""></xs:element>                                                 <xs:element name=""StopBits"" type=""xs:int""></xs:element>                                                 <xs:element name=""Parity"" type=""xs:int""></xs:element>                                                 <xs:element name=""BaudRate"" type=""xs:int""></xs:element>                                                 <xs:element name=""SlaveId"" type=""xs:int""></xs:element>                                                 <xs:element name=""Registers"">                                                        <xs:complexType>                                                               <xs:sequence>                                                                      <xs:element name=""Register"">                                                                             <xs:complexType>                                                                                    <xs:sequence>                                                                                           <xs:element name=""Name"" type=""xs:string""></xs:element>                                                                                           <xs:element name=""Address"" type=""xs:int""></xs:element>                                                                                           <xs:element name=""Length"" type=""xs:int""></xs:element>                                                                                           <xs:element name=""Type"" type=""xs:string""></xs:element>                                                                                           <xs:element name=""ReadInterval"" type=""xs:int""></xs:element>                                                                                       </xs:sequence>                                                                                </xs:complexType>                                                                         </xs:element>                                                                  </xs:sequence>                                                           </xs:complexType>                                                    </xs:element>                                             </xs:sequence>                                      </xs:complexType>                               </xs:element>                        </xs:sequence>                 </xs:complexType>          </xs:element>   </xs:schema>"))
+                modbusDevices.ReadXml("http://" & station.HostToRead & ":" & station.ListenPort & "/%%SPECIAL::CONFIGURATIONDATAPATH%%modbus.xml")
 
-                Dim dataTag2 As New DataTag(ds, fs2)
-                meterList.Add(dataTag2)
+                Dim modbusDataTag As New DataTag(station, modbusDevices)
+                meterList.Add(modbusDataTag)
 
-                For Each dr As DataRow In fs2.Tables("Device").Rows
-                    Dim lvi As New ListViewItem(ds.Display)
-                    lvi.Tag = dataTag2
+                For Each dr As DataRow In modbusDevices.Tables("Device").Rows
+                    Dim lvi As New ListViewItem(station.Display)
+                    lvi.Tag = modbusDataTag
                     lvi.SubItems.Add(dr("Name").ToString)
                     lvi.SubItems.Add("0")
                     ListView1.Items.Add(lvi)
@@ -195,14 +195,14 @@ Public Class FlowmeterStats
     Private Sub ResetSelectedToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ResetSelectedToolStripMenuItem.Click
         For Each lvi As ListViewItem In ListView1.Items
             If lvi.Checked Then
-                Dim taggroup As DataTag = lvi.Tag
-                Dim rows As DataRow() = If(taggroup.IsOldFlowmeter(),
-                    taggroup.SystemData.Tables("FLOWMETER").Select("Display='" & lvi.SubItems(1).Text.Replace("'", "''") & "'"),
-                    taggroup.SystemData.Tables("Device").Select("Name='" & lvi.SubItems(1).Text.Replace("'", "''") & "'"))
-                Dim tag As String = "TAGGROUP::" & rows(0)(If(taggroup.IsOldFlowmeter(), "Display", "Name")) & "::TAG::" & rows(0)(If(taggroup.IsOldFlowmeter(), "TagPrefix", "Prefix")) & "Reset Inventories"
+                Dim dataTag As DataTag = lvi.Tag
+                Dim rows As DataRow() = If(dataTag.IsOldFlowmeter(),
+                    dataTag.SystemData.Tables("FLOWMETER").Select("Display='" & lvi.SubItems(1).Text.Replace("'", "''") & "'"),
+                    dataTag.SystemData.Tables("Device").Select("Name='" & lvi.SubItems(1).Text.Replace("'", "''") & "'"))
+                Dim tag As String = "TAGGROUP::" & rows(0)(If(dataTag.IsOldFlowmeter(), "Display", "Name")) & "::TAG::" & rows(0)(If(dataTag.IsOldFlowmeter(), "TagPrefix", "Prefix")) & "Reset Inventories"
                 Dim ds As New DataSet
                 ds.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-                Dim setpath = "http://" & taggroup.Station.HostToRead & ":" & taggroup.Station.ListenPort & "/write?writestyle=KEYPAIR&" & tag & "=true"
+                Dim setpath = "http://" & dataTag.Station.HostToRead & ":" & dataTag.Station.ListenPort & "/write?writestyle=KEYPAIR&" & tag & "=true"
                 ds.ReadXml(setpath)
 
             End If
