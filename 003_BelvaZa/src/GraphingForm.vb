@@ -416,29 +416,28 @@ Public Class GraphingForm
     Private Function GetUniqueDates(ByVal sDateField As String, ByVal sDateSeparation As String) As DateRange()
         Dim dtStart As Date
         Dim dsTimeDifference As TimeSpan
-        Dim dtLastDate As Date = Now
-        Dim dtFirstDate As New Date(1900, 1, 1)
+        Dim dtEarliestDate As Date = Now
+        Dim dtLatestDate As New Date(1900, 1, 1)
         Dim DateGroupList() As DateRange = Nothing
         'Find the first and last date.
         For rowCounter As Integer = 0 To myDataSet.Tables(0).Rows.Count - 1
             Dim dtCurrentDate As Date = myDataSet.Tables(0).Rows(rowCounter)(sDateField)
-            ' Despite the names, dtLastDate ends up as the earliest date and dtFirstDate as the
-            ' latest. dtLastDate starts at Now, so it only moves if some row is earlier than Now.
-            If dtCurrentDate < dtLastDate Then dtLastDate = dtCurrentDate
-            If dtCurrentDate > dtFirstDate Then dtFirstDate = dtCurrentDate
+            ' dtEarliestDate starts at Now, so it only moves if some row is earlier than Now.
+            If dtCurrentDate < dtEarliestDate Then dtEarliestDate = dtCurrentDate
+            If dtCurrentDate > dtLatestDate Then dtLatestDate = dtCurrentDate
         Next
         ' dtStart is truncated to the start of its day, hour or minute, so the ranges line up on
         ' whole units.
         Select Case sDateSeparation.ToUpper
             Case "DAY"
-                dtStart = New Date(dtLastDate.Year, dtLastDate.Month, dtLastDate.Day)
+                dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day)
                 ' 864000000000 ticks is 10,000,000 ticks per second times 86,400 seconds.
                 dsTimeDifference = TimeSpan.FromTicks(864000000000)     'One day in Ticks.
             Case "HOUR"
-                dtStart = New Date(dtLastDate.Year, dtLastDate.Month, dtLastDate.Day, dtLastDate.Hour, 0, 0)
+                dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day, dtEarliestDate.Hour, 0, 0)
                 dsTimeDifference = TimeSpan.FromTicks(36000000000)     'One hour in Ticks.
             Case "MINUTE"
-                dtStart = New Date(dtLastDate.Year, dtLastDate.Month, dtLastDate.Day, dtLastDate.Hour, dtLastDate.Minute, 0)
+                dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day, dtEarliestDate.Hour, dtEarliestDate.Minute, 0)
                 dsTimeDifference = TimeSpan.FromTicks(600000000)     'One minute in Ticks.
             Case Else
                 Return Nothing
@@ -449,7 +448,7 @@ Public Class GraphingForm
         ' plus one step, so the last range always holds the latest date. For example, by day with
         ' the earliest row at 3/1 14:20 and the latest at 3/3 09:00, the ranges are 3/1, 3/2 and
         ' 3/3.
-        Do Until dtStop > dtFirstDate.Add(dsTimeDifference)
+        Do Until dtStop > dtLatestDate.Add(dsTimeDifference)
             Dim NewDateRange As New DateRange(dtStart, dtStop)
             If DateGroupList Is Nothing Then
                 ReDim DateGroupList(0)
