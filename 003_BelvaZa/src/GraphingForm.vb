@@ -431,14 +431,14 @@ Public Class GraphingForm
         Select Case sDateSeparation.ToUpper
             Case "DAY"
                 dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day)
-                ' 864000000000 ticks is 10,000,000 ticks per second times 86,400 seconds.
-                dsTimeDifference = TimeSpan.FromTicks(864000000000)     'One day in Ticks.
+                ' TicksPerDay is 10,000,000 ticks per second times 86,400 seconds.
+                dsTimeDifference = TimeSpan.FromTicks(TimeSpan.TicksPerDay)     'One day in Ticks.
             Case "HOUR"
                 dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day, dtEarliestDate.Hour, 0, 0)
-                dsTimeDifference = TimeSpan.FromTicks(36000000000)     'One hour in Ticks.
+                dsTimeDifference = TimeSpan.FromTicks(TimeSpan.TicksPerHour)     'One hour in Ticks.
             Case "MINUTE"
                 dtStart = New Date(dtEarliestDate.Year, dtEarliestDate.Month, dtEarliestDate.Day, dtEarliestDate.Hour, dtEarliestDate.Minute, 0)
-                dsTimeDifference = TimeSpan.FromTicks(600000000)     'One minute in Ticks.
+                dsTimeDifference = TimeSpan.FromTicks(TimeSpan.TicksPerMinute)     'One minute in Ticks.
             Case Else
                 Return Nothing
         End Select
