@@ -273,12 +273,12 @@ Public Class frmReprints
     Private Sub FillTableView()
 
         'Fill list view with output tables and selects first item
-        Dim al As List(Of String) = New List(Of String)
+        Dim addedTables As List(Of String) = New List(Of String)
         For Each dr As DataRow In dsOutputMappings.Tables("OUTPUTMAPPING").Rows
 
             'Check to see if table is already added
-            If Not al.Contains(dr("Table")) Then
-                al.Add(dr("Table"))
+            If Not addedTables.Contains(dr("Table")) Then
+                addedTables.Add(dr("Table"))
                 Dim drTable() As DataRow = dsTables.Tables("Table").Select("Name='" & dr("Table") & "'")
                 lvOutputTables.Items.Add(drTable(0)("Display")).Tag = drTable(0)
             End If
@@ -308,9 +308,9 @@ Public Class frmReprints
         lvRecords.Items.Clear()
 
         'Load table records
-        Dim dsDS As New DataSet
+        Dim dsResponse As New DataSet
         Dim dsRecords As DataSet = Nothing
-        dsDS.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
+        dsResponse.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
 "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" & _
 "  <xs:element name=""DataServ_Response"">" & _
 "    <xs:complexType>" & _
@@ -349,8 +349,8 @@ Public Class frmReprints
         'Load records
         Dim sCriteria As String = SerializeToBase64(cc)
         Dim sURL As String = "http://" & sHost & ":" & sPort & "/GetData?Table=" & sTableName & "&SortField=" & sDateField & "&SortDirection=DESC&Criteria=" & sCriteria
-        dsDS.ReadXml(sURL)
-        dsRecords = DeserializeCompressedObjectFromBase64(dsDS.Tables(0).Rows(0)("ObjectData"))
+        dsResponse.ReadXml(sURL)
+        dsRecords = DeserializeCompressedObjectFromBase64(dsResponse.Tables(0).Rows(0)("ObjectData"))
 
         'Load records into listview
         For Each dr As DataRow In dsRecords.Tables(0).Rows
@@ -371,9 +371,9 @@ Public Class frmReprints
         lvRecords.Items.Clear()
 
         'Load table records
-        Dim dsDS As New DataSet
+        Dim dsResponse As New DataSet
         Dim dsRecords As DataSet = Nothing
-        dsDS.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
+        dsResponse.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
 "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" & _
 "  <xs:element name=""DataServ_Response"">" & _
 "    <xs:complexType>" & _
@@ -407,8 +407,8 @@ Public Class frmReprints
         'Load records
         Dim sCriteria As String = SerializeToBase64(cc)
         Dim sURL As String = "http://" & sHost & ":" & sPort & "/GetData?Table=" & sTableName & "&SortField=" & sDateField & "&SortDirection=DESC&RowsPerPage=15&PageNumber=0&Criteria=" & sCriteria
-        dsDS.ReadXml(sURL)
-        dsRecords = DeserializeCompressedObjectFromBase64(dsDS.Tables(0).Rows(0)("ObjectData"))
+        dsResponse.ReadXml(sURL)
+        dsRecords = DeserializeCompressedObjectFromBase64(dsResponse.Tables(0).Rows(0)("ObjectData"))
 
         'Load records into listview
         For Each dr As DataRow In dsRecords.Tables(0).Rows
@@ -426,9 +426,9 @@ Public Class frmReprints
                              ByVal sCircuitRelationField As String)
 
         'Load data - check PrintedItems to see if anything printed for record
-        Dim dsDS As New DataSet
+        Dim dsResponse As New DataSet
         Dim dsPrinted As DataSet = Nothing
-        dsDS.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
+        dsResponse.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?>" & _
 "<xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">" & _
 "  <xs:element name=""DataServ_Response"">" & _
 "    <xs:complexType>" & _
@@ -470,8 +470,8 @@ Public Class frmReprints
 
             'Load data
             Dim sURL As String = "http://" & sHost & ":" & sPort & "/GetData?Table=PrintedItem&Criteria=" & sCriteria
-            dsDS.ReadXml(sURL)
-            dsPrinted = DeserializeCompressedObjectFromBase64(dsDS.Tables(0).Rows(0)("ObjectData"))
+            dsResponse.ReadXml(sURL)
+            dsPrinted = DeserializeCompressedObjectFromBase64(dsResponse.Tables(0).Rows(0)("ObjectData"))
 
             Dim sSerial As String = drAddIt(sSerialField)
             If dsPrinted.Tables(0).Rows.Count > 0 Then
@@ -559,8 +559,8 @@ Public Class frmReprints
                 Else
 
                     'Send to printer
-                    Dim branch As DatabasePrintedItem = lvRecords.SelectedItems(0).Tag
-                    Dim pm As New TorveTro.BeltadorPrintManager(branch.Link, branch.Layout, branch.Mapping)
+                    Dim printedItem As DatabasePrintedItem = lvRecords.SelectedItems(0).Tag
+                    Dim pm As New TorveTro.BeltadorPrintManager(printedItem.Link, printedItem.Layout, printedItem.Mapping)
                     pm.Print()
 
                 End If
@@ -632,8 +632,8 @@ Public Class frmReprints
                 Dim pi As DatabasePrintedItem = lvRecords.SelectedItems(0).Tag
 
                 'Open label edit form
-                Dim de As New frmEditPrint()
-                de.DisplayDialog(pi.Link, pi.Mapping, pi.Layout, sHost, sPort)
+                Dim editForm As New frmEditPrint()
+                editForm.DisplayDialog(pi.Link, pi.Mapping, pi.Layout, sHost, sPort)
             End If
         End If
 
