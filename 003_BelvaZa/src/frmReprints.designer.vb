@@ -34,7 +34,7 @@ Partial Class frmReprints
         Me.LayoutStrip = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.UpdateLayoutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.pbPrint = New System.Windows.Forms.PictureBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmdPrint = New System.Windows.Forms.Button()
         Me.cmdSearch = New System.Windows.Forms.Button()
         Me.txtSerial = New System.Windows.Forms.TextBox()
         Me.cmdKeyboard = New System.Windows.Forms.Button()
@@ -139,16 +139,16 @@ Partial Class frmReprints
         Me.pbPrint.TabIndex = 4
         Me.pbPrint.TabStop = False
         '
-        'Button1
+        'cmdPrint
         '
-        Me.Button1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Button1.Font = New System.Drawing.Font("Microsoft Sans Serif", 20.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(531, 545)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(249, 69)
-        Me.Button1.TabIndex = 5
-        Me.Button1.Text = "PRINT"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdPrint.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdPrint.Font = New System.Drawing.Font("Microsoft Sans Serif", 20.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdPrint.Location = New System.Drawing.Point(531, 545)
+        Me.cmdPrint.Name = "cmdPrint"
+        Me.cmdPrint.Size = New System.Drawing.Size(249, 69)
+        Me.cmdPrint.TabIndex = 5
+        Me.cmdPrint.Text = "PRINT"
+        Me.cmdPrint.UseVisualStyleBackColor = True
         '
         'cmdSearch
         '
@@ -251,7 +251,7 @@ Partial Class frmReprints
         Me.Controls.Add(Me.cmdKeyboard)
         Me.Controls.Add(Me.txtSerial)
         Me.Controls.Add(Me.cmdSearch)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdPrint)
         Me.Controls.Add(Me.pbPrint)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.lvRecords)
@@ -276,7 +276,7 @@ Partial Class frmReprints
     Friend WithEvents lvRecords As System.Windows.Forms.ListView
     Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
     Friend WithEvents pbPrint As System.Windows.Forms.PictureBox
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdPrint As System.Windows.Forms.Button
     Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
     Friend WithEvents cmdSearch As System.Windows.Forms.Button
     Friend WithEvents txtSerial As System.Windows.Forms.TextBox

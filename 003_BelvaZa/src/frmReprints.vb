@@ -549,7 +549,7 @@ Public Class frmReprints
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub cmdPrint_Click(sender As Object, e As EventArgs) Handles cmdPrint.Click
         If lvRecords.SelectedItems.Count = 1 Then
 
             Try
