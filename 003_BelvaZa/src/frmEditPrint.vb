@@ -83,16 +83,16 @@ Public Class frmEditPrint
                 Next
 
             Case EditMode.Field
-                For Each i As BeltadorPrintItem In lay.Items
-                    Select Case i.GetType
+                For Each item As BeltadorPrintItem In lay.Items
+                    Select Case item.GetType
                         Case GetType(PrintItem_Text)
-                            Dim o As PrintItem_Text = i
-                            lvVariables.Items.Add(o.BaseText).Tag = i
+                            Dim textItem As PrintItem_Text = item
+                            lvVariables.Items.Add(textItem.BaseText).Tag = item
                         Case GetType(PrintItem_Barcode)
-                            Dim o As PrintItem_Barcode = i
-                            Dim li As ListViewItem = lvVariables.Items.Add(o.LabelText)
-                            li.Tag = i
-                            li.SubItems.Add(o.BaseText)
+                            Dim barcodeItem As PrintItem_Barcode = item
+                            Dim li As ListViewItem = lvVariables.Items.Add(barcodeItem.LabelText)
+                            li.Tag = item
+                            li.SubItems.Add(barcodeItem.BaseText)
                     End Select
                 Next
         End Select
@@ -245,16 +245,16 @@ Public Class frmEditPrint
 
         emCurrentEditMode = EditMode.Field
         lvVariables.Items.Clear()
-        For Each i As BeltadorPrintItem In pBaseLayout.Items
-            Select Case i.GetType
+        For Each item As BeltadorPrintItem In pBaseLayout.Items
+            Select Case item.GetType
                 Case GetType(PrintItem_Text)
-                    Dim o As PrintItem_Text = i
-                    lvVariables.Items.Add(o.BaseText).Tag = i
+                    Dim textItem As PrintItem_Text = item
+                    lvVariables.Items.Add(textItem.BaseText).Tag = item
                 Case GetType(PrintItem_Barcode)
-                    Dim o As PrintItem_Barcode = i
-                    Dim li As ListViewItem = lvVariables.Items.Add(o.LabelText)
-                    li.Tag = i
-                    li.SubItems.Add(o.BaseText)
+                    Dim barcodeItem As PrintItem_Barcode = item
+                    Dim li As ListViewItem = lvVariables.Items.Add(barcodeItem.LabelText)
+                    li.Tag = item
+                    li.SubItems.Add(barcodeItem.BaseText)
             End Select
         Next
 
