@@ -282,16 +282,16 @@ Public Class frmEditPrint
 
         ' Values are written into the object returned by Clone(pBaseLayout).
         ' pBaseLayout is kept as the template.
-        Dim b As BeltadorPrintLayout = Clone(pBaseLayout)
+        Dim printLayout As BeltadorPrintLayout = Clone(pBaseLayout)
 
         ' Variables of pLayout that the clone lacks are skipped.
         For Each v As BeltadorPrintVariable In pLayout.Variables
-            If b.Variables(v.Name) IsNot Nothing Then
-                b.Variables(v.Name).Value = v.Value
+            If printLayout.Variables(v.Name) IsNot Nothing Then
+                printLayout.Variables(v.Name).Value = v.Value
             End If
         Next
 
-        Return b
+        Return printLayout
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
