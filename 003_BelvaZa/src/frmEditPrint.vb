@@ -297,9 +297,7 @@ Public Class frmEditPrint
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' The same build as the preview after an edit, so the printout matches what was last
         ' rendered in variable mode.
-        Dim b As BeltadorPrintLayout = BuildPrintLayout()
-
-        Dim oPrinter As New BeltadorPrintManager(pLink, b, pMapping)
+        Dim oPrinter As New BeltadorPrintManager(pLink, BuildPrintLayout(), pMapping)
 
         oPrinter.Print()
 
