@@ -23,7 +23,7 @@ Partial Class frmEditPrint
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.cmdPrint = New System.Windows.Forms.Button()
         Me.pbPrint = New System.Windows.Forms.PictureBox()
         Me.mnuImage = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mnuCopyToClipboard = New System.Windows.Forms.ToolStripMenuItem()
@@ -40,15 +40,15 @@ Partial Class frmEditPrint
         Me.mnuImage.SuspendLayout()
         Me.SuspendLayout()
         '
-        'Button1
+        'cmdPrint
         '
-        Me.Button1.Font = New System.Drawing.Font("Microsoft Sans Serif", 20.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(618, 531)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(250, 69)
-        Me.Button1.TabIndex = 7
-        Me.Button1.Text = "PRINT"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.cmdPrint.Font = New System.Drawing.Font("Microsoft Sans Serif", 20.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdPrint.Location = New System.Drawing.Point(618, 531)
+        Me.cmdPrint.Name = "cmdPrint"
+        Me.cmdPrint.Size = New System.Drawing.Size(250, 69)
+        Me.cmdPrint.TabIndex = 7
+        Me.cmdPrint.Text = "PRINT"
+        Me.cmdPrint.UseVisualStyleBackColor = True
         '
         'pbPrint
         '
@@ -147,7 +147,7 @@ Partial Class frmEditPrint
         Me.Controls.Add(Me.cmdCopy)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.lvVariables)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.cmdPrint)
         Me.Controls.Add(Me.pbPrint)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
         Me.Name = "frmEditPrint"
@@ -158,7 +158,7 @@ Partial Class frmEditPrint
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents cmdPrint As System.Windows.Forms.Button
     Friend WithEvents pbPrint As System.Windows.Forms.PictureBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents lvVariables As System.Windows.Forms.ListView

@@ -294,7 +294,7 @@ Public Class frmEditPrint
         Return printLayout
     End Function
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub cmdPrint_Click(sender As Object, e As EventArgs) Handles cmdPrint.Click
         ' The same build as the preview after an edit, so the printout matches what was last
         ' rendered in variable mode.
         Dim oPrinter As New BeltadorPrintManager(pLink, BuildPrintLayout(), pMapping)
