@@ -67,14 +67,14 @@ Public Module GraphicsGlobal
     ''' The image is scanned row by row, and each horizontal run of non-background pixels is unioned
     ''' into the region as a 1-pixel-high rectangle.
     ''' </summary>
-    Public Function GetRegion(_img As Bitmap, color__1 As Color) As Region
+    Public Function GetRegion(_img As Bitmap, backgroundColor As Color) As Region
         Dim g As Graphics = Graphics.FromImage(_img)
         ' FromArgb(R,G,B) forces alpha to 255, so only the RGB part of the given colour is
         ' matched.
-        Dim transparent As Color = g.GetNearestColor(Color.FromArgb(color__1.R, color__1.G, color__1.B))
-        Dim GH As New Region()
-        GH.MakeEmpty()
-        Dim tmpRect As New Rectangle(0, 0, 0, 0)
+        Dim transparent As Color = g.GetNearestColor(Color.FromArgb(backgroundColor.R, backgroundColor.G, backgroundColor.B))
+        Dim imageRegion As New Region()
+        imageRegion.MakeEmpty()
+        Dim runRect As New Rectangle(0, 0, 0, 0)
         Dim inRect As Boolean = False
         Dim y As Integer = 0
         Do While y <= _img.Height - 1
@@ -83,16 +83,16 @@ Public Module GraphicsGlobal
                 If Not inRect Then
                     If g.GetNearestColor(_img.GetPixel(x, y)) <> g.GetNearestColor(transparent) Then
                         inRect = True
-                        tmpRect.X = x
-                        tmpRect.Y = y
-                        tmpRect.Height = 1
+                        runRect.X = x
+                        runRect.Y = y
+                        runRect.Height = 1
                     End If
                 Else
                     'currently inside rectangle; check for end of rectangle
                     If _img.GetPixel(x, y) = transparent Then
                         inRect = False
-                        tmpRect.Width = x - tmpRect.X
-                        GH.Union(tmpRect)
+                        runRect.Width = x - runRect.X
+                        imageRegion.Union(runRect)
                     End If
                 End If
                 x += 1
@@ -101,13 +101,13 @@ Public Module GraphicsGlobal
             ' rectangle.
             If inRect Then
                 inRect = False
-                tmpRect.Width = _img.Width - tmpRect.X
-                GH.Union(tmpRect)
+                runRect.Width = _img.Width - runRect.X
+                imageRegion.Union(runRect)
             End If
             y += 1
         Loop
         g.Dispose()
-        Return GH
+        Return imageRegion
     End Function
     Public Function GetRectangle(_img As Bitmap, ExcludeColor As Color) As Rectangle
         Dim eColor As Color = Color.FromArgb(ExcludeColor.R, ExcludeColor.G, ExcludeColor.B)
@@ -223,9 +223,9 @@ Public Module GraphicsGlobal
 
     Public Function GetRegionWithoutBackground(BaseImage As Bitmap, BackgroundColor As Color) As Region
         Dim transparent As Color = Color.FromArgb(BackgroundColor.R, BackgroundColor.G, BackgroundColor.B)
-        Dim GH As New Region()
-        GH.MakeEmpty()
-        Dim tmpRect As New Rectangle(0, 0, 0, 0)
+        Dim imageRegion As New Region()
+        imageRegion.MakeEmpty()
+        Dim runRect As New Rectangle(0, 0, 0, 0)
         Dim inRect As Boolean = False
         Dim y As Integer = 0
         Do While y <= BaseImage.Height - 1
@@ -237,16 +237,16 @@ Public Module GraphicsGlobal
                         ' Each run is shifted 2 pixels and padded so neighbouring runs overlap. A
                         ' run covering x 5 to 9 gives X=7 and width 10-7+4=7. The height of 3
                         ' overlaps the rows above and below, since rows are 1 pixel apart.
-                        tmpRect.X = x + 2
-                        tmpRect.Y = y + 2
-                        tmpRect.Height = 3
+                        runRect.X = x + 2
+                        runRect.Y = y + 2
+                        runRect.Height = 3
                     End If
                 Else
                     'currently inside rectangle; check for end of rectangle
                     If BaseImage.GetPixel(x, y) = transparent Then
                         inRect = False
-                        tmpRect.Width = x - tmpRect.X + 4
-                        GH.Union(tmpRect)
+                        runRect.Width = x - runRect.X + 4
+                        imageRegion.Union(runRect)
                     End If
                 End If
                 x += 1
@@ -256,12 +256,12 @@ Public Module GraphicsGlobal
                 inRect = False
                 ' This is the row-end counterpart of the width rule above, with +3 instead of +4
                 ' because the run includes the last column.
-                tmpRect.Width = BaseImage.Width - tmpRect.X + 3
-                GH.Union(tmpRect)
+                runRect.Width = BaseImage.Width - runRect.X + 3
+                imageRegion.Union(runRect)
             End If
             y += 1
         Loop
-        Return GH
+        Return imageRegion
     End Function
 
     Public Function GetCompressedScreenshot() As String
