@@ -544,9 +544,8 @@ Public Module GraphicsGlobal
         ' pixel. For example, 3 pixels at 24bpp take 9 bytes but a stride of 12.
         Dim numbytes As Integer = bmpdata.Stride * bitmap.Height
         Dim bytedata As Byte() = New [Byte](numbytes - 1) {}
-        Dim ptr As IntPtr = bmpdata.Scan0
 
-        Marshal.Copy(ptr, bytedata, 0, numbytes)
+        Marshal.Copy(bmpdata.Scan0, bytedata, 0, numbytes)
         bitmap.UnlockBits(bmpdata)
 
         Return bytedata
