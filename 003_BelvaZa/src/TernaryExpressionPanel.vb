@@ -24,8 +24,8 @@ Public Class TernaryExpressionPanel
 #End Region
 #Region " Constant Declarations "
 
-    'Siz_2 = Size margin / 2
-    Private Const Siz_2 As Integer = 5
+    'HalfMargin = Size margin / 2
+    Private Const HalfMargin As Integer = 5
 
 #End Region
 #Region " Properties "
@@ -199,16 +199,16 @@ Public Class TernaryExpressionPanel
         Dim iFlowLineHeight As Integer = pnlElement1.Top + (pnlElement1.Height / 2)
         Dim iFlowLineCenterPlace As Integer = pnlElement2.Left + (pnlElement2.Width / 2)
         Dim iFlowLineRightPlace As Integer = pnlElement3.Left + (pnlElement3.Width / 2)
-        ' Lines stop Siz_2 pixels above the outcome boxes. With the designer layout they run
+        ' Lines stop HalfMargin pixels above the outcome boxes. With the designer layout they run
         ' across at y 38 and drop to y 86.
-        Dim iFlowLineBendHeight As Integer = pnlElement2.Top - Siz_2
+        Dim iFlowLineBendHeight As Integer = pnlElement2.Top - HalfMargin
         Dim ptCenterBend As New Point(iFlowLineCenterPlace, iFlowLineHeight)
         Dim ptRightBend As New Point(iFlowLineRightPlace, iFlowLineHeight)
 
         ' Insert lines
-        graph.DrawLine(System.Drawing.Pens.Black, New Point(pnlElement1.Left - Siz_2, iFlowLineHeight), ptCenterBend)
+        graph.DrawLine(System.Drawing.Pens.Black, New Point(pnlElement1.Left - HalfMargin, iFlowLineHeight), ptCenterBend)
         graph.DrawLine(System.Drawing.Pens.Black, ptCenterBend, New Point(iFlowLineCenterPlace, iFlowLineBendHeight))
-        graph.DrawLine(System.Drawing.Pens.Black, New Point(pnlElement1.Right + Siz_2, iFlowLineHeight), ptRightBend)
+        graph.DrawLine(System.Drawing.Pens.Black, New Point(pnlElement1.Right + HalfMargin, iFlowLineHeight), ptRightBend)
         graph.DrawLine(System.Drawing.Pens.Black, ptRightBend, New Point(iFlowLineRightPlace, iFlowLineBendHeight))
 
         graph.Dispose()
