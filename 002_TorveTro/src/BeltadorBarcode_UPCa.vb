@@ -8,7 +8,7 @@ Public Class BeltadorBarcode_UPCa
       UPCGenerator = New Beltador_UPCa
    End Sub
    Public Function GetBarcode(iSymbology As BeltadorBarcodeFactory.BarcodeSymbology, sBarcodeText As String, sLabelText As String, iBarHeight As Integer, iUnitPixelSize As Integer, fntText As Font, clrFore As Color, clrBack As Color, clrTextFore As Color, clrTextBack As Color, tlTextLocation As GraphicsGlobal.TextLocations, bCheckDigit As Boolean) As System.Drawing.Bitmap Implements TorveTro.IBeltadorBarcode.GetBarcode
-      Dim sBarcodeText2 As String
+      Dim sBarcodeWithoutCheckDigit As String
       Dim sBarcodeCheckDigit As String
 
       ' The flag is only a gate: False always throws, and the generator is never told of it.
@@ -22,14 +22,14 @@ Public Class BeltadorBarcode_UPCa
       If sBarcodeText.Length <> 11 Then
          If sBarcodeText.Length = 12 Then
             ' If check digit was supplied then validate it and remove it
-            sBarcodeText2 = Mid(sBarcodeText, 1, 11)
+            sBarcodeWithoutCheckDigit = Mid(sBarcodeText, 1, 11)
             sBarcodeCheckDigit = Mid(sBarcodeText, 12, 1)
 
-            Dim oCode128 As New Beltador_UPCa
-            If (oCode128.GetCheckSum(sBarcodeText2) = sBarcodeCheckDigit) Then
-               sBarcodeText = sBarcodeText2
+            Dim oUPCa As New Beltador_UPCa
+            If (oUPCa.GetCheckSum(sBarcodeWithoutCheckDigit) = sBarcodeCheckDigit) Then
+               sBarcodeText = sBarcodeWithoutCheckDigit
             Else
-               Throw New ArgumentException("UPCa check-digit supplied, '" & sBarcodeCheckDigit & "' not valid for code '" & sBarcodeText2 & "'.")
+               Throw New ArgumentException("UPCa check-digit supplied, '" & sBarcodeCheckDigit & "' not valid for code '" & sBarcodeWithoutCheckDigit & "'.")
             End If
          Else
             Throw New ArgumentException("UPCa barcodes must have 11 digits.")
