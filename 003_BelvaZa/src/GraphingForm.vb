@@ -190,16 +190,16 @@ Public Class GraphingForm
         'Populates the occurences and filled in the correct lookup list message if one exists.
         Dim LList As LookupList = myLookups.LookupListFor("TABLE::" & myTable.Name & "::FIELD::" & ErrorField)
         For Ix As Integer = 0 To dsResults.Tables(0).Rows.Count - 1
-            Dim dr2 As DataRow = dsOccurences.Tables(0).NewRow
-            dr2("XCOL") = dsResults.Tables(0).Rows(Ix)(ErrorField)
-            dr2("YCOL") = dsResults.Tables(0).Rows(Ix)("Count" & ErrorField)
+            Dim drOccurrence As DataRow = dsOccurences.Tables(0).NewRow
+            drOccurrence("XCOL") = dsResults.Tables(0).Rows(Ix)(ErrorField)
+            drOccurrence("YCOL") = dsResults.Tables(0).Rows(Ix)("Count" & ErrorField)
             ' The lookup message is filled only when the field has a lookup list. Otherwise
             ' MESSAGE stays empty.
             If LList IsNot Nothing Then
-                Dim sLookupMessage As String = myLookups.LookupValue("TABLE::" & myTable.Name & "::FIELD::" & ErrorField, CDec(dr2("XCOL"))).BaseText
-                dr2("MESSAGE") = sLookupMessage
+                Dim sLookupMessage As String = myLookups.LookupValue("TABLE::" & myTable.Name & "::FIELD::" & ErrorField, CDec(drOccurrence("XCOL"))).BaseText
+                drOccurrence("MESSAGE") = sLookupMessage
             End If
-            dsOccurences.Tables(0).Rows.Add(dr2)
+            dsOccurences.Tables(0).Rows.Add(drOccurrence)
         Next
         Dim ValueTotal As Integer = CInt(dsResults.Tables(0).Compute("SUM(Count" & ErrorField & ")", String.Empty))
         Dim CurrentTotal As Decimal = 0
