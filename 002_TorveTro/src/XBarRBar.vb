@@ -123,12 +123,12 @@ Public Class XBarRBar
                         dReturnValue = colSubGroups(i).Average
                     End If
                 ElseIf mode = XBarRBarMode.RBar Then
-                    If CDec(colSubGroups(i).Range) > dReturnValue Then
-                        dReturnValue = CDec(colSubGroups(i).Range)
+                    If colSubGroups(i).Range > dReturnValue Then
+                        dReturnValue = colSubGroups(i).Range
                     End If
                 End If
             Next
-            If CDec(UCL(mode)) > dReturnValue Then
+            If UCL(mode) > dReturnValue Then
                 dReturnValue = UCL(mode)
             End If
             Return dReturnValue + 1
@@ -146,13 +146,13 @@ Public Class XBarRBar
                         dReturnValue = colSubGroups(i).Average
                     End If
                 ElseIf mode = XBarRBarMode.RBar Then
-                    If CDec(colSubGroups(i).Range) < dReturnValue Then
-                        dReturnValue = CDec(colSubGroups(i).Range)
+                    If colSubGroups(i).Range < dReturnValue Then
+                        dReturnValue = colSubGroups(i).Range
                     End If
                 End If
             Next
-            If CDec(LCL(mode)) < dReturnValue Then
-                dReturnValue = CDec(LCL(mode))
+            If LCL(mode) < dReturnValue Then
+                dReturnValue = LCL(mode)
             End If
             Return dReturnValue - 1
         End Get
