@@ -116,22 +116,22 @@ Public Class XBarRBar
             ' The accumulator is an Integer, so each Decimal assigned to it is rounded. Averages
             ' up to 10.4 and a UCL of 11.15 give 11, and 12 is returned after adding the margin of
             ' 1.
-            Dim dReturnValue As Integer = 0
+            Dim iReturnValue As Integer = 0
             For i As Integer = 0 To colSubGroups.Count - 1
                 If mode = XBarRBarMode.XBar Then
-                    If colSubGroups(i).Average > dReturnValue Then
-                        dReturnValue = colSubGroups(i).Average
+                    If colSubGroups(i).Average > iReturnValue Then
+                        iReturnValue = colSubGroups(i).Average
                     End If
                 ElseIf mode = XBarRBarMode.RBar Then
-                    If colSubGroups(i).Range > dReturnValue Then
-                        dReturnValue = colSubGroups(i).Range
+                    If colSubGroups(i).Range > iReturnValue Then
+                        iReturnValue = colSubGroups(i).Range
                     End If
                 End If
             Next
-            If UCL(mode) > dReturnValue Then
-                dReturnValue = UCL(mode)
+            If UCL(mode) > iReturnValue Then
+                iReturnValue = UCL(mode)
             End If
-            Return dReturnValue + 1
+            Return iReturnValue + 1
         End Get
 
     End Property
@@ -139,22 +139,22 @@ Public Class XBarRBar
         Get
             ' Starts above any expected reading. With an LCL of 8.85 the result rounds to 9, and 8
             ' is returned.
-            Dim dReturnValue As Integer = 99999999
+            Dim iReturnValue As Integer = 99999999
             For i As Integer = 0 To colSubGroups.Count - 1
                 If mode = XBarRBarMode.XBar Then
-                    If colSubGroups(i).Average < dReturnValue Then
-                        dReturnValue = colSubGroups(i).Average
+                    If colSubGroups(i).Average < iReturnValue Then
+                        iReturnValue = colSubGroups(i).Average
                     End If
                 ElseIf mode = XBarRBarMode.RBar Then
-                    If colSubGroups(i).Range < dReturnValue Then
-                        dReturnValue = colSubGroups(i).Range
+                    If colSubGroups(i).Range < iReturnValue Then
+                        iReturnValue = colSubGroups(i).Range
                     End If
                 End If
             Next
-            If LCL(mode) < dReturnValue Then
-                dReturnValue = LCL(mode)
+            If LCL(mode) < iReturnValue Then
+                iReturnValue = LCL(mode)
             End If
-            Return dReturnValue - 1
+            Return iReturnValue - 1
         End Get
 
     End Property
