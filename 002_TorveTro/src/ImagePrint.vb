@@ -161,8 +161,8 @@ Public Class ImagePrint
         ' Converts pixels to hundredths of an inch, e.g. 1500 px at 300 dpi gives 1500 * 100 / 300
         ' = 500, i.e. 5 inches; the height also uses the horizontal DPI.
         Dim scale As Decimal = 100 / myPrintPreviewBitmap.HorizontalResolution
-        Dim histHeight As Integer = Math.Ceiling(myPrintPreviewBitmap.Height * scale)
-        Dim histWidth As Integer = Math.Ceiling(myPrintPreviewBitmap.Width * scale)
+        Dim imageHeight As Integer = Math.Ceiling(myPrintPreviewBitmap.Height * scale)
+        Dim imageWidth As Integer = Math.Ceiling(myPrintPreviewBitmap.Width * scale)
         Dim MarginBounds As Rectangle
         ' "Hardware" uses the printer's printable area; "Software" uses the page margins.
         If cboMargins.SelectedIndex = 0 Then
@@ -184,47 +184,47 @@ Public Class ImagePrint
 
         ' Create a rectangle for strategizing the printable space
         Dim pBounds As New Rectangle(printPosX, printPointY, bw, bh)
-        Dim itHapPPSize As New Rectangle()
+        Dim imageBounds As New Rectangle()
 
         Select Case CType(CType(cboAlignment.SelectedItem, ComboItem).Value, GraphicsGlobal.PrintAlignmentStyles)
             Case GraphicsGlobal.PrintAlignmentStyles.Bottom_Center
                 ' VB "/" gives a Double, rounded to even on storing as Integer, e.g. 301 / 2 =
                 ' 150.5 becomes 150. A bitmap larger than the bounds gives negative offsets, so it
                 ' spills past the outline.
-                Me.xPos_PrintPreview = ((pBounds.Width - histWidth) / 2)
-                Me.yPos_PrintPreview = (pBounds.Height - histHeight)
+                Me.xPos_PrintPreview = ((pBounds.Width - imageWidth) / 2)
+                Me.yPos_PrintPreview = (pBounds.Height - imageHeight)
             Case GraphicsGlobal.PrintAlignmentStyles.Bottom_Left
                 Me.xPos_PrintPreview = 0
-                Me.yPos_PrintPreview = (pBounds.Height - histHeight)
+                Me.yPos_PrintPreview = (pBounds.Height - imageHeight)
             Case GraphicsGlobal.PrintAlignmentStyles.Bottom_Right
-                Me.xPos_PrintPreview = (pBounds.Width - histWidth)
-                Me.yPos_PrintPreview = (pBounds.Height - histHeight)
+                Me.xPos_PrintPreview = (pBounds.Width - imageWidth)
+                Me.yPos_PrintPreview = (pBounds.Height - imageHeight)
             Case GraphicsGlobal.PrintAlignmentStyles.Middle_Center
-                Me.xPos_PrintPreview = ((pBounds.Width - histWidth) / 2)
-                Me.yPos_PrintPreview = ((pBounds.Height - histHeight) / 2)
+                Me.xPos_PrintPreview = ((pBounds.Width - imageWidth) / 2)
+                Me.yPos_PrintPreview = ((pBounds.Height - imageHeight) / 2)
             Case GraphicsGlobal.PrintAlignmentStyles.Middle_Left
                 Me.xPos_PrintPreview = 0
-                Me.yPos_PrintPreview = ((pBounds.Height - histHeight) / 2)
+                Me.yPos_PrintPreview = ((pBounds.Height - imageHeight) / 2)
             Case GraphicsGlobal.PrintAlignmentStyles.Middle_Right
-                Me.xPos_PrintPreview = (pBounds.Width - histWidth)
-                Me.yPos_PrintPreview = ((pBounds.Height - histHeight) / 2)
+                Me.xPos_PrintPreview = (pBounds.Width - imageWidth)
+                Me.yPos_PrintPreview = ((pBounds.Height - imageHeight) / 2)
             Case GraphicsGlobal.PrintAlignmentStyles.Top_Center
-                Me.xPos_PrintPreview = ((pBounds.Width - histWidth) / 2)
+                Me.xPos_PrintPreview = ((pBounds.Width - imageWidth) / 2)
                 Me.yPos_PrintPreview = 0
             Case GraphicsGlobal.PrintAlignmentStyles.Top_Left
                 Me.xPos_PrintPreview = 0
                 Me.yPos_PrintPreview = 0
             Case GraphicsGlobal.PrintAlignmentStyles.Top_Right
-                Me.xPos_PrintPreview = (pBounds.Width - histWidth)
+                Me.xPos_PrintPreview = (pBounds.Width - imageWidth)
                 Me.yPos_PrintPreview = 0
             Case GraphicsGlobal.PrintAlignmentStyles.Absolute
                 ' The offsets are fields, so here they keep the values from the last page drawn.
                 MsgBox("Absolute paper sizes not supported.", MsgBoxStyle.Information, "Invalid Orientation Supplied")
         End Select
-        itHapPPSize = New Rectangle(Me.xPos_PrintPreview + printPosX, Me.yPos_PrintPreview + printPointY, histWidth, histHeight)
+        imageBounds = New Rectangle(Me.xPos_PrintPreview + printPosX, Me.yPos_PrintPreview + printPointY, imageWidth, imageHeight)
         ' Draw a rectangle on the print shape in red
         e.Graphics.DrawRectangle(Pens.Red, pBounds)
-        e.Graphics.DrawImage(myPrintPreviewBitmap, itHapPPSize)
+        e.Graphics.DrawImage(myPrintPreviewBitmap, imageBounds)
 
     End Sub
 End Class
