@@ -9,7 +9,7 @@ Imports AlveZa.[Global]
 Public Class ImagePrint
     Private xPos_PrintPreview As Integer = 0, _
                         yPos_PrintPreview As Integer = 0
-    Private WithEvents myPrintpPreviewDocument As New PrintDocument
+    Private WithEvents myPrintPreviewDocument As New PrintDocument
     Private myPrintPreviewBitmap As Bitmap
     Private myOriginalBitmap As Bitmap
     Private myPrintAction As PrintAction
@@ -100,7 +100,7 @@ Public Class ImagePrint
     End Sub
 
     Private Sub cmdPreview_Click(sender As System.Object, e As System.EventArgs) Handles cmdPreview.Click
-        With myPrintpPreviewDocument
+        With myPrintPreviewDocument
             .PrinterSettings.PrinterName = CStr(CType(cboPrinter.SelectedItem, ObjectComboItem).Value)
             For Each p As PaperSize In .PrinterSettings.PaperSizes
                 ' Paper is matched by name because the listed PaperSize objects came from another
@@ -138,7 +138,7 @@ Public Class ImagePrint
             Using prtView As New PrintPreviewDialog
                 prtView.WindowState = FormWindowState.Normal
                 prtView.StartPosition = FormStartPosition.CenterScreen
-                prtView.Document = myPrintpPreviewDocument
+                prtView.Document = myPrintPreviewDocument
                 Try
                     prtView.ShowDialog()
                 Catch ex As Exception
@@ -147,7 +147,7 @@ Public Class ImagePrint
             End Using
         End With
     End Sub
-    Private Sub PrePrint(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles myPrintpPreviewDocument.BeginPrint
+    Private Sub PrePrint(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles myPrintPreviewDocument.BeginPrint
         ' Saved here so the PrintPage handler can tell a preview from a real print.
         myPrintAction = e.PrintAction
         ' Set in BeginPrint so it applies before the first page; "Hardware" (index 0) keeps the
@@ -155,7 +155,7 @@ Public Class ImagePrint
         CType(sender, PrintDocument).OriginAtMargins = If(cboMargins.SelectedIndex = 0, False, True)
     End Sub
 
-    Private Sub ShowPrintPreview(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles myPrintpPreviewDocument.PrintPage
+    Private Sub ShowPrintPreview(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles myPrintPreviewDocument.PrintPage
         Dim printPosX As Integer = 0
         Dim printPointY As Integer = 0
         ' Converts pixels to hundredths of an inch, e.g. 1500 px at 300 dpi gives 1500 * 100 / 300
