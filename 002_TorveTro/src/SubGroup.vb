@@ -33,14 +33,14 @@ Public Class SubGroup
     End Property
     Public Overloads ReadOnly Property Average() As Decimal
         Get
-            Dim i As Decimal = 0
+            Dim dTotal As Decimal = 0
             Dim iCounter As Integer
             For iCounter = 0 To colMembers.Count - 1
-                i += colMembers.Item(iCounter).Value
+                dTotal += colMembers.Item(iCounter).Value
             Next
             ' An empty group divides by zero here, and Decimal division throws. Example: 4, 7, 5
             ' gives 16/3 = 5.333...
-            Return i / colMembers.Count
+            Return dTotal / colMembers.Count
         End Get
     End Property
     Public Overloads ReadOnly Property Range() As Decimal
@@ -48,13 +48,13 @@ Public Class SubGroup
             Dim iCounter As Integer
             ' The group must have at least one member, or Item(0) throws. Example: 4, 7, 5 gives 7
             ' - 4 = 3.
-            Dim iHigh As Decimal = colMembers.Item(0).Value
-            Dim iLow As Decimal = colMembers.Item(0).Value
+            Dim dHigh As Decimal = colMembers.Item(0).Value
+            Dim dLow As Decimal = colMembers.Item(0).Value
             For iCounter = 1 To colMembers.Count - 1
-                If colMembers.Item(iCounter).Value > iHigh Then iHigh = colMembers.Item(iCounter).Value
-                If colMembers.Item(iCounter).Value < iLow Then iLow = colMembers.Item(iCounter).Value
+                If colMembers.Item(iCounter).Value > dHigh Then dHigh = colMembers.Item(iCounter).Value
+                If colMembers.Item(iCounter).Value < dLow Then dLow = colMembers.Item(iCounter).Value
             Next
-            Return iHigh - iLow
+            Return dHigh - dLow
         End Get
     End Property
     Public Overloads ReadOnly Property StandardDeviation() As Decimal
