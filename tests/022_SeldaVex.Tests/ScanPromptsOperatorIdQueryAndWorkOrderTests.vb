@@ -7,7 +7,7 @@ Imports SeldaVex.Tests.StartPathTests
 ''' MelremexDataVac sales-order customization, run from the HMI against the engine stand-in that StartPathTests
 ''' starts (one main screen and one engine connection per process).
 ''' </summary>
-Public Class ProcessScreenTests3
+Public Class ScanPromptsOperatorIdQueryAndWorkOrderTests
 
     ''' <summary>Hands an object to the HMI as the engine's answer does, off the UI thread.</summary>
     Private Shared Sub FromTheEngine(obj As Object)

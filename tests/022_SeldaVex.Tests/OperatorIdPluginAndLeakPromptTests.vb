@@ -4,7 +4,7 @@ Imports Xunit
 ''' The operator-ID plugin check and the engine's leak prompt, run from the HMI against the engine stand-in that
 ''' StartPathTests starts (one main screen and one engine connection per process).
 ''' </summary>
-Public Class ProcessScreenTests2
+Public Class OperatorIdPluginAndLeakPromptTests
 
     <Fact>
     Public Sub OperatorIdCheck_ByTheEnginesPlugin_AcceptsListedIds_AndRejectsOthers()

@@ -7,7 +7,7 @@ Imports SeldaVex.Tests.StartPathTests
 ''' screen that StartPathTests starts against the engine stand-in. (Show engine ends the process, and a permission
 ''' refused to the operator needs the program's login, so both are run in the program only.)
 ''' </summary>
-Public Class OperatorMenuTests2
+Public Class StatusConsoleScreenshotAndAnalyticsTests
 
     <Fact>
     Public Sub StatusConsole_SendsOnlyAGetOrPostCommandToTheEngine()

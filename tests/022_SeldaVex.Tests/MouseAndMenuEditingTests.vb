@@ -5,7 +5,7 @@ Imports SeldaVex.Tests.StartPathTests
 ''' Screen editing by mouse and context menu in the running HMI, and the screen scaled to the window: on controls each
 ''' test puts on the main screen that StartPathTests starts (one per process).
 ''' </summary>
-Public Class ScreenEditingTests2
+Public Class MouseAndMenuEditingTests
 
     ''' <summary>Loads controls of the given templates (name, parent, x, y each) onto the screen as a screen file would.</summary>
     Private Shared Sub Load(table As DataTable, ParamArray rows As Object()())
