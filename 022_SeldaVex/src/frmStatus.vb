@@ -93,16 +93,16 @@ Public Class frmStatus
             If logMessages Is Nothing Then
                 logMessages = New List(Of HMILogMessage)
             End If
-            Dim tag1 As AlveZa.Components.Tags.Tag = TagHandler.GetInstance.Taglist.Tag("SeldaVex", "System Message")
-            Dim tag2 As AlveZa.Components.Tags.Tag = TagHandler.GetInstance.Taglist.Tag("SeldaVex", "System Message Status")
+            Dim messageTag As AlveZa.Components.Tags.Tag = TagHandler.GetInstance.Taglist.Tag("SeldaVex", "System Message")
+            Dim statusTag As AlveZa.Components.Tags.Tag = TagHandler.GetInstance.Taglist.Tag("SeldaVex", "System Message Status")
             ' If either tag is missing, nothing is logged and the display is not refreshed.
-            If tag1 Is Nothing OrElse tag2 Is Nothing Then Return
+            If messageTag Is Nothing OrElse statusTag Is Nothing Then Return
             ' Only a message whose text differs from the last logged one is added, so a repeated
             ' event for the same message is ignored; the same text after a different message is
             ' logged again.
-            If logMessages.Count = 0 OrElse Not logMessages.Last.Message.Equals(tag1.Value) Then
+            If logMessages.Count = 0 OrElse Not logMessages.Last.Message.Equals(messageTag.Value) Then
                 ' The status tag's value is used as the message type.
-                logMessages.Add(New HMILogMessage(CType(tag1.Value, String), CType(tag2.Value, Integer), Now, Nothing))
+                logMessages.Add(New HMILogMessage(CType(messageTag.Value, String), CType(statusTag.Value, Integer), Now, Nothing))
             End If
             UpdateDisplay()
         End SyncLock
@@ -121,28 +121,28 @@ Public Class frmStatus
         If IsHandleCreated Then
             For Each l In logMessages
                 If l.DisplayListViewItem Is Nothing Then
-                    Dim c1 As Color = Color.White
-                    Dim c2 As Color = Color.Black
+                    Dim background As Color = Color.White
+                    Dim foreground As Color = Color.Black
                     ' Any other message type keeps a white background and black text.
                     Select Case l.MessageType
                         Case BeltadorStatusBar.MessageTypes.Notice
-                            c1 = TagHandler.InactiveBackgroundColor
-                            c2 = TagHandler.InactiveForegroundColor
+                            background = TagHandler.InactiveBackgroundColor
+                            foreground = TagHandler.InactiveForegroundColor
                         Case BeltadorStatusBar.MessageTypes.Prompt
-                            c1 = TagHandler.DoneBackgroundColor
-                            c2 = TagHandler.DoneForegroundColor
+                            background = TagHandler.DoneBackgroundColor
+                            foreground = TagHandler.DoneForegroundColor
                         Case BeltadorStatusBar.MessageTypes.ErrorMessage
-                            c1 = TagHandler.ErrorBackgroundColor
-                            c2 = TagHandler.ErrorForegroundColor
+                            background = TagHandler.ErrorBackgroundColor
+                            foreground = TagHandler.ErrorForegroundColor
                     End Select
                     If lvSystemMessages.InvokeRequired Then
                         ' BeginInvoke queues the add without waiting, so the tag event thread does
                         ' not block on the UI while holding insertlock. A placeholder item marks the
                         ' message as pending until the queued call stores the real one.
                         l.DisplayListViewItem = New ListViewItem()
-                        lvSystemMessages.BeginInvoke(Sub() l.DisplayListViewItem = AddSystemMessage(l.Message, c1, c2))
+                        lvSystemMessages.BeginInvoke(Sub() l.DisplayListViewItem = AddSystemMessage(l.Message, background, foreground))
                     Else
-                        l.DisplayListViewItem = AddSystemMessage(l.Message, c1, c2)
+                        l.DisplayListViewItem = AddSystemMessage(l.Message, background, foreground)
                     End If
                 End If
             Next
