@@ -184,8 +184,8 @@ Partial Public Class frmMainScreen
             File.SetLastWriteTime(sFilePath, New DateTime(2000, 1, 1))
         End If
 
-        Dim ds2 As DataSet = New DataSet
-        Dim xmlschema2 As String = "<?xml version=""1.0"" encoding=""utf-8""?>
+        Dim dsCalibrations As DataSet = New DataSet
+        Dim calibrationSchema As String = "<?xml version=""1.0"" encoding=""utf-8""?>
   <xs:schema id=""AnalogCalibrations"" xmlns="""" xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns:msdata=""urn:schemas-microsoft-com:xml-msdata"">
     <xs:element name=""AnalogCalibrations"" msdata:IsDataSet=""true"" msdata:UseCurrentLocale=""true"">
       <xs:complexType>
@@ -241,9 +241,9 @@ Partial Public Class frmMainScreen
         ' The schema is loaded before the data so that the Calibration table exists, with typed
         ' columns, even when the file has no rows. Without it, Tables("Calibration") could be
         ' Nothing.
-        ds2.ReadXmlSchema(New StringReader(xmlschema2))
+        dsCalibrations.ReadXmlSchema(New StringReader(calibrationSchema))
         Try
-            ds2.ReadXml(sFilePath)
+            dsCalibrations.ReadXml(sFilePath)
         Catch mex As Exception
             ' On a read failure the failure is reported and the menu is left as it was.
             FileHandler.getInstance.FileFailure("AnalogCalibration.xml", mex.Message)
@@ -252,9 +252,9 @@ Partial Public Class frmMainScreen
         End Try
 
         AnalogCalibrationsToolStripMenuItem.DropDownItems.Clear()
-        If ds2.Tables("Calibration").Rows.Count > 0 Then
+        If dsCalibrations.Tables("Calibration").Rows.Count > 0 Then
             AnalogCalibrationsToolStripMenuItem.Visible = True
-            For Each drRecord As DataRow In ds2.Tables("Calibration").Rows
+            For Each drRecord As DataRow In dsCalibrations.Tables("Calibration").Rows
                 Dim newCalibratiopnMenuItem As New ToolStripMenuItem
 
                 newCalibratiopnMenuItem.Text = drRecord.Item("Name")
@@ -317,7 +317,7 @@ Partial Public Class frmMainScreen
 
 
         dsFrequentlyUsedTableAnnotations = New DataSet
-        Dim xmlschema2 As String = "<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">
+        Dim annotationSchema As String = "<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">
   <xs:element name=""TABLEANNOTATIONS"">
     <xs:complexType>
       <xs:sequence>
@@ -343,7 +343,7 @@ Partial Public Class frmMainScreen
     </xs:complexType>
   </xs:element></xs:schema>"
 
-        dsFrequentlyUsedTableAnnotations.ReadXmlSchema(New StringReader(xmlschema2))
+        dsFrequentlyUsedTableAnnotations.ReadXmlSchema(New StringReader(annotationSchema))
         Try
 
             dsFrequentlyUsedTableAnnotations.ReadXml(sFilePath)
