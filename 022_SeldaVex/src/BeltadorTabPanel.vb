@@ -217,46 +217,46 @@ Public Class BeltadorTabPanel
     ''' </summary>
     Public Sub AddTab(ByVal tabname As String, Optional readValue As String = "", Optional ByVal index As Integer = 0)
         If index = 0 Then
-            Dim tabpage1 As New TabPage
-            tabpage1.Text = tabname
-            tabpage1.Tag = readValue
+            Dim page As New TabPage
+            page.Text = tabname
+            page.Tag = readValue
             ' The name equals the text so RemoveTab can find the page by key.
-            tabpage1.Name = tabname
-            tabpage1.Margin = New System.Windows.Forms.Padding(0, 0, 0, 0)
-            Me.DisplayTabControl.TabPages.Add(tabpage1)
+            page.Name = tabname
+            page.Margin = New System.Windows.Forms.Padding(0, 0, 0, 0)
+            Me.DisplayTabControl.TabPages.Add(page)
         End If
         AddDisplayObjectsToTabs()
     End Sub
 
     Public Sub RemoveTab(ByVal tabname As String)
-        Dim tabpage1 As TabPage
+        Dim page As TabPage
 
         ' The key lookup matches Name. Pages whose Name differs from their text are found by the
         ' Text loop below.
-        tabpage1 = Me.DisplayTabControl.TabPages(tabname)
-        If tabpage1 Is Nothing Then
+        page = Me.DisplayTabControl.TabPages(tabname)
+        If page Is Nothing Then
             For i = 0 To Me.DisplayTabControl.TabPages.Count - 1
                 If Me.DisplayTabControl.TabPages(i).Text.Equals(tabname) Then
-                    tabpage1 = Me.DisplayTabControl.TabPages(i)
+                    page = Me.DisplayTabControl.TabPages(i)
                     Exit For
                 End If
             Next
         End If
 
-        RemoveTab(tabpage1)
+        RemoveTab(page)
     End Sub
 
-    Public Sub RemoveTab(ByVal tabpage1 As TabPage)
-        If Not tabpage1 Is Nothing Then
-            If tabpage1.Controls.Count > 0 Then
-                If TypeOf tabpage1.Controls(0) Is DisplayObject Then
+    Public Sub RemoveTab(ByVal page As TabPage)
+        If Not page Is Nothing Then
+            If page.Controls.Count > 0 Then
+                If TypeOf page.Controls(0) Is DisplayObject Then
                     ' The tab's child display object is taken out of ControlHandler before its
                     ' page goes away.
-                    ControlHandler.GetInstance.Remove(tabpage1.Controls(0))
+                    ControlHandler.GetInstance.Remove(page.Controls(0))
                 End If
             End If
 
-            Me.DisplayTabControl.TabPages.Remove(tabpage1)
+            Me.DisplayTabControl.TabPages.Remove(page)
 
         End If
 
