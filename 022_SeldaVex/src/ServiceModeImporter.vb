@@ -253,11 +253,11 @@ Public Class ServiceModeImporter
     Private Function CreateTabPanel(tabs As String(), x As Integer, y As Integer, width As Integer, height As Integer) As BeltadorTabPanel
 
         Dim tabTable = BeltadorTabPanel.CreationFields()
-        Dim tabs1 As New StringBuilder
+        Dim tabList As New StringBuilder
         For Each t In tabs
-            tabs1.Append(String.Format("{0}||;", t))
+            tabList.Append(String.Format("{0}||;", t))
         Next
-        tabTable.Rows(0).SetField("tabs", tabs1.ToString)
+        tabTable.Rows(0).SetField("tabs", tabList.ToString)
         tabTable.Rows(0).SetField(Of Integer)("TabAlignment", TabAlignment.Top)
         ' A fresh GUID in every control name keeps names unique across repeated generations.
         ' Parents are passed to children by these names.
