@@ -400,10 +400,10 @@ Public Class TagHandler
                 Return
             End If
         Else
-            Dim i2 As System.Collections.DictionaryEntry
-            For Each i2 In ntg.Tags
+            Dim entry As System.Collections.DictionaryEntry
+            For Each entry In ntg.Tags
                 Try
-                    Dim t As Tag = i2.Value
+                    Dim t As Tag = entry.Value
                     Dim s = Taglist.Tag(t.GroupName, t.Name)
                     ' A held tag that is missing or holds Nothing is always overwritten. Otherwise
                     ' only a non-Nothing incoming value that differs replaces it, so a Nothing
