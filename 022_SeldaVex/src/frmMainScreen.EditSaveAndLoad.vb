@@ -456,12 +456,12 @@ Partial Public Class frmMainScreen
                     g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
 
                     Dim r = loadpanel_image.GetBounds(GraphicsUnit.Display)
-                    Dim r2 = loadpanel_image.GetBounds(GraphicsUnit.Display)
+                    Dim shadowBounds = loadpanel_image.GetBounds(GraphicsUnit.Display)
                     ' The dark copy is offset 5,5 and drawn first, so the blue text sits on top as
                     ' a drop shadow.
-                    r2.Location = r.Location + New Point(5, 5)
+                    shadowBounds.Location = r.Location + New Point(5, 5)
 
-                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.DarkSlateGray, r2, loadpanel_format)
+                    g.DrawString("Loading Screen...", loadpanel_font, Brushes.DarkSlateGray, shadowBounds, loadpanel_format)
                     g.DrawString("Loading Screen...", loadpanel_font, Brushes.CornflowerBlue, r, loadpanel_format)
                     End Using
                 End Using
