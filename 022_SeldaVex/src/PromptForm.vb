@@ -185,8 +185,8 @@ Public Class PromptForm
                     ' attribute and frame margins are reapplied each time.
                     NativeMethods.DwmSetWindowAttribute(Handle, 2, val, 4)
                     ' Only the left edge is extended, by 1 pixel.
-                    Dim m2 As New NativeStructs.MARGINS With {.bottomHeight = 0, .leftWidth = 1, .rightWidth = 0, .topHeight = 0}
-                    NativeMethods.DwmExtendFrameIntoClientArea(Handle, m2)
+                    Dim margins As New NativeStructs.MARGINS With {.bottomHeight = 0, .leftWidth = 1, .rightWidth = 0, .topHeight = 0}
+                    NativeMethods.DwmExtendFrameIntoClientArea(Handle, margins)
                 End If
         End Select
         MyBase.WndProc(m)
@@ -306,19 +306,19 @@ Public Class PromptForm
             Dim wd = Me.ButtonPanel.Width / 3
             Dim hi = Me.ButtonPanel.Height / 1.5F
             If type = PromptType.OK Then
-                Dim Button1 As New PromptForm.AliasedButton()
-                Button1.Text = "Ok"
-                Button1.Size = New Size(wd, hi)
-                Button1.Font = Me.PromptMessage.Font
-                Button1.Location = New System.Drawing.Point((Me.ButtonPanel.Width / 2) - (wd / 2), (Me.ButtonPanel.Height / 2) - (hi / 2))
-                AddHandler Button1.Click, AddressOf Me.Button1Clicked
-                Me.AcceptButton = Button1
-                Me.ButtonPanel.Controls.Add(Button1)
+                Dim OkButton As New PromptForm.AliasedButton()
+                OkButton.Text = "Ok"
+                OkButton.Size = New Size(wd, hi)
+                OkButton.Font = Me.PromptMessage.Font
+                OkButton.Location = New System.Drawing.Point((Me.ButtonPanel.Width / 2) - (wd / 2), (Me.ButtonPanel.Height / 2) - (hi / 2))
+                AddHandler OkButton.Click, AddressOf Me.OkButtonClicked
+                Me.AcceptButton = OkButton
+                Me.ButtonPanel.Controls.Add(OkButton)
             Else
-                Dim b = t.Split("_"c)
+                Dim captions = t.Split("_"c)
                 Dim ButtonA As New PromptForm.AliasedButton()
                 Dim ButtonB As New PromptForm.AliasedButton()
-                ButtonA.Text = b(0)
+                ButtonA.Text = captions(0)
                 ButtonA.Size = New Size(wd, hi)
                 ButtonA.Font = Me.PromptMessage.Font
                 ' The two buttons are centred at one third and two thirds of the panel width.
@@ -326,7 +326,7 @@ Public Class PromptForm
                 AddHandler ButtonA.Click, AddressOf ButtonAClicked
                 ' Enter triggers the first button.
                 Me.AcceptButton = ButtonA
-                ButtonB.Text = b(1)
+                ButtonB.Text = captions(1)
                 ButtonB.Size = New Size(wd, hi)
                 ButtonB.Font = Me.PromptMessage.Font
                 ButtonB.Location = New System.Drawing.Point((2 * Me.ButtonPanel.Width / 3) - (wd / 2), (Me.ButtonPanel.Height / 2) - (hi / 2))
@@ -340,20 +340,20 @@ Public Class PromptForm
         End If
     End Function
 
-    Private Async Sub ButtonAClicked(v As Object, vv As EventArgs)
+    Private Async Sub ButtonAClicked(sender As Object, e As EventArgs)
         ' The DialogResult is assigned after the await. A None result leaves the dialog open for
         ' another try.
-        Me.DialogResult = Await Me.GetResult(v)
+        Me.DialogResult = Await Me.GetResult(sender)
     End Sub
 
-    Private Async Sub ButtonBClicked(v As Object, vv As EventArgs)
-        Me.DialogResult = Await Me.GetResult(v)
+    Private Async Sub ButtonBClicked(sender As Object, e As EventArgs)
+        Me.DialogResult = Await Me.GetResult(sender)
     End Sub
     ''' <summary>
     ''' The single OK button sets the result directly. It skips GetResult, so no credentials are
     ''' asked and PromptClosed is not raised.
     ''' </summary>
-    Private Sub Button1Clicked(v As Object, vv As EventArgs)
+    Private Sub OkButtonClicked(sender As Object, e As EventArgs)
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.result = Windows.Forms.DialogResult.OK
     End Sub
