@@ -259,7 +259,7 @@ Partial Public Class ControlHandler
         If Not frmMasterForm.ContainsFocus Then frmMasterForm.Focus()
 
         Dim disobj As DisplayObject = GetParentDisplayObject(DirectCast(sender, Control))
-        Dim disobj2 As DisplayObject
+        Dim selectionParent As DisplayObject
 
         ' Clicking the shadow holder, the background panel or a programmed object clears the
         ' selection and re-enables dragging.
@@ -285,17 +285,17 @@ Partial Public Class ControlHandler
 
                 'Now to the dragged approach
                 If bCrossSelectionEnabled AndAlso ShadowHolder Is frmMasterForm Then
-                    disobj2 = GetParentDisplayObject(CaptureControlList(0).Parent)
+                    selectionParent = GetParentDisplayObject(CaptureControlList(0).Parent)
                     bDragEnabled = True
                     For i As Integer = 1 To CaptureControlList.Count - 1
-                        If GetParentDisplayObject(CaptureControlList.Item(i).Parent) IsNot disobj2 Then
-                            disobj2 = frmMasterForm
+                        If GetParentDisplayObject(CaptureControlList.Item(i).Parent) IsNot selectionParent Then
+                            selectionParent = frmMasterForm
                             bDragEnabled = False
                             Exit For
                         End If
                     Next
 
-                    ShadowHolder = disobj2.DisplayPanel
+                    ShadowHolder = selectionParent.DisplayPanel
 
                 End If
 
