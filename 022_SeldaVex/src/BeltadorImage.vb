@@ -171,25 +171,25 @@ Public Class BeltadorImage
     End Function
 
     Public Shared Function Create(ByVal values As DataTable) As BeltadorImage
-        Dim i As BeltadorImage = New BeltadorImage
+        Dim newControl As BeltadorImage = New BeltadorImage
 
-        i.Name = values.Rows(0)("name")
-        i.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)("parent"))
-        i.Location = New Point(values.Rows(0)("x"), values.Rows(0)("y"))
+        newControl.Name = values.Rows(0)("name")
+        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)("parent"))
+        newControl.Location = New Point(values.Rows(0)("x"), values.Rows(0)("y"))
         ' The field is set directly to avoid a redraw. The layout takes effect when SourceText
         ' triggers UpdateDisplay. Stored values come back as strings, hence the Parse.
-        i.lsLayoutStyle = Integer.Parse(values.Rows(0)("layoutstyle"))
-        i.ZOrder = values.Rows(0)("zorder")
-        i.Width = values.Rows(0)("width")
-        i.Height = values.Rows(0)("height")
-        i.InFront = values.Rows(0)("InFront")
-        i.TakeParentColors = values.Rows(0)("takeparentcolors")
-        i.BackgroundColor = Color.FromArgb(values.Rows(0)("backgroundcolor"))
-        i.DisplayBorderStyle = values.Rows(0)("borderstyle")
+        newControl.lsLayoutStyle = Integer.Parse(values.Rows(0)("layoutstyle"))
+        newControl.ZOrder = values.Rows(0)("zorder")
+        newControl.Width = values.Rows(0)("width")
+        newControl.Height = values.Rows(0)("height")
+        newControl.InFront = values.Rows(0)("InFront")
+        newControl.TakeParentColors = values.Rows(0)("takeparentcolors")
+        newControl.BackgroundColor = Color.FromArgb(values.Rows(0)("backgroundcolor"))
+        newControl.DisplayBorderStyle = values.Rows(0)("borderstyle")
         ' The type is set before the text, so the update triggered by SourceText uses the saved
         ' type. Setting the type while the text is still empty draws nothing.
-        i.SourceType = Integer.Parse(values.Rows(0)("sourcetype").ToString)
-        i.SourceText = values.Rows(0)("sourcetext")
+        newControl.SourceType = Integer.Parse(values.Rows(0)("sourcetype").ToString)
+        newControl.SourceText = values.Rows(0)("sourcetext")
         Dim s As String()
         Try
             ' A DBNull tags cell fails CStr and is treated as having no tags.
@@ -199,10 +199,10 @@ Public Class BeltadorImage
         End Try
 
         For Each t As String In s
-            i.AddTag(t)
+            newControl.AddTag(t)
         Next
 
-        Return i
+        Return newControl
     End Function
 
     ''' <summary>

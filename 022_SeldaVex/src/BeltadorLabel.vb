@@ -174,56 +174,56 @@ Public Class BeltadorLabel
     End Function
 
     Public Shared Shadows Function Create(ByVal values As DataTable) As DisplayObject
-        Dim tmp As New BeltadorLabel
-        tmp.StyleName = CStr(values.Rows(0)("controltype"))
+        Dim newControl As New BeltadorLabel
+        newControl.StyleName = CStr(values.Rows(0)("controltype"))
         ' Columns missing from the table or holding DBNull keep the defaults.
         For Each c As DataColumn In values.Columns
             Dim v As Object = values.Rows(0)(c.ColumnName)
             If TypeOf v Is DBNull Then Continue For
             Select Case c.ColumnName.ToLower
                 Case "name"
-                    tmp.Name = CStr(v)
+                    newControl.Name = CStr(v)
                 Case "parent"
-                    tmp.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CStr(v))
+                    newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CStr(v))
                 Case "x"
-                    tmp.Location = New Point(CInt(v), tmp.Location.Y)
+                    newControl.Location = New Point(CInt(v), newControl.Location.Y)
                 Case "y"
-                    tmp.Location = New Point(tmp.Location.X, CInt(v))
+                    newControl.Location = New Point(newControl.Location.X, CInt(v))
                 Case "zorder"
-                    tmp.ZOrder = CInt(v)
+                    newControl.ZOrder = CInt(v)
                 Case "width"
-                    tmp.Width = CInt(v)
+                    newControl.Width = CInt(v)
                 Case "height"
-                    tmp.Height = CInt(v)
+                    newControl.Height = CInt(v)
                 Case "infront"
-                    tmp.InFront = CBool(v)
+                    newControl.InFront = CBool(v)
                 Case "backgroundcolor"
-                    tmp.BackgroundColor = Color.FromArgb(CInt(v))
+                    newControl.BackgroundColor = Color.FromArgb(CInt(v))
                 Case "foregroundcolor"
-                    tmp.ForegroundColor = Color.FromArgb(CInt(v))
+                    newControl.ForegroundColor = Color.FromArgb(CInt(v))
                 Case "takeparentcolors"
-                    tmp.TakeParentColors = CBool(v)
+                    newControl.TakeParentColors = CBool(v)
                 Case "borderstyle"
-                    tmp.DisplayBorderStyle = CType(CInt(v), BorderStyle)
+                    newControl.DisplayBorderStyle = CType(CInt(v), BorderStyle)
                 Case "tags"
                     For Each s As String In CStr(v).Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-                        tmp.AddTag(s)
+                        newControl.AddTag(s)
                     Next
                 Case "font_family"
-                    tmp.TextFont = New Font(CStr(v), CSng(values.Rows(0)("font_size")), CType(CInt(values.Rows(0)("font_style")), FontStyle))
+                    newControl.TextFont = New Font(CStr(v), CSng(values.Rows(0)("font_size")), CType(CInt(values.Rows(0)("font_style")), FontStyle))
                 Case "alignment"
-                    tmp.Alignment = CType(CInt(v), ContentAlignment)
+                    newControl.Alignment = CType(CInt(v), ContentAlignment)
                 Case "stylename"
-                    tmp.StyleName = CStr(v)
+                    newControl.StyleName = CStr(v)
                 Case "autosizefont"
-                    tmp.AutoSizeFont = CBool(v)
+                    newControl.AutoSizeFont = CBool(v)
             End Select
         Next
         ' Set last, so the inserts resolve against the tags added above.
         If values.Columns.Contains("basetextstring") AndAlso Not IsDBNull(values.Rows(0)("basetextstring")) Then
-            tmp.BaseText = CStr(values.Rows(0)("basetextstring"))
+            newControl.BaseText = CStr(values.Rows(0)("basetextstring"))
         End If
-        Return tmp
+        Return newControl
     End Function
 
     Public Shared Shadows Function CreationFields() As DataTable

@@ -142,63 +142,63 @@ Partial Public Class BeltadorMultistateLabel
 
 
     Public Shared Shadows Function Create(values As System.Data.DataTable) As DisplayObject
-        Dim tmp As New BeltadorMultistateLabel()
+        Dim newControl As New BeltadorMultistateLabel()
 
         ' The style name starts as the control type and is replaced only if a non-null StyleName
         ' column follows.
-        tmp.StyleName = values.Rows(0).Item("controltype")
+        newControl.StyleName = values.Rows(0).Item("controltype")
         For Each column As DataColumn In values.Columns
             If TypeOf values.Rows(0)(column.ColumnName) Is DBNull Then Continue For
 
             Select Case column.ColumnName
                 Case "name"
-                    tmp.Name = values.Rows(0)(column.ColumnName)
+                    newControl.Name = values.Rows(0)(column.ColumnName)
                 Case "parent"
-                    tmp.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)(column.ColumnName))
+                    newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)(column.ColumnName))
                 Case "x"
                     ' Each coordinate keeps the other one, so x and y can arrive in either order.
-                    tmp.Location = New Point(CInt(values.Rows(0)(column.ColumnName)), tmp.Location.Y)
+                    newControl.Location = New Point(CInt(values.Rows(0)(column.ColumnName)), newControl.Location.Y)
                 Case "y"
-                    tmp.Location = New Point(tmp.Location.X, CInt(values.Rows(0)(column.ColumnName)))
+                    newControl.Location = New Point(newControl.Location.X, CInt(values.Rows(0)(column.ColumnName)))
                 Case "zorder"
-                    tmp.ZOrder = values.Rows(0)(column.ColumnName)
+                    newControl.ZOrder = values.Rows(0)(column.ColumnName)
                 Case "width"
-                    tmp.Width = values.Rows(0)(column.ColumnName)
+                    newControl.Width = values.Rows(0)(column.ColumnName)
                 Case "height"
-                    tmp.Height = values.Rows(0)(column.ColumnName)
+                    newControl.Height = values.Rows(0)(column.ColumnName)
                 Case "InFront"
-                    tmp.InFront = values.Rows(0)(column.ColumnName)
+                    newControl.InFront = values.Rows(0)(column.ColumnName)
                 Case "tags"
                     Dim sTags() As String = CStr(values.Rows(0)(column.ColumnName)).Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
                     For Each sTag As String In sTags
-                        tmp.AddTag(sTag)
+                        newControl.AddTag(sTag)
                     Next
                 Case "font_family"
                     ' The font is built when the family column is reached, so font_size and
                     ' font_style must also hold values or the conversion fails.
-                    tmp.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CSng(values.Rows(0).Item("font_size")), CType(CInt(values.Rows(0).Item("font_style")), FontStyle))
+                    newControl.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CSng(values.Rows(0).Item("font_size")), CType(CInt(values.Rows(0).Item("font_style")), FontStyle))
                 Case "tagfor_WatchTag"
-                    tmp.WatchTag = values.Rows(0)(column.ColumnName)
+                    newControl.WatchTag = values.Rows(0)(column.ColumnName)
                 Case "displaystates"
                     Dim dsc As New DisplayStateCollection
                     dsc.Load(values.Rows(0)(column.ColumnName))
-                    tmp.DisplayStates = dsc
+                    newControl.DisplayStates = dsc
                 Case "BorderStyle"
-                    tmp.DisplayPanel.BorderStyle = values.Rows(0)(column.ColumnName)
+                    newControl.DisplayPanel.BorderStyle = values.Rows(0)(column.ColumnName)
                 Case "Alignment"
-                    tmp.Alignment = values.Rows(0)(column.ColumnName)
+                    newControl.Alignment = values.Rows(0)(column.ColumnName)
                 Case "StyleName"
                     If IsDBNull(values.Rows(0).Item("StyleName")) Then
                         Continue For
                     End If
-                    tmp.StyleName = CStr(values.Rows(0).Item("StyleName"))
+                    newControl.StyleName = CStr(values.Rows(0).Item("StyleName"))
                 Case "AutoSizeFont"
                     If values.Columns.Contains("AutoSizeFont") AndAlso Not IsDBNull(values.Rows(0).Item("AutoSizeFont")) Then
-                        tmp.AutoSizeFont = CBool(values.Rows(0).Item("AutoSizeFont"))
+                        newControl.AutoSizeFont = CBool(values.Rows(0).Item("AutoSizeFont"))
                     End If
             End Select
         Next
-        Return tmp
+        Return newControl
     End Function
 
 

@@ -108,23 +108,23 @@ Public Class BeltadorOperatorBox
     End Function
 
     Public Shared Function Create(ByVal values As DataTable) As DisplayObject
-        Dim bob As BeltadorOperatorBox = New BeltadorOperatorBox
+        Dim newControl As BeltadorOperatorBox = New BeltadorOperatorBox
         ' controltype serves as the style name unless a StyleName value is stored.
-        bob.StyleName = values.Rows(0).Item("controltype")
-        bob.Name = values.Rows(0).Item("name")
-        bob.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0).Item("parent"))
-        bob.Location = New Point(values.Rows(0).Item("x"), values.Rows(0).Item("y"))
-        bob.ZOrder = values.Rows(0).Item("zorder")
-        bob.Width = values.Rows(0).Item("width")
-        bob.Height = values.Rows(0).Item("height")
-        bob.InFront = values.Rows(0).Item("InFront")
-        bob.GetDisplayPanel.BackColor = Color.FromArgb(values.Rows(0).Item("backgroundcolor"))
-        bob.GetDisplayPanel.ForeColor = Color.FromArgb(values.Rows(0).Item("foregroundcolor"))
-        bob.TakeParentColors = values.Rows(0).Item("takeparentcolors")
-        bob.DisplayBorderStyle = values.Rows(0).Item("borderstyle")
+        newControl.StyleName = values.Rows(0).Item("controltype")
+        newControl.Name = values.Rows(0).Item("name")
+        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0).Item("parent"))
+        newControl.Location = New Point(values.Rows(0).Item("x"), values.Rows(0).Item("y"))
+        newControl.ZOrder = values.Rows(0).Item("zorder")
+        newControl.Width = values.Rows(0).Item("width")
+        newControl.Height = values.Rows(0).Item("height")
+        newControl.InFront = values.Rows(0).Item("InFront")
+        newControl.GetDisplayPanel.BackColor = Color.FromArgb(values.Rows(0).Item("backgroundcolor"))
+        newControl.GetDisplayPanel.ForeColor = Color.FromArgb(values.Rows(0).Item("foregroundcolor"))
+        newControl.TakeParentColors = values.Rows(0).Item("takeparentcolors")
+        newControl.DisplayBorderStyle = values.Rows(0).Item("borderstyle")
 
         If Not IsDBNull(values.Rows(0).Item("StyleName")) Then
-            bob.StyleName = values.Rows(0).Item("StyleName")
+            newControl.StyleName = values.Rows(0).Item("StyleName")
         End If
 
         ' Rows without the font columns, or with nulls in them, keep the designer font.
@@ -136,13 +136,13 @@ Public Class BeltadorOperatorBox
             Not IsDBNull(values.Rows(0).Item("font_style")) Then
 
             Dim newFont As New Font(values.Rows(0).Item("font_family").ToString, CSng(values.Rows(0).Item("font_size")), CType(CInt(values.Rows(0).Item("font_style")), FontStyle))
-            bob.TextFont = newFont
+            newControl.TextFont = newFont
         End If
 
         ' Goes through changeText only, so no validation runs here.
-        bob.OPID = DEFAULT_TEXT
+        newControl.OPID = DEFAULT_TEXT
 
-        Return bob
+        Return newControl
     End Function
 
     ''' <summary>

@@ -354,10 +354,10 @@ Partial Public Class BeltadorProgressBar
     End Function
 
     Public Overloads Shared Function Create(ByVal values As DataTable) As DisplayObject
-        Dim temp As New BeltadorProgressBar
+        Dim newControl As New BeltadorProgressBar
         ' StyleName starts as the control type and is replaced below only if the StyleName column
         ' holds a non-null value.
-        temp.StyleName = values.Rows(0)("controltype")
+        newControl.StyleName = values.Rows(0)("controltype")
 
         'Do DisplayObject Creation
         For Each fields As DataColumn In values.Columns
@@ -367,46 +367,46 @@ Partial Public Class BeltadorProgressBar
             Try
                 Select Case fields.ColumnName
                     Case "name"
-                        temp.Name = values.Rows(0)(fields.ColumnName)
+                        newControl.Name = values.Rows(0)(fields.ColumnName)
                     Case "parent"
-                        temp.ParentDisplayObject = ControlHandler.GetInstance().GetDisplayObject(values.Rows(0)(fields.ColumnName))
+                        newControl.ParentDisplayObject = ControlHandler.GetInstance().GetDisplayObject(values.Rows(0)(fields.ColumnName))
                     Case "x"
                         ' x and y are separate columns and each keeps the other coordinate, so
                         ' their order does not matter.
-                        temp.Location = New Point(values.Rows(0)(fields.ColumnName), temp.Location.Y)
+                        newControl.Location = New Point(values.Rows(0)(fields.ColumnName), newControl.Location.Y)
                     Case "y"
-                        temp.Location = New Point(temp.Location.X, values.Rows(0)(fields.ColumnName))
+                        newControl.Location = New Point(newControl.Location.X, values.Rows(0)(fields.ColumnName))
                     Case "zorder"
-                        temp.ZOrder = values.Rows(0)(fields.ColumnName)
+                        newControl.ZOrder = values.Rows(0)(fields.ColumnName)
                     Case "width"
-                        temp.Width = values.Rows(0)(fields.ColumnName)
+                        newControl.Width = values.Rows(0)(fields.ColumnName)
                     Case "height"
-                        temp.Height = values.Rows(0)(fields.ColumnName)
+                        newControl.Height = values.Rows(0)(fields.ColumnName)
                     Case "InFront"
-                        temp.InFront = values.Rows(0)(fields.ColumnName)
+                        newControl.InFront = values.Rows(0)(fields.ColumnName)
                     Case "tagfor_TagMaxValue"
-                        temp.MaxTag = values.Rows(0)(fields.ColumnName)
+                        newControl.MaxTag = values.Rows(0)(fields.ColumnName)
                     Case "tagfor_TagMinValue"
-                        temp.MinTag = values.Rows(0)(fields.ColumnName)
+                        newControl.MinTag = values.Rows(0)(fields.ColumnName)
                     Case "tagfor_TagCurrentValue"
-                        temp.ValueTag = values.Rows(0)(fields.ColumnName)
+                        newControl.ValueTag = values.Rows(0)(fields.ColumnName)
                     Case "Orientation"
-                        temp.Orientation = values.Rows(0)(fields.ColumnName)
+                        newControl.Orientation = values.Rows(0)(fields.ColumnName)
                     Case "DisplayMode"
-                        temp.DisplayMode = values.Rows(0)(fields.ColumnName)
+                        newControl.DisplayMode = values.Rows(0)(fields.ColumnName)
                     Case "BorderStyle"
-                        temp.DisplayBorderStyle = values.Rows(0)(fields.ColumnName)
+                        newControl.DisplayBorderStyle = values.Rows(0)(fields.ColumnName)
                     Case "BackgroundColor"
-                        temp.BackgroundColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
+                        newControl.BackgroundColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
                     Case "ForegroundColor"
-                        temp.ForegroundColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
+                        newControl.ForegroundColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
                     Case "VacuumColor"
-                        temp.VacuumColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
+                        newControl.VacuumColor = Color.FromArgb(values.Rows(0)(fields.ColumnName))
                     Case "TakeParentColors"
-                        temp.TakeParentColors = values.Rows(0)(fields.ColumnName)
+                        newControl.TakeParentColors = values.Rows(0)(fields.ColumnName)
                     Case "StyleName"
                         If Not IsDBNull(values.Rows(0)("StyleName")) Then
-                            temp.StyleName = values.Rows(0)("StyleName")
+                            newControl.StyleName = values.Rows(0)("StyleName")
                         End If
 
                 End Select
@@ -415,7 +415,7 @@ Partial Public Class BeltadorProgressBar
             End Try
         Next
 
-        Return temp
+        Return newControl
     End Function
     Public Shared Function CreationFields() As System.Data.DataTable
         ' Columns.Add with only a name creates String columns, so the typed values from Save are

@@ -266,72 +266,72 @@ Public Class BeltadorProgressCircle
     ''' field. The control keeps its constructor defaults for anything missing.
     ''' </summary>
     Public Shared Function Create(ByVal values As System.Data.DataTable) As DisplayObject
-        Dim StyleGauge As New BeltadorProgressCircle
+        Dim newControl As New BeltadorProgressCircle
         ' StyleName starts as the control type. A non-null StyleName column later in the table
         ' replaces it.
-        StyleGauge.StyleName = values.Rows(0).Item("controltype")
+        newControl.StyleName = values.Rows(0).Item("controltype")
         For Each dc As DataColumn In values.Columns
             Try
                 Select Case dc.ColumnName
                     Case NameStr
-                        StyleGauge.Name = values.Rows(0).Item(dc.ColumnName)
+                        newControl.Name = values.Rows(0).Item(dc.ColumnName)
                     Case ParentStr
-                        StyleGauge.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0).Item(dc.ColumnName))
+                        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0).Item(dc.ColumnName))
                     Case XStr
                         ' X and Y arrive in separate columns, so each keeps the other coordinate
                         ' already set.
-                        StyleGauge.Location = New Point(values.Rows(0).Item(dc.ColumnName), StyleGauge.Location.Y)
+                        newControl.Location = New Point(values.Rows(0).Item(dc.ColumnName), newControl.Location.Y)
                     Case YStr
-                        StyleGauge.Location = New Point(StyleGauge.Location.X, values.Rows(0).Item(dc.ColumnName))
+                        newControl.Location = New Point(newControl.Location.X, values.Rows(0).Item(dc.ColumnName))
                     Case ZOrderStr
-                        StyleGauge.ZOrder = values.Rows(0).Item(dc.ColumnName)
+                        newControl.ZOrder = values.Rows(0).Item(dc.ColumnName)
                     Case WidthStr
-                        StyleGauge.Width = values.Rows(0).Item(dc.ColumnName)
+                        newControl.Width = values.Rows(0).Item(dc.ColumnName)
                     Case HeightStr
-                        StyleGauge.Height = values.Rows(0).Item(dc.ColumnName)
+                        newControl.Height = values.Rows(0).Item(dc.ColumnName)
                     Case InFrontStr
-                        StyleGauge.InFront = values.Rows(0).Item(dc.ColumnName)
+                        newControl.InFront = values.Rows(0).Item(dc.ColumnName)
                     Case ArcColorStr
-                        StyleGauge.ArcColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                        newControl.ArcColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
                     Case DisplaymodeStr
-                        StyleGauge.DisplayMode = values.Rows(0).Item(dc.ColumnName)
+                        newControl.DisplayMode = values.Rows(0).Item(dc.ColumnName)
 
                     Case TagforTagmaxvalueStr
-                        StyleGauge.MaxTag = values.Rows(0).Item(dc.ColumnName)
+                        newControl.MaxTag = values.Rows(0).Item(dc.ColumnName)
                     Case TagforTagminvalueStr
-                        StyleGauge.MinTag = values.Rows(0).Item(dc.ColumnName)
+                        newControl.MinTag = values.Rows(0).Item(dc.ColumnName)
                     Case TagforTagcurrentvalueStr
-                        StyleGauge.ValueTag = values.Rows(0).Item(dc.ColumnName)
+                        newControl.ValueTag = values.Rows(0).Item(dc.ColumnName)
                     Case BorderStyleStr
-                        StyleGauge.DisplayBorderStyle = values.Rows(0).Item(dc.ColumnName)
+                        newControl.DisplayBorderStyle = values.Rows(0).Item(dc.ColumnName)
 
                     Case BackgroundColorStr
-                        StyleGauge.BackgroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                        newControl.BackgroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
                     Case ForegroundColorStr
-                        StyleGauge.ForegroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                        newControl.ForegroundColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
                     Case "TakeParentColors"
-                        StyleGauge.TakeParentColors = CBool(values.Rows(0).Item(dc.ColumnName))
+                        newControl.TakeParentColors = CBool(values.Rows(0).Item(dc.ColumnName))
 
                     Case TextValueStr
-                        StyleGauge.TextValue = values.Rows(0).Item(dc.ColumnName)
+                        newControl.TextValue = values.Rows(0).Item(dc.ColumnName)
 
                     Case TextFontStr
                         ' ProgressCircle.TextFont is reached through the type, so it is one value
                         ' shared by every circle. GetRender is given no font of its own. The font
                         ' loaded or picked last therefore applies to every circle drawn
                         ' afterwards.
-                        StyleGauge.TextFont = New Drawing.Font(CStr(values.Rows(0).Item(dc.ColumnName)), 12)
-                        MeldeNor.HMI.ProgressCircle.TextFont = StyleGauge.TextFont
+                        newControl.TextFont = New Drawing.Font(CStr(values.Rows(0).Item(dc.ColumnName)), 12)
+                        MeldeNor.HMI.ProgressCircle.TextFont = newControl.TextFont
 
                     Case TextColorStr
-                        StyleGauge.TextColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                        newControl.TextColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
 
                     Case InnerCircleColor
-                        StyleGauge.InColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
+                        newControl.InColor = Color.FromArgb(values.Rows(0).Item(dc.ColumnName))
 
                     Case "StyleName"
                         If Not (IsDBNull(values.Rows(0).Item("StyleName"))) Then
-                            StyleGauge.StyleName = values.Rows(0).Item("StyleName")
+                            newControl.StyleName = values.Rows(0).Item("StyleName")
                         End If
                 End Select
 
@@ -339,7 +339,7 @@ Public Class BeltadorProgressCircle
 
             End Try
         Next
-        Return StyleGauge
+        Return newControl
     End Function
     Public Shared Function CreationFields() As DataTable
         Dim dt As New System.Data.DataTable("DisplayObject")

@@ -1404,42 +1404,42 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
 
     Public Shared Function Create(ByVal values As System.Data.DataTable) As DisplayObject
 
-        Dim obj As New BeltadorScannerBox
-        obj.StyleName = values.Rows(0)("controltype")
-        obj.Name = values.Rows(0)("name")
-        obj.ParentDisplayObject = ControlHandler.getInstance.GetDisplayObject(values.Rows(0)("parent"))
-        obj.Location = New Point(values.Rows(0)("x"), values.Rows(0)("y"))
-        obj.ZOrder = values.Rows(0)("zorder")
-        obj.Width = values.Rows(0)("width")
-        obj.Height = values.Rows(0)("height")
+        Dim newControl As New BeltadorScannerBox
+        newControl.StyleName = values.Rows(0)("controltype")
+        newControl.Name = values.Rows(0)("name")
+        newControl.ParentDisplayObject = ControlHandler.getInstance.GetDisplayObject(values.Rows(0)("parent"))
+        newControl.Location = New Point(values.Rows(0)("x"), values.Rows(0)("y"))
+        newControl.ZOrder = values.Rows(0)("zorder")
+        newControl.Width = values.Rows(0)("width")
+        newControl.Height = values.Rows(0)("height")
 
-        obj.InFront = values.Rows(0)("InFront")
-        obj.DisplayBorderStyle = values.Rows(0)("borderstyle")
+        newControl.InFront = values.Rows(0)("InFront")
+        newControl.DisplayBorderStyle = values.Rows(0)("borderstyle")
 
         If Not IsDBNull(values.Rows(0)("StyleName")) Then
-            obj.StyleName = values.Rows(0)("StyleName")
+            newControl.StyleName = values.Rows(0)("StyleName")
         End If
 
         If values.Columns.Contains("BackgroundStateColors") AndAlso Not IsDBNull(values.Rows(0)("BackgroundStateColors")) Then
             Dim colorValues As String() = values.Rows(0)("BackgroundStateColors").ToString.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             For i As Integer = 0 To colorValues.Count - 1
-                obj.SetStateBackGroundColor(CType(i, BeltadorScannerBox.ScannerBoxStates), Color.FromArgb(colorValues(i)))
+                newControl.SetStateBackGroundColor(CType(i, BeltadorScannerBox.ScannerBoxStates), Color.FromArgb(colorValues(i)))
             Next
         End If
 
         If values.Columns.Contains("ForegroundStateColors") AndAlso Not IsDBNull(values.Rows(0)("ForegroundStateColors")) Then
             Dim colorValues As String() = values.Rows(0)("ForegroundStateColors").ToString.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
             For i As Integer = 0 To colorValues.Count - 1
-                obj.SetStateForeGroundColor(CType(i, BeltadorScannerBox.ScannerBoxStates), Color.FromArgb(colorValues(i)))
+                newControl.SetStateForeGroundColor(CType(i, BeltadorScannerBox.ScannerBoxStates), Color.FromArgb(colorValues(i)))
             Next
         End If
 
         If values.Columns.Contains("UseSystemColors") AndAlso Not IsDBNull(values.Rows(0)("UseSystemColors")) Then
-            obj.UseSystemColors = values.Rows(0)("UseSystemColors")
+            newControl.UseSystemColors = values.Rows(0)("UseSystemColors")
         End If
 
-        For Each entryPanel As ScannerBoxTextEntryPanel In obj.TextEntryPanelList
-            entryPanel.tbText.BorderStyle = obj.DisplayBorderStyle
+        For Each entryPanel As ScannerBoxTextEntryPanel In newControl.TextEntryPanelList
+            entryPanel.tbText.BorderStyle = newControl.DisplayBorderStyle
         Next
 
         Dim ltags() As String
@@ -1449,44 +1449,44 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
             ltags = {}
         End Try
         For Each s As String In ltags
-            obj.AddTag(s)
+            newControl.AddTag(s)
         Next
 
-        obj.ScannerEnabledTag = values.Rows(0)("tagfor_ScannerEnabledTag")
-        obj.sScannerEnabledValueTag = values.Rows(0)("tagfor_ScannerEnabledValue")
+        newControl.ScannerEnabledTag = values.Rows(0)("tagfor_ScannerEnabledTag")
+        newControl.sScannerEnabledValueTag = values.Rows(0)("tagfor_ScannerEnabledValue")
 
-        obj.AddTag(values.Rows(0)("tagfor_ScannerEnabledTag"))
-        obj.AddTag(values.Rows(0)("tagfor_ScannerEnabledValue"))
+        newControl.AddTag(values.Rows(0)("tagfor_ScannerEnabledTag"))
+        newControl.AddTag(values.Rows(0)("tagfor_ScannerEnabledValue"))
 
         Try
-            obj.TextFont = New Font(values.Rows(0)("font_family").ToString, CSng(values.Rows(0)("font_size")), CType(values.Rows(0)("font_style"), FontStyle))
+            newControl.TextFont = New Font(values.Rows(0)("font_family").ToString, CSng(values.Rows(0)("font_size")), CType(values.Rows(0)("font_style"), FontStyle))
         Catch ex As Exception
 
         End Try
         If values.Rows(0).Table.Columns.Contains("tagfor_AppendToStart") AndAlso Not IsDBNull(values.Rows(0)("tagfor_AppendToStart")) Then
-            obj.AppendToStart = values.Rows(0)("tagfor_AppendToStart")
+            newControl.AppendToStart = values.Rows(0)("tagfor_AppendToStart")
         End If
         If values.Rows(0).Table.Columns.Contains("tagfor_DisabledDisplayTexts") AndAlso Not IsDBNull(values.Rows(0)("tagfor_DisabledDisplayTexts")) Then
-            obj.LoadDisabledTexts(values.Rows(0)("tagfor_DisabledDisplayTexts"))
+            newControl.LoadDisabledTexts(values.Rows(0)("tagfor_DisabledDisplayTexts"))
         End If
 
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::HMI Reset")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Scanner Config Changed")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Inactive Background")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Inactive Foreground")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Active Background")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Active Foreground")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Done Background")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Done Foreground")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Error Background")
-        obj.AddTag("TAGGROUP::SeldaVex::TAG::Error Foreground")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::HMI Reset")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Scanner Config Changed")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Inactive Background")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Inactive Foreground")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Active Background")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Active Foreground")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Done Background")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Done Foreground")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Error Background")
+        newControl.AddTag("TAGGROUP::SeldaVex::TAG::Error Foreground")
 
-        obj.ScannerState = ScannerBoxStates.Disabled
+        newControl.ScannerState = ScannerBoxStates.Disabled
 
-        obj.BuildFromScannerConfig()
-        obj.UpdateDisplay()
+        newControl.BuildFromScannerConfig()
+        newControl.UpdateDisplay()
 
-        Return obj
+        Return newControl
     End Function
 
     Public Overrides Sub UpdateTagFields(values As DataTable)

@@ -252,36 +252,36 @@ Partial Public Class BeltadorShapedStateDisplay
     End Function
 
     Public Shared Function Create(ByVal values As DataTable) As DisplayObject
-        Dim ts As New BeltadorShapedStateDisplay
+        Dim newControl As New BeltadorShapedStateDisplay
         For Each acol As DataColumn In values.Columns
             If Not TypeOf values.Rows(0)(acol.ColumnName) Is DBNull Then
                 Select Case acol.ColumnName
                     Case "name"
-                        ts.Name = values.Rows(0)(acol.ColumnName)
+                        newControl.Name = values.Rows(0)(acol.ColumnName)
                     Case "parent"
-                        ts.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)(acol.ColumnName))
+                        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(values.Rows(0)(acol.ColumnName))
                     Case "x"
-                        ts.Location = New Point(values.Rows(0)(acol.ColumnName), ts.Location.Y)
+                        newControl.Location = New Point(values.Rows(0)(acol.ColumnName), newControl.Location.Y)
                     Case "y"
-                        ts.Location = New Point(ts.Location.X, values.Rows(0)(acol.ColumnName))
+                        newControl.Location = New Point(newControl.Location.X, values.Rows(0)(acol.ColumnName))
                     Case "zorder"
-                        ts.ZOrder = values.Rows(0)(acol.ColumnName)
+                        newControl.ZOrder = values.Rows(0)(acol.ColumnName)
                     Case "width"
-                        ts.Width = values.Rows(0)(acol.ColumnName)
+                        newControl.Width = values.Rows(0)(acol.ColumnName)
                     Case "height"
-                        ts.Height = values.Rows(0)(acol.ColumnName)
+                        newControl.Height = values.Rows(0)(acol.ColumnName)
                     Case "InFront"
-                        ts.InFront = values.Rows(0)(acol.ColumnName)
+                        newControl.InFront = values.Rows(0)(acol.ColumnName)
                     Case "tags"
                         For Each atag In CStr(values.Rows(0)(acol.ColumnName)).Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
-                            ts.AddTag(atag)
+                            newControl.AddTag(atag)
                         Next
                     Case "font_family"
                         ' Font size and style are read from the row directly, so font_size and
                         ' font_style must be present and non-null whenever font_family is.
-                        ts.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CSng(values.Rows(0).Item("font_size")), CType(values.Rows(0).Item("font_style"), FontStyle))
+                        newControl.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CSng(values.Rows(0).Item("font_size")), CType(values.Rows(0).Item("font_style"), FontStyle))
                     Case "tagfor_WatchTag"
-                        ts.WatchTag = values.Rows(0)(acol.ColumnName)
+                        newControl.WatchTag = values.Rows(0)(acol.ColumnName)
                     Case "displaystates"
                         Dim states As New DisplayStateCollection
                         states.Load(values.Rows(0)(acol.ColumnName))
@@ -293,25 +293,25 @@ Partial Public Class BeltadorShapedStateDisplay
                             states.Add(newDefault)
                         End If
 
-                        ts.DisplayStates = states
+                        newControl.DisplayStates = states
                     Case "BorderStyle"
-                        ts.DisplayPanel.BorderStyle = values.Rows(0)(acol.ColumnName)
+                        newControl.DisplayPanel.BorderStyle = values.Rows(0)(acol.ColumnName)
                     Case "Shape"
                         ' The Shape setter resets the width to 6 for a line or 0 for a circle, so
                         ' Shape must be loaded before ShapeWidth. CreationFields lists Shape
                         ' first, which keeps the saved width.
-                        ts.DisplayShape = values.Rows(0)(acol.ColumnName)
+                        newControl.DisplayShape = values.Rows(0)(acol.ColumnName)
                     Case "ShapeWidth"
-                        ts.ShapeWidth = values.Rows(0)(acol.ColumnName)
+                        newControl.ShapeWidth = values.Rows(0)(acol.ColumnName)
                     Case "AutoSizeFont"
                         If values.Columns.Contains("AutoSizeFont") AndAlso Not IsDBNull(values.Rows(0)("AutoSizeFont")) Then
-                            ts.AutoSizeFont = CBool(values.Rows(0)("AutoSizeFont"))
+                            newControl.AutoSizeFont = CBool(values.Rows(0)("AutoSizeFont"))
                         End If
                 End Select
             End If
         Next
 
-        Return ts
+        Return newControl
     End Function
 
     Public Overrides Sub UpdateTagFields(ByVal values As DataTable)

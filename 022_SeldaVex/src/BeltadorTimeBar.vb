@@ -64,26 +64,26 @@ Public Class BeltadorTimeBar
 
     'Needed for deserializing control
     Public Shared Shadows Function Create(ByVal values As DataTable) As DisplayObject
-        Dim tmp As New BeltadorTimeBar
-        tmp.StyleName = values.Rows(0).Item("controltype")
-        tmp.Name = values.Rows(0).Item("name")
-        tmp.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CStr(values.Rows(0).Item("parent")))
-        tmp.Location = New Point(values.Rows(0).Item("x"), values.Rows(0).Item("y"))
-        tmp.ZOrder = values.Rows(0).Item("zorder")
-        tmp.Width = values.Rows(0).Item("width")
-        tmp.Height = values.Rows(0).Item("height")
-        tmp.InFront = values.Rows(0).Item("InFront")
-        tmp.BackgroundColor = Color.FromArgb(CType(values.Rows(0).Item("backgroundcolor"), Integer))
-        tmp.ForegroundColor = Color.FromArgb(CType(values.Rows(0).Item("foregroundcolor"), Integer))
-        tmp.TakeParentColors = values.Rows(0).Item("takeparentcolors")
-        tmp.DisplayBorderStyle = values.Rows(0).Item("borderstyle")
-        tmp.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CType(values.Rows(0).Item("font_size"), Single), CType(values.Rows(0).Item("font_style"), FontStyle))
-        If Not IsDBNull(values.Rows(0).Item("StyleName")) Then tmp.StyleName = CStr(values.Rows(0).Item("StyleName"))
+        Dim newControl As New BeltadorTimeBar
+        newControl.StyleName = values.Rows(0).Item("controltype")
+        newControl.Name = values.Rows(0).Item("name")
+        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CStr(values.Rows(0).Item("parent")))
+        newControl.Location = New Point(values.Rows(0).Item("x"), values.Rows(0).Item("y"))
+        newControl.ZOrder = values.Rows(0).Item("zorder")
+        newControl.Width = values.Rows(0).Item("width")
+        newControl.Height = values.Rows(0).Item("height")
+        newControl.InFront = values.Rows(0).Item("InFront")
+        newControl.BackgroundColor = Color.FromArgb(CType(values.Rows(0).Item("backgroundcolor"), Integer))
+        newControl.ForegroundColor = Color.FromArgb(CType(values.Rows(0).Item("foregroundcolor"), Integer))
+        newControl.TakeParentColors = values.Rows(0).Item("takeparentcolors")
+        newControl.DisplayBorderStyle = values.Rows(0).Item("borderstyle")
+        newControl.TextFont = New Font(values.Rows(0).Item("font_family").ToString, CType(values.Rows(0).Item("font_size"), Single), CType(values.Rows(0).Item("font_style"), FontStyle))
+        If Not IsDBNull(values.Rows(0).Item("StyleName")) Then newControl.StyleName = CStr(values.Rows(0).Item("StyleName"))
         ' These columns may be absent from older tables, so they are checked; StyleName has no
         ' check and must exist.
-        If values.Columns.Contains("Alignment") AndAlso Not IsDBNull(values.Rows(0).Item("Alignment")) Then tmp.Alignment = (values.Rows(0).Item("Alignment"))
-        If values.Columns.Contains("AutoSizeFont") AndAlso Not IsDBNull(values.Rows(0).Item("AutoSizeFont")) Then tmp.AutoSizeFont = (values.Rows(0).Item("AutoSizeFont"))
-        Return tmp
+        If values.Columns.Contains("Alignment") AndAlso Not IsDBNull(values.Rows(0).Item("Alignment")) Then newControl.Alignment = (values.Rows(0).Item("Alignment"))
+        If values.Columns.Contains("AutoSizeFont") AndAlso Not IsDBNull(values.Rows(0).Item("AutoSizeFont")) Then newControl.AutoSizeFont = (values.Rows(0).Item("AutoSizeFont"))
+        Return newControl
     End Function
 
     ''' <summary>

@@ -251,7 +251,7 @@ Partial Public Class BeltadorTrackBar
     End Function
 
     Public Shared Function Create(ByVal values As DataTable) As DisplayObject
-        Dim obj As New BeltadorTrackBar
+        Dim newControl As New BeltadorTrackBar
         ' Each column is handled in its own Try, so a bad or unconvertible value leaves that
         ' property at its constructor default while the other columns still load. Columns not
         ' listed here, such as controltype, are ignored.
@@ -259,47 +259,47 @@ Partial Public Class BeltadorTrackBar
             Try
                 Select Case row.ColumnName
                     Case NameStr
-                        obj.Name = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.Name = CStr(values.Rows(0)(row.ColumnName))
                     Case ParentStr
-                        obj.ParentDisplayObject = ControlHandler.GetInstance().GetDisplayObject(CStr(values.Rows(0)(row.ColumnName)))
+                        newControl.ParentDisplayObject = ControlHandler.GetInstance().GetDisplayObject(CStr(values.Rows(0)(row.ColumnName)))
                     Case XStr
                         ' X and Y come from separate columns, so each keeps the other coordinate
                         ' already set.
-                        obj.Location = New Point(CInt(values.Rows(0)(row.ColumnName)), obj.Location.Y)
+                        newControl.Location = New Point(CInt(values.Rows(0)(row.ColumnName)), newControl.Location.Y)
                     Case YStr
-                        obj.Location = New Point(obj.Location.X, CInt(values.Rows(0)(row.ColumnName)))
+                        newControl.Location = New Point(newControl.Location.X, CInt(values.Rows(0)(row.ColumnName)))
                     Case ZOrderStr
-                        obj.ZOrder = CInt(values.Rows(0)(row.ColumnName))
+                        newControl.ZOrder = CInt(values.Rows(0)(row.ColumnName))
                     Case WidthStr
-                        obj.Width = CInt(values.Rows(0)(row.ColumnName))
+                        newControl.Width = CInt(values.Rows(0)(row.ColumnName))
                     Case HeightStr
-                        obj.Height = CInt(values.Rows(0)(row.ColumnName))
+                        newControl.Height = CInt(values.Rows(0)(row.ColumnName))
                     Case InFrontStr
-                        obj.InFront = CBool(values.Rows(0)(row.ColumnName))
+                        newControl.InFront = CBool(values.Rows(0)(row.ColumnName))
                     Case TagforTagmaxvalueStr
-                        obj.MaxTag = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.MaxTag = CStr(values.Rows(0)(row.ColumnName))
                     Case TagforTagminvalueStr
-                        obj.MinTag = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.MinTag = CStr(values.Rows(0)(row.ColumnName))
                     Case TagforTagcurrentvalueStr
-                        obj.ValueTag = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.ValueTag = CStr(values.Rows(0)(row.ColumnName))
                     Case TagforTagValidminvalueStr
-                        obj.ValidMinTag = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.ValidMinTag = CStr(values.Rows(0)(row.ColumnName))
                     Case TagforTagValidmaxvalueStr
-                        obj.ValidMaxTag = CStr(values.Rows(0)(row.ColumnName))
+                        newControl.ValidMaxTag = CStr(values.Rows(0)(row.ColumnName))
                     Case BorderStyleStr
-                        obj.DisplayBorderStyle = CInt(values.Rows(0)(row.ColumnName))
+                        newControl.DisplayBorderStyle = CInt(values.Rows(0)(row.ColumnName))
                     Case BackgroundColorStr
                         ' Colours are stored as ARGB integers by Save and turned back with
                         ' Color.FromArgb.
-                        obj.BackgroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
+                        newControl.BackgroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
                     Case ForegroundColorStr
-                        obj.ForegroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
+                        newControl.ForegroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
                 End Select
             Catch ex As Exception
 
             End Try
         Next
-        Return obj
+        Return newControl
     End Function
 
     Public Shared Function CreationFields() As DataTable

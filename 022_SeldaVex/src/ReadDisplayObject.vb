@@ -174,19 +174,19 @@ Public Class ReadDisplayObject
     End Sub
 
     Public Shared Function Create(values As DataTable) As DisplayObject
-        Dim n As New ReadDisplayObject
-        n.Name = values.Rows(0)("name")
-        n.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CType(values.Rows(0)("parent"), String))
-        n.Location = New Point(CType(values.Rows(0)("x"), Integer), CType(values.Rows(0)("y"), Integer))
-        n.ZOrder = values.Rows(0)("zorder")
-        n.Width = values.Rows(0)("width")
-        n.Height = values.Rows(0)("height")
-        n.InFront = values.Rows(0)("InFront")
+        Dim newControl As New ReadDisplayObject
+        newControl.Name = values.Rows(0)("name")
+        newControl.ParentDisplayObject = ControlHandler.GetInstance.GetDisplayObject(CType(values.Rows(0)("parent"), String))
+        newControl.Location = New Point(CType(values.Rows(0)("x"), Integer), CType(values.Rows(0)("y"), Integer))
+        newControl.ZOrder = values.Rows(0)("zorder")
+        newControl.Width = values.Rows(0)("width")
+        newControl.Height = values.Rows(0)("height")
+        newControl.InFront = values.Rows(0)("InFront")
         ' Colours go straight to the display panel.
-        n.GetDisplayPanel.BackColor = Color.FromArgb(values.Rows(0)("backgroundcolor"))
-        n.GetDisplayPanel.ForeColor = Color.FromArgb(values.Rows(0)("foregroundcolor"))
-        n.TakeParentColors = values.Rows(0)("takeparentcolors")
-        n.DisplayBorderStyle = CType(values.Rows(0)("borderstyle"), BorderStyle)
+        newControl.GetDisplayPanel.BackColor = Color.FromArgb(values.Rows(0)("backgroundcolor"))
+        newControl.GetDisplayPanel.ForeColor = Color.FromArgb(values.Rows(0)("foregroundcolor"))
+        newControl.TakeParentColors = values.Rows(0)("takeparentcolors")
+        newControl.DisplayBorderStyle = CType(values.Rows(0)("borderstyle"), BorderStyle)
         Dim tagArr As String()
         ' A DBNull tags field fails the cast and loads as no tags.
         Try
@@ -195,10 +195,10 @@ Public Class ReadDisplayObject
             tagArr = {}
         End Try
         For Each s As String In tagArr
-            n.AddTag(s)
+            newControl.AddTag(s)
         Next
 
-        Return n
+        Return newControl
     End Function
 
     Public Shared Function CreationFields() As DataTable
