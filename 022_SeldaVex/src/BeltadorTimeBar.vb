@@ -36,30 +36,30 @@ Public Class BeltadorTimeBar
 
 #Region "Control Creation and Deserialization"
     Public Overrides Function Save() As DataTable
-        Dim tmp As DataTable
+        Dim dt As DataTable
         ' The table comes from BeltadorMessage.CreationFields, so every column set below must
         ' exist there, or SetField throws.
-        tmp = BeltadorMessage.CreationFields()
-        tmp.Rows(0).SetField("controltype", "BeltadorTimeBar")
-        tmp.Rows(0).SetField("name", Me.Name)
-        tmp.Rows(0).SetField("parent", Me.ParentDisplayObject.Name)
-        tmp.Rows(0).SetField("x", Me.Location.X)
-        tmp.Rows(0).SetField("y", Me.Location.Y)
-        tmp.Rows(0).SetField("zorder", Me.ZOrder)
-        tmp.Rows(0).SetField("width", Me.Width)
-        tmp.Rows(0).SetField("height", Me.Height)
-        tmp.Rows(0).SetField("InFront", Me.InFront)
-        tmp.Rows(0).SetField("backgroundcolor", Me.BackgroundColor.ToArgb())
-        tmp.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb())
-        tmp.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
-        tmp.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
-        tmp.Rows(0).SetField("font_family", Me.TextFont.FontFamily.Name)
-        tmp.Rows(0).SetField("font_style", CInt(Me.TextFont.Style))
-        tmp.Rows(0).SetField("font_size", Me.TextFont.Size)
-        tmp.Rows(0).SetField("Alignment", CInt(Me.Alignment))
-        tmp.Rows(0).SetField("StyleName", StyleName)
-        tmp.Rows(0).SetField("AutoSizeFont", AutoSizeFont)
-        Return tmp
+        dt = BeltadorMessage.CreationFields()
+        dt.Rows(0).SetField("controltype", "BeltadorTimeBar")
+        dt.Rows(0).SetField("name", Me.Name)
+        dt.Rows(0).SetField("parent", Me.ParentDisplayObject.Name)
+        dt.Rows(0).SetField("x", Me.Location.X)
+        dt.Rows(0).SetField("y", Me.Location.Y)
+        dt.Rows(0).SetField("zorder", Me.ZOrder)
+        dt.Rows(0).SetField("width", Me.Width)
+        dt.Rows(0).SetField("height", Me.Height)
+        dt.Rows(0).SetField("InFront", Me.InFront)
+        dt.Rows(0).SetField("backgroundcolor", Me.BackgroundColor.ToArgb())
+        dt.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb())
+        dt.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
+        dt.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
+        dt.Rows(0).SetField("font_family", Me.TextFont.FontFamily.Name)
+        dt.Rows(0).SetField("font_style", CInt(Me.TextFont.Style))
+        dt.Rows(0).SetField("font_size", Me.TextFont.Size)
+        dt.Rows(0).SetField("Alignment", CInt(Me.Alignment))
+        dt.Rows(0).SetField("StyleName", StyleName)
+        dt.Rows(0).SetField("AutoSizeFont", AutoSizeFont)
+        Return dt
     End Function
 
     'Needed for deserializing control
@@ -91,28 +91,28 @@ Public Class BeltadorTimeBar
     ''' as "True"; Create converts each value back.
     ''' </summary>
     Public Shared Shadows Function CreationFields() As DataTable
-        Dim tmp As New DataTable("DisplayObject")
-        tmp.Columns.Add("controltype")
-        tmp.Columns.Add("name")
-        tmp.Columns.Add("parent")
-        tmp.Columns.Add("x")
-        tmp.Columns.Add("y")
-        tmp.Columns.Add("zorder")
-        tmp.Columns.Add("width")
-        tmp.Columns.Add("height")
-        tmp.Columns.Add("InFront")
-        tmp.Columns.Add("backgroundcolor")
-        tmp.Columns.Add("foregroundcolor")
-        tmp.Columns.Add("takeparentcolors")
-        tmp.Columns.Add("borderstyle")
-        tmp.Columns.Add("font_family")
-        tmp.Columns.Add("font_style")
-        tmp.Columns.Add("font_size")
-        tmp.Columns.Add("Alignment")
-        tmp.Columns.Add("StyleName")
-        tmp.Columns.Add("AutoSizeFont")
-        tmp.Rows.Add(New Object() {"BeltadorTimeBar", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, DefaultBackColor.ToArgb(), DefaultForeColor.ToArgb(), False, 2, "Arial", 1, 12, 32, "BeltadorTimeBar", False})
-        Return tmp
+        Dim dt As New DataTable("DisplayObject")
+        dt.Columns.Add("controltype")
+        dt.Columns.Add("name")
+        dt.Columns.Add("parent")
+        dt.Columns.Add("x")
+        dt.Columns.Add("y")
+        dt.Columns.Add("zorder")
+        dt.Columns.Add("width")
+        dt.Columns.Add("height")
+        dt.Columns.Add("InFront")
+        dt.Columns.Add("backgroundcolor")
+        dt.Columns.Add("foregroundcolor")
+        dt.Columns.Add("takeparentcolors")
+        dt.Columns.Add("borderstyle")
+        dt.Columns.Add("font_family")
+        dt.Columns.Add("font_style")
+        dt.Columns.Add("font_size")
+        dt.Columns.Add("Alignment")
+        dt.Columns.Add("StyleName")
+        dt.Columns.Add("AutoSizeFont")
+        dt.Rows.Add(New Object() {"BeltadorTimeBar", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, DefaultBackColor.ToArgb(), DefaultForeColor.ToArgb(), False, 2, "Arial", 1, 12, 32, "BeltadorTimeBar", False})
+        Return dt
     End Function
 #End Region
 
