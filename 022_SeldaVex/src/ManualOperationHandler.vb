@@ -261,9 +261,9 @@ Public Class ManualOperationHandler
             Operation.OperationType.Prompt_Yes_No,
             Operation.OperationType.Prompt_Yes_PasswordNo
 
-                                Dim temp As New BeltadorManualOperation(op)
+                                Dim operationControl As New BeltadorManualOperation(op)
 
-                                OperationControlList.Add(temp)
+                                OperationControlList.Add(operationControl)
 
                                 Select Case op.TriggerType
 
@@ -282,7 +282,7 @@ Public Class ManualOperationHandler
                                     Case Operation.TriggerTypes.UserInitiated_NoMenu
 
                                     Case Operation.TriggerTypes.PLCValue
-                                        PromptList.Add(temp)
+                                        PromptList.Add(operationControl)
 
                                 End Select
 
@@ -321,10 +321,10 @@ Public Class ManualOperationHandler
                 If builtin_HistoryWriteFail_Value Is Nothing Then builtin_HistoryWriteFail_Value = "FailedToWriteHistoryPromptValue Does Not Exist"
 
                 Dim manOpCycleHistoryFail As New Operation("FailedToWriteHistoryData", Operation.OperationType.Prompt_OK, "Failed to Write History Data Prompt", Operation.TriggerTypes.PLCValue, builtin_HistoryWriteFail_Tag, builtin_HistoryWriteFail_Value, $"Beltador Lost Communication With The PLC During The Previous Cycle. Cycle History WAS NOT Written, do you understand there is no record for the previous cycle?", Prompt.PromptTypes.YesNo, "")
-                Dim temp As New BeltadorManualOperation(manOpCycleHistoryFail)
+                Dim operationControl As New BeltadorManualOperation(manOpCycleHistoryFail)
                 Try
                     If Not BuiltInPromptList.ContainsKey("FailedToWriteHistoryData") Then
-                        BuiltInPromptList.Add("FailedToWriteHistoryData", temp)
+                        BuiltInPromptList.Add("FailedToWriteHistoryData", operationControl)
                     End If
                 Catch ex As Exception
 
@@ -469,10 +469,10 @@ Public Class ManualOperationHandler
 
                                         Dim manOpCriticalFail As New Operation(circuit_HistoryWriteFail_Name, Operation.OperationType.Prompt_OK, "Failed to Write History Data Prompt", Operation.TriggerTypes.PLCValue,
                                                                            circuit_HistoryWriteFail_Tag, circuit_HistoryWriteFail_Value, $"The PLC has indicated that Beltador failed to write history data for the last Circuit of '{cirRow("Name")}'. Do you acknowledge that no history was writen for this cycle?", Prompt.PromptTypes.YesNo, "")
-                                        Dim temp As New BeltadorManualOperation(manOpCriticalFail)
+                                        Dim operationControl As New BeltadorManualOperation(manOpCriticalFail)
                                         Try
                                             If Not BuiltInPromptList.ContainsKey(circuit_HistoryWriteFail_Name) Then
-                                                BuiltInPromptList.Add(circuit_HistoryWriteFail_Name, temp)
+                                                BuiltInPromptList.Add(circuit_HistoryWriteFail_Name, operationControl)
                                             End If
                                         Catch ex As Exception
                                             Log.GetInstance.AddLogItem("Failure adding circuit based History Failure Prompt.", LogItem.BeltadorEvents.LoadConfigFailed, ex.Message, ex.StackTrace, LogLevel.Info)
@@ -499,11 +499,11 @@ Public Class ManualOperationHandler
                 ' Name is set here because ShowManualOperation identifies this prompt by the
                 ' control's Name, not the operation's. It uses that name to re-read the
                 ' notification message at show time.
-                Dim temp As New BeltadorManualOperation(illegalAbortOperation) With {.Name = "IllegalCircuitAbort"}
+                Dim operationControl As New BeltadorManualOperation(illegalAbortOperation) With {.Name = "IllegalCircuitAbort"}
 
                 Try
 
-                    BuiltInPromptList.Add("IllegalCircuitAbort", temp)
+                    BuiltInPromptList.Add("IllegalCircuitAbort", operationControl)
 
                 Catch ex As Exception
 
@@ -737,10 +737,10 @@ Public Class ManualOperationHandler
     ''' </summary>
     Private Function FindManOpControl(name As String) As BeltadorManualOperation
 
-        For Each temp As BeltadorManualOperation In OperationControlList
+        For Each operationControl As BeltadorManualOperation In OperationControlList
 
-            If temp.Operation.Name = name Then
-                Return temp
+            If operationControl.Operation.Name = name Then
+                Return operationControl
             End If
 
         Next
@@ -955,12 +955,12 @@ Public Class ManualOperationHandler
         If Not ds.Tables("LOOKUPLIST") Is Nothing Then
             For Each lkp As DataRow In ds.Tables("LOOKUPLIST").Rows
 
-                Dim temp As New LookupList
+                Dim lookup As New LookupList
 
-                temp.sources = New List(Of String)
-                temp.items = New Dictionary(Of String, LookupItem)
+                lookup.sources = New List(Of String)
+                lookup.items = New Dictionary(Of String, LookupItem)
 
-                temp.description = CStr(lkp("description"))
+                lookup.description = CStr(lkp("description"))
 
                 Dim id As String = CStr(lkp("LOOKUPLIST_Id"))
 
@@ -972,7 +972,7 @@ Public Class ManualOperationHandler
 
                     For Each r As DataRow In drsources
 
-                        temp.sources.Add(CStr(r("path")))
+                        lookup.sources.Add(CStr(r("path")))
 
                     Next
 
@@ -982,7 +982,7 @@ Public Class ManualOperationHandler
 
                         ' Within one list, duplicate values keep the first item and drop the
                         ' later ones.
-                        If temp.items.ContainsKey(CStr(r("value"))) Then
+                        If lookup.items.ContainsKey(CStr(r("value"))) Then
                             Continue For
                         End If
                         Try
@@ -1015,14 +1015,14 @@ Public Class ManualOperationHandler
                                 li.IsSubmitable = True
                             End If
 
-                            temp.items.Add(li.Value, li)
+                            lookup.items.Add(li.Value, li)
                         Catch ex As Exception
 
                         End Try
 
                     Next
 
-                    Lookups.Add(temp)
+                    Lookups.Add(lookup)
 
                 End If
 
