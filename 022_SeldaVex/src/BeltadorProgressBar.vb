@@ -258,16 +258,16 @@ Partial Public Class BeltadorProgressBar
                     Return
                 End If
 
-                Dim temp As String = parsedText(1)
-                Dim tempFormat As String = "{0}"
+                Dim tagName As String = parsedText(1)
+                Dim tagFormat As String = "{0}"
 
-                If temp.Contains("|") Then
-                    Dim foo As String() = temp.Split("|")
-                    temp = foo(0)
-                    tempFormat = "{0:" + foo(1) + "}"
+                If tagName.Contains("|") Then
+                    Dim tagAndFormat As String() = tagName.Split("|")
+                    tagName = tagAndFormat(0)
+                    tagFormat = "{0:" + tagAndFormat(1) + "}"
                 End If
 
-                streamList.Add(temp)
+                streamList.Add(tagName)
             End If
         Next
 
