@@ -245,11 +245,11 @@ Public Class BeltadorStepPanel
         ' Left at -1 when the tag is not numeric; callers act only on the return value.
         value = -1
         ' Try to convert this to a numeric value
-        Dim temp As Object = RegularExpression.Parse(tag, Nothing)
-        If Not IsNumeric(temp) Then
+        Dim parsed As Object = RegularExpression.Parse(tag, Nothing)
+        If Not IsNumeric(parsed) Then
             Return False
         End If
-        value = CType(temp, Decimal)
+        value = CType(parsed, Decimal)
         Return True
     End Function
     Private Function IsTagHigh(tag As String) As Boolean
