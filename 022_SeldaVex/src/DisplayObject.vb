@@ -506,10 +506,10 @@ Public Class DisplayObject
                                           ' the whole tree.
                                           For Each cntrl As Control In DisplayPanel.Controls
                                               If TypeOf cntrl Is DisplayObject Then
-                                                  Dim obj As DisplayObject = DirectCast(cntrl, DisplayObject)
+                                                  Dim child As DisplayObject = DirectCast(cntrl, DisplayObject)
 
-                                                  If obj.TakeParentColors AndAlso obj.BackgroundColor <> BackgroundColor Then
-                                                      obj.BackgroundColor = BackgroundColor
+                                                  If child.TakeParentColors AndAlso child.BackgroundColor <> BackgroundColor Then
+                                                      child.BackgroundColor = BackgroundColor
                                                   End If
                                               End If
                                           Next
@@ -524,10 +524,10 @@ Public Class DisplayObject
 
                         For Each cntrl As Control In DisplayPanel.Controls
                             If TypeOf cntrl Is DisplayObject Then
-                                Dim obj As DisplayObject = DirectCast(cntrl, DisplayObject)
+                                Dim child As DisplayObject = DirectCast(cntrl, DisplayObject)
 
-                                If obj.TakeParentColors AndAlso obj.BackgroundColor <> BackgroundColor Then
-                                    obj.BackgroundColor = BackgroundColor
+                                If child.TakeParentColors AndAlso child.BackgroundColor <> BackgroundColor Then
+                                    child.BackgroundColor = BackgroundColor
                                 End If
                             End If
                         Next
@@ -563,10 +563,10 @@ Public Class DisplayObject
                                               ' for the background colour.
                                               For Each cntrl As Control In DisplayPanel.Controls
                                                   If TypeOf cntrl Is DisplayObject Then
-                                                      Dim obj As DisplayObject = DirectCast(cntrl, DisplayObject)
+                                                      Dim child As DisplayObject = DirectCast(cntrl, DisplayObject)
 
-                                                      If obj.TakeParentColors AndAlso obj.ForegroundColor <> ForegroundColor Then
-                                                          obj.ForegroundColor = ForegroundColor
+                                                      If child.TakeParentColors AndAlso child.ForegroundColor <> ForegroundColor Then
+                                                          child.ForegroundColor = ForegroundColor
                                                       End If
                                                   End If
                                               Next
@@ -579,10 +579,10 @@ Public Class DisplayObject
                             End If
                             For Each cntrl As Control In DisplayPanel.Controls
                                 If TypeOf cntrl Is DisplayObject Then
-                                    Dim obj As DisplayObject = DirectCast(cntrl, DisplayObject)
+                                    Dim child As DisplayObject = DirectCast(cntrl, DisplayObject)
 
-                                    If obj.TakeParentColors AndAlso obj.ForegroundColor <> ForegroundColor Then
-                                        obj.ForegroundColor = ForegroundColor
+                                    If child.TakeParentColors AndAlso child.ForegroundColor <> ForegroundColor Then
+                                        child.ForegroundColor = ForegroundColor
                                     End If
                                 End If
                             Next
