@@ -178,23 +178,23 @@ Public Class DSEConnectionHandler
             End If
             If String.IsNullOrEmpty(objectClass) OrElse objectClass = "System.String" Then Continue For
 
-            Dim obj As Object
+            Dim received As Object
             If CStr(response.Element("ObjectCompressed")) = "true" Then
-                obj = [Global].Functions.DeserializeCompressedObjectFromBase64(data)
+                received = [Global].Functions.DeserializeCompressedObjectFromBase64(data)
             Else
-                obj = [Global].Functions.DeserializeFromBase64(data)
+                received = [Global].Functions.DeserializeFromBase64(data)
             End If
 
-            If TypeOf obj Is Tag OrElse TypeOf obj Is TagGroup OrElse TypeOf obj Is TagList Then
-                TagHandler.GetInstance.Update(obj)
-            ElseIf TypeOf obj Is BeltaDorFile Then
-                FileHandler.getInstance.Process(CType(obj, BeltaDorFile))
-            ElseIf TypeOf obj Is BeltadorFileCollection Then
-                FileHandler.getInstance.Process(CType(obj, BeltadorFileCollection))
-            ElseIf TypeOf obj Is LanvoVo.LeakPrompt Then
-                frmLeakLocations.ShowLeakPromptForm(Host, Port, CType(obj, LanvoVo.LeakPrompt))
-            ElseIf TypeOf obj Is Operation Then
-                ManualOperationHandler.getInstance.ShowOnTheFlyOperation(CType(obj, Operation))
+            If TypeOf received Is Tag OrElse TypeOf received Is TagGroup OrElse TypeOf received Is TagList Then
+                TagHandler.GetInstance.Update(received)
+            ElseIf TypeOf received Is BeltaDorFile Then
+                FileHandler.getInstance.Process(CType(received, BeltaDorFile))
+            ElseIf TypeOf received Is BeltadorFileCollection Then
+                FileHandler.getInstance.Process(CType(received, BeltadorFileCollection))
+            ElseIf TypeOf received Is LanvoVo.LeakPrompt Then
+                frmLeakLocations.ShowLeakPromptForm(Host, Port, CType(received, LanvoVo.LeakPrompt))
+            ElseIf TypeOf received Is Operation Then
+                ManualOperationHandler.getInstance.ShowOnTheFlyOperation(CType(received, Operation))
             End If
         Next
         TagHandler.GetInstance.LastResponseProcessTime(start.Elapsed.TotalMilliseconds)
