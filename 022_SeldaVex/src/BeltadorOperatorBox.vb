@@ -68,7 +68,7 @@ Public Class BeltadorOperatorBox
         ValidateOPID()
     End Sub
 
-    Private Sub tbtext_changed(ByVal obj As Object, ByVal e As EventArgs) Handles tbOP.TextChanged
+    Private Sub tbtext_changed(ByVal sender As Object, ByVal e As EventArgs) Handles tbOP.TextChanged
         ' Text written back from ResultOPID by ValidateOPID must not count as a new scan, or the
         ' login time would restart on every validation. The comparison ignores case.
         If tbOP.Text.Equals(ResultOPID, StringComparison.CurrentCultureIgnoreCase) Then
