@@ -269,9 +269,9 @@ Public Class frmRunConditionalIncomingScanItemPrompt
         End Function
 
         Private Sub AcceptText(text As String)
-            Dim a As New SetMyText(AddressOf changeText)
+            Dim textSetter As New SetMyText(AddressOf changeText)
             ' Without a handle the accepted text is not written back at all.
-            If Me.IsHandleCreated Then Me.BeginInvoke(a, text)
+            If Me.IsHandleCreated Then Me.BeginInvoke(textSetter, text)
         End Sub
 
         Private Sub changeText(str As String)
@@ -285,9 +285,9 @@ Public Class frmRunConditionalIncomingScanItemPrompt
 
         Public Sub SetNewState(s As BeltadorScannerBox.ScannerBoxStates)
             If Me.InvokeRequired Then
-                Dim a As New SetState(AddressOf changeState)
+                Dim stateSetter As New SetState(AddressOf changeState)
                 Try
-                    Me.BeginInvoke(a, s)
+                    Me.BeginInvoke(stateSetter, s)
                 Catch ex As ObjectDisposedException
                 Catch ex As Exception
                 End Try
