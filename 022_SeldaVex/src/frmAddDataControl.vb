@@ -145,8 +145,8 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim d As DisplayObject = DisplayObject.Create(dt)
-                ch.Add(d, True, True)
+                Dim dobj As DisplayObject = DisplayObject.Create(dt)
+                ch.Add(dobj, True, True)
             Case "BeltadorMultiStateAnimatedImage"
                 Dim dt As DataTable = BeltadorAnimatedMultistateImage.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorAnimatedMultistateImage"
@@ -154,8 +154,8 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim d As BeltadorAnimatedMultistateImage = BeltadorAnimatedMultistateImage.Create(dt)
-                ch.Add(d, True, True)
+                Dim ami As BeltadorAnimatedMultistateImage = BeltadorAnimatedMultistateImage.Create(dt)
+                ch.Add(ami, True, True)
             Case "BeltadorOperatorBox"
                 ' Only one OperatorBox is allowed. The check runs before any row is filled, so a
                 ' refused request does not draw a name number.
@@ -203,15 +203,15 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim l As BeltadorLabel = BeltadorLabel.Create(dt)
+                Dim lbl As BeltadorLabel = BeltadorLabel.Create(dt)
                 ' The selector's input is preloaded with the label's current BaseText, so the
                 ' dialog edits that text and does not start blank. On cancel, BaseText keeps its
                 ' template value.
-                FormHandler.getInstance.ParseTextSelector.InputText.Text = l.BaseText
-                If FormHandler.getInstance.ParseTextSelector.DisplayDialog(l) = DialogResult.OK Then
-                    l.BaseText = FormHandler.getInstance.ParseTextSelector.InputText.Text
+                FormHandler.getInstance.ParseTextSelector.InputText.Text = lbl.BaseText
+                If FormHandler.getInstance.ParseTextSelector.DisplayDialog(lbl) = DialogResult.OK Then
+                    lbl.BaseText = FormHandler.getInstance.ParseTextSelector.InputText.Text
                 End If
-                ch.Add(l, True, True)
+                ch.Add(lbl, True, True)
             Case "BeltadorStepPanel"
                 Dim dt As DataTable = BeltadorStepPanel.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorStepPanel"
@@ -254,11 +254,11 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim m As BeltadorMessage = BeltadorMessage.Create(dt)
-                If FormHandler.getInstance.TagPickerForm.DisplayDialog(m, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
-                    m.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
+                Dim msg As BeltadorMessage = BeltadorMessage.Create(dt)
+                If FormHandler.getInstance.TagPickerForm.DisplayDialog(msg, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
+                    msg.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
                 End If
-                ch.Add(m, True, True)
+                ch.Add(msg, True, True)
             Case "BeltadorTimeBar"
                 Dim dt As DataTable = BeltadorTimeBar.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorTimeBar"
@@ -266,8 +266,8 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim ob As BeltadorTimeBar = BeltadorTimeBar.Create(dt)
-                ch.Add(ob, True, True)
+                Dim tbar As BeltadorTimeBar = BeltadorTimeBar.Create(dt)
+                ch.Add(tbar, True, True)
             Case "BeltadorManualOperation"
                 ' Clear the list first, because the same ListBox is refilled every time this
                 ' branch runs.
@@ -300,11 +300,11 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim m As BeltadorButton = BeltadorButton.Create(dt)
-                If FormHandler.getInstance.TagPickerForm.DisplayDialog(m, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
-                    m.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
+                Dim btn As BeltadorButton = BeltadorButton.Create(dt)
+                If FormHandler.getInstance.TagPickerForm.DisplayDialog(btn, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
+                    btn.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
                 End If
-                ch.Add(m, True, True)
+                ch.Add(btn, True, True)
             Case "BeltadorMultistateLabel"
                 Dim dt As DataTable = BeltadorMultistateLabel.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorMultistateLabel"
@@ -312,16 +312,16 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim m As BeltadorMultistateLabel = BeltadorMultistateLabel.Create(dt)
-                If FormHandler.getInstance.TagPickerForm.DisplayDialog(m, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
-                    m.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
+                Dim msl As BeltadorMultistateLabel = BeltadorMultistateLabel.Create(dt)
+                If FormHandler.getInstance.TagPickerForm.DisplayDialog(msl, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
+                    msl.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
                 End If
                 ' The state dialog follows the tag picker and is shown even if the picker was
                 ' cancelled. DisplayStates is replaced only on OK.
-                If FormHandler.getInstance.StateDialog.DisplayForm(m.DisplayStates) = DialogResult.OK Then
-                    m.DisplayStates = FormHandler.getInstance.StateDialog.ResultDisplayStateCollection
+                If FormHandler.getInstance.StateDialog.DisplayForm(msl.DisplayStates) = DialogResult.OK Then
+                    msl.DisplayStates = FormHandler.getInstance.StateDialog.ResultDisplayStateCollection
                 End If
-                ch.Add(m, True, True)
+                ch.Add(msl, True, True)
             Case "BeltadorMultistateButton"
                 Dim dt As DataTable = BeltadorMultistateButton.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorMultistateButton"
@@ -329,16 +329,16 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim b As BeltadorMultistateButton = BeltadorMultistateButton.Create(dt)
-                If FormHandler.getInstance.TagPickerForm.DisplayDialog(b, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
-                    b.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
+                Dim msb As BeltadorMultistateButton = BeltadorMultistateButton.Create(dt)
+                If FormHandler.getInstance.TagPickerForm.DisplayDialog(msb, frmTagPicker.FormMode.Specific) = DialogResult.OK Then
+                    msb.UpdateTagFields(FormHandler.getInstance.TagPickerForm.SpecificsResult)
                 End If
                 ' Same order as the multistate label: tags first, then states, each applied only
                 ' on OK.
-                If FormHandler.getInstance.StateDialog.DisplayForm(b.DisplayStates) = DialogResult.OK Then
-                    b.DisplayStates = FormHandler.getInstance.StateDialog.ResultDisplayStateCollection
+                If FormHandler.getInstance.StateDialog.DisplayForm(msb.DisplayStates) = DialogResult.OK Then
+                    msb.DisplayStates = FormHandler.getInstance.StateDialog.ResultDisplayStateCollection
                 End If
-                ch.Add(b, True, True)
+                ch.Add(msb, True, True)
             Case "BeltadorProgressBar"
                 Dim dt As DataTable = BeltadorProgressBar.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorProgressBar"
@@ -382,11 +382,11 @@ Public Class frmAddDataControl
                 dt.Rows(0).Item("parent") = NewControlParent.Name
                 dt.Rows(0).Item("x") = NewControlLocation.X
                 dt.Rows(0).Item("y") = NewControlLocation.Y
-                Dim pb As BeltadorGraphControl = BeltadorGraphControl.Create(dt)
+                Dim gc As BeltadorGraphControl = BeltadorGraphControl.Create(dt)
                 ' The designer edits the graph control in place, and the control is added after
                 ' Display returns.
-                FormHandler.getInstance.GraphControlDesigner.Display(pb)
-                ch.Add(pb, True, True)
+                FormHandler.getInstance.GraphControlDesigner.Display(gc)
+                ch.Add(gc, True, True)
             Case "BeltadorSliderBar"
                 Dim dt As DataTable = BeltadorSliderBar.CreationFields
                 dt.Rows(0).Item("controltype") = "BeltadorSliderBar"
