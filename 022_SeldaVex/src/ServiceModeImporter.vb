@@ -147,15 +147,15 @@ Public Class ServiceModeImporter
 
                 ' With tabs, every panel sits at 0,0 on its own page. Without them, panels line up
                 ' side by side at y 200, so group 2 with 400-wide panels starts at x 800.
-                Dim p As DisplayObject = CreatePanel(group:=groupedButtons(index)(0)(GROUPING), x:=If(useTab, 0, (index * width)), y:=If(useTab, 0, 200), width:=width, height:=height, parent:=parent)
+                Dim groupPanel As DisplayObject = CreatePanel(group:=groupedButtons(index)(0)(GROUPING), x:=If(useTab, 0, (index * width)), y:=If(useTab, 0, 200), width:=width, height:=height, parent:=parent)
 
-                ControlHandler.GetInstance().Add(p, True, True)
+                ControlHandler.GetInstance().Add(groupPanel, True, True)
 
                 ' The group title is 40 high and spans the panel's width. labelHeight below must
                 ' stay equal to this height, because items start beneath it.
-                Dim l As BeltadorLabel = CreateLabel(group:=groupedButtons(index)(0)(GROUPING), x:=0, y:=0, width:=p.Width, height:=40, parent:=p.Name)
-                l.ParentDisplayObject = p
-                ControlHandler.GetInstance().Add(l, True, True)
+                Dim groupLabel As BeltadorLabel = CreateLabel(group:=groupedButtons(index)(0)(GROUPING), x:=0, y:=0, width:=groupPanel.Width, height:=40, parent:=groupPanel.Name)
+                groupLabel.ParentDisplayObject = groupPanel
+                ControlHandler.GetInstance().Add(groupLabel, True, True)
 
                 Dim labelHeight As Integer = 40
                 Dim itemCountPerGroup As Integer = groupedButtons(index).Count
@@ -180,17 +180,17 @@ Public Class ServiceModeImporter
                         ' are 400 / 2 = 200 wide and (600 - 40) / 8 = 70 high. The item in column
                         ' 1, row 3 sits at x 200, y 3 * 70 + 40 = 250, and is 195 x 65 after
                         ' PADDING.
-                        hPadding = (p.Height - labelHeight)
-                        panelWidth = p.Width / itemsPerGroup
+                        hPadding = (groupPanel.Height - labelHeight)
+                        panelWidth = groupPanel.Width / itemsPerGroup
                         panelHeight = hPadding / numberOfRows
                         ' Items fill the grid column by column. The item for column i, row j is
                         ' number j + i * numberOfRows. With 16 items at 2 per row there are 8
                         ' rows, so column 1 starts with item 8.
                         If CInt(j + (i * numberOfRows)) >= itemCountPerGroup Then Exit For
-                        Dim b As ButtonData = groupedButtons(index)(CInt(j + (i * numberOfRows)))
+                        Dim buttonRow As ButtonData = groupedButtons(index)(CInt(j + (i * numberOfRows)))
 
-                        Dim LocalTag As String = b(LOCAL_TAG)
-                        Dim forceTag As String = b(FORCE_TAG)
+                        Dim LocalTag As String = buttonRow(LOCAL_TAG)
+                        Dim forceTag As String = buttonRow(FORCE_TAG)
 
                         Dim dataButton As ReadDisplayObject
                         ' A row becomes a read-only indicator when its force tag is blank or at
@@ -198,31 +198,31 @@ Public Class ServiceModeImporter
                         ' with "y". Every other row becomes a force button. The Dangerous? cell is
                         ' never empty here, because empty fields were removed when splitting, so
                         ' Substring(0, 1) always has a character to read.
-                        If (String.IsNullOrWhiteSpace(b(FORCE_TAG)) OrElse b(FORCE_TAG).Length <= 3) AndAlso b(DANGEROUS).ToLower.Substring(0, 1) <> "y" Then
+                        If (String.IsNullOrWhiteSpace(buttonRow(FORCE_TAG)) OrElse buttonRow(FORCE_TAG).Length <= 3) AndAlso buttonRow(DANGEROUS).ToLower.Substring(0, 1) <> "y" Then
                             ' A tag that already contains "::" is taken as a full path and left
                             ' alone. A bare tag gets the prefix of the selected group, and
                             ' indicators read from the local input group.
                             LocalTag = If(Not LocalTag.Contains("::"), localPrefix + LocalTag, LocalTag)
                             forceTag = If(Not forceTag.Contains("::"), forcepre + forceTag, forceTag)
-                            dataButton = CreateMultiStateLabel(group:=b(GROUPING), text:=b(DESCRIPTION), readTag:=LocalTag, writeTag:=forceTag, dangerous:=False, parent:=p.Name,
-                                                               x:=CInt(i * (p.Width / itemsPerGroup)), y:=CInt((j * panelHeight) + labelHeight), width:=CInt(panelWidth - PADDING), height:=CInt(panelHeight - PADDING))
+                            dataButton = CreateMultiStateLabel(group:=buttonRow(GROUPING), text:=buttonRow(DESCRIPTION), readTag:=LocalTag, writeTag:=forceTag, dangerous:=False, parent:=groupPanel.Name,
+                                                               x:=CInt(i * (groupPanel.Width / itemsPerGroup)), y:=CInt((j * panelHeight) + labelHeight), width:=CInt(panelWidth - PADDING), height:=CInt(panelHeight - PADDING))
                         Else
                             ' Force buttons read their state from the local output group. Any
                             ' first letter "y", as in "Yes" or "YES", marks the button dangerous.
                             LocalTag = If(Not LocalTag.Contains("::"), OutputPrefix + LocalTag, LocalTag)
                             forceTag = If(Not forceTag.Contains("::"), forcepre + forceTag, forceTag)
-                            dataButton = CreateButton(group:=b(GROUPING), text:=b(DESCRIPTION), readTag:=LocalTag, writeTag:=forceTag, dangerous:=b(DANGEROUS).ToLower.Substring(0, 1) = "y", parent:=p.Name,
-                                                          x:=CInt(i * (p.Width / itemsPerGroup)), y:=CInt((j * panelHeight) + labelHeight), width:=CInt(panelWidth - PADDING), height:=CInt(panelHeight - PADDING))
+                            dataButton = CreateButton(group:=buttonRow(GROUPING), text:=buttonRow(DESCRIPTION), readTag:=LocalTag, writeTag:=forceTag, dangerous:=buttonRow(DANGEROUS).ToLower.Substring(0, 1) = "y", parent:=groupPanel.Name,
+                                                          x:=CInt(i * (groupPanel.Width / itemsPerGroup)), y:=CInt((j * panelHeight) + labelHeight), width:=CInt(panelWidth - PADDING), height:=CInt(panelHeight - PADDING))
                         End If
-                        dataButton.ParentDisplayObject = p
-                        p.Add(dataButton)
+                        dataButton.ParentDisplayObject = groupPanel
+                        groupPanel.Add(dataButton)
 
                         ControlHandler.GetInstance().Add(dataButton, True, True)
 
                     Next
                 Next
 
-                p.Height = p.Height
+                groupPanel.Height = groupPanel.Height
             Next
 
             ControlHandler.GetInstance().ProcessMouseClick(ControlHandler.GetInstance().MasterForm, Nothing)
@@ -292,9 +292,9 @@ Public Class ServiceModeImporter
 
 
         dpPanel.Rows(0)("BorderStyle") = CInt(BorderStyle.None)
-        Dim p = DisplayObject.Create(dpPanel)
+        Dim newControl = DisplayObject.Create(dpPanel)
 
-        Return p
+        Return newControl
     End Function
 
     Private Function CreateLabel(group As String, x As Integer, y As Integer, width As Integer, height As Integer, parent As String) As BeltadorLabel
@@ -317,8 +317,8 @@ Public Class ServiceModeImporter
         label.Rows(0)("font_family") = "Arial"
         label.Rows(0)("font_style") = CInt(FontStyle.Bold)
         label.Rows(0)("font_size") = "18"
-        Dim l As BeltadorLabel = BeltadorLabel.Create(label)
-        Return l
+        Dim newControl As BeltadorLabel = BeltadorLabel.Create(label)
+        Return newControl
     End Function
 
     Private Function CreateMultiStateLabel(group As String, text As String, readTag As String, writeTag As String, dangerous As Boolean, parent As String, Optional x As Integer = 0, Optional y As Integer = 0, Optional width As Integer = 0, Optional height As Integer = 0) As BeltadorMultistateLabel
@@ -343,11 +343,11 @@ Public Class ServiceModeImporter
         dt.Rows(0)("font_style") = CInt(FontStyle.Bold)
         dt.Rows(0)("font_size") = "12"
 
-        Dim b As BeltadorMultistateLabel = BeltadorMultistateLabel.Create(dt)
+        Dim newControl As BeltadorMultistateLabel = BeltadorMultistateLabel.Create(dt)
 
-        Dim dtb As DataTable = b.Save
+        Dim dtb As DataTable = newControl.Save
         dtb.Rows(0).SetField("tagfor_WatchTag", readTag)
-        b.UpdateTagFields(dtb)
+        newControl.UpdateTagFields(dtb)
 
         'ADD DISPLAY STATES
 
@@ -355,12 +355,12 @@ Public Class ServiceModeImporter
         Dim off As New DisplayState("Off", readTag, "0", text, writeTag, "True", DefaultOffBackColor, DefaultOffForeColor, False)
         ' Off carries "0" and "True", and On carries "1" and "False". Both states use the same
         ' text and tags, so only the colours tell them apart.
-        b.DisplayStates.Add(off)
+        newControl.DisplayStates.Add(off)
 
         'ON
         Dim _on As New DisplayState("On", readTag, "1", text, writeTag, "False", DefaultOnBackColor, DefaultOnForecolor, False)
-        b.DisplayStates.Add(_on)
-        Return b
+        newControl.DisplayStates.Add(_on)
+        Return newControl
 
     End Function
 
@@ -388,22 +388,22 @@ Public Class ServiceModeImporter
         btn.Rows(0)("font_style") = CInt(FontStyle.Bold)
         btn.Rows(0)("font_size") = "12"
 
-        Dim b As BeltadorMultistateButton = BeltadorMultistateButton.Create(btn)
+        Dim newControl As BeltadorMultistateButton = BeltadorMultistateButton.Create(btn)
 
-        Dim dtb As DataTable = b.Save
+        Dim dtb As DataTable = newControl.Save
         dtb.Rows(0).SetField("tagfor_WatchTag", readTag)
-        b.UpdateTagFields(dtb)
+        newControl.UpdateTagFields(dtb)
 
         'ADD DISPLAY STATES
 
         'OFF
         Dim off As New DisplayState("Off", readTag, "0", text, writeTag, "True", DefaultOffBackColor, DefaultOffForeColor, False)
-        b.DisplayStates.Add(off)
+        newControl.DisplayStates.Add(off)
 
         'ON
         Dim _on As New DisplayState("On", readTag, "1", text, writeTag, "False", DefaultOnBackColor, DefaultOnForecolor, False)
-        b.DisplayStates.Add(_on)
-        Return b
+        newControl.DisplayStates.Add(_on)
+        Return newControl
 
     End Function
 
