@@ -211,15 +211,15 @@ Public Class ProcessSwitchImporter
         dt.Rows(0)("font_style") = 1
         dt.Rows(0)("font_size") = "12"
 
-        Dim b As BeltadorMultistateButton = BeltadorMultistateButton.Create(dt)
-        Dim bdt As DataTable = b.Save
+        Dim newControl As BeltadorMultistateButton = BeltadorMultistateButton.Create(dt)
+        Dim bdt As DataTable = newControl.Save
         bdt.Rows(0).SetField(Of String)("tagfor_WatchTag", tagPath)
-        b.UpdateTagFields(bdt)
+        newControl.UpdateTagFields(bdt)
         ' State value 0 shows the off text and 1 shows the on text; both states watch the same
         ' tag.
-        b.DisplayStates.Add(New DisplayState("Off", tagPath, "0", offText, tagPath, "True", DefaultOffBackColor, DefaultOffForeColor, False))
-        b.DisplayStates.Add(New DisplayState("On", tagPath, "1", onText, tagPath, "False", DefaultOnBackColor, DefaultOnForecolor, False))
-        Return b
+        newControl.DisplayStates.Add(New DisplayState("Off", tagPath, "0", offText, tagPath, "True", DefaultOffBackColor, DefaultOffForeColor, False))
+        newControl.DisplayStates.Add(New DisplayState("On", tagPath, "1", onText, tagPath, "False", DefaultOnBackColor, DefaultOnForecolor, False))
+        Return newControl
     End Function
 
     Private Sub ProcessSwitchImporter_Load(sender As Object, e As EventArgs) Handles MyBase.Load
