@@ -387,7 +387,7 @@ Public Class BeltadorImage
     Private Sub SetSourceText(sender As Object, e As EventArgs)
         ' The dialog starts with the current text. On cancel, SourceText is left unchanged.
         FormHandler.getInstance.ParseTextSelector.InputText.Text = sSourceText
-        If FormHandler.getInstance.ParseTextSelector.DisplayDialog(CType(Me, ReadDisplayObject)) = DialogResult.OK Then
+        If FormHandler.getInstance.ParseTextSelector.DisplayDialog(Me) = DialogResult.OK Then
             SourceText = FormHandler.getInstance.ParseTextSelector.InputText.Text
         End If
     End Sub
