@@ -11,7 +11,7 @@ Public Class MelremexDataVac
 
     Private sOperatorName As String
 
-    Private Class SO
+    Private Class SalesOrder
 
         Private sOrderNumber As String
         Private sSize As String
@@ -207,7 +207,7 @@ Public Class MelremexDataVac
             Dim row As DataRow = dsMelremex.Tables(0).Rows(r)
             ' Only ORDER_NBR is trimmed, because txtSO_TextChanged compares it with the scanned
             ' text exactly.
-            Dim oOrder As New SO(Trim(row.Item("ORDER_NBR")), row.Item("EVSZ"), row.Item("MODL"), row.Item("TEST"), row.Item("CHILLER_TYPE"),
+            Dim oOrder As New SalesOrder(Trim(row.Item("ORDER_NBR")), row.Item("EVSZ"), row.Item("MODL"), row.Item("TEST"), row.Item("CHILLER_TYPE"),
                              row.Item("RUN_TEST_TYPE"), row.Item("FRAME4"))
 
             Me.cboSO.Items.Add(oOrder)
@@ -267,10 +267,10 @@ Public Class MelremexDataVac
 
     Private Sub cboSO_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSO.SelectedIndexChanged
 
-        Dim oOrder As SO = Nothing
+        Dim oOrder As SalesOrder = Nothing
 
         Try
-            oOrder = DirectCast(cboSO.SelectedItem, SO)
+            oOrder = DirectCast(cboSO.SelectedItem, SalesOrder)
         Catch ex As Exception
             Exit Sub
         End Try
