@@ -354,8 +354,8 @@ Public Class BeltadorButton
     ''' read-tag value.
     ''' </summary>
     Protected Overrides Sub UpdateDisplay()
-        Dim o As Object
-        Dim str As String
+        Dim readValue As Object
+        Dim shownText As String
 
         ' A placeholder or empty text on a button watching exactly one tag becomes "%%tag%%", so
         ' the button shows that tag's value. Assigning BaseText calls UpdateDisplay again, and
@@ -366,12 +366,12 @@ Public Class BeltadorButton
             End If
         End If
 
-        str = RegularExpression.ParseDisplayText(CType(sTextBase, String))
+        shownText = RegularExpression.ParseDisplayText(CType(sTextBase, String))
 
-        changeText(str)
+        changeText(shownText)
 
         'update tag values
-        o = RegularExpression.Parse(Me.ReadTag, Nothing)
+        readValue = RegularExpression.Parse(Me.ReadTag, Nothing)
 
         'if the tag doesn't have a palette value
         If Me.cOffBackGroundColor = System.Drawing.Color.Empty Then Me.cOffBackGroundColor = TagHandler.GetInstance.InactiveBackgroundColor
@@ -381,8 +381,8 @@ Public Class BeltadorButton
 
         ' Uses the same on test as the click handler: only True or a numeric 1 shows the On
         ' colours.
-        If (TypeOf o Is Boolean AndAlso CBool(o)) OrElse _
-           (IsNumeric(o) AndAlso o = 1) Then
+        If (TypeOf readValue Is Boolean AndAlso CBool(readValue)) OrElse _
+           (IsNumeric(readValue) AndAlso readValue = 1) Then
             DisplayButton.BackColor = Me.cOnBackGroundColor
             DisplayButton.ForeColor = Me.cOnForeGroundColor
         Else
