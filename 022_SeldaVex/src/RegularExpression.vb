@@ -555,9 +555,9 @@ Module RegularExpression
     ''' </summary>
     Function parseNot(exp As String) As Object
         Dim sPlit() As String = exp.Split(New Char() {"!"c}, StringSplitOptions.RemoveEmptyEntries)
-        Dim b As Object = Parse(sPlit(0))
-        If TypeOf b Is Boolean Then
-            Return Not b
+        Dim operand As Object = Parse(sPlit(0))
+        If TypeOf operand Is Boolean Then
+            Return Not operand
         Else
             Return Nothing
         End If
@@ -565,67 +565,67 @@ Module RegularExpression
 
     ''' <summary>
     ''' Reads "keyword::value" pairs from left to right, and each pair sees the result of the one
-    ''' before in r. "TAGGROUP::G::TAG::T" finds the group and then the tag in it.
+    ''' before in result. "TAGGROUP::G::TAG::T" finds the group and then the tag in it.
     ''' "SPECIAL::NOW::DATEFORMAT::HH:mm" formats the current time.
     ''' </summary>
     Function parseVal(val As String) As Object
-        Dim r  = nothing
-        Dim s() As String = val.Split(new string(){"::"},StringSplitOptions.None)
+        Dim result  = nothing
+        Dim segments() As String = val.Split(new string(){"::"},StringSplitOptions.None)
         Dim i As Integer = 0
         
-        While i < s.Length
-            Dim f As String = s(i).ToUpper
+        While i < segments.Length
+            Dim keyword As String = segments(i).ToUpper
             i+=1
             ' Every keyword needs a value segment, even TOUTC, e.g. a trailing "TOUTC::". An odd
-            ' number of segments reads past the end of s and throws IndexOutOfRangeException.
-            Dim v As String = s(i)
+            ' number of segments reads past the end of segments and throws IndexOutOfRangeException.
+            Dim value As String = segments(i)
             i+=1
-            Select Case f.Trim
+            Select Case keyword.Trim
                 Case "DATEFORMAT"
-                    ' DATEFORMAT, TOUTC and TOLOCALTIME parse r back from its text, so they must
-                    ' follow a pair that already set r to a date.
-                    Dim tt As DateTime = DateTime.Parse(CStr(r))
-                    r = tt.ToString(v)
+                    ' DATEFORMAT, TOUTC and TOLOCALTIME parse result back from its text, so they must
+                    ' follow a pair that already set result to a date.
+                    Dim parsedTime As DateTime = DateTime.Parse(CStr(result))
+                    result = parsedTime.ToString(value)
                 Case "TOUTC" 
-                    Dim tt As DateTime = DateTime.Parse(CStr(r))
-                    r = tt.ToUniversalTime
+                    Dim parsedTime As DateTime = DateTime.Parse(CStr(result))
+                    result = parsedTime.ToUniversalTime
                 Case "TOLOCALTIME"
-                    Dim tt As DateTime = DateTime.Parse(CStr(r))
-                    r = tt.ToLocalTime                    
+                    Dim parsedTime As DateTime = DateTime.Parse(CStr(result))
+                    result = parsedTime.ToLocalTime                    
                 Case "LITERAL"
-                    r = v
+                    result = value
                 Case "TAGGROUP"
-                    ' TAGGROUP after any other pair resets r to Nothing, so it only works as the
+                    ' TAGGROUP after any other pair resets result to Nothing, so it only works as the
                     ' first pair.
-                    If r Is nothing Then
-                        r = TagHandler.getInstance.Taglist.TagGroups(v)
+                    If result Is nothing Then
+                        result = TagHandler.getInstance.Taglist.TagGroups(value)
                     Else
-                        r = nothing
+                        result = nothing
                     End If
                 Case "TAG"
-                    If r Is nothing Then
-                        r = TagHandler.getInstance.GetValueForTag(v)
+                    If result Is nothing Then
+                        result = TagHandler.getInstance.GetValueForTag(value)
                     Else
-                        ' With a group in r, the tag is looked up by its full
+                        ' With a group in result, the tag is looked up by its full
                         ' "TAGGROUP::group::TAG::name" path.
-                        r = TagHandler.getInstance.GetValueForTag("TAGGROUP::" & DirectCast(r, AlveZa.Components.Tags.TagGroup).GroupName & "::TAG::" & v)
+                        result = TagHandler.getInstance.GetValueForTag("TAGGROUP::" & DirectCast(result, AlveZa.Components.Tags.TagGroup).GroupName & "::TAG::" & value)
                     End If
                 Case "SPECIAL"
-                    Select Case v.ToUpper
+                    Select Case value.ToUpper
                         Case "NOW.TICKS"
-                            r = Now.Ticks
+                            result = Now.Ticks
                         Case "NOW.SHORT"
-                            r = Now.ToShortDateString & " " & Now.ToShortTimeString
+                            result = Now.ToShortDateString & " " & Now.ToShortTimeString
                         Case "NOW"
-                            r = Now    
+                            result = Now    
                         Case "COMPUTERNAME"
-                            r  = Environment.MachineName
+                            result  = Environment.MachineName
                         Case "CONFIGURATIONDATAPATH"
                     End Select
             End Select
         End While
 
-        return r 
+        return result 
     End Function
 
     Function runIIF(sArgs() As String) As Object
