@@ -140,33 +140,33 @@ Public Class ReadDisplayObject
     Public Overrides Function Save() As DataTable
         ' Fills the single template row from CreationFields. The columns are untyped, so numbers
         ' are stored as text and converted back in Create.
-        Dim n As DataTable = CreationFields()
-        n.Rows(0).SetField("controltype", "ReadDisplayObject")
-        n.Rows(0).SetField("name", Me.Name)
+        Dim dt As DataTable = CreationFields()
+        dt.Rows(0).SetField("controltype", "ReadDisplayObject")
+        dt.Rows(0).SetField("name", Me.Name)
         ' ParentDisplayObject must be set, or this line throws.
-        n.Rows(0).SetField("parent", ParentDisplayObject.Name)
-        n.Rows(0).SetField("x", Me.Location.X)
-        n.Rows(0).SetField("y", Me.Location.Y)
-        n.Rows(0).SetField("zorder", ZOrder)
-        n.Rows(0).SetField("width", Me.Width)
-        n.Rows(0).SetField("height", Me.Height)
-        n.Rows(0).SetField("InFront", InFront)
+        dt.Rows(0).SetField("parent", ParentDisplayObject.Name)
+        dt.Rows(0).SetField("x", Me.Location.X)
+        dt.Rows(0).SetField("y", Me.Location.Y)
+        dt.Rows(0).SetField("zorder", ZOrder)
+        dt.Rows(0).SetField("width", Me.Width)
+        dt.Rows(0).SetField("height", Me.Height)
+        dt.Rows(0).SetField("InFront", InFront)
         ' Colours round-trip as ARGB integers through Color.FromArgb in Create.
-        n.Rows(0).SetField("backgroundcolor", Me.BackgroundColor.ToArgb)
-        n.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb)
-        n.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
-        n.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
-        Dim s As New StringBuilder
+        dt.Rows(0).SetField("backgroundcolor", Me.BackgroundColor.ToArgb)
+        dt.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb)
+        dt.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
+        dt.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
+        Dim tagList As New StringBuilder
         ' Tags are joined with a trailing separator, e.g. "A;B;". Create drops the empty last
         ' entry, so tag names must not contain ';'.
         SyncLock updateLock
             For Each tag As String In dTagMap.Keys.ToList
-                s.Append(tag & ";")
+                tagList.Append(tag & ";")
             Next
         End SyncLock
-        n.Rows(0).SetField("tags", s.ToString)
+        dt.Rows(0).SetField("tags", tagList.ToString)
 
-        Return n
+        Return dt
     End Function
 
     Public Overridable Sub UpdateTagFields(values As DataTable)
@@ -202,24 +202,24 @@ Public Class ReadDisplayObject
     End Function
 
     Public Shared Function CreationFields() As DataTable
-        Dim x As New DataTable("DisplayObject")
-        x.Columns.Add("controltype")
-        x.Columns.Add("name")
-        x.Columns.Add("parent")
-        x.Columns.Add("x")
-        x.Columns.Add("y")
-        x.Columns.Add("zorder")
-        x.Columns.Add("width")
-        x.Columns.Add("height")
-        x.Columns.Add("InFront")
-        x.Columns.Add("backgroundcolor")
-        x.Columns.Add("foregroundcolor")
-        x.Columns.Add("takeparentcolors")
-        x.Columns.Add("borderstyle")
-        x.Columns.Add("tags")
+        Dim dt As New DataTable("DisplayObject")
+        dt.Columns.Add("controltype")
+        dt.Columns.Add("name")
+        dt.Columns.Add("parent")
+        dt.Columns.Add("x")
+        dt.Columns.Add("y")
+        dt.Columns.Add("zorder")
+        dt.Columns.Add("width")
+        dt.Columns.Add("height")
+        dt.Columns.Add("InFront")
+        dt.Columns.Add("backgroundcolor")
+        dt.Columns.Add("foregroundcolor")
+        dt.Columns.Add("takeparentcolors")
+        dt.Columns.Add("borderstyle")
+        dt.Columns.Add("tags")
         ' The name and parent values are placeholders that Save overwrites.
-        x.Rows.Add("ReadDisplayObject", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, Control.DefaultBackColor.ToArgb, Control.DefaultForeColor.ToArgb, False, CInt(BorderStyle.Fixed3D), "")
-        Return x
+        dt.Rows.Add("ReadDisplayObject", "shouldhavethis", "needthistoo", 1, 1, 0, 100, 100, True, Control.DefaultBackColor.ToArgb, Control.DefaultForeColor.ToArgb, False, CInt(BorderStyle.Fixed3D), "")
+        Return dt
     End Function
 
     Public Sub AddTag(ByVal s As String)
