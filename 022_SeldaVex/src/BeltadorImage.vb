@@ -143,31 +143,31 @@ Public Class BeltadorImage
     End Sub
 
     Public Overrides Function Save() As DataTable
-        Dim d As DataTable = CreationFields()
-        d.Rows(0).SetField("controltype", "BeltadorImage")
-        d.Rows(0).SetField("name", Name)
-        d.Rows(0).SetField("parent", ParentDisplayObject.Name)
-        d.Rows(0).SetField("layoutstyle", CInt(lsLayoutStyle))
-        d.Rows(0).SetField("x", Location.X)
-        d.Rows(0).SetField("y", Location.Y)
-        d.Rows(0).SetField("zorder", ZOrder)
-        d.Rows(0).SetField("width", Width)
-        d.Rows(0).SetField("height", Height)
-        d.Rows(0).SetField("InFront", InFront)
-        d.Rows(0).SetField("takeparentcolors", TakeParentColors)
-        d.Rows(0).SetField("backgroundcolor", BackgroundColor.ToArgb)
-        d.Rows(0).SetField("borderstyle", CInt(DisplayBorderStyle))
-        d.Rows(0).SetField("sourcetype", CInt(SourceType))
-        d.Rows(0).SetField("sourcetext", SourceText)
+        Dim dt As DataTable = CreationFields()
+        dt.Rows(0).SetField("controltype", "BeltadorImage")
+        dt.Rows(0).SetField("name", Name)
+        dt.Rows(0).SetField("parent", ParentDisplayObject.Name)
+        dt.Rows(0).SetField("layoutstyle", CInt(lsLayoutStyle))
+        dt.Rows(0).SetField("x", Location.X)
+        dt.Rows(0).SetField("y", Location.Y)
+        dt.Rows(0).SetField("zorder", ZOrder)
+        dt.Rows(0).SetField("width", Width)
+        dt.Rows(0).SetField("height", Height)
+        dt.Rows(0).SetField("InFront", InFront)
+        dt.Rows(0).SetField("takeparentcolors", TakeParentColors)
+        dt.Rows(0).SetField("backgroundcolor", BackgroundColor.ToArgb)
+        dt.Rows(0).SetField("borderstyle", CInt(DisplayBorderStyle))
+        dt.Rows(0).SetField("sourcetype", CInt(SourceType))
+        dt.Rows(0).SetField("sourcetext", SourceText)
         ' Tags A and B are saved as "A;B;". Create drops the empty entry after the last ";", but a
         ' tag that contains ";" comes back split.
-        Dim s As New System.Text.StringBuilder
+        Dim tagList As New System.Text.StringBuilder
         For Each t As String In dTagMap.Keys.ToList
-            s.Append(t & ";")
+            tagList.Append(t & ";")
         Next
-        d.Rows(0).SetField("tags", s.ToString)
+        dt.Rows(0).SetField("tags", tagList.ToString)
 
-        Return d
+        Return dt
     End Function
 
     Public Shared Function Create(ByVal values As DataTable) As BeltadorImage
@@ -190,15 +190,15 @@ Public Class BeltadorImage
         ' type. Setting the type while the text is still empty draws nothing.
         newControl.SourceType = Integer.Parse(values.Rows(0)("sourcetype").ToString)
         newControl.SourceText = values.Rows(0)("sourcetext")
-        Dim s As String()
+        Dim tagNames As String()
         Try
             ' A DBNull tags cell fails CStr and is treated as having no tags.
-            s = CStr(values.Rows(0)("tags")).Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
+            tagNames = CStr(values.Rows(0)("tags")).Split({";"c}, StringSplitOptions.RemoveEmptyEntries)
         Catch ex As InvalidCastException
-            s = {}
+            tagNames = {}
         End Try
 
-        For Each t As String In s
+        For Each t As String In tagNames
             newControl.AddTag(t)
         Next
 
@@ -209,28 +209,28 @@ Public Class BeltadorImage
     ''' All columns are String typed. Save and Create read them by name.
     ''' </summary>
     Public Overloads Shared Function CreationFields() As DataTable
-        Dim d As New DataTable("DisplayObject")
-        d.Columns.Add("controltype")
-        d.Columns.Add("name")
-        d.Columns.Add("parent")
-        d.Columns.Add("layoutstyle")
-        d.Columns.Add("x")
-        d.Columns.Add("y")
-        d.Columns.Add("zorder")
-        d.Columns.Add("width")
-        d.Columns.Add("height")
-        d.Columns.Add("InFront")
-        d.Columns.Add("takeparentcolors")
-        d.Columns.Add("backgroundcolor")
-        d.Columns.Add("borderstyle")
-        d.Columns.Add("sourcetext")
-        d.Columns.Add("sourcetype")
-        d.Columns.Add("tags")
+        Dim dt As New DataTable("DisplayObject")
+        dt.Columns.Add("controltype")
+        dt.Columns.Add("name")
+        dt.Columns.Add("parent")
+        dt.Columns.Add("layoutstyle")
+        dt.Columns.Add("x")
+        dt.Columns.Add("y")
+        dt.Columns.Add("zorder")
+        dt.Columns.Add("width")
+        dt.Columns.Add("height")
+        dt.Columns.Add("InFront")
+        dt.Columns.Add("takeparentcolors")
+        dt.Columns.Add("backgroundcolor")
+        dt.Columns.Add("borderstyle")
+        dt.Columns.Add("sourcetext")
+        dt.Columns.Add("sourcetype")
+        dt.Columns.Add("tags")
         ' Values follow the column order, with sourcetext "" before sourcetype 1. Layout 3 is
         ' PictureBoxSizeMode.CenterImage.
-        d.Rows.Add("BeltadorImage", "shouldhavethis", "needthistoo", 3, 1, 1, 0, 100, 100, True, False,
+        dt.Rows.Add("BeltadorImage", "shouldhavethis", "needthistoo", 3, 1, 1, 0, 100, 100, True, False,
                     Color.White.ToArgb, 2, "", 1, "")
-        Return d
+        Return dt
     End Function
 
     ''' <summary>
