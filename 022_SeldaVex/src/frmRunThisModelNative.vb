@@ -723,29 +723,29 @@ Public Class frmRunThisModelNative
 
     Private Function GetPresetValue(field As String, mi As Model_Info) As String
 
-        Dim S As String = ""
+        Dim presetValue As String = ""
 
         If mi.FieldValues.ContainsKey(field) Then
-            S = mi.FieldValues(field)
+            presetValue = mi.FieldValues(field)
         Else
             'Env Lookup
             If field.ToUpper.StartsWith("ENV") AndAlso field.Contains("::") Then
                 Dim envName As String = field.Substring(field.IndexOf("::") + "::".Length, field.Length - (field.IndexOf("::") + "::".Length))
                 Dim envRow As DataRow() = dsEnvironment.Tables("ENVIRONMENTITEM").Select("Name = '" & envName & "'")
                 If envRow.Count <> 1 Then
-                    S = ""
+                    presetValue = ""
                 Else
-                    S = envRow(0)("Value")
+                    presetValue = envRow(0)("Value")
                 End If
             End If
 
         End If
 
-        If S.ToUpper.Contains("LITERAL::") Then
-            S = System.Text.RegularExpressions.Regex.Replace(S, "LITERAL::", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+        If presetValue.ToUpper.Contains("LITERAL::") Then
+            presetValue = System.Text.RegularExpressions.Regex.Replace(presetValue, "LITERAL::", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
 
-        Return S
+        Return presetValue
     End Function
 
     Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
