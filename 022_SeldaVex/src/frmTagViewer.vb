@@ -515,14 +515,14 @@ Public Class frmTagViewer
     ''' when exactly one row is selected.
     ''' </summary>
     Protected Overridable Async Sub lvTagList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvTagList.DoubleClick, WriteTagToolStripMenuItem.Click
-        Dim t As String = ""
+        Dim tagName As String = ""
         If lvTagList.SelectedItems.Count = 1 Then
-            t = lvTagList.SelectedItems.Item(0).Tag
+            tagName = lvTagList.SelectedItems.Item(0).Tag
             ' The write dialog opens only if the permission check returns True; otherwise nothing
             ' else happens in this code.
             If Await LoginScreen.HasPermissions("EditTagValueFromHMI", Me) Then
-                Dim wt As New CytaLio.WriteSingleTag With {.TopLevel = True}
-                wt.DisplayForm(DSEConnectionHandler.getInstance("localhost", 19336).Host, DSEConnectionHandler.getInstance("localhost", 19336).Port, t, Me)
+                Dim writeDialog As New CytaLio.WriteSingleTag With {.TopLevel = True}
+                writeDialog.DisplayForm(DSEConnectionHandler.getInstance("localhost", 19336).Host, DSEConnectionHandler.getInstance("localhost", 19336).Port, tagName, Me)
             End If
         End If
     End Sub
