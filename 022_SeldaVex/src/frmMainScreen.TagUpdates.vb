@@ -407,8 +407,7 @@ Partial Public Class frmMainScreen
                         Dim ss() = settingTable.Rows(0)(dc.ColumnName).ToString().Split(",")
                         Dim i As Integer
                         For i = 0 To ss.Length - 1
-                            Dim s = ss(i)
-                            AddToRunModeValues(s)
+                            AddToRunModeValues(ss(i))
                         Next
                     Case "ManualModeValue"
                         ManualModeValue = CStr(settingTable.Rows(0)(dc.ColumnName))
