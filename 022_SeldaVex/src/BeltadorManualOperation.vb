@@ -611,10 +611,10 @@ Partial Public Class BeltadorManualOperation
         End If
         UpdateResultText("")
 
-        ' missing_values starts True and any field failing Validate sets it False. The command is
+        ' allValid starts True and any field failing Validate sets it False. The command is
         ' sent only while it stays True. Every field is still validated, so all invalid labels
         ' turn red together.
-        Dim missing_values As Boolean = True
+        Dim allValid As Boolean = True
         Dim s As New StringBuilder
         ' The command reads "GET /<operation>?<key>=<value>&...&Result=1&GUID=<guid>". For
         ' example: "GET /Fill?Speed=12&Enable=True&Result=1&GUID=...".
@@ -623,12 +623,12 @@ Partial Public Class BeltadorManualOperation
             If opPanel.Validate() Then
                 s.Append(Trim(opPanel.CommandValue()) & "&")
             Else
-                missing_values = False
+                allValid = False
             End If
         Next
         s.Append("Result=1" & "&")
         s.Append("GUID=" & InstanceGUID)
-        If missing_values Then
+        If allValid Then
             DSEConnectionHandler.getInstance("localhost", 19336).Write(s.ToString)
             ' Only user-initiated operations swap Submit for Clear after sending. PLC-triggered
             ' ones keep Submit visible.
