@@ -615,21 +615,21 @@ Partial Public Class BeltadorManualOperation
         ' sent only while it stays True. Every field is still validated, so all invalid labels
         ' turn red together.
         Dim allValid As Boolean = True
-        Dim s As New StringBuilder
+        Dim command As New StringBuilder
         ' The command reads "GET /<operation>?<key>=<value>&...&Result=1&GUID=<guid>". For
         ' example: "GET /Fill?Speed=12&Enable=True&Result=1&GUID=...".
-        s.Append("GET /" & Oper.Name & "?")
+        command.Append("GET /" & Oper.Name & "?")
         For Each opPanel As OperationFieldPanel In OpFiPanels
             If opPanel.Validate() Then
-                s.Append(Trim(opPanel.CommandValue()) & "&")
+                command.Append(Trim(opPanel.CommandValue()) & "&")
             Else
                 allValid = False
             End If
         Next
-        s.Append("Result=1" & "&")
-        s.Append("GUID=" & InstanceGUID)
+        command.Append("Result=1" & "&")
+        command.Append("GUID=" & InstanceGUID)
         If allValid Then
-            DSEConnectionHandler.getInstance("localhost", 19336).Write(s.ToString)
+            DSEConnectionHandler.getInstance("localhost", 19336).Write(command.ToString)
             ' Only user-initiated operations swap Submit for Clear after sending. PLC-triggered
             ' ones keep Submit visible.
             If Operation.TriggerType = Operation.TriggerTypes.UserInitiated OrElse Operation.TriggerType = Operation.TriggerTypes.UserInitiated_NoMenu OrElse Operation.TriggerType = Operation.TriggerTypes.UserInitiated_PasswordProtected Then
