@@ -390,10 +390,10 @@ Public Class TagHandler
         If Object.ReferenceEquals(Taglist.TagGroups(ntg.GroupName), Nothing) Then
             Taglist.TagGroups.Add(ntg)
             If ntg.Tags.Count > 0 Then
-                Dim i As System.Collections.DictionaryEntry
-                For Each i In ntg.Tags
+                Dim entry As System.Collections.DictionaryEntry
+                For Each entry In ntg.Tags
                     Try
-                        Update(CType(i.Value, Tag))
+                        Update(CType(entry.Value, Tag))
                     Catch ex As Exception
                     End Try
                 Next
@@ -403,25 +403,25 @@ Public Class TagHandler
             Dim entry As System.Collections.DictionaryEntry
             For Each entry In ntg.Tags
                 Try
-                    Dim t As Tag = entry.Value
-                    Dim s = Taglist.Tag(t.GroupName, t.Name)
+                    Dim incoming As Tag = entry.Value
+                    Dim held = Taglist.Tag(incoming.GroupName, incoming.Name)
                     ' A held tag that is missing or holds Nothing is always overwritten. Otherwise
                     ' only a non-Nothing incoming value that differs replaces it, so a Nothing
                     ' from the engine never clears a held value.
-                    If s Is Nothing OrElse s.Value Is Nothing Then
-                        Update(t)
-                    ElseIf Not Object.ReferenceEquals(t.Value, Nothing) Then
+                    If held Is Nothing OrElse held.Value Is Nothing Then
+                        Update(incoming)
+                    ElseIf Not Object.ReferenceEquals(incoming.Value, Nothing) Then
                         ' Colours are compared by their 32-bit ARGB value, so a named colour and
                         ' an equal FromArgb colour count as unchanged.
-                        If TypeOf (s.Value) Is Color Then
-                            If (t.Value IsNot Nothing AndAlso s.Value Is Nothing) OrElse CType(t.Value, Color).ToArgb <> CType(s.Value, Color).ToArgb Then
-                                Update(t)
+                        If TypeOf (held.Value) Is Color Then
+                            If (incoming.Value IsNot Nothing AndAlso held.Value Is Nothing) OrElse CType(incoming.Value, Color).ToArgb <> CType(held.Value, Color).ToArgb Then
+                                Update(incoming)
                             End If
                         Else
                             ' This is a late-bound comparison. If it throws, for example on
                             ' mismatched value types, the Catch below skips only this tag.
-                            If (t.Value IsNot Nothing AndAlso s.Value Is Nothing) OrElse t.Value <> s.Value Then
-                                Update(t)
+                            If (incoming.Value IsNot Nothing AndAlso held.Value Is Nothing) OrElse incoming.Value <> held.Value Then
+                                Update(incoming)
                             End If
                         End If
                     End If
@@ -435,18 +435,18 @@ Public Class TagHandler
     Public Sub Update(nt As Tag)
         ' A new tag is added to its existing group. The group must already be in the store. The
         ' value is set on the held instance, so the store keeps that same Tag object.
-        Dim s = Taglist.Tag(nt.GroupName, nt.Name)
-        If s Is Nothing Then
+        Dim held = Taglist.Tag(nt.GroupName, nt.Name)
+        If held Is Nothing Then
             Try
                 Taglist.TagGroups(nt.GroupName).Tags.Add(nt)
-                s = Taglist.Tag(nt.GroupName, nt.Name)
+                held = Taglist.Tag(nt.GroupName, nt.Name)
             Catch ex As Exception
                 AlveZa.[Global].Functions.SubmitRemoteLog(DSEConnectionHandler.getInstance("localhost", 19336).Host, DSEConnectionHandler.getInstance("localhost", 19336).Port, $"There was an issue updating the tag value for '{nt.FullName}' with value '{nt.Value}", 86)
             End Try
-            s.Value = nt.Value
+            held.Value = nt.Value
 
         Else
-            s.Value = nt.Value
+            held.Value = nt.Value
         End If
     End Sub
 
