@@ -47,22 +47,22 @@ Public Class frmStateDialog
 
         DisposeChildren(StatePanel)
 
-        For Each d As DisplayState In cStateCollection
-            Dim t As New MatteTile
-            t.InnerText = d.StateName
-            t.Width = 150
-            t.Height = 120
-            t.BackColor = d.Background
-            t.ForeColor = d.Foreground
-            t.Margin = New Padding(5)
-            t.Tag = d
-            t.ContextMenuStrip = ContextMenuStrip1
-            If d.HidesElement Then
-                t.OutlineColor = Color.Fuchsia
-                t.Invalidate()
+        For Each state As DisplayState In cStateCollection
+            Dim tile As New MatteTile
+            tile.InnerText = state.StateName
+            tile.Width = 150
+            tile.Height = 120
+            tile.BackColor = state.Background
+            tile.ForeColor = state.Foreground
+            tile.Margin = New Padding(5)
+            tile.Tag = state
+            tile.ContextMenuStrip = ContextMenuStrip1
+            If state.HidesElement Then
+                tile.OutlineColor = Color.Fuchsia
+                tile.Invalidate()
             End If
-            AddHandler t.Click, AddressOf Tile_Click
-            StatePanel.Controls.Add(t)
+            AddHandler tile.Click, AddressOf Tile_Click
+            StatePanel.Controls.Add(tile)
         Next
         ' Every rebuild reselects the first tile, or clears the fields when there are no states.
         HandleLoad()
@@ -70,31 +70,31 @@ Public Class frmStateDialog
 
     Private Sub Tile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If TypeOf sender Is MatteTile Then
-            Dim t As MatteTile = sender
-            lastTile = t
-            t.OutlineColor = Color.Black
+            Dim tile As MatteTile = sender
+            lastTile = tile
+            tile.OutlineColor = Color.Black
             ' Fuchsia marks a state that hides the element, and it wins over the black selection
             ' outline.
-            If CType(t.Tag, DisplayState).HidesElement Then t.OutlineColor = Color.Fuchsia
-            Dim db As DisplayState = t.Tag
-            StateNameTextBox.Text = db.StateName
-            StateTriggerValueTextBox.Text = db.WatchValue
-            DisplayTextTextBox.Text = db.DisplayText
-            StateWriteTagTextBox.Text = db.WriteTag
-            StateWriteValueTextBox.Text = db.WriteValue
+            If CType(tile.Tag, DisplayState).HidesElement Then tile.OutlineColor = Color.Fuchsia
+            Dim state As DisplayState = tile.Tag
+            StateNameTextBox.Text = state.StateName
+            StateTriggerValueTextBox.Text = state.WatchValue
+            DisplayTextTextBox.Text = state.DisplayText
+            StateWriteTagTextBox.Text = state.WriteTag
+            StateWriteValueTextBox.Text = state.WriteValue
 
         End If
 
-        For Each x As Control In StatePanel.Controls
-            If TypeOf x Is MatteTile Then
-                Dim t As MatteTile = x
-                If t IsNot sender Then
-                    Dim db As DisplayState = t.Tag
+        For Each ctrl As Control In StatePanel.Controls
+            If TypeOf ctrl Is MatteTile Then
+                Dim tile As MatteTile = ctrl
+                If tile IsNot sender Then
+                    Dim state As DisplayState = tile.Tag
                     ' An outline in the tile's own background colour blends in, so only the
                     ' selected or hidden tiles show a border.
-                    t.OutlineColor = db.Background
-                    If db.HidesElement Then t.OutlineColor = Color.Fuchsia
-                    t.Invalidate()
+                    tile.OutlineColor = state.Background
+                    If state.HidesElement Then tile.OutlineColor = Color.Fuchsia
+                    tile.Invalidate()
                 End If
             End If
         Next
