@@ -47,7 +47,7 @@ Partial Public Class BeltadorProgressBar
             RemoveUnsharedTag(tagMaxValue)
             tagMaxValue = value
             AddTag(tagMaxValue)
-            DrawBackground2()
+            DrawBackground()
         End Set
     End Property
     Public Property MinTag() As String
@@ -58,7 +58,7 @@ Partial Public Class BeltadorProgressBar
             RemoveUnsharedTag(tagMinValue)
             tagMinValue = value
             AddTag(tagMinValue)
-            DrawBackground2()
+            DrawBackground()
         End Set
     End Property
     Public Property ValueTag() As String
@@ -69,7 +69,7 @@ Partial Public Class BeltadorProgressBar
             RemoveUnsharedTag(tagCurrentValue)
             tagCurrentValue = value
             AddTag(tagCurrentValue)
-            DrawBackground2()
+            DrawBackground()
         End Set
     End Property
     Protected Overrides ReadOnly Property TagFields As String()
@@ -98,7 +98,7 @@ Partial Public Class BeltadorProgressBar
             Catch ex As Exception
 
             End Try
-            DrawBackground2(True)
+            DrawBackground(True)
         End Set
     End Property
     Public Property DisplayMode() As ProgressBarDisplayMode
@@ -116,7 +116,7 @@ Partial Public Class BeltadorProgressBar
                 End If
             End If
 
-            DrawBackground2(True)
+            DrawBackground(True)
         End Set
     End Property
     Public Property VacuumColor() As Color
@@ -125,7 +125,7 @@ Partial Public Class BeltadorProgressBar
         End Get
         Set(ByVal value As Color)
             cVacuumColor = value
-            DrawBackground2(True)
+            DrawBackground(True)
         End Set
     End Property
     Public Overrides Property BackgroundColor() As Color
@@ -136,7 +136,7 @@ Partial Public Class BeltadorProgressBar
         Set(ByVal value As Color)
             MyBase.BackgroundColor = value
             Try
-                DrawBackground2(True)
+                DrawBackground(True)
             Catch ex As Exception
 
             End Try
@@ -150,7 +150,7 @@ Partial Public Class BeltadorProgressBar
         Set(ByVal value As Color)
             MyBase.ForegroundColor = value
             Try
-                DrawBackground2(True)
+                DrawBackground(True)
             Catch ex As Exception
 
             End Try
@@ -308,7 +308,7 @@ Partial Public Class BeltadorProgressBar
 #End Region
 #Region "Saving/Creation"
     Protected Overrides Sub UpdateDisplay()
-        DrawBackground2()
+        DrawBackground()
     End Sub
     Public Overrides Sub UpdateTagFields(ByVal values As System.Data.DataTable)
         ' Only row 0 is read. A DBNull in any of these columns cannot convert to String and
@@ -474,7 +474,7 @@ Partial Public Class BeltadorProgressBar
     ''' Redraws The Progress Bar
     ''' </summary>
     Private Sub RedrawOnResize()
-        DrawBackground2()
+        DrawBackground()
     End Sub
     Private Sub UpdateTagValues()
         ' Only numeric tag entries are copied; otherwise the previous value is kept. The defaults
@@ -494,7 +494,7 @@ Partial Public Class BeltadorProgressBar
     Private PreviousMaxValue As Single = Single.MinValue
     Private PreviousMinValue As Single = Single.MinValue
 
-    Private Sub DrawBackground2(Optional ByVal force As Boolean = False)
+    Private Sub DrawBackground(Optional ByVal force As Boolean = False)
         ' Calls without force within 100 ms of the last completed draw are dropped, not queued.
         ' LastDrawTime starts at DateTime.MinValue, so the first call always passes. Setters that
         ' change appearance pass force to get past this.
