@@ -318,7 +318,7 @@ Public Class frmTagPicker
         Return dialogResult
     End Function
 
-    Private Async Sub WriteTagToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles WriteTagToolStripMenuItem.Click
+    Private Async Sub WriteTagToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles WriteTagToolStripMenuItem.Click
         Dim tagtoWrite As String = ""
         If CurrentType = FormMode.Generic Then
             ' A write needs exactly one selected entry; otherwise nothing happens.
