@@ -54,7 +54,7 @@ Partial Public Class BeltadorGraphControl
     ''' Default value returned by GetSeries when no name matches. VB string = treats Nothing and ""
     ''' as equal, so a series named "" also counts as not found.
     ''' </summary>
-    Dim nothingcgs As New ControlGraphSeries
+    Dim notFoundSeries As New ControlGraphSeries
 
 #Region "Subroutines"
     Public Overrides Sub SetupContextMenu()
@@ -246,7 +246,7 @@ Partial Public Class BeltadorGraphControl
     End Sub
     Public Sub RemoveSeries(ByVal series As ControlGraphSeries)
         ' Not-found sentinel, so nothing is removed.
-        If series.name = nothingcgs.name Then
+        If series.name = notFoundSeries.name Then
             Exit Sub
         End If
 
@@ -257,7 +257,7 @@ Partial Public Class BeltadorGraphControl
         End SyncLock
     End Sub
     Public Function GetSeries(ByVal name As String) As ControlGraphSeries
-        Dim series As ControlGraphSeries = nothingcgs
+        Dim series As ControlGraphSeries = notFoundSeries
 
         SyncLock graphUpdateLock
             For Each cgs In cSeriesCollection
