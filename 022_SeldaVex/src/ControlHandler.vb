@@ -281,15 +281,15 @@ Partial Public Class ControlHandler
         ' typically, when adding a new object, then adding it to the list of ManagedControls
 
         Dim iDepth As Integer = 0
-        Dim doTemp As DisplayObject = doNew
+        Dim doAncestor As DisplayObject = doNew
 
         ' Counts the parent levels up to the master form. A direct child of the master form gives
         ' 1. If the chain never reaches the master form, the count is the full chain length.
-        While (Not doTemp Is Nothing)
-            doTemp = doTemp.ParentDisplayObject
+        While (Not doAncestor Is Nothing)
+            doAncestor = doAncestor.ParentDisplayObject
             iDepth += 1
 
-            If doTemp Is frmMasterForm Then
+            If doAncestor Is frmMasterForm Then
                 Exit While
             End If
 
