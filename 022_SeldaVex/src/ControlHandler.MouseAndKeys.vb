@@ -615,13 +615,13 @@ Partial Public Class ControlHandler
             '*
             '*****************************************************************************************
             If CaptureControlList.Count = 1 Then
-                Dim TempDO As DisplayObject
+                Dim doCaptured As DisplayObject
                 Dim capWidth As Integer
                 Dim CapHeight As Integer
 
-                TempDO = CaptureControlList.Item(0)
-                capWidth = TempDO.Width
-                CapHeight = TempDO.Height
+                doCaptured = CaptureControlList.Item(0)
+                capWidth = doCaptured.Width
+                CapHeight = doCaptured.Height
 
                 pShadow.Controls.Add(CaptureControlList.Item(0))
                 pShadow.Size = CaptureControlList.Item(0).Size
