@@ -1110,25 +1110,25 @@ Partial Public Class BeltadorGauge
         ' The trailing space makes the loop flush the last token. Tokens must be separated by
         ' spaces, so "gx-gn" becomes a single operator token.
         formula = formula & " "
-        Dim StrTemp As String = ""
-        Dim chrTemp As Char
+        Dim token As String = ""
+        Dim ch As Char
 
-        For Each chrTemp In formula
-            If CStr(chrTemp) = " " Then
-                If StrTemp <> "" Then
-                    If StrTemp = "gx" Then
+        For Each ch In formula
+            If CStr(ch) = " " Then
+                If token <> "" Then
+                    If token = "gx" Then
                         orderedNums.Add(dMaxGood)
-                    ElseIf StrTemp = "gn" Then
+                    ElseIf token = "gn" Then
                         orderedNums.Add(dMinGood)
-                    ElseIf IsNumeric(StrTemp) Then
-                        orderedNums.Add(CDec(StrTemp))
+                    ElseIf IsNumeric(token) Then
+                        orderedNums.Add(CDec(token))
                     Else
-                        orderedOps.Enqueue(StrTemp)
+                        orderedOps.Enqueue(token)
                     End If
-                    StrTemp = ""
+                    token = ""
                 End If
             Else
-                StrTemp = StrTemp & chrTemp
+                token = token & ch
             End If
         Next
 
