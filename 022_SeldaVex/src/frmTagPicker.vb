@@ -49,16 +49,16 @@ Public Class frmTagPicker
             pGeneralTagPick.Visible = True
         ElseIf CurrentType = FormMode.Specific Then
             lvTagList.MultiSelect = False
-            Dim dttemp As DataTable = rdo.Save
-            For Each dc As DataColumn In dttemp.Columns
+            Dim saved As DataTable = rdo.Save
+            For Each dc As DataColumn In saved.Columns
                 If dc.ColumnName.StartsWith("tagfor_") Then
                     Dim value As String
                     ' Only the first row of the saved table is read; a DBNull field shows as an
                     ' empty value.
-                    If (TypeOf dttemp.Rows(0).Item(dc.ColumnName) Is DBNull) Then
+                    If (TypeOf saved.Rows(0).Item(dc.ColumnName) Is DBNull) Then
                         value = ""
                     Else
-                        value = CStr(dttemp.Rows(0).Item(dc.ColumnName))
+                        value = CStr(saved.Rows(0).Item(dc.ColumnName))
                     End If
                     ' The field name is the column name without its prefix, e.g. "tagfor_Speed"
                     ' shows as "Speed"; the results step adds the prefix back.
