@@ -89,13 +89,13 @@ Public Class BeltadorMessage
 		dt.Rows(0).SetField("foregroundcolor", Me.ForegroundColor.ToArgb())
 		dt.Rows(0).SetField("takeparentcolors", Me.TakeParentColors)
 		dt.Rows(0).SetField("borderstyle", CInt(Me.DisplayBorderStyle))
-		Dim tmpSb As New System.Text.StringBuilder
+		Dim tagList As New System.Text.StringBuilder
 		' Tags are joined with a trailing separator, e.g. "A;B;". Create splits with
 		' RemoveEmptyEntries, so the trailing empty entry is dropped.
-		For Each tmpStr As String In dTagMap.Keys.ToList
-			tmpSb.Append(tmpStr + ";")
+		For Each tag As String In dTagMap.Keys.ToList
+			tagList.Append(tag + ";")
 		Next
-		dt.Rows(0).SetField("tags", tmpSb.ToString)
+		dt.Rows(0).SetField("tags", tagList.ToString)
 		dt.Rows(0).SetField("tagfor_MessageTag", sMessageTag)
 		dt.Rows(0).SetField("tagfor_MessageBackgroundTag", sBackgroundTag)
 		dt.Rows(0).SetField("tagfor_MessageForegroundTag", sForegroundTag)
@@ -138,8 +138,8 @@ Public Class BeltadorMessage
 		Catch e As InvalidCastException
 			tags_array = {}
 		End Try
-		For Each tmpStr As String In tags_array
-            new_dom.AddTag(tmpStr)
+		For Each tag As String In tags_array
+            new_dom.AddTag(tag)
         Next
 
 		new_dom.MessageTag = values.Rows(0)("tagfor_MessageTag")
