@@ -572,26 +572,26 @@ Partial Public Class BeltadorGraphControl
             Dim sb As New StringBuilder()
             Dim i As Integer = 0
             Dim bIsCollectingFormulaData As Boolean = False
-            Dim tempkey As String = ""
-            Dim tempvalue As String = ""
+            Dim propertyName As String = ""
+            Dim propertyValue As String = ""
             Dim bIsKeyNext = True
             'collect each serie's data
             For i = 0 To eachserie.Length - 1
                 If Not bIsCollectingFormulaData Then
                     If bIsKeyNext AndAlso eachserie(i) = ":" Then
-                        tempkey = sb.ToString
+                        propertyName = sb.ToString
                         bIsKeyNext = False
                         sb.Clear()
-                        If tempkey = "SeriesFormula" Then
+                        If propertyName = "SeriesFormula" Then
                             bIsCollectingFormulaData = True
                         End If
                     ElseIf Not bIsKeyNext AndAlso eachserie(i) = ";" Then
-                        tempvalue = sb.ToString
+                        propertyValue = sb.ToString
                         bIsKeyNext = True
                         sb.Clear()
                         ' Dictionary.Add throws on a repeated key within one block. The exception
                         ' leaves this method, so later blocks are not loaded.
-                        cpk.Add(tempkey.Trim(), tempvalue.Trim())
+                        cpk.Add(propertyName.Trim(), propertyValue.Trim())
                     Else
                         sb.Append(eachserie(i))
                     End If
@@ -605,10 +605,10 @@ Partial Public Class BeltadorGraphControl
                     If eachserie(i) = "}" AndAlso i + 1 <> eachserie.Length AndAlso eachserie(i + 1) = ";" Then
                         bIsCollectingFormulaData = False
                         sb.Append(eachserie(i))
-                        tempvalue = sb.ToString
+                        propertyValue = sb.ToString
                         bIsKeyNext = True
                         sb.Clear()
-                        cpk.Add(tempkey.Trim(), tempvalue.Trim())
+                        cpk.Add(propertyName.Trim(), propertyValue.Trim())
                     Else
                         sb.Append(eachserie(i))
                     End If
