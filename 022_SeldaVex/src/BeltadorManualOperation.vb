@@ -299,8 +299,8 @@ Partial Public Class BeltadorManualOperation
     ''' </summary>
     Private Sub UpdateResultText(ByVal str As String)
         If Me.InvokeRequired Then
-            Dim d As New SetMyText(AddressOf changeText)
-            Me.BeginInvoke(d, New Object() {str})
+            Dim textSetter As New SetMyText(AddressOf changeText)
+            Me.BeginInvoke(textSetter, New Object() {str})
         Else
             changeText(str)
         End If
@@ -1354,8 +1354,8 @@ Partial Public Class BeltadorManualOperation
 
         Private Sub UpdateDisplayText(ByVal str As String)
             If Me.InvokeRequired Then
-                Dim d As New SetMyText(AddressOf changeText)
-                Me.BeginInvoke(d, New Object() {str})
+                Dim textSetter As New SetMyText(AddressOf changeText)
+                Me.BeginInvoke(textSetter, New Object() {str})
             Else
                 changeText(str)
             End If
@@ -1378,8 +1378,8 @@ Partial Public Class BeltadorManualOperation
                 Case DisplayTypes.Image
                     Dim bmp As Bitmap = CType(ParentBeltadorManOp.TagMap.Item(Me.DisplayTag), Bitmap)
                     If Me.InvokeRequired Then
-                        Dim d As New SetMyImage(AddressOf changeImage)
-                        Me.BeginInvoke(d, New Object() {bmp})
+                        Dim imageSetter As New SetMyImage(AddressOf changeImage)
+                        Me.BeginInvoke(imageSetter, New Object() {bmp})
                     Else
                         changeImage(bmp)
                     End If

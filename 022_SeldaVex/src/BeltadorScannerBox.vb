@@ -395,10 +395,10 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
         End Function
 
         Private Sub AcceptText(scanValue As String)
-            Dim d As New SetMyText(AddressOf changeText)
+            Dim textSetter As New SetMyText(AddressOf changeText)
 
             If Me.IsHandleCreated Then
-                Me.BeginInvoke(d, scanValue)
+                Me.BeginInvoke(textSetter, scanValue)
                 Dim hmiName As String = frmMainScreen.getInstance.HmiName
                 DSEConnectionHandler.getInstance("localhost", 19336).Write($"GET /UpdatePendingScanItem?ScanItemName={oScanItem.Name}&Value={scanValue}&HMIName={hmiName}")
             End If
@@ -416,9 +416,9 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
 
         Public Sub SetNewState(s As ScannerBoxStates)
             If Me.InvokeRequired Then
-                Dim d As New SetState(AddressOf changeState)
+                Dim stateSetter As New SetState(AddressOf changeState)
                 Try
-                    Me.BeginInvoke(d, s)
+                    Me.BeginInvoke(stateSetter, s)
                 Catch ex As ObjectDisposedException
 
                 Catch ex As Exception
