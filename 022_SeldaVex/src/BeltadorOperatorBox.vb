@@ -265,11 +265,11 @@ Public Class BeltadorOperatorBox
         result = CheckValidation(ScannedOPID, ResultOPID)
         If result = False Then
             If bPromptIsShown = False Then
-                Dim p As PromptForm = New PromptForm()
-                AddHandler p.FormClosed, AddressOf ValidationPrompt_Closed
-                p.StartPosition = FormStartPosition.CenterParent
+                Dim prompt As PromptForm = New PromptForm()
+                AddHandler prompt.FormClosed, AddressOf ValidationPrompt_Closed
+                prompt.StartPosition = FormStartPosition.CenterParent
                 bPromptIsShown = True
-                Dim promptResult = p.ShowPrompt("'" & ScannedOPID & "' is not a valid Operator ID.", "Invalid Operator", PromptForm.PromptType.OK, PromptForm.PromptThemes.Warning).Result
+                Dim promptResult = prompt.ShowPrompt("'" & ScannedOPID & "' is not a valid Operator ID.", "Invalid Operator", PromptForm.PromptType.OK, PromptForm.PromptThemes.Warning).Result
             End If
             Return False
         Else
@@ -283,11 +283,11 @@ Public Class BeltadorOperatorBox
         If timeout_result = False Then
 
             If bPromptIsShown = False Then
-                Dim p As PromptForm = New PromptForm()
-                AddHandler p.FormClosed, AddressOf ValidationPrompt_Closed
-                p.StartPosition = FormStartPosition.CenterParent
+                Dim prompt As PromptForm = New PromptForm()
+                AddHandler prompt.FormClosed, AddressOf ValidationPrompt_Closed
+                prompt.StartPosition = FormStartPosition.CenterParent
                 bPromptIsShown = True
-                Dim promptResult = p.ShowPrompt("'" & ScannedOPID & "' Operator Login Has Timed Out, Please Resubmit Login.", "Operator Timeout", PromptForm.PromptType.OK, PromptForm.PromptThemes.Warning).Result
+                Dim promptResult = prompt.ShowPrompt("'" & ScannedOPID & "' Operator Login Has Timed Out, Please Resubmit Login.", "Operator Timeout", PromptForm.PromptType.OK, PromptForm.PromptThemes.Warning).Result
             End If
 
             ResultOPID = ""
@@ -544,10 +544,10 @@ Public Class BeltadorOperatorBox
         changeText(DEFAULT_TEXT)
 
         If bPromptIsShown = False Then
-            Dim p As PromptForm = New PromptForm()
+            Dim prompt As PromptForm = New PromptForm()
 
             bPromptIsShown = True
-            Dim promptResult = p.ShowPrompt("Shift Has Ended. You Are Required To Scan Your Badge Into the Operator Box Before The Next Unit Can Be Processed.", "Shift Ended", PromptForm.PromptType.OK, PromptForm.PromptThemes.Info).Result
+            Dim promptResult = prompt.ShowPrompt("Shift Has Ended. You Are Required To Scan Your Badge Into the Operator Box Before The Next Unit Can Be Processed.", "Shift Ended", PromptForm.PromptType.OK, PromptForm.PromptThemes.Info).Result
         End If
     End Sub
 

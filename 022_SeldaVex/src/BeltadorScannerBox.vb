@@ -330,9 +330,9 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
                 If EntryPanelScanItem.Name.Equals("OPID") Then
                     textaccepted = BeltadorOperatorBox.CheckValidation(text, text)
                     If Not textaccepted Then
-                        Dim p As New PromptForm
-                        p.StartPosition = FormStartPosition.CenterParent
-                        Dim promptResult = p.ShowPrompt("'" & text & "' is not valid for " & EntryPanelScanItem.Name, "Invalid Scan Entry", PromptForm.PromptType.OK, PromptForm.PromptThemes.Info).Result
+                        Dim prompt As New PromptForm
+                        prompt.StartPosition = FormStartPosition.CenterParent
+                        Dim promptResult = prompt.ShowPrompt("'" & text & "' is not valid for " & EntryPanelScanItem.Name, "Invalid Scan Entry", PromptForm.PromptType.OK, PromptForm.PromptThemes.Info).Result
                         tbText.Clear()
                         Return textaccepted
                     End If
