@@ -75,9 +75,7 @@ Public Class frmTextTagPicker
 
     Private Sub OpenExpressionDesignerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenExpressionDesignerToolStripMenuItem.Click
 
-        Dim s = Me.tbText.Text
-
-        Dim ed As New ExpressionDesigner(s, Function(expr As String) RegularExpression.Parse(expr, Nothing))
+        Dim ed As New ExpressionDesigner(Me.tbText.Text, Function(expr As String) RegularExpression.Parse(expr, Nothing))
 
         ed.Show()
 
