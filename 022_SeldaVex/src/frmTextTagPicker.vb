@@ -52,12 +52,12 @@ Public Class frmTextTagPicker
 
     Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
         If lbTags.SelectedItems.Count = 0 Then Return
-        Dim s As String = "%%" & lbTags.SelectedItems(0).Text & "%%"
+        Dim placeholder As String = "%%" & lbTags.SelectedItems(0).Text & "%%"
         Dim index As Integer = tbText.SelectionStart
-        tbText.Text = tbText.Text.Insert(index, s)
+        tbText.Text = tbText.Text.Insert(index, placeholder)
         ' Replacing Text moves the caret to 0. For example, caret 5 plus "%%T1%%" (6 chars) puts
         ' it back at 11.
-        tbText.SelectionStart = index + s.Length
+        tbText.SelectionStart = index + placeholder.Length
         tbText.Focus()
         tbText.ScrollToCaret()
     End Sub
