@@ -274,11 +274,11 @@ Partial Public Class frmMainScreen
     ''' IntPtr and the native one for three arguments.
     ''' </summary>
     Private Shared Function PrintWindow(hwnd As IntPtr) As Bitmap
-        Dim r As Rectangle
-        GetWindowRect(hwnd, r)
+        Dim windowRect As Rectangle
+        GetWindowRect(hwnd, windowRect)
 
         Dim bmp As Bitmap
-        bmp = New Bitmap(r.Width - r.X, r.Height - r.Y, Imaging.PixelFormat.Format32bppArgb)
+        bmp = New Bitmap(windowRect.Width - windowRect.X, windowRect.Height - windowRect.Y, Imaging.PixelFormat.Format32bppArgb)
         Using bmpGraphics As Graphics = Graphics.FromImage(bmp)
             Dim hdc As IntPtr = bmpGraphics.GetHdc()
             ' Flags 0 asks the window to render itself into the bitmap's device context.
