@@ -168,9 +168,9 @@ Public Class CoilScanForm
 		Try
 			WriteTags()
 			' The leak-test preset is written only after all coil tags have been written.
-			Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag("TAGGROUP::LeakPreset::TAG::DSLeakTest1.PRESET[51]")
-			t.Value = "1"
-			WriteTag(t)
+			Dim presetTag As Tags.Tag = TagHandler.GetInstance.Taglist.Tag("TAGGROUP::LeakPreset::TAG::DSLeakTest1.PRESET[51]")
+			presetTag.Value = "1"
+			WriteTag(presetTag)
 		Catch ex As Exception
 			MessageBox.Show(ex.Message)
 			Exit Sub
@@ -184,9 +184,9 @@ Public Class CoilScanForm
 
 	Private Sub WriteTags()
 		For i As Integer = 0 To TagNames.Length - 1
-			Dim t As Tags.Tag = TagHandler.GetInstance.Taglist.Tag(TagNames(i))
-			t.Value = TagValues(i)
-			WriteTag(t)
+			Dim coilTag As Tags.Tag = TagHandler.GetInstance.Taglist.Tag(TagNames(i))
+			coilTag.Value = TagValues(i)
+			WriteTag(coilTag)
 		Next
 	End Sub
 
