@@ -210,10 +210,10 @@ Public Class PromptForm
 
 
     Private Async Function GetResult(btn As System.Windows.Forms.Button) As Task(Of DialogResult)
-        Dim r = btn.Text
+        Dim answer = btn.Text
         ' Credentials are checked for the answer that follows "Password" in the type name, or for
         ' either answer when the type is PasswordYes_PasswordNo.
-        If LoginPanel.Visible AndAlso ((r = "Yes" AndAlso currentType <> PromptType.Yes_PasswordNo) OrElse (r = "No" AndAlso currentType <> PromptType.PasswordYes_No)) Then
+        If LoginPanel.Visible AndAlso ((answer = "Yes" AndAlso currentType <> PromptType.Yes_PasswordNo) OrElse (answer = "No" AndAlso currentType <> PromptType.PasswordYes_No)) Then
             user = UserText.Text
             If String.IsNullOrEmpty(UserText.Text) Then
                 UserText.Focus()
@@ -229,13 +229,13 @@ Public Class PromptForm
                 ' waits.
                 Dim uname As String = UserText.Text
                 Dim pwd As String = PasswordText.Text
-                Dim v As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissions_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
+                Dim permissionCheck As Task(Of Boolean) = Task.Run(Function() SecurityManager.getInstance.CheckUserPermissions_NoPersistence(uname, pwd, "CanAcceptPasswordPrompts"))
                 ' The buttons are hidden during the check so a second click cannot start another
                 ' check.
                 ButtonPanel.Visible = False
                 PromptMessage.ForeColor = _pfc
                 PromptMessage.Text = "Exchanging with Beltador Engine -- Please Wait."
-                Dim result As Boolean = Await v
+                Dim result As Boolean = Await permissionCheck
                 ButtonPanel.Visible = True
                 If result Then
                     PromptMessage.ForeColor = _pfc
@@ -251,7 +251,7 @@ Public Class PromptForm
 
         ' This writes the parsed button text into the public result field. The text must match a
         ' DialogResult name exactly, because TryParse without ignoreCase is case-sensitive.
-        If System.Enum.TryParse(Of DialogResult)(r, result) Then
+        If System.Enum.TryParse(Of DialogResult)(answer, result) Then
             RaiseEvent PromptClosed(Me, Nothing)
             Me.Close()
             Return result
