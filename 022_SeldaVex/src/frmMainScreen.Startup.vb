@@ -536,50 +536,50 @@ Partial Public Class frmMainScreen
     Private Sub ProcessCommandLineArgs()
         For Each arg As String In My.Application.CommandLineArgs
             ' Get the parameter name
-            Dim j = arg.Split(":"c)
+            Dim parts = arg.Split(":"c)
             ' Keys are upper-cased and trimmed, so "/host" and " /HOST" match. Values stay as
             ' typed, except the screen and settings file names, which are upper-cased.
-            Dim key As String = j(0).ToUpper().Trim
+            Dim key As String = parts(0).ToUpper().Trim
 
             Select Case key
                 Case "/NAME" 'Name of the HMI if this is a Continuous Online (CoC) HMI
-                    HmiName = j(1)
+                    HmiName = parts(1)
                 Case "/HOST"
-                    host = j(1)
+                    host = parts(1)
                     Console.WriteLine("'" & host & "'")
                 Case "/PORT"
-                    port = j(1)
+                    port = parts(1)
                     Console.WriteLine("'" & port & "'")
                 Case "/DISPLAY"
                     Try
-                        MoveScreenToMonitor(Integer.Parse(j(1)))
+                        MoveScreenToMonitor(Integer.Parse(parts(1)))
                     Catch ex As Exception
 
                     End Try
                 Case "/SCREEN"
                     ' Sets both the current and the run screen, upper-cased. Example:
                     ' "line2.xml" becomes "LINE2.XML".
-                    sScreenFile = j(1).ToUpper.Trim
+                    sScreenFile = parts(1).ToUpper.Trim
                     sRunScreenFile = sScreenFile
                 Case "/SERVICESCREEN"
-                    sServiceScreenFile = j(1).ToUpper.Trim
+                    sServiceScreenFile = parts(1).ToUpper.Trim
                 Case "/SETTINGS"
-                    sHMISettingFile = j(1).ToUpper.Trim
+                    sHMISettingFile = parts(1).ToUpper.Trim
                 Case "/USERNAME"
-                    SecurityStaticUsername = j(1)
+                    SecurityStaticUsername = parts(1)
                 Case "/PASSWORD"
-                    SecurityStaticPass = j(1)
+                    SecurityStaticPass = parts(1)
                 Case "/USEDIFF"
                     ' Only the value "0" turns the diff tag list off; any other value keeps
                     ' the default of True.
-                    If j(1).Equals("0", StringComparison.CurrentCultureIgnoreCase) Then
+                    If parts(1).Equals("0", StringComparison.CurrentCultureIgnoreCase) Then
                         UseDiffTaglist = False
                     Else
                         'our default is in effect. Do nothing
                     End If
                 Case "/VERBOSE"
                     ' Only the value "1" turns verbose logging on.
-                    If j(1).Equals("1", StringComparison.CurrentCultureIgnoreCase) Then
+                    If parts(1).Equals("1", StringComparison.CurrentCultureIgnoreCase) Then
                         UseVerboseLog = True
                     Else
                         'our default is in effect. Do nothing
