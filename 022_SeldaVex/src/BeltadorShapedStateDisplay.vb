@@ -420,9 +420,9 @@ Partial Public Class BeltadorShapedStateDisplay
     Private Sub ShapeWidth_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Cancel returns an empty string and changes nothing. A decimal entry is rounded to an
         ' integer and then clamped by the ShapeWidth setter.
-        Dim i As String = InputBox("Shape Width", Me.Name & ": Shape Width (0 means fill, Line min is 3)", Me.ShapeWidth)
-        If i <> "" AndAlso IsNumeric(i) Then
-            Me.ShapeWidth = CType(i, Integer)
+        Dim entered As String = InputBox("Shape Width", Me.Name & ": Shape Width (0 means fill, Line min is 3)", Me.ShapeWidth)
+        If entered <> "" AndAlso IsNumeric(entered) Then
+            Me.ShapeWidth = CType(entered, Integer)
         End If
     End Sub
 End Class
