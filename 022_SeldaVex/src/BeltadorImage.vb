@@ -82,15 +82,15 @@ Public Class BeltadorImage
 
         'Initialize PictureBox if not present
         If Not DisplayPanel.Controls.ContainsKey("Picture") Then
-            Dim p As New PictureBox
-            p.Dock = DockStyle.Fill
-            p.Name = "Picture"
-            DisplayPanel.Controls.Add(p)
+            Dim newPicture As New PictureBox
+            newPicture.Dock = DockStyle.Fill
+            newPicture.Name = "Picture"
+            DisplayPanel.Controls.Add(newPicture)
         End If
 
         'Create Image
         If Me.sSourceText <> "" Then
-            Dim i As Image = Nothing
+            Dim loaded As Image = Nothing
             DirectCast(DisplayPanel.Controls("Picture"), PictureBox).SizeMode = lsLayoutStyle
 
             Try
@@ -101,7 +101,7 @@ Public Class BeltadorImage
                         ' Embedded text is decoded on the first pass after the text is set. Later
                         ' updates in this mode leave the shown image as it is.
                         If bInitialized = False Then
-                            i = AlveZa.Global.Functions.DeserializeFromBase64(Me.sSourceText)
+                            loaded = AlveZa.Global.Functions.DeserializeFromBase64(Me.sSourceText)
                             bUpd = True
                             bInitialized = True
                         End If
@@ -109,7 +109,7 @@ Public Class BeltadorImage
                     Case GraphicsGlobal.ImageSourceTypes.FilePath
                         Dim sPath As String = ValidatePath()
                         If String.IsNullOrEmpty(sPath) = False AndAlso sPath.Equals(sLastPath) = False Then
-                            i = Image.FromFile(sPath)
+                            loaded = Image.FromFile(sPath)
                             bUpd = True
                         End If
                         ' This runs even when the path is empty or invalid, so switching back to
@@ -120,24 +120,24 @@ Public Class BeltadorImage
                         ' Web images are fetched again on every update. If the fetch fails, a
                         ' placeholder is shown instead of the error bitmap.
                         Try
-                            i = GraphicsGlobal.GetBitmapFromURL(sSourceText)
+                            loaded = GraphicsGlobal.GetBitmapFromURL(sSourceText)
                         Catch ex As Exception
-                            i = GraphicsGlobal.GetPlaceholder(GetDisplayPanel.Width, GetDisplayPanel.Height)
+                            loaded = GraphicsGlobal.GetPlaceholder(GetDisplayPanel.Width, GetDisplayPanel.Height)
                         End Try
                         bUpd = True
                 End Select
 
-                If bUpd Then ShowImage(i)
+                If bUpd Then ShowImage(loaded)
             Catch ex As Exception
                 Console.WriteLine(ex.Message & ex.StackTrace)
                 ' If the panel has zero width or height, this constructor throws and the exception
                 ' leaves UpdateDisplay.
-                Dim b As New Bitmap(DisplayPanel.Width, DisplayPanel.Height)
-                Dim g As Graphics = Graphics.FromImage(b)
+                Dim errorImage As New Bitmap(DisplayPanel.Width, DisplayPanel.Height)
+                Dim g As Graphics = Graphics.FromImage(errorImage)
                 g.Clear(Color.White)
                 g.DrawString("Error Loading Image", Font, Brushes.Black, New Point(1, 1))
                 g.Dispose()
-                ShowImage(b)
+                ShowImage(errorImage)
             End Try
         End If
     End Sub
