@@ -38,9 +38,9 @@ Partial Public Class frmMainScreen
         If Await LoginScreen.HasPermissions("GalneLiaEntry", frmMainScreen.getInstance) Then
             ' The configuration path token is passed literally inside the URL built from host and
             ' port.
-            Dim b As New GalneLia.GalneLiaForm(String.Format("http://{0}:{1}/%%SPECIAL::CONFIGURATIONDATAPATH%%", host, port))
-            b.StartPosition = FormStartPosition.CenterParent
-            b.ShowDialog(Me)
+            Dim entryForm As New GalneLia.GalneLiaForm(String.Format("http://{0}:{1}/%%SPECIAL::CONFIGURATIONDATAPATH%%", host, port))
+            entryForm.StartPosition = FormStartPosition.CenterParent
+            entryForm.ShowDialog(Me)
         End If
     End Sub
 
