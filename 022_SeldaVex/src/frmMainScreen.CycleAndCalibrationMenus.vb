@@ -47,12 +47,12 @@ Partial Public Class frmMainScreen
     Private Async Sub pilotToolStripMenuItem_Click(sender As Object, e As EventArgs)
         If Await LoginScreen.HasPermissions("QUANOTO_PilotMode", frmMainScreen.getInstance) Then
 
-            Dim asps As New QUANOTOPilotStart(host, port)
-            asps.StartPosition = FormStartPosition.CenterParent
+            Dim pilotStart As New QUANOTOPilotStart(host, port)
+            pilotStart.StartPosition = FormStartPosition.CenterParent
             ' The handler is attached before the modal dialog opens, so a StartCycleReady raised
             ' while it is showing reaches StartNewFillCycle.
-            AddHandler asps.StartCycleReady, AddressOf Me.StartNewFillCycle
-            asps.ShowDialog()
+            AddHandler pilotStart.StartCycleReady, AddressOf Me.StartNewFillCycle
+            pilotStart.ShowDialog()
 
         End If
 
