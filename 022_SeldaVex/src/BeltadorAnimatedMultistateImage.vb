@@ -232,14 +232,14 @@ Partial Public Class BeltadorAnimatedMultistateImage
         mnuLayout.Text = "Image Layout"
 
         For Each someValue In [Enum].GetValues(lsLayoutStyle.[GetType]())
-            Dim type As New ToolStripMenuItem
-            type.Text = someValue.ToString()
-            AddHandler type.Click, AddressOf SetLayout
+            Dim valueItem As New ToolStripMenuItem
+            valueItem.Text = someValue.ToString()
+            AddHandler valueItem.Click, AddressOf SetLayout
             If someValue = lsLayoutStyle Then
-                type.Checked = True
+                valueItem.Checked = True
             End If
-            type.Tag = someValue
-            mnuLayout.DropDownItems.Add(type)
+            valueItem.Tag = someValue
+            mnuLayout.DropDownItems.Add(valueItem)
         Next
 
         mnuContext.Items.Insert(13, mnuLayout)
@@ -249,14 +249,14 @@ Partial Public Class BeltadorAnimatedMultistateImage
         mnuSourceType.Text = "Image Source Type"
 
         For Each someValue In [Enum].GetValues(stSourceType.[GetType]())
-            Dim type As New ToolStripMenuItem
-            type.Text = someValue.ToString()
-            AddHandler type.Click, AddressOf SetSourceType
+            Dim valueItem As New ToolStripMenuItem
+            valueItem.Text = someValue.ToString()
+            AddHandler valueItem.Click, AddressOf SetSourceType
             If someValue = stSourceType Then
-                type.Checked = True
+                valueItem.Checked = True
             End If
-            type.Tag = someValue
-            mnuSourceType.DropDownItems.Add(type)
+            valueItem.Tag = someValue
+            mnuSourceType.DropDownItems.Add(valueItem)
         Next
 
         mnuContext.Items.Insert(14, mnuSourceType)
