@@ -38,7 +38,7 @@ Partial Public Class ControlHandler
 
         ' Edit mode is switched off during the load so new controls are not wired for editing one
         ' by one. It is restored after the loop.
-        Dim em As Boolean = Me.EditMode
+        Dim wasEditMode As Boolean = Me.EditMode
         Me.EditMode = False
         Try
             ' Only NoticeBackColor and TextFont are checked. If another colour column is missing
@@ -59,11 +59,11 @@ Partial Public Class ControlHandler
             ' Tables("name") returns Nothing for a missing table. No table or no rows ends the
             ' load with nothing added.
             If screenset.Tables("DisplayObject") Is Nothing OrElse screenset.Tables("DisplayObject").Rows.Count < 1 Then
-                If Me.EditMode <> em Then Me.EditMode = em
+                If Me.EditMode <> wasEditMode Then Me.EditMode = wasEditMode
                 Exit Sub
             End If
         Catch ex As Exception
-            If Me.EditMode <> em Then Me.EditMode = em
+            If Me.EditMode <> wasEditMode Then Me.EditMode = wasEditMode
             Exit Sub
         End Try
 
@@ -168,8 +168,8 @@ Partial Public Class ControlHandler
         Catch ex As Exception
             ErrorConsumer.Consume(New DirectedError($"Failure Loading HMI Screen - {ex.Message} @ {ex.StackTrace}.", Nothing, Nothing))
         Finally
-            If Me.EditMode <> em Then
-                Me.EditMode = em
+            If Me.EditMode <> wasEditMode Then
+                Me.EditMode = wasEditMode
             End If
             ' The Finally may run off the UI thread, so resuming is marshalled there with a
             ' blocking Invoke.
