@@ -3,11 +3,11 @@ Module HMICustomizations
 
     Public Function GetLacrosseStartCycleCommand(sbin As System.Text.StringBuilder) As System.Text.StringBuilder
 
-        Dim tdv As New MelremexDataVac
+        Dim dataVac As New MelremexDataVac
         Dim opid = GetOPIDFromCommand(sbin)
-        AddHandler tdv.SelectionMade, AddressOf AcceptMelremexSelection
+        AddHandler dataVac.SelectionMade, AddressOf AcceptMelremexSelection
         sb = Nothing
-        tdv.ShowDialog(opid)
+        dataVac.ShowDialog(opid)
 
         ' Set by AcceptMelremexSelection; stays Nothing if no selection
         ' arrives.
