@@ -359,9 +359,9 @@ Public Class BeltadorOperatorBox
                 For Each LogoutTime In times
                     ' Next occurrence of each end after login; the earliest one ends this login. A
                     ' login at 13:10 with "6:00,14:00,22:00" gives 14:00 the same day.
-                    Dim lt As Date = NextLogoutTime(LogoutTime, LoginSubmitTime)
-                    Dim diff As TimeSpan = LoginSubmitTime - lt
-                    If earliestLogoutTime.Ticks > lt.Ticks Then earliestLogoutTime = lt
+                    Dim nextLogout As Date = NextLogoutTime(LogoutTime, LoginSubmitTime)
+                    Dim diff As TimeSpan = LoginSubmitTime - nextLogout
+                    If earliestLogoutTime.Ticks > nextLogout.Ticks Then earliestLogoutTime = nextLogout
                 Next
 
                 Dim check = (Now - earliestLogoutTime)
@@ -563,11 +563,11 @@ Public Class BeltadorOperatorBox
 
             Return New Date(1980, 1, 1)
         End If
-        Dim ft As Date
+        Dim baseTime As Date
         If FromTime = Date.MinValue Then
-            ft = Now
+            baseTime = Now
         Else
-            ft = FromTime
+            baseTime = FromTime
         End If
 
         Dim results() As String = s.Split({":"c}, StringSplitOptions.RemoveEmptyEntries)
@@ -575,9 +575,9 @@ Public Class BeltadorOperatorBox
         Dim hr = CInt(CDbl(results(0)) Mod 24)
         Dim min = CInt(CDbl(results(1)) Mod 60)
 
-        Dim result As Date = New Date(ft.Year, ft.Month, ft.Day, hr, min, 0)
+        Dim result As Date = New Date(baseTime.Year, baseTime.Month, baseTime.Day, hr, min, 0)
 
-        Dim check = (ft - result)
+        Dim check = (baseTime - result)
 
         If check.Ticks >= 0 Then
             result = result.AddDays(1)
