@@ -334,9 +334,9 @@ Public Class BeltadorTabPanel
                     ' AddDisplayObjectsToTabs provides.
                     Dim c As Control = tp.Controls(0)
                     If TypeOf c Is DisplayObject Then
-                        Dim dfc As DisplayObject = DirectCast(c, DisplayObject)
-                        If dfc.TakeParentColors Then
-                            dfc.BackgroundColor = Me.BackgroundColor
+                        Dim child As DisplayObject = DirectCast(c, DisplayObject)
+                        If child.TakeParentColors Then
+                            child.BackgroundColor = Me.BackgroundColor
                         End If
                     End If
                 Next
