@@ -727,7 +727,7 @@ Partial Public Class BeltadorManualOperation
         Dim submitbutton_height As Integer = (TextRenderer.MeasureText("TestString", Me.DisplayFont).Height + 4) * 2 + 3 'aprox 24
         Dim resultlabel_height As Integer = submitbutton_height
 
-        Dim inputpanel_height As Integer = CInt(submitbutton_height)
+        Dim inputpanel_height As Integer = submitbutton_height
 
         Select Case layoutOrientation
             Case Orientations.Vertical
