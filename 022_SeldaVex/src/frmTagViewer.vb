@@ -403,7 +403,7 @@ Public Class frmTagViewer
             FilterBox.Text += e.KeyChar.ToString
         End If
 
-        If c = Convert.ToChar(13) Then
+        If c = ControlChars.Cr Then
             DoFilter()
         End If
 
