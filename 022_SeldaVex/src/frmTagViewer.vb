@@ -420,7 +420,7 @@ Public Class frmTagViewer
         ' stay in order on the UI queue.
         ClearListView() 'get rid of old items so UI doesn't appear frozen 
 
-        Dim f As String = FilterBox.Text.ToLower
+        Dim filter As String = FilterBox.Text.ToLower
 
         Dim rows As List(Of ListViewItem) = SnapshotMap()
         For Each l As ListViewItem In rows
@@ -430,30 +430,30 @@ Public Class frmTagViewer
             Next
         Next
 
-        If String.IsNullOrWhiteSpace(f) = True Then
+        If String.IsNullOrWhiteSpace(filter) = True Then
             For Each l As ListViewItem In rows
                 AddLVIToListView(l)
             Next
             ResultsLabel.Text = ""
 
         Else
-            Dim int As Integer = 0
+            Dim found As Integer = 0
             For Each l As ListViewItem In rows
                 For i As Integer = 0 To l.SubItems.Count - 1
                     ' Per-cell colours are shown only when this is False. Only the first matching
                     ' cell is highlighted, and each row is added and counted once, so "3 items
                     ' found!" means three rows.
                     l.UseItemStyleForSubItems = False
-                    If l.SubItems(i).Text.ToLower.Contains(f) = True Then
+                    If l.SubItems(i).Text.ToLower.Contains(filter) = True Then
                         l.SubItems(i).BackColor = Color.FromArgb(39, 174, 96)
                         l.SubItems(i).ForeColor = Color.White
                         AddLVIToListView(l)
-                        int += 1
+                        found += 1
                         Exit For
                     End If
                 Next
             Next
-            ResultsLabel.Text = $"{int} items found!"
+            ResultsLabel.Text = $"{found} items found!"
         End If
 
         InvalidateAndResize()
