@@ -50,7 +50,7 @@ Public Class CoilScanForm
 	End Sub
 
 	Private Sub SerialKeypress(sender As Object, e As KeyPressEventArgs) Handles txtStatus1.KeyPress, txtStatus2.KeyPress, txtStatus3.KeyPress, txtStatus4.KeyPress, txtSerial1.KeyPress, txtSerial2.KeyPress, txtSerial3.KeyPress, txtSerial4.KeyPress
-		If e.KeyChar = Chr(13) Then
+		If e.KeyChar = ControlChars.Cr Then
 			' Handling Enter here keeps it out of the single-line boxes, so it acts only as a
 			' command.
 			e.Handled = True
@@ -104,32 +104,32 @@ Public Class CoilScanForm
 	End Sub
 
 	Private Sub txtDetails1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtDetails1.KeyPress, txtDetails2.KeyPress, txtDetails3.KeyPress, txtDetails4.KeyPress
-		If e.KeyChar = Chr(13) Then
+		If e.KeyChar = ControlChars.Cr Then
 			Dim oTextBox As TextBox = DirectCast(sender, TextBox)
 			Dim iThisPanel As Integer = CInt(Mid(oTextBox.Name, oTextBox.Name.Length, 1))
 			' The text is split on CR only, so every line after the first still starts with LF.
-			' That is why each check strips Chr(10).
-			Dim sLines As String() = oTextBox.Text.Split({Chr(13)}, StringSplitOptions.RemoveEmptyEntries)
+			' That is why each check strips ControlChars.Lf.
+			Dim sLines As String() = oTextBox.Text.Split({ControlChars.Cr}, StringSplitOptions.RemoveEmptyEntries)
 			If sLines.Length = 0 Then
 				Exit Sub
 			End If
 
-			If Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "DONE" OrElse Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "BACK" OrElse Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "REMOVE" Then
+			If Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "DONE" OrElse Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "BACK" OrElse Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "REMOVE" Then
 				e.Handled = True
 				oTextBox.Text = ""
-				Dim iLastLine As Integer = CInt(IIf(Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "REMOVE", sLines.Length - 3, sLines.Length - 2))
+				Dim iLastLine As Integer = CInt(IIf(Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "REMOVE", sLines.Length - 3, sLines.Length - 2))
 				For iLine As Integer = 0 To iLastLine
 					oTextBox.Text += Trim(sLines(iLine)).ToUpper
 					If iLine <> iLastLine Then
 						oTextBox.Text += vbCrLf
 					End If
 				Next
-				If Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "BACK" Then
+				If Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "BACK" Then
 					oTextBox.Text += vbCrLf
 					SendKeys.Send("+{TAB}")
-				ElseIf Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "REMOVE" Then
+				ElseIf Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "REMOVE" Then
 					oTextBox.Select(oTextBox.Text.Length, 0)
-				ElseIf Replace(Trim(sLines(sLines.Length - 1)), Chr(10), "").ToUpper = "DONE" Then
+				ElseIf Replace(Trim(sLines(sLines.Length - 1)), ControlChars.Lf, "").ToUpper = "DONE" Then
 					Select Case iThisPanel
 						Case 1
 							Panel2.Enabled = True
