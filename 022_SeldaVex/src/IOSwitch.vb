@@ -48,15 +48,15 @@ Public Class IOSwitch
     ''' Protected override to handle the displayed image. False image by default, swaps to true image if the value from ReadTag is true
     ''' </summary>
     Protected Overrides Sub UpdateDisplay()
-        Dim pc As PictureBox
+        Dim shownPicture As PictureBox
         ' The picture box is made once and then found again by its "Picture" key.
         If Not DisplayPanel.Controls.ContainsKey("Picture") Then
-            Dim np As New PictureBox With {.Dock = DockStyle.Fill, .Name = "Picture"}
-            DisplayPanel.Controls.Add(np)
+            Dim newPicture As New PictureBox With {.Dock = DockStyle.Fill, .Name = "Picture"}
+            DisplayPanel.Controls.Add(newPicture)
         End If
-        pc = DisplayPanel.Controls("Picture")
-        If Not pc Is Nothing Then
-            pc.SizeMode = Me.lsLayoutStyle
+        shownPicture = DisplayPanel.Controls("Picture")
+        If Not shownPicture Is Nothing Then
+            shownPicture.SizeMode = Me.lsLayoutStyle
         End If
         ' With no read tag the state stays False and img_off is shown.
         Dim rawReadTagValue As Object = False
@@ -81,13 +81,13 @@ Public Class IOSwitch
         If DisplayPanel.InvokeRequired Then
             DisplayPanel.BeginInvoke(
                 Sub()
-                    If Not pc Is Nothing Then
-                        pc.Image = img
+                    If Not shownPicture Is Nothing Then
+                        shownPicture.Image = img
                     End If
                 End Sub)
         Else
-            If Not pc Is Nothing Then
-                pc.Image = img
+            If Not shownPicture Is Nothing Then
+                shownPicture.Image = img
             End If
         End If
         ' Set right after posting the image change, so it can update before the UI shows the new
