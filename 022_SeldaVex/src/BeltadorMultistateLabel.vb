@@ -11,7 +11,7 @@ Partial Public Class BeltadorMultistateLabel
 #Region "Context Menu"
     Friend WithEvents mnuDisplayStatesToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents mnuCreatePointingShapesToolStripMenuItem As ToolStripMenuItem
-    Protected oh As ToolStripSeparator
+    Protected separator As ToolStripSeparator
 #End Region
 
 #Region "Properties"
@@ -264,8 +264,8 @@ Partial Public Class BeltadorMultistateLabel
         mnuCreatePointingShapesToolStripMenuItem.Text = "Create Related Shapes"
         mnuContext.Items.Insert(13, mnuCreatePointingShapesToolStripMenuItem)
 
-        oh = New ToolStripSeparator
-        mnuContext.Items.Insert(14, oh)
+        separator = New ToolStripSeparator
+        mnuContext.Items.Insert(14, separator)
 
         mnuContext.Items.Remove(mnuBaseTextToolStripmenuItem)
         mnuContext.Items.Remove(ColorToolStripMenuItem)
