@@ -92,7 +92,7 @@ Public Class ReadDisplayObject
                                           dTagMap(s) = updatedTag.Value
                                           ' This inner task can run after updateLock has been
                                           ' released, so the lock doesn't guard this refresh.
-                                          Dim t2 As New Task(Sub()
+                                          Dim refreshTask As New Task(Sub()
                                                                  If Me.IsDisposed = False AndAlso Disposing = False AndAlso ControlHandler.GetInstance.RefreshTimer.Enabled Then
                                                                      If (Date.Now - lastUpdateTime).TotalMilliseconds > 100 Then
                                                                          lastUpdateTime = Date.Now
@@ -100,7 +100,7 @@ Public Class ReadDisplayObject
                                                                      End If
                                                                  End If
                                                              End Sub)
-                                          t2.Start()
+                                          refreshTask.Start()
 
                                       End If
                                   End If
