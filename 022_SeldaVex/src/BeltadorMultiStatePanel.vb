@@ -335,11 +335,11 @@ Public Class BeltadorMultiStatePanel
     End Sub
 
     Protected Overridable Sub mnuCreatePointingShapesToolStripMenuItem_Clicked(sender As Object, e As EventArgs) Handles mnuCreatePointingShapesToolStripMenuItem.Click
-        Dim dsd1 As BeltadorShapedStateDisplay = Nothing
-        Dim dsd2 As BeltadorShapedStateDisplay = Nothing
+        Dim shapedLine As BeltadorShapedStateDisplay = Nothing
+        Dim shapedCircle As BeltadorShapedStateDisplay = Nothing
 
-        dsd1 = BeltadorShapedStateDisplay.Create(BeltadorShapedStateDisplay.CreationFields)
-        dsd2 = BeltadorShapedStateDisplay.Create(BeltadorShapedStateDisplay.CreationFields)
+        shapedLine = BeltadorShapedStateDisplay.Create(BeltadorShapedStateDisplay.CreationFields)
+        shapedCircle = BeltadorShapedStateDisplay.Create(BeltadorShapedStateDisplay.CreationFields)
 
 
         ' The states are cloned and their text cleared, so the shapes show colour only and this
@@ -357,34 +357,34 @@ Public Class BeltadorMultiStatePanel
 
 
         ' NextNameNumber is called once per shape, so each shape gets its own number.
-        dsd1.Name = "Auto Shaped Line For " & Me.Name & " - " & ControlHandler.GetInstance.NextNameNumber
-        dsd1.ParentDisplayObject = Me.ParentDisplayObject
-        dsd1.Location = Me.Location
-        dsd1.ZOrder = 0
-        dsd1.Width = Me.Width
-        dsd1.Height = Me.Height
-        dsd1.WatchTag = Me.WatchTag
-        dsd1.DisplayShape = BeltadorShapedStateDisplay.ShapeStyles.PositiveDiagnal
-        dsd1.ShapeWidth = 3
+        shapedLine.Name = "Auto Shaped Line For " & Me.Name & " - " & ControlHandler.GetInstance.NextNameNumber
+        shapedLine.ParentDisplayObject = Me.ParentDisplayObject
+        shapedLine.Location = Me.Location
+        shapedLine.ZOrder = 0
+        shapedLine.Width = Me.Width
+        shapedLine.Height = Me.Height
+        shapedLine.WatchTag = Me.WatchTag
+        shapedLine.DisplayShape = BeltadorShapedStateDisplay.ShapeStyles.PositiveDiagnal
+        shapedLine.ShapeWidth = 3
         ' Each shape gets its own clone, so editing one shape's states does not change the
         ' other's.
-        dsd1.DisplayStates = dsc.Clone()
+        shapedLine.DisplayStates = dsc.Clone()
 
-        dsd2.Name = "Auto Shaped Circle For " & Me.Name & " - " & ControlHandler.GetInstance.NextNameNumber
-        dsd2.ParentDisplayObject = Me.ParentDisplayObject
-        dsd2.Location = Me.Location
-        dsd2.ZOrder = 0
+        shapedCircle.Name = "Auto Shaped Circle For " & Me.Name & " - " & ControlHandler.GetInstance.NextNameNumber
+        shapedCircle.ParentDisplayObject = Me.ParentDisplayObject
+        shapedCircle.Location = Me.Location
+        shapedCircle.ZOrder = 0
         ' The circle is fixed at 35 by 35 at the panel's top-left corner; the line spans the whole
         ' panel.
-        dsd2.Width = 35
-        dsd2.Height = 35
-        dsd2.WatchTag = Me.WatchTag
-        dsd2.DisplayShape = BeltadorShapedStateDisplay.ShapeStyles.Circle
-        dsd2.ShapeWidth = 0
-        dsd2.DisplayStates = dsc.Clone()
+        shapedCircle.Width = 35
+        shapedCircle.Height = 35
+        shapedCircle.WatchTag = Me.WatchTag
+        shapedCircle.DisplayShape = BeltadorShapedStateDisplay.ShapeStyles.Circle
+        shapedCircle.ShapeWidth = 0
+        shapedCircle.DisplayStates = dsc.Clone()
 
-        ControlHandler.GetInstance.Add(dsd1, False, True)
-        ControlHandler.GetInstance.Add(dsd2, False, True)
+        ControlHandler.GetInstance.Add(shapedLine, False, True)
+        ControlHandler.GetInstance.Add(shapedCircle, False, True)
 
     End Sub
 
