@@ -899,7 +899,7 @@ Partial Public Class BeltadorGauge
                     g.DrawArc(New Pen(cLineColor, iDrawWidth), rImage, fieldStart, -1 * totalSweep)
 
                     'draw the value scale
-                    Dim step_1 As Double = (dMaxValue - dMinValue) / (NumberOfLabels - 1)
+                    Dim labelStep As Double = (dMaxValue - dMinValue) / (NumberOfLabels - 1)
                     Dim theta As Double, pointA As Point, pointB As Point
                     ' NumberOfLabels is one more than the stored interval count, so this loop runs
                     ' once per label, including both ends. The step divisor needs NumberOfLabels
@@ -907,7 +907,7 @@ Partial Public Class BeltadorGauge
                     ' / 9 ≈ 88.9.
                     For i As Integer = 0 To NumberOfLabels - 1 'NumberOfLabels Is already 1 more than number defined
                         'Create Line that points to current scale value
-                        theta = GetAngleForValue(step_1 * i + dMinValue, fieldStart, totalSweep) * (Math.PI / 180)
+                        theta = GetAngleForValue(labelStep * i + dMinValue, fieldStart, totalSweep) * (Math.PI / 180)
 
                         ' Ticks run from just outside the rim, radius (height + iDrawWidth / 2) /
                         ' 2, in to 80% of the radius.
@@ -920,7 +920,7 @@ Partial Public Class BeltadorGauge
                         g.DrawLine(scalePen, pointA, pointB)
 
                         'draw the label
-                        Dim valStr As String = (dMinValue + step_1 * i).ToString(numFormat)
+                        Dim valStr As String = (dMinValue + labelStep * i).ToString(numFormat)
                         Dim neededSpace As SizeF = g.MeasureString(valStr, LabelFont)
                         Dim labelTarget As New PointF(pointB.X - (((pointB.X - (rImage.Width * 0.8)) / (rImage.Width * 0.8))) * (neededSpace.Width / 2), pointB.Y)
                         Dim distance As Double = Math.Sqrt(Math.Pow(pointB.X - needlePoint.X, 2) + Math.Pow(pointB.Y - needlePoint.Y, 2))
@@ -1135,8 +1135,8 @@ Partial Public Class BeltadorGauge
         ' Each operator takes the running result and the next operand, then puts its result back
         ' in front. The queue order is therefore the evaluation order.
         While (orderedOps.Count > 0)
-            Dim cF As String = CStr(orderedOps.Dequeue)
-            Dim P1 As Decimal = orderedNums.Item(0)
+            Dim operation As String = CStr(orderedOps.Dequeue)
+            Dim runningResult As Decimal = orderedNums.Item(0)
             orderedNums.RemoveAt(0)
             ' When an operator has no second operand, evaluation stops and the fixed value
             ' inserted here is returned instead of a computed result.
@@ -1144,18 +1144,18 @@ Partial Public Class BeltadorGauge
                 orderedNums.Insert(0, 1337)
                 Exit While
             End If
-            Dim P2 As Decimal = orderedNums.Item(0)
+            Dim nextOperand As Decimal = orderedNums.Item(0)
             orderedNums.RemoveAt(0)
-            If cF = "*" Then    'Multiplication
-                orderedNums.Insert(0, (P1 * P2))
-            ElseIf cF = "+" Then    'Addition
-                orderedNums.Insert(0, (P1 + P2))
-            ElseIf cF = "/" Then    'Division
+            If operation = "*" Then    'Multiplication
+                orderedNums.Insert(0, (runningResult * nextOperand))
+            ElseIf operation = "+" Then    'Addition
+                orderedNums.Insert(0, (runningResult + nextOperand))
+            ElseIf operation = "/" Then    'Division
                 ' Decimal division by zero throws DivideByZeroException, which reaches the caller
                 ' of calcValues.
-                orderedNums.Insert(0, (P1 / P2))
-            ElseIf cF = "-" Then    'Subtraction
-                orderedNums.Insert(0, (P1 - P2))
+                orderedNums.Insert(0, (runningResult / nextOperand))
+            ElseIf operation = "-" Then    'Subtraction
+                orderedNums.Insert(0, (runningResult - nextOperand))
             End If
         End While
 
