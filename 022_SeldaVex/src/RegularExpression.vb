@@ -270,59 +270,59 @@ Module RegularExpression
 
     Function runExp(exp As String, sArgs() As String) As Object
         Dim result As Object = nothing
-        Dim p0 As Object = Parse(sArgs(0))
-        Dim p1 As Object = Parse(sArgs(1))
+        Dim left As Object = Parse(sArgs(0))
+        Dim right As Object = Parse(sArgs(1))
         ' If either argument parses to Nothing, the result is Nothing, not False.
-        If p0 is nothing Then Return result
-        If p1 is nothing Then Return result
-        Select Case p0.GetType
+        If left is nothing Then Return result
+        If right is nothing Then Return result
+        Select Case left.GetType
             Case GetType(AlveZa.Components.Tags.Tag)
-                p0 = DirectCast(p0,AlveZa.Components.Tags.Tag).Value
+                left = DirectCast(left,AlveZa.Components.Tags.Tag).Value
             Case GetType(Boolean)
-                p0 = p0.ToString
+                left = left.ToString
         End Select
-        Select Case p1.GetType
+        Select Case right.GetType
             Case GetType(AlveZa.Components.Tags.Tag)
-                p1 = DirectCast(p1,AlveZa.Components.Tags.Tag).Value
+                right = DirectCast(right,AlveZa.Components.Tags.Tag).Value
             Case GetType(Boolean)
-                p1 = p1.ToString
+                right = right.ToString
         End Select
-        If p0.GetType is GetType(Boolean) Then
-            p0 = p0.ToString
+        If left.GetType is GetType(Boolean) Then
+            left = left.ToString
         End If
-        If p1.GetType is GetType(Boolean) Then
-            p1 = p1.ToString
+        If right.GetType is GetType(Boolean) Then
+            right = right.ToString
         End If
         ' Tag values and numeric text become Double so comparisons are numeric. Booleans were
         ' turned into "True"/"False" text first, so they are never read as numbers here.
-        Dim rDub As Double = Double.MinValue
-        If Double.TryParse(p0, rDub) Then p0 = rDub
-        Dim rDubb As Double = Double.MinValue
-        If Double.TryParse(p1, rDubb) Then p1 = rDubb
+        Dim leftNumber As Double = Double.MinValue
+        If Double.TryParse(left, leftNumber) Then left = leftNumber
+        Dim rightNumber As Double = Double.MinValue
+        If Double.TryParse(right, rightNumber) Then right = rightNumber
 
         Try
         Select case exp.ToUpper.trim
             Case "EQUALS", "EQUAL"
                 'If the types are boolean, run a special check to set a vb6 style boolean notation to comply with CompareObjectEqual
-                CheckBooleansForVB6Notation(p0,p1)
-                result = p0.Equals(p1)
+                CheckBooleansForVB6Notation(left,right)
+                result = left.Equals(right)
             Case "LESSTHAN"
-                result = p0 < p1
+                result = left < right
             Case "LESSTHANOREQUAL", "LESSTHANOREQUALS"
-                result = p0 <= p1
+                result = left <= right
             Case "GREATERTHAN"
-                result = p0 > p1
+                result = left > right
             Case "GREATERTHANOREQUAL", "GREATERTHANOREQUALS"
-                result = p0 >= p1
+                result = left >= right
             Case "NOTEQUAL", "NOTEQUALS"
-                CheckBooleansForVB6Notation(p0,p1)
-                result = Not (p0.Equals(p1))
+                CheckBooleansForVB6Notation(left,right)
+                result = Not (left.Equals(right))
             Case "AND"
-                result = p0 And p1
+                result = left And right
             Case "OR"
-                result = p0 Or p1
+                result = left Or right
             Case "XOR"
-                result = p0 Xor p1
+                result = left Xor right
         End Select
         Catch ex As Exception
             ' Any failure, such as "<" between text and a number, gives False.
@@ -334,22 +334,22 @@ Module RegularExpression
 
     Function runLogic(op As String, sArgs() As String) As Object
         Dim result As Object = nothing
-        Dim b0 As Object = Parse(sArgs(0))
-        Dim b1 As Object = Parse(sArgs(1))
+        Dim left As Object = Parse(sArgs(0))
+        Dim right As Object = Parse(sArgs(1))
         Try
            ' CBool turns 0 into False and any other number into True. If a conversion throws, the
            ' values stay as parsed and And/Or/Xor act on them unchanged.
-           b0 = CBool(b0)
-           b1 = CBool(b1)
+           left = CBool(left)
+           right = CBool(right)
         Catch ex As Exception
         End Try
         Select case op 
             Case "AND"
-                result = b0 And b1
+                result = left And right
             Case "OR"
-                result = b0 Or b1
+                result = left Or right
             Case "XOR"
-                result = b0 Xor b1
+                result = left Xor right
         End Select
 
         Return result
@@ -361,19 +361,19 @@ Module RegularExpression
     ''' become Double first so that numeric formats apply.
     ''' </summary>
     Function runFormat(sArgs() As String) As String
-        Dim p0 As Object = Parse(sArgs(0))
-        Dim p1 As Object = Parse(sArgs(1))
+        Dim value As Object = Parse(sArgs(0))
+        Dim formatText As Object = Parse(sArgs(1))
 
         Try
-            If TypeOf p0 Is String AndAlso IsNumeric(p0)
-                p0 = Convert.ToDouble(p0)
-            ElseIf TypeOf p0 Is AlveZa.Components.Tags.Tag AndAlso IsNumeric(p0.Value)
-                p0 = Convert.ToDouble(p0.Value)
+            If TypeOf value Is String AndAlso IsNumeric(value)
+                value = Convert.ToDouble(value)
+            ElseIf TypeOf value Is AlveZa.Components.Tags.Tag AndAlso IsNumeric(value.Value)
+                value = Convert.ToDouble(value.Value)
             End If
         Catch
         End Try
 
-        Return [String].Format("{0:" & p1 & "}", p0)
+        Return [String].Format("{0:" & formatText & "}", value)
     End Function
 
 
@@ -384,20 +384,20 @@ Module RegularExpression
     ''' </summary>
     Function runIn(sArgs() As String) As Object
         Dim bRet As Boolean = False
-        Dim p1 As Object = Parse(sArgs(0))
+        Dim value As Object = Parse(sArgs(0))
         For i As Integer = 1 To sArgs.Length - 1
-            If TypeOf p1 Is AlveZa.Components.Tags.Tag Then
+            If TypeOf value Is AlveZa.Components.Tags.Tag Then
                 Dim oCand As Object = Parse(sArgs(i))
-                If oCand Is Nothing OrElse DirectCast(p1,AlveZa.Components.Tags.Tag).Value.ToString <> oCand.ToString Then Continue For
+                If oCand Is Nothing OrElse DirectCast(value,AlveZa.Components.Tags.Tag).Value.ToString <> oCand.ToString Then Continue For
                 bRet = True
                 Exit For
-            ElseIf TypeOf p1 Is String Then
+            ElseIf TypeOf value Is String Then
                 Dim oCand As Object = Parse(sArgs(i))
-                If oCand Is Nothing OrElse p1.ToString <> oCand.ToString Then Continue For
+                If oCand Is Nothing OrElse value.ToString <> oCand.ToString Then Continue For
                 bRet = True
                 Exit For
             Else
-                Throw new System.NotImplementedException("Must implement type " & p1.GetType.ToString & "to 'IN' formula parsing.")
+                Throw new System.NotImplementedException("Must implement type " & value.GetType.ToString & "to 'IN' formula parsing.")
             End If
 
         Next
@@ -406,43 +406,43 @@ Module RegularExpression
 
     Function runMath(op As String, sArgs() As String) As Object
         Dim result As Object = nothing
-        Dim op0 As Object = Parse(sArgs(0))
-        Dim op1 As Object = Parse(sArgs(1))
-        If op0 Is Nothing OrElse op1 Is Nothing Then return result
-        If TypeOf op0 Is AlveZa.Components.Tags.Tag Then op0 = DirectCast(op0,AlveZa.Components.Tags.Tag).Value
-        If TypeOf op1 Is AlveZa.Components.Tags.Tag Then op1 = DirectCast(op1,AlveZa.Components.Tags.Tag).Value
-        Dim n As Double
+        Dim left As Object = Parse(sArgs(0))
+        Dim right As Object = Parse(sArgs(1))
+        If left Is Nothing OrElse right Is Nothing Then return result
+        If TypeOf left Is AlveZa.Components.Tags.Tag Then left = DirectCast(left,AlveZa.Components.Tags.Tag).Value
+        If TypeOf right Is AlveZa.Components.Tags.Tag Then right = DirectCast(right,AlveZa.Components.Tags.Tag).Value
+        Dim leftNumber As Double
         ' Both operands, after tag unwrapping, must parse as Double, otherwise the result is
         ' Nothing.
-        If Not Double.TryParse(op0,n) Then return result
-        op0 = n
-        Dim n0 As Double
-        If Not Double.TryParse(op1, n0) Then return result
-        op1 = n0
+        If Not Double.TryParse(left,leftNumber) Then return result
+        left = leftNumber
+        Dim rightNumber As Double
+        If Not Double.TryParse(right, rightNumber) Then return result
+        right = rightNumber
 
         Try
             Select Case op
                 Case "ADD"
-                    result = op0 + op1
+                    result = left + right
                 Case "SUB"
-                    result = op0 - op1
+                    result = left - right
                 Case "MULTI"
-                    result = op0 * op1
+                    result = left * right
                 Case "DIV"
                     ' Zero in either operand gives 0 instead of dividing, so DIV(5,0) is 0.
-                    If op0 = 0 Or op1 = 0 Then
+                    If left = 0 Or right = 0 Then
                         result = 0
                     Else
-                        result = op0 / op1
+                        result = left / right
                     End If
                 Case "FLOOR"
-                    result = Math.Floor(op0)
+                    result = Math.Floor(left)
                 Case "CEILING"
-                    result = Math.Ceiling(op0)
+                    result = Math.Ceiling(left)
                 Case "MOD"
-                    result = op0 Mod op1
+                    result = left Mod right
                 Case "ABS"
-                    result = Math.Abs(op0)
+                    result = Math.Abs(left)
             End Select
         Catch
             result = Nothing
@@ -453,21 +453,21 @@ Module RegularExpression
 
     Function runMathUnary(op As String, sArgs() As String) As Object
         Dim result As Object = nothing
-        Dim op0 As Object = Parse(sArgs(0))
-        If op0 Is Nothing Then return result
-        If TypeOf op0 Is AlveZa.Components.Tags.Tag Then op0 = DirectCast(op0,AlveZa.Components.Tags.Tag).Value
-        Dim n As Double
-        If Not Double.TryParse(op0,n) Then return result
-        op0 = n
+        Dim operand As Object = Parse(sArgs(0))
+        If operand Is Nothing Then return result
+        If TypeOf operand Is AlveZa.Components.Tags.Tag Then operand = DirectCast(operand,AlveZa.Components.Tags.Tag).Value
+        Dim number As Double
+        If Not Double.TryParse(operand,number) Then return result
+        operand = number
 
         Try
             Select Case op
                 Case "FLOOR"
-                    result = Math.Floor(op0)
+                    result = Math.Floor(operand)
                 Case "CEILING"
-                    result = Math.Ceiling(op0)
+                    result = Math.Ceiling(operand)
                 Case "ABS"
-                    result = Math.Abs(op0)
+                    result = Math.Abs(operand)
             End Select
         Catch
             result = Nothing
@@ -512,38 +512,38 @@ Module RegularExpression
         ' removing them, so "a<=b" gives "<=" and "a<>b" gives "<>".
         Dim eSplit() As String  = exp.Split(New Char() {"<"c, "="c, ">"c, "&"c, "^"c, "|"c}, StringSplitOptions.RemoveEmptyEntries)
         If eSplit.Length = 1 Then Return result
-        Dim p0 As String = eSplit(0)
-        Dim p1 As String = eSplit(eSplit.Length - 1)
-        Dim comp As String = exp.Substring(exp.IndexOf(p0) + p0.Length, exp.LastIndexOf(p1) - exp.IndexOf(p0) - p0.Length).Trim()
+        Dim leftText As String = eSplit(0)
+        Dim rightText As String = eSplit(eSplit.Length - 1)
+        Dim comp As String = exp.Substring(exp.IndexOf(leftText) + leftText.Length, exp.LastIndexOf(rightText) - exp.IndexOf(leftText) - leftText.Length).Trim()
 
-        Dim eval0 As Object = parse(p0.Trim)
-        Dim eval1 As Object = parse(p1.Trim)
+        Dim left As Object = parse(leftText.Trim)
+        Dim right As Object = parse(rightText.Trim)
         ' Operands that read as numbers compare as Double, so "LITERAL::10>9" compares 10 with 9
         ' rather than as text.
-        Dim rDub As Double = Double.MinValue
-        If Double.TryParse(eval0, rDub) Then eval0 = rDub
-        Dim rDubb As Double = Double.MinValue
-        If Double.TryParse(eval1, rDubb) Then eval1 = rDubb
+        Dim leftNumber As Double = Double.MinValue
+        If Double.TryParse(left, leftNumber) Then left = leftNumber
+        Dim rightNumber As Double = Double.MinValue
+        If Double.TryParse(right, rightNumber) Then right = rightNumber
 
         Select Case comp
             Case "="
-                Return eval0 = eval1
+                Return left = right
             Case "<"
-                Return eval0 < eval1
+                Return left < right
             Case "<="
-                Return eval0 <= eval1
+                Return left <= right
             Case ">"
-                Return eval0 > eval1
+                Return left > right
             Case ">="
-                Return eval0 >= eval1
+                Return left >= right
             Case "<>"
-                Return eval0  <> eval1
+                Return left  <> right
             Case "&"
-                Return eval0 And eval1
+                Return left And right
             Case "|"
-                Return eval0 Or eval1
+                Return left Or right
             Case "^"
-                Return eval0 Xor eval1
+                Return left Xor right
         End Select
 
         Return result
@@ -684,29 +684,29 @@ Module RegularExpression
     ''' EQUAL(ISTRUE(x),1) compares True with True. Other numbers stay as numbers and never equal a
     ''' Boolean.
     ''' </summary>
-    Private Function CheckBooleansForVB6Notation(ByRef p1 As Object, ByRef p2 As Object) As boolean
+    Private Function CheckBooleansForVB6Notation(ByRef left As Object, ByRef right As Object) As boolean
         Dim bSuccess As Boolean = False
-        If (p1.GetType Is GetType(String) AndAlso p1.Equals("True")) OrElse
-            p1.Equals("False") OrElse
-        (p2.GetType Is GetType(String) AndAlso p2.Equals("True")) OrElse
-        p2.Equals("False") Then
-            Dim p1Bool, p2Bool As Boolean
-            If Boolean.TryParse(p1, p1Bool) Then
-                p1 = p1Bool
+        If (left.GetType Is GetType(String) AndAlso left.Equals("True")) OrElse
+            left.Equals("False") OrElse
+        (right.GetType Is GetType(String) AndAlso right.Equals("True")) OrElse
+        right.Equals("False") Then
+            Dim leftBool, rightBool As Boolean
+            If Boolean.TryParse(left, leftBool) Then
+                left = leftBool
             End If
-            If Boolean.TryParse(p2, p2Bool) Then
-                p2 = p2Bool
+            If Boolean.TryParse(right, rightBool) Then
+                right = rightBool
             End If
-            If p1.Equals("-1") OrElse p1.Equals("1") OrElse p1.Equals(Convert.ToDouble(-1)) OrElse p1.Equals(Convert.ToDouble(1)) Then
-                p1 = True
-            ElseIf p1.Equals("0") OrElse p1.Equals(Convert.ToDouble(0)) Then
-                p1 = False
+            If left.Equals("-1") OrElse left.Equals("1") OrElse left.Equals(Convert.ToDouble(-1)) OrElse left.Equals(Convert.ToDouble(1)) Then
+                left = True
+            ElseIf left.Equals("0") OrElse left.Equals(Convert.ToDouble(0)) Then
+                left = False
             End If
 
-            If p2.Equals("-1") OrElse p2.Equals("1") OrElse p2.Equals(Convert.ToDouble(-1)) OrElse p2.Equals(Convert.ToDouble(1)) Then
-                p2 = True
-            ElseIf p2.Equals("0") OrElse p2.Equals(Convert.ToDouble(0)) Then
-                p2 = False
+            If right.Equals("-1") OrElse right.Equals("1") OrElse right.Equals(Convert.ToDouble(-1)) OrElse right.Equals(Convert.ToDouble(1)) Then
+                right = True
+            ElseIf right.Equals("0") OrElse right.Equals(Convert.ToDouble(0)) Then
+                right = False
             End If
             bSuccess  = True
         End If
