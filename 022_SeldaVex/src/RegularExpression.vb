@@ -139,7 +139,7 @@ Module RegularExpression
         'Exit if the string is Nothing
         If str is Nothing Then Return objDefault
         Dim ret As Object = nothing
-        Dim tempStr As String = ""
+        Dim functionName As String = ""
         dim bParsed As Boolean = False
         For index As Integer = 0 To str.Length - 1
             Dim c As Char = str(index)
@@ -149,16 +149,16 @@ Module RegularExpression
                     ' whatever came before the "(". For "ADD(1,2)" the "(" is at 3 and the last
                     ' ")" at 7, so the arguments are "1,2" and the name is "ADD".
                     Dim funArgs As String = str.Substring(str.IndexOf("(")+1,str.Length - str.IndexOf("(") - (str.Length - str.LastIndexOf(")")) - 1)
-                    Dim RunningResult = parseFunc(tempStr,funArgs)
+                    Dim RunningResult = parseFunc(functionName,funArgs)
                     'Concat any string after the function argument close for literals
-                    If (tempStr.Length + funArgs.Length + 2 < str.Length) Then
+                    If (functionName.Length + funArgs.Length + 2 < str.Length) Then
                         If TypeOf RunningResult Is AlveZa.Components.Tags.Tag Then
                             RunningResult = RunningResult.value
                         Else
                             RunningResult = RunningResult
                         End If
                         bParsed = True
-                        Return Parse(String.Format("LITERAL::{0}{1}", RunningResult, str.Substring(tempStr.Length + funArgs.Length + 2)))
+                        Return Parse(String.Format("LITERAL::{0}{1}", RunningResult, str.Substring(functionName.Length + funArgs.Length + 2)))
                     Else
                         bParsed = True
                         return RunningResult
@@ -185,7 +185,7 @@ Module RegularExpression
                     ret = parseExp(str)
                     Exit For
                 Case Else
-                    tempStr &= str(index)
+                    functionName &= str(index)
             End Select
         Next
 
