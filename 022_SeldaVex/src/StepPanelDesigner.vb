@@ -60,31 +60,31 @@ Public Class StepPanelDesigner
                 ' Check if the tag already exists in the ListView.
                 If lviMap.ContainsKey(currentTag.FullName) Then
                     ' If the key (tagname) already exists, just update the value.
-                    Dim s As ListViewItem = lviMap.Item(currentTag.FullName)
-                    If s.SubItems(2).Text <> Convert.ToString(currentTag.Value) Then
+                    Dim existingItem As ListViewItem = lviMap.Item(currentTag.FullName)
+                    If existingItem.SubItems(2).Text <> Convert.ToString(currentTag.Value) Then
                         ' Do not update the listview if the values are the same.
                         ' Otherwise the ENTIRE listview gets repainted anytime a tag gets updated.
                         ' This would cause flickering.
                         If lvTagList.InvokeRequired Then
-                            lvTagList.BeginInvoke(New MethodInvoker(Sub() s.SubItems(2).Text = Convert.ToString(currentTag.Value)))
+                            lvTagList.BeginInvoke(New MethodInvoker(Sub() existingItem.SubItems(2).Text = Convert.ToString(currentTag.Value)))
                         Else
-                            s.SubItems(2).Text = Convert.ToString(currentTag.Value)
+                            existingItem.SubItems(2).Text = Convert.ToString(currentTag.Value)
                         End If
                     End If
                 Else
                     ' Otherwise add the tag to the ListView.
                     ' Only add a group node if it doesn't already exist.
-                    Dim s(-1) As String
+                    Dim columns(-1) As String
                     ' The group name is shown only on the first item of each group. Later items of
                     ' the same group get an empty first column.
                     If groupMap.ContainsKey(currentTag.GroupName) Then
-                        s = New String() {"", currentTag.Name, Convert.ToString(currentTag.Value)}
+                        columns = New String() {"", currentTag.Name, Convert.ToString(currentTag.Value)}
                     Else
-                        s = New String() {currentTag.GroupName, currentTag.Name, Convert.ToString(currentTag.Value)}
+                        columns = New String() {currentTag.GroupName, currentTag.Name, Convert.ToString(currentTag.Value)}
                         ' Records the list's item count at the moment the group is first seen.
                         groupMap.Add(currentTag.GroupName, lvTagList.Items.Count)
                     End If
-                    Dim lvi As New ListViewItem(s)
+                    Dim lvi As New ListViewItem(columns)
                     ' The full tag name kept here is what Copy Tag puts on the clipboard.
                     lvi.Tag = currentTag.FullName
                     lviMap.Add(currentTag.FullName, lvi)
