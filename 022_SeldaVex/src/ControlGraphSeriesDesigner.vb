@@ -17,49 +17,49 @@ Public Class ControlGraphSeriesDesigner
         Return MyBase.ShowDialog()
     End Function
     Private Sub LoadSeries()
-        Dim p As TorveTro.BeltadorGraphSeries = workingseries.graphseries
+        Dim series As TorveTro.BeltadorGraphSeries = workingseries.graphseries
         SeriesNameTB.Text = workingseries.name
-        p.Name = workingseries.name
-        GraphFontLabel.Font = p.Font
-        GraphLabelColorPanel.BackColor = p.Color
+        series.Name = workingseries.name
+        GraphFontLabel.Font = series.Font
+        GraphLabelColorPanel.BackColor = series.Color
 
-        LabelScaleCB.Checked = p.LabelScale
-        ConnectPointsCB.Checked = p.ConnectPoints
+        LabelScaleCB.Checked = series.LabelScale
+        ConnectPointsCB.Checked = series.ConnectPoints
 
         ' Setting a NumericUpDown value outside its Minimum or Maximum throws
         ' ArgumentOutOfRangeException. Point and line size allow 0 to 25.
-        PointSizeUD.Value = p.PointSize
-        LineSizeUD.Value = p.LineSize
+        PointSizeUD.Value = series.PointSize
+        LineSizeUD.Value = series.LineSize
 
-        XLabelTB.Text = p.XLabelText
+        XLabelTB.Text = series.XLabelText
         XTagTB.Text = workingseries.xtag
-        XAutoScaleCB.Checked = p.AutoScaleX
-        XScaleMaxUD.Value = p.XScaleMax
-        XScaleMinUD.Value = p.XScaleMin
+        XAutoScaleCB.Checked = series.AutoScaleX
+        XScaleMaxUD.Value = series.XScaleMax
+        XScaleMinUD.Value = series.XScaleMin
 
         ' This must stay ahead of the Y scale and auto-scale lines. Checking it runs
         ' YLogCB_CheckedChanged, which overwrites the Y range with the log defaults and clears
         ' auto-scale. The stored values set below then replace those defaults.
-        YLogCB.Checked = p.YScaleLogarithmic
+        YLogCB.Checked = series.YScaleLogarithmic
 
-        YLabelTB.Text = p.YLabelText
+        YLabelTB.Text = series.YLabelText
         YTagTB.Text = workingseries.ytag
-        AutoScaleYCB.Checked = p.AutoScaleY
-        YScaleMaxUD.Value = p.YScaleMax
-        YScaleMinUD.Value = p.YScaleMin
+        AutoScaleYCB.Checked = series.AutoScaleY
+        YScaleMaxUD.Value = series.YScaleMax
+        YScaleMinUD.Value = series.YScaleMin
 
-        DisableXScaleLabelCB.Checked = p.DisableXScaleLabels
-        DisableYScaleLabelCB.Checked = p.DisableYScaleLabels
+        DisableXScaleLabelCB.Checked = series.DisableXScaleLabels
+        DisableYScaleLabelCB.Checked = series.DisableYScaleLabels
 
         ' The "last points" boxes start disabled in the designer. Checking here fires the
         ' CheckedChanged handlers, which enable them.
-        LastXBox.Checked = p.XEnabled
-        LastYBox.Checked = p.YEnabled
-        LastXText.Value = p.LastX
-        LastYText.Value = p.LastY
+        LastXBox.Checked = series.XEnabled
+        LastYBox.Checked = series.YEnabled
+        LastXText.Value = series.LastX
+        LastYText.Value = series.LastY
 
 
-        p = Nothing
+        series = Nothing
     End Sub
     Private Sub LoadFormula()
         FormulaLV.Items.Clear()
