@@ -229,7 +229,7 @@ Public Class WireTestDesigner
                     ' If label
                     If x = 0 OrElse y = 0 Then
                         ' Create WireTest Label
-                        Dim t As TextBox = TryCast(DesignTabPanel.GetControlFromPosition(y, x), TextBox)
+                        Dim cellText As TextBox = TryCast(DesignTabPanel.GetControlFromPosition(y, x), TextBox)
                         Dim label = BeltadorLabel.CreationFields()
                         label.Rows(0).SetField("Name", "WireTestLable_" & x & "_" & y & "_" & ControlHandler.GetInstance().NextNameNumber)
                         label.Rows(0).SetField("parent", blockName)
@@ -237,16 +237,16 @@ Public Class WireTestDesigner
                         label.Rows(0).SetField("y", dblContainerHeight)
                         label.Rows(0).SetField("width", iLabelWidth)
                         label.Rows(0).SetField("height", iLabelHeight)
-                        label.Rows(0).SetField("basetextstring", t.Text)
+                        label.Rows(0).SetField("basetextstring", cellText.Text)
 
                         ControlHandler.GetInstance().Add(BeltadorLabel.Create(label), False, True)
                     Else
                         ' Create WireTest Multistate
-                        Dim t As CheckBox = TryCast(DesignTabPanel.GetControlFromPosition(y, x), CheckBox)
+                        Dim cellCheck As CheckBox = TryCast(DesignTabPanel.GetControlFromPosition(y, x), CheckBox)
 
                         ' Tags are used in reading order: the nth checked cell, row by row, gets
                         ' the nth preset and the nth result tag. Unchecked cells use none.
-                        If t.Checked Then
+                        If cellCheck.Checked Then
                             Dim multistate = BeltadorWireTestMultiState.CreationFields()
                             multistate.Rows(0).SetField("Name", "WireTestMultiState_" & x & "_" & y & "_" & ControlHandler.GetInstance().NextNameNumber)
                             'Set parent block name to new generated
