@@ -79,10 +79,10 @@ Public Class DisplayStateCollection
                     ElseIf parse Is Nothing Then
                         If Not value Is Nothing Then
                             ' Watched value 5 and watch value "> 3" give "LITERAL::5 > 3".
-                            Dim v = SeldaVex.RegularExpression.Parse(String.Format("LITERAL::{0} {1}", value, state.WatchValue), Nothing)
+                            Dim comparison = SeldaVex.RegularExpression.Parse(String.Format("LITERAL::{0} {1}", value, state.WatchValue), Nothing)
 
-                            If TypeOf (v) Is Boolean Then
-                                If CType(v, Boolean) = True Then
+                            If TypeOf (comparison) Is Boolean Then
+                                If CType(comparison, Boolean) = True Then
                                     Return state
                                 End If
                             End If
