@@ -309,19 +309,19 @@ Public Class frmRunThisModelNative
                     ModelTextBox = modelfield
 
                 Else
-                    Dim listviewitem = New ListView()
-                    listviewitem.View = System.Windows.Forms.View.Details
-                    listviewitem.Columns.Add("Available Models")
-                    listviewitem.Columns.Add("Cycle Type")
+                    Dim modelView = New ListView()
+                    modelView.View = System.Windows.Forms.View.Details
+                    modelView.Columns.Add("Available Models")
+                    modelView.Columns.Add("Cycle Type")
 
-                    listviewitem.Size = New System.Drawing.Size(ModelPanel.Width - 10, ModelPanel.Height - 15)
+                    modelView.Size = New System.Drawing.Size(ModelPanel.Width - 10, ModelPanel.Height - 15)
 
-                    listviewitem.Location = New System.Drawing.Point(3, 5)
+                    modelView.Location = New System.Drawing.Point(3, 5)
 
-                    listviewitem.Columns(0).Width = CInt(((listviewitem.Width() - 15) / 2))
-                    listviewitem.Columns(1).Width = listviewitem.Columns(0).Width
+                    modelView.Columns(0).Width = CInt(((modelView.Width() - 15) / 2))
+                    modelView.Columns(1).Width = modelView.Columns(0).Width
 
-                    listviewitem.MultiSelect = False
+                    modelView.MultiSelect = False
 
                     For Each modelItem As Model_Info In masterModelsList
 
@@ -335,14 +335,14 @@ Public Class frmRunThisModelNative
 
                         li.Tag = modelItem
 
-                        listviewitem.Items.Add(li)
+                        modelView.Items.Add(li)
                     Next
 
-                    listviewitem.HideSelection = False
-                    listviewitem.FullRowSelect = True
+                    modelView.HideSelection = False
+                    modelView.FullRowSelect = True
 
-                    ModelPanel.Controls.Add(listviewitem)
-                    ModelListView = listviewitem
+                    ModelPanel.Controls.Add(modelView)
+                    ModelListView = modelView
 
                 End If
             Catch ex As Exception
