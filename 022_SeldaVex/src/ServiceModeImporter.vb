@@ -76,9 +76,9 @@ Public Class ServiceModeImporter
 
             ' These header cells become the column names of every ButtonData, so they must match
             ' the column constants exactly. A lookup of any other name returns Nothing.
-            Dim test As String() = headers.Split(SplitChars, StringSplitOptions.RemoveEmptyEntries)
+            Dim headerCells As String() = headers.Split(SplitChars, StringSplitOptions.RemoveEmptyEntries)
 
-            If Not COLUMNS_ALL.All(Function(c) test.Contains(c)) Then
+            If Not COLUMNS_ALL.All(Function(c) headerCells.Contains(c)) Then
                 MsgBox("A Required Column is missing. Must have (5) columns: " & String.Join(",", COLUMNS_ALL))
                 Exit Sub
             End If
@@ -104,7 +104,7 @@ Public Class ServiceModeImporter
                     ' longer has five fields and is left out without a message.
                     If parsedLine IsNot Nothing AndAlso parsedLine.Length = COLUMNS_ALL.Count Then
                         'If we are here, then we should be generating a button
-                        buttons.Add(New ButtonData(test, parsedLine))
+                        buttons.Add(New ButtonData(headerCells, parsedLine))
                     End If
                 End If
             Next
