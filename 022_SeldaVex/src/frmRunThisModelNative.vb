@@ -402,12 +402,12 @@ Public Class frmRunThisModelNative
                     Exit Sub
                 End If
 
-                Dim tbTest As TextBox = DirectCast(ScanningPanel.Controls(scanItem.Name), TextBox)
-                If tbTest.Text.Trim = "" Then
+                Dim scanBox As TextBox = DirectCast(ScanningPanel.Controls(scanItem.Name), TextBox)
+                If scanBox.Text.Trim = "" Then
                     Dim messageDisplay = New BeltadorMessaging.MessageDisplay("All Scan Items Must Be Populated, Please Enter a Value for " & scanItem.Name & "", BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
                     Exit Sub
                 Else
-                    scanItem.Value = tbTest.Text
+                    scanItem.Value = scanBox.Text
                 End If
 
             Else
