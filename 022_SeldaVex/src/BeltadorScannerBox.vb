@@ -1115,8 +1115,7 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
             BuildFromScannerConfig()
         End If
 
-        Dim aa = "TAGGROUP::Beltador Environment Items::TAG::ScannerAllowTabAccept"
-        ScannerAllowTabAcceptEnabled = TagHandler.GetInstance().GetValueForTag(aa)
+        ScannerAllowTabAcceptEnabled = TagHandler.GetInstance().GetValueForTag("TAGGROUP::Beltador Environment Items::TAG::ScannerAllowTabAccept")
         If RegularExpression.Parse(sScannerEnabledTag, Nothing) IsNot Nothing Then
             If RegularExpression.Parse(frmMainScreen.getInstance.RunModeTag, Nothing) Is Nothing Then
                 AddTag(frmMainScreen.getInstance.RunModeTag)
