@@ -785,9 +785,9 @@ Public Partial Class BeltadorScannerBox : Inherits ReadDisplayObject
 
                 Dim xmlstruct As String = "<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema""><xs:element name=""SCANNERCONFIG""><xs:complexType><xs:sequence><xs:element maxOccurs=""unbounded"" name=""ScanItem""><xs:complexType><xs:sequence><xs:element name=""Name"" type=""xs:string"" /><xs:element name=""Display"" default="""" type=""xs:string"" /><xs:element name=""Type"" type=""xs:string"" /><xs:element name=""SubstringType"" minOccurs=""0"" type=""xs:int""/><xs:element name=""BranchConditional"" minOccurs=""0"" type=""xs:string""/><xs:element name=""Source"" /><xs:element name=""Start"" type=""xs:string"" /><xs:element name=""Stop"" /><xs:element name=""Length"" /><xs:element name=""ShowManual"" type=""xs:boolean"" /><xs:element name=""EarlyScan"" type=""xs:boolean"" default=""false"" /><xs:element minOccurs=""0"" name=""Validation""><xs:complexType><xs:sequence><xs:element name=""Rule"" type=""xs:string"" /><xs:element name=""Action"" type=""xs:int"" /></xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:schema>"
                 oScannerConfig.ReadXmlSchema(New System.IO.StringReader(xmlstruct)) 'just get the reader to read the setup struct. 
-                Dim DH As BeltaDorFile = FileHandler.getInstance.GetFile("ScannerConfig.xml")
-                If DH Is Nothing Then Return
-                oScannerConfig.ReadXml(New System.IO.MemoryStream(DH.FileBytes))
+                Dim configFile As BeltaDorFile = FileHandler.getInstance.GetFile("ScannerConfig.xml")
+                If configFile Is Nothing Then Return
+                oScannerConfig.ReadXml(New System.IO.MemoryStream(configFile.FileBytes))
 
             Catch ex As Exception
                 FileHandler.getInstance.FileFailure("ScannerConfig.xml", ex.Message)
