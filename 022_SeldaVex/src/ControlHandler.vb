@@ -148,8 +148,7 @@ Partial Public Class ControlHandler
     ''' </summary>
     Public ReadOnly Property NextNameNumber As String
         Get
-            Dim l_NewName = System.Guid.NewGuid.ToString
-            Return l_NewName
+            Return System.Guid.NewGuid.ToString
         End Get
     End Property
 
