@@ -213,9 +213,7 @@ Public Class ParseTextSelector
     End Sub
 
     Public Sub OpenExpressionDesigner()
-        Dim parseStr = InputText.Text
-
-        Dim expDesigner = New MibeNix.ExpressionDesigner(parseStr, Function(inputExpression As String) RegularExpression.Parse(inputExpression, Nothing))
+        Dim expDesigner = New MibeNix.ExpressionDesigner(InputText.Text, Function(inputExpression As String) RegularExpression.Parse(inputExpression, Nothing))
         expDesigner.Show()
     End Sub
 
