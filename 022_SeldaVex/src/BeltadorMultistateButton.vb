@@ -288,10 +288,9 @@ Public Class BeltadorMultistateButton
                 ' do nothing.
                 If Not String.IsNullOrEmpty(currentState.WriteTag) Then
                     'Call the DSE directly with http to set the value
-                    Dim conn As DSEConnectionHandler = DSEConnectionHandler.getInstance("localhost", 19336)
                     ' Sends the state's tag and value as one key pair, e.g. "GET
                     ' /Write?WriteStyle=KEYPAIR&Pump1=1".
-                    conn.Write("GET /Write?WriteStyle=KEYPAIR&" & currentState.WriteTag & "=" & currentState.WriteValue)
+                    DSEConnectionHandler.getInstance("localhost", 19336).Write("GET /Write?WriteStyle=KEYPAIR&" & currentState.WriteTag & "=" & currentState.WriteValue)
                 End If
             Else 'If Dangerous is on, then write only if 'OK' is pressed
                 Dim result = New PromptForm().ShowPrompt("This Button Was Marked As Dangerous, Click 'OK' to Continue Executing.", "Dangerous Button Acknowledgement", PromptForm.PromptType.OK_Cancel, PromptForm.PromptThemes.Warning)
@@ -299,8 +298,7 @@ Public Class BeltadorMultistateButton
 
                     If Not String.IsNullOrEmpty(currentState.WriteTag) Then
                         'Call the DSE directly with http to set the value
-                        Dim conn As DSEConnectionHandler = DSEConnectionHandler.getInstance("localhost", 19336)
-                        conn.Write("GET /Write?WriteStyle=KEYPAIR&" & currentState.WriteTag & "=" & currentState.WriteValue)
+                        DSEConnectionHandler.getInstance("localhost", 19336).Write("GET /Write?WriteStyle=KEYPAIR&" & currentState.WriteTag & "=" & currentState.WriteValue)
                     End If
 
                 End If

@@ -329,8 +329,7 @@ Public Class TagHandler
         Dim internal = Taglist.TagGroups("SeldaVex")
         Taglist.TagGroups.Clear()
         Taglist.TagGroups.Add(internal)
-        Dim dseconn = DSEConnectionHandler.getInstance("localhost", 19336)
-        dseconn.Write("GET /Read?TagScope=Taglist")
+        DSEConnectionHandler.getInstance("localhost", 19336).Write("GET /Read?TagScope=Taglist")
     End Sub
 
     ''' <summary>

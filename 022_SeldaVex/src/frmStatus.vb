@@ -74,8 +74,7 @@ Public Class frmStatus
         If regex.IsMatch(tbCommand.Text) Then
             Label3.Text = "Send Command"
             Label3.ForeColor = Color.Black
-            Dim dses As DSEConnectionHandler = DSEConnectionHandler.getInstance("localhost", 19336)
-            dses.Write(tbCommand.Text)
+            DSEConnectionHandler.getInstance("localhost", 19336).Write(tbCommand.Text)
         Else
             Label3.Text = "Send Command - Invalid Command"
             Label3.ForeColor = Color.Red
