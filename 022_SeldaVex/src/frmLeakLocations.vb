@@ -216,9 +216,9 @@ Public Class frmLeakLocations
         If Success = False Then
             SubmitRemoteLog(Host, Port, "Failed to pull required files for Leak Location form.", 3)
 
-            Dim NoUnit As New PromptForm
+            Dim prompt As New PromptForm
 
-            Dim res = NoUnit.ShowPrompt("Could not retrieve necessary files for the Leak Location Form, please contact a supervisor.", PromptForm.PromptType.OK).Result
+            Dim res = prompt.ShowPrompt("Could not retrieve necessary files for the Leak Location Form, please contact a supervisor.", PromptForm.PromptType.OK).Result
         End If
 
     End Sub
@@ -554,8 +554,8 @@ Public Class frmLeakLocations
         ' One insert is sent per listed circuit, each awaited before the next starts, so rows are
         ' written in list order. A CircuitID without a comma is a single circuit.
         Dim strCircuitID = Me.DataParameter.CircuitID.Split(","c)
-        For Each Ciruit In strCircuitID
-            Dim tsCircuit As String = Ciruit
+        For Each circuitId In strCircuitID
+            Dim tsCircuit As String = circuitId
             Dim WriteBackNewLeak As Task = New Task(Sub()
                                                         Dim writeBackPath = "http://" & Me.Host & ":" & Me.Port & "/SetData?" & "Table=LeakLocations&" & "Insert=True"
                                                         ' Location and description are URL-escaped because
