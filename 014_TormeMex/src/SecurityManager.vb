@@ -435,7 +435,7 @@ Public Class SecurityManager
                     If New Version(AssemblyVersion).Build < 5 Then
                         ConnectionStream = New SslStream(RemoteSecurityConnection.GetStream(), False, AddressOf AcceptUserCertificates, Nothing)
 
-                        CType(ConnectionStream, SslStream).AuthenticateAsClient("localhost")
+                        CType(ConnectionStream, SslStream).AuthenticateAsClient(sRemoteHost)
                     Else
                         ConnectionStream = RemoteSecurityConnection.GetStream
 
@@ -452,12 +452,12 @@ Public Class SecurityManager
         Return
     End Sub
 
-    'Always accept the cert 
+    'Accept the cert only where it validates for the remote host
     Private Function AcceptUserCertificates(sender As Object, certification As System.Security.Cryptography.X509Certificates.X509Certificate,
                                                     chain As System.Security.Cryptography.X509Certificates.X509Chain,
                                                     sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
 
-        Return True
+        Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
     End Function
 
     Private Sub WriteRequest(command As String)
