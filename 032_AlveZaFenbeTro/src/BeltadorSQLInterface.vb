@@ -14,7 +14,7 @@ Public Class BeltadorSQLInterface
         MyBase.New(NewConnectionString)
         stStorageType = Table.DataStoreType.SQL
         If sConnectionString.IndexOf("TrustServerCertificate", StringComparison.OrdinalIgnoreCase) < 0 AndAlso sConnectionString.IndexOf("Trust Server Certificate", StringComparison.OrdinalIgnoreCase) < 0 Then
-            sConnectionString = $"{sConnectionString};TrustServerCertificate=True;"
+            sConnectionString = $"{sConnectionString};TrustServerCertificate=False;"
         End If
     End Sub
     Public Overrides Function GetSingleRow(ByVal dtTable As Table, ByVal colCriteria As CriterionCollection, ByVal iCommandType As CommandType) As DataRow
