@@ -73,6 +73,10 @@ namespace Nancy
 		public Stream Body { get; set; } = Stream.Null;
 		public IDictionary<string, string> Cookies { get; } = new Dictionary<string, string>();
 		public Session.Session Session { get; set; }
+
+		// The body's form fields, read as Form.name.
+		public dynamic Form => _form ?? (_form = new ModelBinding.FormFields(new StreamReader(Body).ReadToEnd()));
+		private dynamic _form;
 	}
 
 	public enum HttpStatusCode
@@ -142,6 +146,20 @@ namespace Nancy.ModelBinding
 		{
 			var group = _match.Groups[binder.Name];
 			result = group.Success ? Uri.UnescapeDataString(group.Value) : null;
+			return true;
+		}
+	}
+
+	// The fields of a form-encoded body, read as Form.name (URL-decoded strings, null where absent).
+	internal class FormFields : DynamicObject
+	{
+		private readonly System.Collections.Specialized.NameValueCollection _fields;
+
+		public FormFields(string body) { _fields = System.Web.HttpUtility.ParseQueryString(body); }
+
+		public override bool TryGetMember(GetMemberBinder binder, out object result)
+		{
+			result = _fields[binder.Name];
 			return true;
 		}
 	}

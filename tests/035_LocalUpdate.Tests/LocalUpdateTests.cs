@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.IO.Compression;
@@ -54,7 +55,10 @@ public class LocalUpdateTests : IDisposable
 
     private string Read(HttpMethod method, string path) => Send(method, path).Content.ReadAsStringAsync().Result;
 
-    private void LogIn() => Assert.Equal("true", Read(HttpMethod.Post, "/api/login/cyretor/%3CPASSWORD%3E"));
+    private string LogIn(string password) =>
+        _client.PostAsync("/api/login", new FormUrlEncodedContent(new Dictionary<string, string> { ["username"] = "cyretor", ["password"] = password })).Result.Content.ReadAsStringAsync().Result;
+
+    private void LogIn() => Assert.Equal("true", LogIn("<PASSWORD>"));
 
     [Fact]
     public void TrayServesTheWebAppUntilExit()
@@ -89,7 +93,7 @@ public class LocalUpdateTests : IDisposable
     [Fact]
     public void LoginRefusesAWrongPasswordAndKeepsTheUserInTheSession()
     {
-        Assert.Equal("false", Read(HttpMethod.Post, "/api/login/cyretor/wrong"));
+        Assert.Equal("false", LogIn("wrong"));
         Assert.Equal("false", Read(HttpMethod.Get, "/api/loginStatus"));
         LogIn();
         Assert.Equal("true", Read(HttpMethod.Get, "/api/loginStatus"));

@@ -13,7 +13,7 @@ namespace LocalUpdate.App.Modules
 			_authService = authService;
 
 			Get["/loginStatus"] = LoginStatus;
-			Post["/login/{username}/{password}"] = Login;
+			Post["/login"] = Login;
 		}
 
 		public object LoginStatus(dynamic e)
@@ -23,7 +23,7 @@ namespace LocalUpdate.App.Modules
 
 		public object Login(dynamic parameters)
 		{
-			return _authService.TryAuthenticate(parameters.username, parameters.password, Context);
+			return _authService.TryAuthenticate(Request.Form.username, Request.Form.password, Context);
 		}
 	}
 }
