@@ -435,8 +435,8 @@ namespace ZenraNex
         {
             PromptRequest answer = await ShowUserPrompt(message, promptType);
             // A null answer counts as false. Answer is cast to DialogResult and compared with the
-            // expected value, which defaults to Yes.
-            return answer != null && (System.Windows.Forms.DialogResult)answer.Answer == expected;
+            // expected value, which defaults to Yes; an OK/Cancel prompt answers OK for Yes.
+            return answer != null && (System.Windows.Forms.DialogResult)answer.Answer == (promptType == Prompt.PromptTypes.OK_CANCEL && expected == System.Windows.Forms.DialogResult.Yes ? System.Windows.Forms.DialogResult.OK : expected);
         }
 
         /// <summary>

@@ -175,6 +175,18 @@ public class PluginHostTests : IDisposable
     }
 
     [Fact]
+    public void ShowQuickPrompt_WithItsDefaults_IsTrueWhenTheOperatorPressesOk()
+    {
+        var probe = Started<Probe>();
+        var cycles = new DataTable();
+        foreach (string c in new[] { "Name", "StringModeTag", "NumericModeTag", "BarcodePermissionTag", "StartCycleIdentity" }) cycles.Columns.Add(c);
+        context.LanvoVos.Add(new Cycle(cycles.Rows.Add("Leak", "", "", "", ""), new DataRow[0], null, null));
+        context.Methods.ShowUserPrompt = (request, cycle, message, type) => Task.FromResult(new PromptRequest(request, cycle, DateTime.Now, request.GUID)
+            { Answer = type == Prompt.PromptTypes.OK_CANCEL ? DialogResult.OK : DialogResult.Cancel });
+        Assert.True(probe.ShowQuickPrompt("Proceed?").Result);
+    }
+
+    [Fact]
     public void UpdateEnvironmentItem_SucceedsOnlyForAnItemTheEngineHolds()
     {
         var probe = Started<Probe>();
