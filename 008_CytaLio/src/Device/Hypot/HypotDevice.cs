@@ -284,7 +284,7 @@ namespace CytaLio.Device.Hypot
             lock (deviceSyncLock)
             {
                 var response = IssueCommand(command);
-                if (response.StartsWith(""))
+                if (response.StartsWith("\u0015"))
                 {
                     throw new Exception("Failed to write command");
                 }
