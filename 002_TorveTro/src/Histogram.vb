@@ -203,6 +203,7 @@ Public Class Histogram
             Select Case iIntervalCalculationMethod
                 Case IntervalCalculationMethod.RuleOfThumb
                     iIntervalCount = GetIntervalsRuleOfThumb()
+                    Return iIntervalCount
                 Case IntervalCalculationMethod.SquareRootOfDataPoints
                     Dim iRowCount As Integer = dsDataSource.Tables(sTableName).Rows.Count
                     ' The square root is converted to Integer by rounding: 50 rows give 7.07, so 7

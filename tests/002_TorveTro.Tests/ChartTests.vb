@@ -129,6 +129,22 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub HistogramByTheRuleOfThumbBuildsItsIntervals()
+        Dim ds As New DataSet
+        ds.Tables.Add("V").Columns.Add("Val", GetType(Decimal))
+        For v As Integer = 0 To 70 Step 5
+            ds.Tables(0).Rows.Add(CDec(v))
+        Next
+        Dim h As New Histogram With {.TableName = "V", .ValueColumn = "Val"}
+        h.DataSource = ds
+        GetType(Histogram).GetField("iIntervalCalculationMethod", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(h, Histogram.IntervalCalculationMethod.RuleOfThumb)
+        ' Of the counts 7 to 10 over the range 70, 7 and 10 give whole widths; the smaller, 7, is taken.
+        Assert.Equal(7, h.IntervalCount)
+        h.IntervalSize = 10
+        Assert.Equal(7, h.CreateGraph().Series(0).DataSource.Tables(0).Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub HistogramCountsAValueOnASharedBoundOnceUnderACommaCulture()
         Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
