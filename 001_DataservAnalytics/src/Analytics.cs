@@ -90,7 +90,12 @@ namespace DataservAnalytics {
             catch (Exception) { }
         }
         public async void Stop() {
-            await CountlySDK.Countly.Instance.SessionEnd();
+            try {
+                if (!Collect)
+                    return;
+                await CountlySDK.Countly.Instance.SessionEnd();
+            }
+            catch (Exception) { }
         }
         public void Form(string name) {
             if (!Collect)

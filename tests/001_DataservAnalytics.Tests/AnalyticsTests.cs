@@ -115,4 +115,19 @@ public class AnalyticsTests : IDisposable
         Assert.False(analytics.Collect);
         Assert.Equal(before, CountlyBase.Recorded.Count);
     }
+
+    [Fact]
+    public void Stop_AfterConsentIsWithdrawn_RecordsNothing()
+    {
+        SetValue("CollectAnalytics", "True");
+        var analytics = NewAnalytics("No", out _);
+        analytics.Start("test-app");
+        analytics.Collect = false;
+        var before = CountlyBase.Recorded.Count;
+
+        analytics.Stop();
+
+        Assert.Equal(before, CountlyBase.Recorded.Count);
+        CountlySDK.Countly.Instance.SessionEnd();
+    }
 }
