@@ -6,6 +6,7 @@ Public Class ChildTableGraphSetup
 
     Private dsGraphSetup As DataSet
     Private currentSeries As List(Of DataRow)
+    Private drCurrentSeries As DataRow
     Public ReadOnly Property GraphSetup As DataSet
         Get
             Return dsGraphSetup
@@ -68,6 +69,7 @@ Public Class ChildTableGraphSetup
         End If
     End Sub
     Private Sub SetSeriesOptions(dr As DataRow)
+        drCurrentSeries = dr
         With dr
 
 
@@ -163,20 +165,20 @@ Public Class ChildTableGraphSetup
         End If
     End Sub
     ''' <summary>
-    ''' This always reads and writes the first series row, whichever series is selected, and it
-    ''' writes straight to the dataset without waiting for Save.
+    ''' This reads and writes the series row shown in the controls, and it writes straight to the
+    ''' dataset without waiting for Save.
     ''' </summary>
     Private Sub SetFont()
         Dim fntdialog As New Forms.FontDialog
 
-        With dsGraphSetup.Tables("Series").Rows(0)
+        With drCurrentSeries
             fntdialog.Font = New Drawing.Font(.Item("FontFamily").ToString, CSng(.Item("FontSize")), CType(.Item("FontStyle"), Drawing.FontStyle))
 
             If fntdialog.ShowDialog = Forms.DialogResult.OK Then
                 SetFontImage(fntdialog.Font)
-                dsGraphSetup.Tables("Series").Rows(0).Item("FontFamily") = fntdialog.Font.FontFamily.Name
-                dsGraphSetup.Tables("Series").Rows(0).Item("FontSize") = fntdialog.Font.Size
-                dsGraphSetup.Tables("Series").Rows(0).Item("FontStyle") = fntdialog.Font.Style
+                .Item("FontFamily") = fntdialog.Font.FontFamily.Name
+                .Item("FontSize") = fntdialog.Font.Size
+                .Item("FontStyle") = fntdialog.Font.Style
             End If
 
         End With
@@ -241,8 +243,8 @@ Public Class ChildTableGraphSetup
             .Item("ScalePrecision") = txtPrecision.Text
         End With
 
-        ' Only the first series row is written, whichever series is selected.
-        With dsGraphSetup.Tables("Series").Rows(0)
+        ' The series row shown in the controls is written.
+        With drCurrentSeries
             .Item("XCol") = CType(cboXColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
             .Item("YCol") = CType(cboYColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
             .Item("SortCol") = CType(cboSortColumn.SelectedItem, AlveZa.FenbeTro.Field).Name
