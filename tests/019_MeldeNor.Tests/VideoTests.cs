@@ -1,3 +1,4 @@
+using System;
 using System.Data;
 using System.IO;
 using System.Linq;
@@ -36,5 +37,32 @@ public class VideoTests
             saved.ReadXml(engine.Data + "Video.xml");
             Assert.Equal("TAGGROUP::Demo::TAG::Record", saved.Tables["Trigger"].Rows[0]["Tag"]);
         }
+    }
+
+    [Fact]
+    public void RemoteRecording_StopsOnTheEngine_AfterTheRecordingToastWasClosed()
+    {
+        var log = new StringWriter();
+        var console = Console.Out;
+        Console.SetOut(TextWriter.Synchronized(log));
+        try
+        {
+            using (var engine = new EngineRun())
+            {
+                var triggers = new DataSet("Triggers");
+                triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
+                var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
+                viewer.Show();
+
+                Support.Field<Button>(viewer, "button1").PerformClick();
+                Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
+                ToastManager.RemoveToast(Application.OpenForms.OfType<ToastNotification>().First(t => t.Message == "Recording Screen"));
+                Support.Field<Button>(viewer, "button2").PerformClick();
+                Support.PumpUntil(() => log.ToString().Contains("STOPRECORDING"), 5000);
+                viewer.Dispose();
+            }
+        }
+        finally { Console.SetOut(console); }
+        Assert.Contains("STOPRECORDING", log.ToString());
     }
 }

@@ -217,6 +217,7 @@ namespace MeldeNor.Video
                     return;
                 }
 
+                bool recording = watch != null && watch.IsRunning;
                 timer1?.Stop();
                 watch?.Stop();
 
@@ -224,7 +225,10 @@ namespace MeldeNor.Video
                 {
                     recordingToast.IconType = MeldeNor.Toasts.NotificationType.Informative;
                     recordingToast.Message = "Recording Stopped";
+                }
 
+                if (recording)
+                {
                     if (Address.StartsWith("HTTP"))
                     {
                         await Task.Run(() =>
