@@ -809,6 +809,7 @@ Public Class Functions
         Using fs As New FileStream(sTmpFileName, FileMode.OpenOrCreate)
             Dim bf As New BinaryFormatter
             bf.Serialize(fs, obj)
+            fs.Close()
             If File.Exists(sFileName) Then
                 File.Delete(sFileName)
             End If
