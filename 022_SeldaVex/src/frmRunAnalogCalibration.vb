@@ -538,6 +538,7 @@ Public Class frmRunAnalogCalibration
                            'its possible/likely that the execute tag is actually the success write bit.. the Analog Cal page will reset this to low when its done
                            If Not CurrentCalibrationExecuteTag.Trim = "" Then
                                Try
+                                   ds.Clear()
                                    Dim url As String = "http://" & EngineHostName & ":" & EnginePort & "/WRITE?WRITESTYLE=KEYPAIR&" &
                                        CurrentCalibrationExecuteTag & "=" & CurrentAnalogNumber
                                    ds.ReadXml(url)

@@ -55,6 +55,37 @@ Public Class ProcessScreenTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnalogCalibration_ReportsTheExecuteWritesOwnAnswer()
+        Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
+        MainScreen()
+        Dim data As String = XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim good As String = File.ReadAllText(Path.Combine(data, "AnalogCalibration.xml"))
+        Dim local As String = Path.Combine(SeldaVex.FileHandler.getInstance.ACTIVE_FILE_PATH, "AnalogCalibration.xml")
+        ' An execute tag the engine does not have: the range writes, the execute write is refused.
+        DeliverFile("AnalogCalibration.xml", good.Replace("<ExecuteTag />", "<ExecuteTag>TAGGROUP::Analog::TAG::Go</ExecuteTag>"))
+        Dim form As SeldaVex.frmRunAnalogCalibration = Nothing
+        Try
+            Assert.True(WaitFor(Function() File.ReadAllText(local).Contains("TAG::Go") AndAlso menu.DropDownItems.Count = 1, 10))
+            menu.DropDownItems(0).PerformClick()
+            form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
+            Member(Of TextBox)(form, "_RawMinTB").Text = "100"
+            Member(Of TextBox)(form, "_RawMaxTB").Text = "900"
+            Member(Of TextBox)(form, "_ScaledMinTB").Text = "0"
+            Member(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
+            Member(Of TextBox)(form, "_CommentNameTB").Text = "op7"
+            Member(Of Button)(form, "_btnCalibrate").PerformClick()
+            Assert.True(EngineGot("Tag 'TAGGROUP::Analog::TAG::Go' not found."))
+            Dim result = Member(Of Label)(form, "_ResultLabel")
+            Assert.True(WaitFor(Function() result.Text.StartsWith("Failed"), 4), result.Text)
+            Assert.True(EngineGot("SetData?Table=AnalogCalibrationRecord&Insert=True&AnalogName_NEW=Inlet"))
+        Finally
+            form?.Close()
+            DeliverFile("AnalogCalibration.xml", good)
+            WaitFor(Function() Not File.ReadAllText(local).Contains("TAG::Go"), 10)
+        End Try
+    End Sub
+
     Private Shared Function Customizations(ParamArray switches As String()) As String
         Return "<Beltador_Customization>" & String.Concat(switches.Select(Function(s) $"<Customization><Name>{s.Split("|"c)(0)}</Name><Enabled>true</Enabled><Location>0</Location><Type>0</Type><Description /><CustomData>{s.Split("|"c).Last()}</CustomData><License>_</License></Customization>")) & "</Beltador_Customization>"
     End Function
