@@ -60,11 +60,13 @@ Partial Public Class BeltadorMultistateLabel
                     End If
                 End If
                 currentState = sState
+                ' The text is parsed on every update, as it can show tag values that change
+                ' while the state stays the same.
+                changeText(RegularExpression.ParseDisplayText(sState.DisplayText))
                 ' Returning here still runs the Finally block, so the lock is released; an
-                ' unchanged state skips the text, colour and visibility work.
+                ' unchanged state skips the colour and visibility work.
                 If sState.Equals(cachedState) Then Return
                 cachedState = sState
-                changeText(RegularExpression.ParseDisplayText(sState.DisplayText))
                 ' When the style has a child style for this state, the state's own colours are not
                 ' applied and the style decides them.
                 If Styling.StyleManager.GetChildStyle(StyleName, currentState.StateName) Is Nothing Then

@@ -167,14 +167,17 @@ Partial Public Class BeltadorShapedStateDisplay
 
                 Me.currentState = newState
 
-                ' Text, colours and visibility are pushed only when the state differs from the
-                ' last one applied.
+                ' The text is parsed on every update, as it can show tag values that change
+                ' while the state stays the same.
+                Me.changeText(RegularExpression.ParseDisplayText(newState.DisplayText))
+
+                ' Colours and visibility are pushed only when the state differs from the last one
+                ' applied.
                 If newState.Equals(cachedState) Then
                     Exit Sub
                 End If
                 cachedState = newState
 
-                Me.changeText(RegularExpression.ParseDisplayText(newState.DisplayText))
                 ' A child style for this state takes precedence over the state's own colours.
                 If Styling.StyleManager.GetChildStyle(StyleName, currentState.StateName) Is Nothing Then
                     Me.BackgroundColor = newState.Background

@@ -227,6 +227,28 @@ Public Class StartPathTests
     End Sub
 
     <Fact>
+    Public Sub MultistateLabelText_FollowsTheTag_WhileItsStateStaysTheSame()
+        MainScreen()
+        Dim label = SeldaVex.BeltadorMultistateLabel.CreationFields()
+        Dim shape = SeldaVex.BeltadorShapedStateDisplay.CreationFields()
+        For Each table In {label, shape}
+            table.Rows(0)("parent") = "doMainScreen"
+            table.Rows(0)("tagfor_WatchTag") = "TAGGROUP::Demo::TAG::Counter"
+        Next
+        For Each d As SeldaVex.BeltadorMultistateLabel In {SeldaVex.BeltadorMultistateLabel.Create(label), SeldaVex.BeltadorShapedStateDisplay.Create(shape)}
+            ' One state, the default, for any count; its text shows the count.
+            Dim states As New SeldaVex.DisplayStateCollection
+            states.Add(New SeldaVex.DisplayState("Default", "", "999", "Count %%TAGGROUP::Demo::TAG::Counter%%", "", "", Color.Gray.ToArgb.ToString, Color.Black.ToArgb.ToString, False))
+            d.DisplayStates = states
+            For Each value In {"81", "82"}
+                WriteEngineTag("Demo::TAG::Counter", value)
+                d.ForceUpdateDisplay()
+                Assert.Equal("Count " & value, Member(Of Control)(d, "DisplayLabel").Text)
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub StartACycle_SendsTheScanItemsAndTheOperator()
         MainScreen()
         WaitFor(Function() SeldaVex.FileHandler.getInstance.GetFile("ScannerConfig.xml") IsNot Nothing, 10)
