@@ -244,6 +244,7 @@ Partial Public Class BeltadorTrackBar
 
         fields.Rows(0).SetField(BackgroundColorStr, BackgroundColor.ToArgb())
         fields.Rows(0).SetField(ForegroundColorStr, ForegroundColor.ToArgb())
+        fields.Rows(0).SetField(Of Boolean)("TakeParentColors", TakeParentColors)
 
 
         Return fields
@@ -294,6 +295,8 @@ Partial Public Class BeltadorTrackBar
                         newControl.BackgroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
                     Case ForegroundColorStr
                         newControl.ForegroundColor = Color.FromArgb(CInt(values.Rows(0)(row.ColumnName)))
+                    Case "TakeParentColors"
+                        newControl.TakeParentColors = CBool(values.Rows(0)(row.ColumnName))
                 End Select
             Catch ex As Exception
 
@@ -325,8 +328,8 @@ Partial Public Class BeltadorTrackBar
         result.Columns.Add(TagforTagValidmaxvalueStr)
         ' Values follow the column order above. For example, width 150 and height 600, then the
         ' binding defaults "100", "0", "50", "33", "66" for max, min, value, valid min and valid
-        ' max. These match the constructor's defaults.
-        result.Rows.Add("BeltadorTrackBar", "shouldhavethis", "needthistoo", 1, 1, 0, 150, 600, True, 0, System.Windows.Forms.Control.DefaultBackColor.ToArgb(), Color.Black.ToArgb(), False, "100", "0", "50", "33", "66")
+        ' max. These, and taking the parent's colours, match the constructor's defaults.
+        result.Rows.Add("BeltadorTrackBar", "shouldhavethis", "needthistoo", 1, 1, 0, 150, 600, True, 0, System.Windows.Forms.Control.DefaultBackColor.ToArgb(), Color.Black.ToArgb(), True, "100", "0", "50", "33", "66")
         Return result
     End Function
     ''' <summary>

@@ -168,6 +168,22 @@ Public Class MouseAndMenuEditingTests
     End Sub
 
     <Fact>
+    Public Sub TrackBarsOwnColours_SurviveSaveAndReload()
+        MainScreen()
+        Dim table = SeldaVex.BeltadorTrackBar.CreationFields()
+        table.Rows(0)("parent") = "doMainScreen"
+        Dim bar = CType(SeldaVex.BeltadorTrackBar.Create(table), SeldaVex.BeltadorTrackBar)
+        Assert.True(bar.TakeParentColors)
+        ' As the colour menu does: the parent's colours off, then a colour of its own.
+        bar.TakeParentColors = False
+        bar.BackgroundColor = Color.Teal
+        Dim reloaded = CType(SeldaVex.BeltadorTrackBar.Create(bar.Save()), SeldaVex.BeltadorTrackBar)
+        reloaded.ForceUpdateDisplay()
+        Assert.False(reloaded.TakeParentColors)
+        Assert.Equal(Color.Teal.ToArgb, reloaded.BackgroundColor.ToArgb)
+    End Sub
+
+    <Fact>
     Public Sub SavedIOSwitch_LoadsBackAsAnIOSwitch()
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
         Load(SeldaVex.IOSwitch.CreationFields(), {"sw_" & key, "doMainScreen", 300, 300})
