@@ -154,11 +154,12 @@ Public Class SelectionFrame : Inherits System.Windows.Forms.Panel
     Public Sub ReDraw(Optional type As SelectionBorderStyle = SelectionBorderStyle.Light)
         Dim doRedraw As Boolean = False
 
-        ' A redraw happens only on a style change or when an existing bitmap no longer matches the
-        ' parent's size. Without a bitmap, only a style change triggers drawing.
+        ' A redraw happens on a style change, when no border has been drawn yet, or when the
+        ' bitmap no longer matches the parent's size.
         If sbs <> type Then
             doRedraw = True
         End If
+        If bmpBorder Is Nothing Then doRedraw = True
 
         If bmpBorder IsNot Nothing Then
             If bmpBorder.Width <> Parent.Width Then doRedraw = True

@@ -168,6 +168,15 @@ Public Class MouseAndMenuEditingTests
     End Sub
 
     <Fact>
+    Public Sub NewDisplayObject_HasItsLightSelectionFrameDrawnAtItsSize()
+        Using made As New SeldaVex.DisplayObject
+            Dim frame = Member(Of SeldaVex.SelectionFrame)(made, "pSelectionFrame")
+            Assert.NotNull(frame.BackgroundImage)
+            Assert.Equal(made.Size, frame.Size)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TrackBarsOwnColours_SurviveSaveAndReload()
         MainScreen()
         Dim table = SeldaVex.BeltadorTrackBar.CreationFields()
