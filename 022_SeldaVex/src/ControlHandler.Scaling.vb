@@ -131,7 +131,7 @@ Partial Public Class ControlHandler
             End If
 
             ' Snapping works on the already scaled rows of the same data set.
-            FitControlsToGrid(generatedDataSet)
+            Await FitControlsToGrid(generatedDataSet)
             OptimizeScaledTextRendering()
             Dim msgBox As New BeltadorMessaging.MessageDisplay("Screen Scaled", String.Format("Screen successfully scaled with factors X:{0:0.00}, Y:{1:0.00}", appliedGridSizeX, appliedGridSizeY), BeltadorMessaging.Theme.Themes.Success, BeltadorMessaging.ButtonType.Okay, Nothing)
         Catch ex As Exception
@@ -142,7 +142,7 @@ Partial Public Class ControlHandler
     ''' <summary>
     ''' When dataSet is Nothing, the data is generated from the current screen.
     ''' </summary>
-    Public Async Sub FitControlsToGrid(dataSet As DataSet)
+    Public Async Function FitControlsToGrid(dataSet As DataSet) As Task
         CacheScreenData("FitControlsToGrid")
         Dim screenData As DataSet = dataSet
         If dataSet Is Nothing Then
@@ -270,7 +270,7 @@ Partial Public Class ControlHandler
         ' bounds.
         LoadScreenFromDataSet(screenData, True, False, False)
 
-    End Sub
+    End Function
 
 #End Region
 

@@ -66,8 +66,8 @@ Partial Public Class frmMainScreen
 
 #End Region
 
-    Private Sub FitToGridToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FitToGridToolStripMenuItem.Click
-        ControlHandler.GetInstance().FitControlsToGrid(Nothing)
+    Private Async Sub FitToGridToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FitToGridToolStripMenuItem.Click
+        Await ControlHandler.GetInstance().FitControlsToGrid(Nothing)
     End Sub
 
     Private Sub CreateWireTestToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CreateWireTestToolStripMenuItem.Click

@@ -140,6 +140,20 @@ Public Class ScreenEditingTests
     End Sub
 
     <Fact>
+    Public Sub ScaleScreen_ReportsSuccessOnceTheScreenIsRebuilt()
+        Dim name As String = MadeLabels(New Rectangle(100, 300, 60, 30))(0).Name
+        Dim widthAtMessage As Integer = 0
+        Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m)
+                                                                  widthAtMessage = Handler.GetDisplayObject(name).Width
+                                                                  m.DialogResult = DialogResult.OK
+                                                              End Sub)
+            Handler.ScaleScreen(2)
+            Assert.True(WaitFor(Function() widthAtMessage <> 0, 10), "No message after scaling.")
+        End Using
+        Assert.Equal(120, widthAtMessage)
+    End Sub
+
+    <Fact>
     Public Sub FindReplace_ChangesTheBaseText()
         Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
         Dim name As String = made.Name
