@@ -461,14 +461,8 @@ Partial Public Class ControlHandler
         End If
 
         If CreateUndoState Then
-            ' Runs on a worker thread and is not awaited, so it runs at the same time as the
-            ' removal below.
-            Task.Run(Sub()
-
-
-                         ControlHandler.CacheScreenData("Clear Screen")
-
-                     End Sub)
+            ' Taken on this thread before the removal below, so it holds the whole screen.
+            ControlHandler.CacheScreenData("Clear Screen")
         End If
 
         Try

@@ -154,6 +154,23 @@ Public Class ScreenEditingTests
     End Sub
 
     <Fact>
+    Public Sub Clear_WithAnUndoState_CachesTheScreenItClears()
+        Dim name As String = MadeLabels(Enumerable.Range(0, 40).Select(Function(i) New Rectangle(20 + 30 * i, 300, 25, 20)).ToArray())(39).Name
+        Dim screen As DataSet = Handler.GenerateScreenDataSet().Result
+        Dim cache = CType(GetType(SeldaVex.ControlHandler).GetField("CachedDataSet", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), LinkedList(Of Tuple(Of String, DataSet)))
+        Try
+            Handler.Clear(True)
+            ' The state of the screen before the clear is there once Clear returns.
+            Assert.Equal("Clear Screen", cache.Last?.Value.Item1)
+            Dim rows = cache.Last.Value.Item2.Tables("DisplayObject").Rows.Cast(Of DataRow)
+            Assert.Equal(screen.Tables("DisplayObject").Rows.Count, rows.Count)
+            Assert.Contains(rows, Function(r) CStr(r("name")) = name)
+        Finally
+            Handler.LoadScreenFromDataSet(screen, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub FindReplace_ChangesTheBaseText()
         Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
         Dim name As String = made.Name
