@@ -244,12 +244,12 @@ Partial Public Class ControlHandler
         If CachedDataSet.Count > 0 Then
             LoadScreenFromDataSet(dataSet, True, False, True)
             ' Snapshots are compared by reference. Everything newer than the given one is
-            ' discarded, then the given one itself. The dataSet must be in the cache, otherwise
-            ' the loop empties the list and the final RemoveLast throws.
+            ' discarded, then the given one itself. A dataSet no longer in the cache (the load's
+            ' Clear Screen state drops the oldest of five) leaves the list empty.
             Do While CachedDataSet.Count > 0 AndAlso CachedDataSet.ElementAt(CachedDataSet.Count - 1).Item2 IsNot dataSet
                 CachedDataSet.RemoveLast()
             Loop
-            CachedDataSet.RemoveLast()
+            If CachedDataSet.Count > 0 Then CachedDataSet.RemoveLast()
         End If
     End Sub
 

@@ -171,6 +171,24 @@ Public Class ScreenEditingTests
     End Sub
 
     <Fact>
+    Public Sub Undo_ToTheOldestOfFiveStates_RestoresIt()
+        Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
+        Dim name As String = made.Name
+        SeldaVex.ControlHandler.CacheScreenData("Before Move")
+        made.Location = New Point(130, 300)
+        For i As Integer = 1 To 4
+            SeldaVex.ControlHandler.CacheScreenData("Step " & i)
+        Next
+        Dim undo = Member(Of ToolStripMenuItem)(MainScreen(), "UndoToolStripMenuItem")
+        undo.ShowDropDown()
+        Dim oldest = undo.DropDownItems.Cast(Of ToolStripItem).First()
+        Assert.Equal("Before Move", oldest.Text)
+        oldest.PerformClick()
+        undo.HideDropDown()
+        Assert.Equal(New Point(100, 300), Handler.GetDisplayObject(name).Location)
+    End Sub
+
+    <Fact>
     Public Sub FindReplace_ChangesTheBaseText()
         Dim made = MadeLabels(New Rectangle(100, 300, 60, 30))(0)
         Dim name As String = made.Name
