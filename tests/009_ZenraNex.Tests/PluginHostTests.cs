@@ -172,15 +172,7 @@ public class PluginHostTests : IDisposable
             { Answer = cycle.Name == "Leak" && type == Prompt.PromptTypes.YesNo ? DialogResult.Yes : DialogResult.No });
         Assert.True(probe.ShowQuickPrompt("Proceed?", Prompt.PromptTypes.YesNo).Result);
         Assert.False(probe.ShowQuickPrompt("Proceed?").Result);
-    }
-
-    [Fact]
-    public void ShowQuickPrompt_WithItsDefaults_IsTrueWhenTheOperatorPressesOk()
-    {
-        var probe = Started<Probe>();
-        var cycles = new DataTable();
-        foreach (string c in new[] { "Name", "StringModeTag", "NumericModeTag", "BarcodePermissionTag", "StartCycleIdentity" }) cycles.Columns.Add(c);
-        context.LanvoVos.Add(new Cycle(cycles.Rows.Add("Leak", "", "", "", ""), new DataRow[0], null, null));
+        // With its defaults (an OK/Cancel prompt, Yes expected) the operator's OK is a yes.
         context.Methods.ShowUserPrompt = (request, cycle, message, type) => Task.FromResult(new PromptRequest(request, cycle, DateTime.Now, request.GUID)
             { Answer = type == Prompt.PromptTypes.OK_CANCEL ? DialogResult.OK : DialogResult.Cancel });
         Assert.True(probe.ShowQuickPrompt("Proceed?").Result);

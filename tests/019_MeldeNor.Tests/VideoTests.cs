@@ -10,18 +10,25 @@ using Xunit;
 /// <summary>The recording viewer of an engine: remote recording and the trigger list it keeps in Video.xml.</summary>
 public class VideoTests
 {
+    // A viewer of the engine, shown, with its recording started and the recording toast up.
+    private static RecordingViewer RecordingOn(EngineRun engine)
+    {
+        var triggers = new DataSet("Triggers");
+        triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
+        var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
+        viewer.Show();
+
+        Support.Field<Button>(viewer, "button1").PerformClick();
+        Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
+        return viewer;
+    }
+
     [Fact]
     public void RemoteRecording_StartsAndStopsOnTheEngine_AndClosingSavesTheTriggers()
     {
         using (var engine = new EngineRun())
         {
-            var triggers = new DataSet("Triggers");
-            triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
-            var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
-            viewer.Show();
-
-            Support.Field<Button>(viewer, "button1").PerformClick();
-            Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
+            var viewer = RecordingOn(engine);
             Assert.Equal(System.Drawing.Color.Red, Support.Field<Label>(viewer, "label1").ForeColor);
             Support.Field<Button>(viewer, "button2").PerformClick();
             Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Stopped"));
@@ -49,13 +56,7 @@ public class VideoTests
         {
             using (var engine = new EngineRun())
             {
-                var triggers = new DataSet("Triggers");
-                triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
-                var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
-                viewer.Show();
-
-                Support.Field<Button>(viewer, "button1").PerformClick();
-                Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
+                var viewer = RecordingOn(engine);
                 ToastManager.RemoveToast(Application.OpenForms.OfType<ToastNotification>().First(t => t.Message == "Recording Screen"));
                 Support.Field<Button>(viewer, "button2").PerformClick();
                 Support.PumpUntil(() => log.ToString().Contains("STOPRECORDING"), 5000);

@@ -26,6 +26,16 @@ Public Class ProcessScreenTests
         SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
     End Sub
 
+    ' The range 100-900 to 0-150, by operator op7, written with the form's Calibrate button.
+    Private Shared Sub Calibrate(form As SeldaVex.frmRunAnalogCalibration)
+        Member(Of TextBox)(form, "_RawMinTB").Text = "100"
+        Member(Of TextBox)(form, "_RawMaxTB").Text = "900"
+        Member(Of TextBox)(form, "_ScaledMinTB").Text = "0"
+        Member(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
+        Member(Of TextBox)(form, "_CommentNameTB").Text = "op7"
+        Member(Of Button)(form, "_btnCalibrate").PerformClick()
+    End Sub
+
     <Fact>
     Public Sub AnalogCalibration_ShowsTheLiveValues_AndWritesTheNewRange()
         Dim item As ToolStripItem = Nothing
@@ -40,12 +50,7 @@ Public Class ProcessScreenTests
         Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
         Try
             Assert.True(WaitFor(Function() Member(Of Label)(form, "_RawValueLabel").Text = "512" AndAlso Member(Of Label)(form, "_ScaledValueLabel").Text = "50", 10))
-            Member(Of TextBox)(form, "_RawMinTB").Text = "100"
-            Member(Of TextBox)(form, "_RawMaxTB").Text = "900"
-            Member(Of TextBox)(form, "_ScaledMinTB").Text = "0"
-            Member(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
-            Member(Of TextBox)(form, "_CommentNameTB").Text = "op7"
-            Member(Of Button)(form, "_btnCalibrate").PerformClick()
+            Calibrate(form)
             Assert.True(EngineGot("KEYPAIR&TAGGROUP::Analog::TAG::Number=3&TAGGROUP::Analog::TAG::RawMin=100&TAGGROUP::Analog::TAG::RawMax... -> 1 Wrote 5 Tag(s)."))
             Assert.Equal({"900", "150"}, {EngineTag("Analog::TAG::RawMax"), EngineTag("Analog::TAG::ScaledMax")})
             ' The record of the calibration is kept once the PLC has had its time (5 s).
@@ -69,12 +74,7 @@ Public Class ProcessScreenTests
             Assert.True(WaitFor(Function() File.ReadAllText(local).Contains("TAG::Go") AndAlso menu.DropDownItems.Count = 1, 10))
             menu.DropDownItems(0).PerformClick()
             form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
-            Member(Of TextBox)(form, "_RawMinTB").Text = "100"
-            Member(Of TextBox)(form, "_RawMaxTB").Text = "900"
-            Member(Of TextBox)(form, "_ScaledMinTB").Text = "0"
-            Member(Of TextBox)(form, "_ScaledMaxTB").Text = "150"
-            Member(Of TextBox)(form, "_CommentNameTB").Text = "op7"
-            Member(Of Button)(form, "_btnCalibrate").PerformClick()
+            Calibrate(form)
             Assert.True(EngineGot("Tag 'TAGGROUP::Analog::TAG::Go' not found."))
             Dim result = Member(Of Label)(form, "_ResultLabel")
             Assert.True(WaitFor(Function() result.Text.StartsWith("Failed"), 4), result.Text)
