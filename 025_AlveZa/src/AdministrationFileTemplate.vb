@@ -1100,7 +1100,7 @@ Public Class AdministrationFileTemplate
         ' Suppresses UpdateMapping while the list is rebuilt.
         bFormChanging = True
 
-        'This will wipe out the mappings and recreate them if any are edited...
+        'This will wipe out the selected template's mappings and recreate them if any are edited...
 
         'Select Selected Template ID
         'Database related ID (not necessary for xml data with implicit associations)
@@ -1111,9 +1111,11 @@ Public Class AdministrationFileTemplate
 
             'Save Existing Template Definitions
             Dim drOriginalTemplateDefinitions = Me.dsFileTemplates.Tables("TemplateMapping").Copy().Rows
-            ' The copy keeps the old rows for lookup after the table is cleared. Matches are found
-            ' in the copy, never in the live table.
-            Me.dsFileTemplates.Tables("TemplateMapping").Clear()
+            ' The copy keeps the old rows for lookup after this template's rows are removed. Matches
+            ' are found in the copy, never in the live table.
+            For Each drOld As DataRow In Me.dsFileTemplates.Tables("TemplateMapping").Select("FileTemplate_Id=" & drTemplateID)
+                Me.dsFileTemplates.Tables("TemplateMapping").Rows.Remove(drOld)
+            Next
             Me.lvMappings.Items.Clear()
 
 

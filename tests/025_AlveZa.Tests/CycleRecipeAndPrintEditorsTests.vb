@@ -167,6 +167,22 @@ Public Class CycleRecipeAndPrintEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Parse Mappings on one template keeps the mappings of the other templates.
+    ''' </summary>
+    <Fact>
+    Public Sub ParsingOneTemplateKeepsTheOtherTemplatesMappings()
+        File.WriteAllText(Path.Combine(folder, "FileTemplate.xml"), File.ReadAllText(Path.Combine(folder, "FileTemplate.xml")).Replace("</BELTADORFILETEMPLATES>",
+            "<FileTemplate><TemplateType>1</TemplateType><TemplateFilePath>Report.docx</TemplateFilePath><Description>Lot Report</Description><TemplateDestinationPath>Reports</TemplateDestinationPath><ReadSchema>false</ReadSchema><WriteSchema>false</WriteSchema>" &
+            "<TemplateMapping><Source>LITERAL::7</Source><DestinationIdentifier>Lot</DestinationIdentifier><DestinationIndex>0</DestinationIndex><Destination>Lot</Destination><SampleValue>7</SampleValue></TemplateMapping></FileTemplate></BELTADORFILETEMPLATES>"))
+        Dim editor As Form = Open("AdministrationFileTemplate")
+        Item(Of ListView)(editor, "lvTemplates").Items(0).Selected = True
+        Item(Of Button)(editor, "ParseMappingsFromTemplateBtn").PerformClick()
+        Item(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal({"Lot", "Serial", "Model"}, Saved("FileTemplate.xml").Tables("TemplateMapping").Rows.Cast(Of DataRow).Select(Function(r) r("DestinationIdentifier").ToString).OrderBy(Function(x) x <> "Lot"))
+    End Sub
+
+    ''' <summary>
     ''' A link to the save-only printer opens (Mono has no paper sizes for it) and its copies are
     ''' saved.
     ''' </summary>
