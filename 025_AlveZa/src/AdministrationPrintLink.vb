@@ -44,6 +44,8 @@ Public Class AdministrationPrintLink
     End Property
 
     Public Sub DisplayDialog(sDataPath As String, drPrintLink As DataRow)
+        Me.sDataPath = sDataPath
+        Me.drPrintLink = drPrintLink
         Me.ShowDialog()
 
     End Sub
@@ -56,9 +58,9 @@ Public Class AdministrationPrintLink
             MsgBox("Please select a Layout, a Mapping, and a Printer.", vbOKOnly Or MsgBoxStyle.Information, "All items are required")
             Exit Sub
         End If
-        drPrintLink("Layout") = CType(Me.cboLayout.SelectedItem, ComboItem).Display
-        drPrintLink("Mapping") = CType(Me.cboMapping.SelectedItem, ComboItem).Display
-        drPrintLink("Printer") = CType(Me.cboPrinter.SelectedItem, ObjectComboItem).Display
+        drPrintLink("Layout") = CType(Me.cboLayout.SelectedItem, ObjectComboItem).Display
+        drPrintLink("Mapping") = CType(Me.cboMapping.SelectedItem, ObjectComboItem).Display
+        drPrintLink("Printer") = CType(Me.cboPrinter.SelectedItem, ObjectComboItem).Value
         drPrintLink("Copies") = Integer.Parse(Me.udCopies.Value.ToString)
         RaiseEvent PrintLinkDataRowAccepted(Me, drPrintLink)
 

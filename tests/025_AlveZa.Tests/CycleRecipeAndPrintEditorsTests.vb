@@ -197,6 +197,28 @@ Public Class CycleRecipeAndPrintEditorsTests
     End Sub
 
     ''' <summary>
+    ''' DisplayDialog opens on the data path and row it is given; OK writes the link's layout and
+    ''' printer into that row.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintLinkDialogOkWritesTheGivenRow()
+        Dim sPath As String = folder & Path.DirectorySeparatorChar
+        Dim editor As New AlveZa.AdministrationPrintLink With {.PrintLinkDataset = AlveZa.Files.ReadDataSet("PrintLink.xml", AlveZa.Files.GetSchema("PrintLink.xml"), sPath)}
+        Dim dr As DataRow = editor.PrintLinkDataset.Copy().Tables("PRINTLINK").Rows(0)
+        dr("LAYOUT") = ""
+        WithDialog(Sub()
+                       Item(Of ListView)(editor, "lvPrintLink").Items(0).Selected = True
+                       Item(Of Button)(editor, "cmdOK").PerformClick()
+                       DeviceLookupAndBackupEditorsTests.Answer("No")
+                       editor.Close()
+                   End Sub,
+                   Sub() editor.DisplayDialog(sPath, dr))
+        editor.Dispose()
+
+        Assert.Equal({"PartLabel", "DSESaveOnly"}, {CStr(dr("LAYOUT")), CStr(dr("PRINTER"))})
+    End Sub
+
+    ''' <summary>
     ''' The mapping editor opened from the label designer imports the layout's variables it lacks.
     ''' </summary>
     <Fact>
