@@ -127,7 +127,9 @@ Partial Public Class AdministrationPrintLayout
                 ' On cancel, put the combo back to the type the row still holds.
                 For i As Integer = 0 To cboSourceType.Items.Count
                     If CType(cboSourceType.Items(i), ComboItem).Value = drImage("sourcetype") Then
+                        bFormChanging = True
                         cboSourceType.SelectedIndex = i
+                        bFormChanging = False
                         Return
                     End If
                 Next

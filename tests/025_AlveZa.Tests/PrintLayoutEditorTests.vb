@@ -113,4 +113,30 @@ Public Class PrintLayoutEditorTests
         Application.DoEvents()
         Assert.Equal(iItems, canvas.Count)
     End Sub
+
+    ''' <summary>
+    ''' Cancel on the source type prompt puts the type back without asking again; the image keeps
+    ''' its source.
+    ''' </summary>
+    <Fact>
+    Public Sub CancelledSourceTypeChangeAsksOnceAndKeepsTheSource()
+        ShowTab("TabPage4")
+        GetType(AlveZa.AdministrationPrintLayout).GetField("lvEditing", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(editor, Item(Of ListView)("lvImages"))
+        Item(Of ToolStripMenuItem)("mnuAddItem").PerformClick()
+        Item(Of ListView)("lvImages").Items(0).Selected = True
+        Dim nPrompts As Integer = 0
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "MessageBoxForm")
+                                 If frm Is Nothing Then Return
+                                 nPrompts += 1
+                                 frm.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Cancel").PerformClick()
+                             End Sub
+        tmr.Start()
+        Item(Of ComboBox)("cboSourceType").SelectedIndex = 1
+        tmr.Dispose()
+
+        Assert.Equal("[default]", Saved().Tables("IMAGE").Rows(0)("source"))
+        Assert.Equal(1, nPrompts)
+    End Sub
 End Class
