@@ -6,19 +6,19 @@ Public Class DetailAnalogCalibrationRoutine
         drCurrent = activeRow
         ParentDataPath = datapath
 
-        ' A missing column or a null value throws here and stops filling at that field, so later
-        ' boxes stay empty while the dialog still opens.
+        ' A missing column or a null PasswordProtected throws here and stops filling at that
+        ' field, so later boxes stay empty while the dialog still opens.
         Try
             'Populate Form with existing data.
             With Me
-                .NameTB.Text = drCurrent.Item("Name")
-                .DescTB.Text = drCurrent.Item("Desc")
-                .DeviceNumberTagTB.Text = drCurrent.Item("CalibNumberTag")
-                .InputMinTagTB.Text = drCurrent.Item("InputMinTag")
-                .InputMaxTagTB.Text = drCurrent.Item("InputMaxTag")
-                .ScaledMinTagTB.Text = drCurrent.Item("ScaledMinTag")
-                .ScaledMaxTagTB.Text = drCurrent.Item("ScaledMaxTag")
-                .ExecuteTagTB.Text = drCurrent.Item("ExecuteTag")
+                .NameTB.Text = drCurrent.Item("Name").ToString
+                .DescTB.Text = drCurrent.Item("Desc").ToString
+                .DeviceNumberTagTB.Text = drCurrent.Item("CalibNumberTag").ToString
+                .InputMinTagTB.Text = drCurrent.Item("InputMinTag").ToString
+                .InputMaxTagTB.Text = drCurrent.Item("InputMaxTag").ToString
+                .ScaledMinTagTB.Text = drCurrent.Item("ScaledMinTag").ToString
+                .ScaledMaxTagTB.Text = drCurrent.Item("ScaledMaxTag").ToString
+                .ExecuteTagTB.Text = drCurrent.Item("ExecuteTag").ToString
                 .PasswordCB.Checked = drCurrent.Item("PasswordProtected")
             End With
 

@@ -444,6 +444,23 @@ Public Class TagTaskAndCalibrationEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Accept on a routine with no device number tag keeps the routine's other tags.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalogCalibrationRoutineWithNoDeviceNumberTagKeepsItsTags()
+        Dim sFile As String = Path.Combine(folder, "AnalogCalibration.xml")
+        File.WriteAllText(sFile, File.ReadAllText(sFile).Replace("<CalibNumberTag>TAG:CalNumber</CalibNumberTag>", ""))
+        Open("AdministrationAnalogCalibration")
+        Dim routines As ListView = Part(Of ListView)(editor, "CalibRoutineLV")
+        routines.Items(0).Selected = True
+        WhenShown("DetailAnalogCalibrationRoutine", Sub(dlg) Part(Of Button)(dlg, "cmdSave").PerformClick())
+        GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(routines, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+        Part(Of Button)(editor, "cmdSave").PerformClick()
+
+        Assert.Equal("TAG:CalExecute", Saved("AnalogCalibration.xml").Tables("Calibration").Rows(0)("ExecuteTag"))
+    End Sub
+
+    ''' <summary>
     ''' An analog calibration file that cannot be read is left as it is when the editor opens.
     ''' </summary>
     <Fact>
