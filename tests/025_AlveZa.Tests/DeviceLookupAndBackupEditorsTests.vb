@@ -122,6 +122,45 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
+    ''' The data dump's XML export of two tables holds each table's own rows.
+    ''' </summary>
+    <Fact>
+    Public Sub DataDumpXmlOfTwoTablesHoldsEachTable()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "Sizes.xml"), "<Sizes><Size><Name>Small</Name></Size></Sizes>")
+        File.WriteAllText(Path.Combine(folder, "Table.xml"), File.ReadAllText(Path.Combine(folder, "Table.xml")).Replace("</TABLES>",
+            "<Table><Name>Sizes</Name><DatabaseName>Size</DatabaseName><Display>Sizes</Display><StorageType>2</StorageType><CommandType>1</CommandType><IdentityColumn /><AppendMethod>0</AppendMethod>" &
+            "<ConnectionString>%%SPECIAL::CONFIGURATIONDATAPATH%%Sizes.xml</ConnectionString><SchemaStyle>1</SchemaStyle><SchemaLocation /><ShownInOutputView>false</ShownInOutputView>" &
+            "<Field><Name>Name</Name><Display>Name</Display><DataType>System.String</DataType></Field></Table></TABLES>"))
+        Dim port As Integer = New EngineStandIn.Engine(folder).Listen(0)
+        Dim editor As Form = Open("DataDump", $"http://127.0.0.1:{port}/%%SPECIAL::CONFIGURATIONDATAPATH%%")
+        Dim tables As ListView = Find(Of ListView)(editor, "lvTables")
+        Dim started As Date = Now
+        Do While tables.Items.Count < 2 AndAlso (Now - started).TotalSeconds < 10
+            Application.DoEvents()
+        Loop
+        Find(Of ComboBox)(editor, "cboReturn").SelectedIndex = 1
+        tables.Items(0).Selected = True
+        tables.Items(1).Selected = True
+        Find(Of CheckBox)(editor, "OpenBox").Checked = False
+        Dim sXml As String = Path.Combine(folder, "dump.xml")
+        WhenShown(Function(f) f.GetType.Name = "DialogForm",
+                  Sub(f)
+                      Dim dlg As Object = Member(f, "owner")
+                      CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = sXml
+                      CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                  End Sub)
+        Find(Of Button)(editor, "cmdDownload").PerformClick()
+        Do While Not File.Exists(sXml) AndAlso (Now - started).TotalSeconds < 20
+            Application.DoEvents()
+        Loop
+        editor.Dispose()
+        Dim ds As DataSet = ReadXml(sXml)
+        Assert.Equal(3, ds.Tables("Models").Rows.Count)
+        Assert.Equal("Small", ds.Tables("Size").Rows(0)("Name"))
+    End Sub
+
+    ''' <summary>
     ''' Rule Configuration: a location renamed under its rule is written to Watchdog.xml by Save.
     ''' </summary>
     <Fact>
