@@ -173,13 +173,12 @@ Public Class AdministrationWatchdog
         cboParmDataType.DisplayMember = "Display"
         cboParmDataType.ValueMember = "Value"
         cboParmDataType.Items.Add(New ObjectComboItem("String", "System.String"))
-        cboParmDataType.Items.Add(New ObjectComboItem("Integer", "System.String"))
+        cboParmDataType.Items.Add(New ObjectComboItem("Integer", "System.Int32"))
         cboParmDataType.Items.Add(New ObjectComboItem("Real/Decimal", "System.Double"))
         cboParmDataType.Items.Add(New ObjectComboItem("True/False", "System.Boolean"))
         cboParmDataType.Items.Add(New ObjectComboItem("Date/Time", "System.DateTime"))
         For i As Integer = 0 To cboParmDataType.Items.Count - 1
-            ' The first entry whose Value matches is selected, so a stored value shared by two
-            ' entries always shows the earlier one.
+            ' The first entry whose Value matches is selected.
             If CType(cboParmDataType.Items.Item(i), ObjectComboItem).Value = sType Then
                 cboParmDataType.SelectedIndex = i
                 Exit For

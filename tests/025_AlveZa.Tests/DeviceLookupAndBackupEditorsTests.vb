@@ -161,6 +161,28 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Rule Configuration: Integer picked for a new parameter still shows when the parameter is
+    ''' selected again, and is saved as System.Int32.
+    ''' </summary>
+    <Fact>
+    Public Sub WatchdogIntegerParameterTypeIsKept()
+        Dim folder As String = NewFolder()
+        Dim editor As Form = Open("AdministrationWatchdog", folder)
+        Find(Of TabControl)(editor, "tabWatchdog").SelectedIndex = 1
+        Find(Of ListView)(editor, "lvRules").Items(0).Selected = True
+        Find(Of ListView)(editor, "lvLocations").Items(0).Selected = True
+        CType(Member(editor, "_mnuAddParameter"), MenuItem).PerformClick()
+        Dim parameters As ListView = Find(Of ListView)(editor, "lvParameters"), types As ComboBox = Find(Of ComboBox)(editor, "cboParmDataType")
+        types.SelectedIndex = 1
+        parameters.Items(0).Selected = False
+        parameters.Items(0).Selected = True
+        Assert.Equal("Integer", types.Text)
+        Find(Of Button)(editor, "cmdSave").PerformClick()
+        editor.Dispose()
+        Assert.Equal("System.Int32", ReadXml(Path.Combine(folder, "Watchdog.xml")).Tables("PARAMETER").Rows(0)("DataType"))
+    End Sub
+
+    ''' <summary>
     ''' Rule Configuration: a location renamed under its rule is written to Watchdog.xml by Save.
     ''' </summary>
     <Fact>
