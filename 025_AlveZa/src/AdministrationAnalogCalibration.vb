@@ -85,7 +85,7 @@ Public Class AdministrationAnalogCalibration
         If dsAnalogCalibs.Tables.Contains("Calibration") Then
             For Each dr In dsAnalogCalibs.Tables("Calibration").Rows
                 Dim lvwItem As New ListViewItem(dr("Name").ToString)
-                lvwItem.SubItems.Add(dr("Desc"))
+                lvwItem.SubItems.Add(dr("Desc").ToString)
                 If dr.Table.Columns.Contains("PasswordProtected") AndAlso Not IsDBNull(dr("PasswordProtected")) Then
                     ' PasswordProtected is shown as True or False. A missing column or a null
                     ' value shows as False.

@@ -461,6 +461,18 @@ Public Class TagTaskAndCalibrationEditorsTests
     End Sub
 
     ''' <summary>
+    ''' A routine whose dialog is cancelled on Add Routine is listed with the others.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalogCalibrationRoutineCancelledOnAddIsListed()
+        Open("AdministrationAnalogCalibration")
+        WhenShown("DetailAnalogCalibrationRoutine", Sub(dlg) Part(Of Button)(dlg, "cmdCancel").PerformClick())
+        Part(Of Button)(editor, "btnAddRoutine").PerformClick()
+
+        Assert.Equal(2, Part(Of ListView)(editor, "CalibRoutineLV").Items.Count)
+    End Sub
+
+    ''' <summary>
     ''' An analog calibration file that cannot be read is left as it is when the editor opens.
     ''' </summary>
     <Fact>
