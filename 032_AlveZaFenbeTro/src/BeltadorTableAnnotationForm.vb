@@ -170,7 +170,7 @@ Public Class BeltadorTableAnnotationForm
                         dtData = GetTableDataFromDataservEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC",
                                                                 sFailureMessage).Tables(0)
                     Else
-                        dtData = GetTableDataFromDataservEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage - 1}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC&Criteria={sCriteria}",
+                        dtData = GetTableDataFromDataservEngine($"http://{Host}:{Port}/GetData?Table={oDataParameter.SourceTable}&RowsPerPage={10}&PageNumber={iCurrentPage}&SortField={oDataParameter.SourceSortField}&SortDirection=DESC&Criteria={sCriteria}",
                                                                 sFailureMessage).Tables(0)
                     End If
 

@@ -139,6 +139,50 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub AnnotationForm_SearchesTheShownPage()
+        Dim dir As String = EngineData()
+        Dim parts As String = File.ReadAllText(dir & "Part.xml")
+        Dim ds As New DataSet
+        ds.ReadXml(dir & "Part.xml")
+        For i As Integer = 3 To 14
+            ds.Tables("Part").Rows.Add(i, "T" & i.ToString("00"), "M1", 1, i, "2024-01-04T00:00:00")
+        Next
+        ds.WriteXml(dir & "Part.xml")
+        Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier")
+        Dim shown As String() = Nothing
+        Try
+            AnswerDialogs(Sub() BeltadorTableAnnotationForm.ShowTableAnnotationForm("127.0.0.1", "19336", anno),
+                          Function(f)
+                              If TypeOf f IsNot BeltadorTableAnnotationForm Then Return False
+                              Dim rows As ListView = Part(Of ListView)(f, "SourceListView")
+                              Dim searched As Boolean = False
+                              Dim steps As Action = Nothing
+                              ' Waits for the first page, searches "T" on page 2 and waits for its rows.
+                              steps = Sub()
+                                          Threading.Thread.Sleep(20)
+                                          If rows.Items.Count > 0 AndAlso Not searched Then
+                                              rows.Items.Clear()
+                                              Part(Of TextBox)(f, "SearchTextBox").Text = "T"
+                                              Part(Of Button)(f, "PageUpButton").PerformClick()
+                                              searched = True
+                                          ElseIf rows.Items.Count > 0 Then
+                                              shown = rows.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+                                              f.Close()
+                                              Return
+                                          End If
+                                          f.BeginInvoke(steps)
+                                      End Sub
+                              f.BeginInvoke(steps)
+                              Return True
+                          End Function)
+        Finally
+            File.WriteAllText(dir & "Part.xml", parts)
+        End Try
+        ' Ten a page, sorted on Serial descending: T14 … T05, then T04, T03.
+        Assert.Equal({"T04", "T03"}, shown)
+    End Sub
+
+    <Fact>
     Public Sub XmlDiscovery_ScansAFileAndHandsOnTheChosenTable()
         Dim picked As DataTable = Nothing
         Dim pickedFile As String = Nothing
