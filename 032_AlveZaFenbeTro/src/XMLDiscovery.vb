@@ -47,7 +47,7 @@ Public Class XMLDiscovery
                     If MsgBox("Would you like to attempt to load this XSD file an XML Data File?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "This Might Not Work") = MsgBoxResult.Yes Then
                         Try
                             If ComboBox1.SelectedIndex = 0 Then
-                                dsScan.ReadXml(txtDataFile.Text, XmlReadMode.IgnoreSchema)
+                                dsScan.ReadXml(txtDataFile.Text, XmlReadMode.InferSchema)
                             Else
                                 dsScan.ReadXml(txtDataFile.Text, XmlReadMode.InferSchema)
                             End If
@@ -60,7 +60,7 @@ Public Class XMLDiscovery
                 Else
                     Try
                         If ComboBox1.SelectedIndex = 0 Then
-                            dsScan.ReadXml(txtDataFile.Text, XmlReadMode.IgnoreSchema)
+                            dsScan.ReadXml(txtDataFile.Text, XmlReadMode.InferSchema)
                         Else
                             dsScan.ReadXml(txtDataFile.Text, XmlReadMode.InferSchema)
                         End If

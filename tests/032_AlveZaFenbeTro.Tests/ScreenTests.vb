@@ -182,8 +182,10 @@ Public Class ScreenTests
         Assert.Equal({"T04", "T03"}, shown)
     End Sub
 
-    <Fact>
-    Public Sub XmlDiscovery_ScansAFileAndHandsOnTheChosenTable()
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    Public Sub XmlDiscovery_ScansAFileAndHandsOnTheChosenTable(readMode As Integer)
         Dim picked As DataTable = Nothing
         Dim pickedFile As String = Nothing
         Dim discovery As New XMLDiscovery
@@ -193,7 +195,7 @@ Public Class ScreenTests
                                             End Sub
         discovery.Show()
         Part(Of TextBox)(discovery, "txtDataFile").Text = DataFolder & "Part.xml"
-        Part(Of ComboBox)(discovery, "ComboBox1").SelectedIndex = 1
+        Part(Of ComboBox)(discovery, "ComboBox1").SelectedIndex = readMode
         Part(Of Button)(discovery, "cmdScan").PerformClick()
         Dim tables As ListView = Part(Of ListView)(discovery, "lvTable")
         Assert.Equal({"Part"}, tables.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
