@@ -104,7 +104,7 @@ Public Class DataServTableDisplay
         Select Case myTable.StorageType
 
             Case Table.DataStoreType.SQL
-                myTable.Database = New BeltadorSQLInterface(drTable("ConnectionString"))
+                myTable.Database = New BeltadorSQLInterface(myTable.ConnectionString)
                 myTable.StorageType = Table.DataStoreType.SQL
 
             Case Table.DataStoreType.Oracle
