@@ -4,8 +4,8 @@ Imports Oracle.ManagedDataAccess
 Imports Oracle.ManagedDataAccess.Client
 
 ''' <summary>
-''' Oracle back end for FenbeTrobase. It reads whole tables, inserts single rows and runs ad hoc
-''' queries, and the other operations throw NotImplementedException.
+''' Oracle back end for FenbeTrobase. It reads tables, whole or by criteria, inserts single rows
+''' and runs ad hoc queries, and the other operations throw NotImplementedException.
 ''' </summary>
 <System.Serializable()> Public Class FenbeTrobase_OracleManaged
     Inherits FenbeTrobase
@@ -128,6 +128,7 @@ Imports Oracle.ManagedDataAccess.Client
                 Dim sFieldList As String = GetCommandFieldList(dtTable, False)
                 Dim sTableName As String = dtTable.DatabaseName
                 cCommand.CommandText = String.Format("SELECT {0} FROM {1}", sFieldList, sTableName)
+                AddCriteriaFromCriterionCollection(cCommand, colCriteria)
 
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
@@ -186,6 +187,7 @@ Imports Oracle.ManagedDataAccess.Client
                 Dim sFieldList As String = GetCommandFieldList(dtTable, False)
                 Dim sTableName As String = dtTable.DatabaseName
                 cCommand.CommandText = String.Format("SELECT {0} FROM {1}", sFieldList, sTableName)
+                AddCriteriaFromCriterionCollection(cCommand, colCriteria)
 
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
@@ -299,6 +301,54 @@ Imports Oracle.ManagedDataAccess.Client
                 cmd.Parameters.Add(pValue)
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Appends colCriteria as a WHERE clause, joined with AND. Each operand is bound as a
+    ''' parameter, named in clause order as ODP.NET binds by position.
+    ''' </summary>
+    Private Sub AddCriteriaFromCriterionCollection(cmd As OracleCommand, colCriteria As CriterionCollection)
+        Dim lsWhere As New List(Of String)
+        For Each crit As Criterion In colCriteria
+            Dim sParam As String = ":c" & cmd.Parameters.Count
+            Select Case crit.Operator
+                Case Criterion.CompareType.Equal
+                    If crit.Operand Is DBNull.Value Then
+                        lsWhere.Add(crit.Field.Name & " IS NULL")
+                        Continue For
+                    End If
+                    lsWhere.Add(crit.Field.Name & " = " & sParam)
+                Case Criterion.CompareType.NotEqual
+                    lsWhere.Add(crit.Field.Name & " <> " & sParam)
+                Case Criterion.CompareType.GreaterThan
+                    lsWhere.Add(crit.Field.Name & " > " & sParam)
+                Case Criterion.CompareType.GreaterThanOrEqual
+                    lsWhere.Add(crit.Field.Name & " >= " & sParam)
+                Case Criterion.CompareType.LessThan
+                    lsWhere.Add(crit.Field.Name & " < " & sParam)
+                Case Criterion.CompareType.Contains
+                    lsWhere.Add(crit.Field.Name & " LIKE '%' || " & sParam & " || '%'")
+                Case Criterion.CompareType.StartsWith
+                    lsWhere.Add(crit.Field.Name & " LIKE " & sParam & " || '%'")
+                Case Criterion.CompareType.EndsWith
+                    lsWhere.Add(crit.Field.Name & " LIKE '%' || " & sParam)
+                Case Criterion.CompareType.Between
+                    lsWhere.Add(crit.Field.Name & " BETWEEN " & sParam & " AND :c" & (cmd.Parameters.Count + 1))
+                    cmd.Parameters.Add(New OracleParameter(sParam, crit.Operand))
+                    cmd.Parameters.Add(New OracleParameter(":c" & cmd.Parameters.Count, crit.Operand2))
+                    Continue For
+                Case Criterion.CompareType.In
+                    Dim lsValues As New List(Of String)
+                    For Each sValue As String In Split(crit.Operand.ToString, ",")
+                        lsValues.Add(":c" & cmd.Parameters.Count)
+                        cmd.Parameters.Add(New OracleParameter(lsValues.Last, sValue))
+                    Next
+                    lsWhere.Add(crit.Field.Name & " IN (" & String.Join(",", lsValues) & ")")
+                    Continue For
+            End Select
+            cmd.Parameters.Add(New OracleParameter(sParam, crit.Operand))
+        Next
+        If lsWhere.Count > 0 Then cmd.CommandText &= " WHERE " & String.Join(" AND ", lsWhere)
     End Sub
 
     Public Shared Function GetDBType(theType As Type) As Data.SqlDbType
