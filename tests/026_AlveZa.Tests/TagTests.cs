@@ -172,6 +172,20 @@ public class TagTests
     }
 
     [Fact]
+    public void ConvertOldSlc_AddressAfterARangeIsNotInIt()
+    {
+        DataSet ds = OldTagTable(new[] { "Name", "FileAddr", "Size" },
+            new object[] { "GroupA", "N7:0", "10" },
+            new object[] { "GroupB", "N7:10", "10" },
+            new object[] { "First", "N7:10", null });
+
+        TagList list = TagUtils.Convert_DSEOldToTaglist(ds, "SLC1");
+
+        Assert.Null(list.Tag("GroupA", "First"));
+        Assert.NotNull(list.Tag("GroupB", "First"));
+    }
+
+    [Fact]
     public void TagFromRegex_MakesStringTagsFromNameValuePairs()
     {
         Tag[] tags = TagUtils.TagFromRegex(@"(\w+)=(\w+)", "A=1;B=two", "G");

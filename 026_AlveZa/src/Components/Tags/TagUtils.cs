@@ -202,9 +202,9 @@ namespace AlveZa.Components.Tags
             {
 
                 List<object[]> group = groupmap[sourceparts[0]];
-                // Range end is inclusive of start plus length, so start 10 length 5 matches 10
-                // through 15.
-                resultGroup.AddRange(group.Where(test => Convert.ToInt32(sourceparts[1]) >= Convert.ToInt32(test[0]) && Convert.ToInt32(sourceparts[1]) <= (Convert.ToInt32(test[0]) + Convert.ToInt32(test[1]))).Select(test => Convert.ToString(test[2])));
+                // A range ends before start plus length, so start 10 length 5 matches 10
+                // through 14.
+                resultGroup.AddRange(group.Where(test => Convert.ToInt32(sourceparts[1]) >= Convert.ToInt32(test[0]) && Convert.ToInt32(sourceparts[1]) < (Convert.ToInt32(test[0]) + Convert.ToInt32(test[1]))).Select(test => Convert.ToString(test[2])));
             }
             // Unmatched addresses go to the CONVERSION group.
             if (resultGroup.Count == 0) resultGroup.Add(DefaultTaggroupName);
