@@ -50,7 +50,8 @@ namespace IxvaNo
                     await translator.Sort(cachedModel, data.SortColumn, data.SortIsNumeric);
                 }
 
-                Data.Util.GetWriterFromString(data.DestinationString, data.DestinationTableName, outputtype).Write(cachedModel);
+                if (!Data.Util.GetWriterFromString(data.DestinationString, data.DestinationTableName, outputtype).Write(cachedModel))
+                    cachedModel = null;
             }
             catch (Exception)
             {

@@ -86,6 +86,13 @@ public class ImporterTests
     }
 
     [Fact]
+    public async Task Import_IntoAFolderThatDoesNotExist_ReturnsNoModel()
+    {
+        var data = new ImportData { SourceString = Path.Combine(Data, "parts.csv"), HasHeaders = true, DestinationString = Path.Combine(Data, "missing", "out.csv") };
+        Assert.Null(await ImportDataAdapter.ProcessData(data));
+    }
+
+    [Fact]
     public void Util_PicksReaderAndWriter_FromTextOrIndex()
     {
         Assert.IsType<SqlServerDataSource>(Util.GetSourceFromString("Database=parts;Server=127.0.0.1"));
