@@ -85,7 +85,7 @@ namespace DataservAnalytics {
                 await CountlySDK.Countly.Instance.SessionBegin();
                 // Keeps the session alive every 60 seconds until the process exits; no token is
                 // passed, so it cannot be stopped.
-                PeriodicTask.Run(async ()=>await CountlySDK.Countly.Instance.SessionUpdate(60), TimeSpan.FromSeconds(60));
+                PeriodicTask.Run(()=>CountlySDK.Countly.Instance.SessionUpdate(60).Wait(), TimeSpan.FromSeconds(60));
             }
             catch (Exception) { }
         }

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using CountlySDK.CountlyCommon;
@@ -99,6 +100,27 @@ public class AnalyticsTests : IDisposable
         Assert.Contains("event Security count=1 [Permission=Admin]", recorded);
         Assert.Contains("error boom", recorded);
         Assert.Contains("session end", recorded);
+    }
+
+    [Fact]
+    public void SessionUpdate_ThatFails_LeavesTheProcessRunning()
+    {
+        SetValue("CollectAnalytics", "True");
+        NewAnalytics("No", out _).Start("test-app");
+        var saved = CountlyBase.RecordFile + ".saved";
+        File.Move(CountlyBase.RecordFile, saved);
+        Directory.CreateDirectory(CountlyBase.RecordFile);
+        try
+        {
+            System.Threading.Thread.Sleep(TimeSpan.FromSeconds(65));
+        }
+        finally
+        {
+            Directory.Delete(CountlyBase.RecordFile);
+            File.Move(saved, CountlyBase.RecordFile);
+        }
+        Assert.Contains(CountlyBase.Recorded, r => r.EndsWith("session update 60s"));
+        CountlySDK.Countly.Instance.SessionEnd();
     }
 
     [Fact]
