@@ -128,6 +128,7 @@ Public Class FlowmeterStats
             tmr.Start()
         Catch ex As Exception
             Dim msgDisp As New MessageDisplay("Error", ex.Message, Theme.Themes.Error, ButtonType.Okay, Nothing)
+            tmr.Start()
         End Try
     End Sub
 

@@ -42,7 +42,28 @@ Public Class FlowmeterTests
                          lv.Items.Cast(Of ListViewItem).Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))).ToArray())
             Assert.Equal("Total: 22.75", total.Text)
 
+            ' A tick that fails (a meter's tag is missing) shows its error, and the next ticks update again.
+            Dim meter As DataRow = Find(Of DataSet)(lv.Items(0).Tag, "SystemData").Tables("FLOWMETER").Rows(0)
+            meter("TagPrefix") = "FMX_"
+            Dim iErrors As Integer = 0
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick, Sub()
+                                            For Each dlg In Application.OpenForms.OfType(Of BeltadorMessaging.MessageDisplay).Where(Function(f) f.Visible).ToList()
+                                                iErrors += 1
+                                                meter("TagPrefix") = "FMA_"
+                                                dlg.DialogResult = DialogResult.OK
+                                            Next
+                                        End Sub
+                answer.Start()
+                Pump(4000)
+            End Using
+            Assert.Equal(1, iErrors)
             lv.Items(1).Checked = False
+            For i As Integer = 1 To 50
+                If total.Text <> "Total: 22.75" Then Exit For
+                Pump(100)
+            Next
+            Assert.Equal("Total: 15.5", total.Text)
             Invoke(frm, "ResetSelectedToolStripMenuItem_Click", frm, EventArgs.Empty)
             Find(Of Timers.Timer)(frm, "tmr").Stop()
         End Using
