@@ -93,6 +93,21 @@ public class ImporterTests
     }
 
     [Fact]
+    public async Task Import_FromAMissingWorkbook_ReturnsNoModel_AndKeepsTheDestination()
+    {
+        var destination = Path.Combine(Path.GetTempPath(), "ixvano-kept.csv");
+        File.WriteAllText(destination, Existing[0]);
+        using (var timer = new System.Windows.Forms.Timer { Interval = 100 })
+        {
+            // Answers the reader's message.
+            timer.Tick += (s, e) => Application.OpenForms.Cast<Form>().ToList().ForEach(f => f.Close());
+            timer.Start();
+            Assert.Null(await ImportDataAdapter.ProcessData(new ImportData { SourceString = Path.Combine(Data, "missing.xlsx"), DestinationString = destination }, "excel", "csv"));
+        }
+        Assert.Equal(Existing[0], File.ReadAllText(destination));
+    }
+
+    [Fact]
     public void Util_PicksReaderAndWriter_FromTextOrIndex()
     {
         Assert.IsType<SqlServerDataSource>(Util.GetSourceFromString("Database=parts;Server=127.0.0.1"));

@@ -25,8 +25,8 @@ namespace IxvaNo.Data.Parsing
         }
 
         /// <summary>
-        /// A file that cannot be opened or parsed shows a message and returns an empty model
-        /// without a table name; only the first sheet is read.
+        /// A file that cannot be opened or parsed shows a message and the error is thrown on to the
+        /// caller; only the first sheet is read.
         /// </summary>
         override public async Task<DataModel> Read(string filePath)
         {
@@ -62,6 +62,7 @@ namespace IxvaNo.Data.Parsing
             catch (Exception)
             {
                 MessageBox.Show("Either table does not exist, or connection could not be established.");
+                throw;
             }
 
             return model;
