@@ -336,7 +336,7 @@ namespace ZenraNex
             operationPrompt.SpawnOperations.Add(new SpawnOperation("PluginPromptManyWrite", "Operation.TriggerTypes.PLCValue", tagFullName, "LITERAL::1"));
 
             // WriteUserInputToTag current field values
-            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptManyWrite", Operation.OperationType.PLCWrite, title, Operation.TriggerTypes.PLCValue, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
+            Operation operationPromptWriteUserInputToTag = new Operation("PluginPromptManyWrite", Operation.OperationType.PLCWrite, title, Operation.TriggerTypes.UserInitiated, tagFullName, "LITERAL::1", "", Prompt.PromptTypes.NONE, "")
             {
                 WriteTags = resultTagFullPaths
             };

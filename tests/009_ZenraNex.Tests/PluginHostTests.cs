@@ -152,6 +152,21 @@ public class PluginHostTests : IDisposable
     }
 
     [Fact]
+    public void PromptForManyInputs_ReturnsTheAnswers_OnlyThePromptFollowsTheTriggerTag()
+    {
+        var probe = Started<Probe>();
+        context.Methods.IssueOperationRequest = (op, client) =>
+        {
+            context.BeltadorTaglist.Tag("TAGGROUP::DATASERVTAGS::TAG::PluginPromptManyResult_0").Value = "Blue";
+            context.BeltadorTaglist.Tag("TAGGROUP::DATASERVTAGS::TAG::PluginPromptManyResult_1").Value = "7";
+        };
+        Assert.Equal(new[] { "Blue", "7" }, probe.PromptForManyInputs("Colour and size?", new[] { "Colour", "Size" }));
+        // The write runs as the prompt's spawn, once the operator has answered.
+        Assert.Equal(new[] { "PluginPromptMany" }, context.BeltadorManualOperations["PluginSequenceMany_2"].Operations.Cast<Operation>()
+            .Where(o => o.TriggerType == Operation.TriggerTypes.PLCValue).Select(o => o.Name));
+    }
+
+    [Fact]
     public void ShowImageToUser_IssuesADisplayOperationForTheImage()
     {
         var probe = Started<Probe>();
