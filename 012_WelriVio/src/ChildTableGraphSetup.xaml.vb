@@ -252,6 +252,8 @@ Public Class ChildTableGraphSetup
             .Item("SortDir") = CType(cboSortDirection.SelectedItem, Controls.ComboBoxItem).Tag
             .Item("YScaleLogarithmic") = cboYAxisScaleType.SelectedIndex = 1
             .Item("XScaleLogarithmic") = cboXAxisScaleType.SelectedIndex = 1
+            .Item("YAxisAlignment") = cboYAxisAlignment.SelectedIndex
+            .Item("PlotYAxis") = chkPlotYAxis.IsChecked
             .Item("Linesize") = CInt(txtLineSize.Text)
             .Item("PointSize") = CInt(txtPointSize.Text)
             .Item("ConnectPoints") = chkConnectPoints.IsChecked
