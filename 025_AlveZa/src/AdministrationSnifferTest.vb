@@ -210,7 +210,7 @@ Public Class AdministrationSnifferTest
         drNew("Name") = "SnifferTestTopMargin"
         drNew("Display") = "Sniffer Test Top Margin"
         drNew("Value") = 266
-        drNew("DataType") = "System.Integer"
+        drNew("DataType") = "System.Int32"
         drNew("Location") = "Generic"
 
         Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(drNew)
@@ -231,7 +231,7 @@ Public Class AdministrationSnifferTest
         drNew("Name") = "SnifferTestTopMargin"
         drNew("Display") = "Sniffer Test Top Margin"
         drNew("Value") = value
-        drNew("DataType") = "System.Integer"
+        drNew("DataType") = "System.Int32"
         drNew("Location") = "Generic"
 
         Me.dsEnvironment.Tables("ENVIRONMENTITEM").Rows.Add(drNew)

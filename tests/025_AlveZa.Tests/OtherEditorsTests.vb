@@ -80,6 +80,7 @@ Public Class OtherEditorsTests
         Dim ds As New DataSet
         ds.ReadXml(Path.Combine(folder, "Environment.xml"))
         Assert.Equal("True", ds.Tables("ENVIRONMENTITEM").Select("Name='SnifferTestEnabled'")(0)("Value").ToString)
+        Assert.NotNull(Type.GetType(ds.Tables("ENVIRONMENTITEM").Select("Name='SnifferTestTopMargin'")(0)("DataType").ToString))
         Dim dsBackup As New DataSet
         dsBackup.ReadXml(Directory.GetFiles(Path.Combine(folder, "Backup"), "Table.*").Single)
         Assert.NotNull(dsBackup.Tables("Table"))
