@@ -20,8 +20,7 @@ Public Class ProcessScreenTests
 
     ''' <summary>Puts a file into the stand-in's data folder and has the HMI fetch it, as it does on a change.</summary>
     Friend Shared Sub DeliverFile(name As String, content As String)
-        Dim data As String = Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")
-        data = XDocument.Parse(data).Descendants("ObjectData").First().Value
+        Dim data As String = SnifferCaptureTests.EngineData()
         File.WriteAllText(Path.Combine(data, name), content)
         SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
     End Sub
@@ -64,7 +63,7 @@ Public Class ProcessScreenTests
     Public Sub AnalogCalibration_ReportsTheExecuteWritesOwnAnswer()
         Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
         MainScreen()
-        Dim data As String = XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim data As String = SnifferCaptureTests.EngineData()
         Dim good As String = File.ReadAllText(Path.Combine(data, "AnalogCalibration.xml"))
         Dim local As String = Path.Combine(SeldaVex.FileHandler.getInstance.ACTIVE_FILE_PATH, "AnalogCalibration.xml")
         ' An execute tag the engine does not have: the range writes, the execute write is refused.
@@ -169,7 +168,7 @@ Public Class ProcessScreenTests
     Public Sub UnreadableFile_PromptsToPullTheEngineVersionAgain()
         Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
         MainScreen()
-        Dim data As String = XDocument.Parse(Engine($"GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim data As String = SnifferCaptureTests.EngineData()
         Dim good As String = File.ReadAllText(Path.Combine(data, "AnalogCalibration.xml"))
         Dim message As String = Nothing
         Using WhenShown(Of SeldaVex.PromptForm)(Sub(p)

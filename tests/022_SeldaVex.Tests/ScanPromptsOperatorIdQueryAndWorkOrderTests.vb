@@ -85,7 +85,7 @@ Public Class ScanPromptsOperatorIdQueryAndWorkOrderTests
 
     ''' <summary>Puts a file into the stand-in's data folder and has the HMI fetch it, as it does on a change.</summary>
     Private Shared Sub DeliverFile(name As String, content As String)
-        Dim data As String = XDocument.Parse(Engine("GetSpecialTag?SpecialTag=CONFIGURATIONDATAPATH")).Descendants("ObjectData").First().Value
+        Dim data As String = SnifferCaptureTests.EngineData()
         File.WriteAllText(Path.Combine(data, name), content)
         SeldaVex.FileHandler.getInstance.RequestSpecificFile(name)
     End Sub

@@ -92,6 +92,23 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Downloads the data dump's selected tables, answering its save dialog with sFile, and waits
+    ''' for the file until 20 s after started.
+    ''' </summary>
+    Private Shared Sub Download(ByVal editor As Form, ByVal sFile As String, ByVal started As Date)
+        WhenShown(Function(f) f.GetType.Name = "DialogForm",
+                  Sub(f)
+                      Dim dlg As Object = Member(f, "owner")
+                      CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = sFile
+                      CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                  End Sub)
+        Find(Of Button)(editor, "cmdDownload").PerformClick()
+        Do While Not File.Exists(sFile) AndAlso (Now - started).TotalSeconds < 20
+            Application.DoEvents()
+        Loop
+    End Sub
+
+    ''' <summary>
     ''' The data dump lists the engine's tables and saves the table picked as CSV from GetData.
     ''' </summary>
     <Fact>
@@ -107,16 +124,7 @@ Public Class DeviceLookupAndBackupEditorsTests
         tables.Items(0).Selected = True
         Find(Of CheckBox)(editor, "OpenBox").Checked = False
         Dim sCsv As String = Path.Combine(folder, "dump.csv")
-        WhenShown(Function(f) f.GetType.Name = "DialogForm",
-                  Sub(f)
-                      Dim dlg As Object = Member(f, "owner")
-                      CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = sCsv
-                      CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-                  End Sub)
-        Find(Of Button)(editor, "cmdDownload").PerformClick()
-        Do While Not File.Exists(sCsv) AndAlso (Now - started).TotalSeconds < 20
-            Application.DoEvents()
-        Loop
+        Download(editor, sCsv, started)
         editor.Dispose()
         Assert.Equal({"Model_ID,Model,FillVolume", "1,A100,250", "2,A200,500", "3,B100,750"}, File.ReadAllLines(sCsv))
     End Sub
@@ -144,16 +152,7 @@ Public Class DeviceLookupAndBackupEditorsTests
         tables.Items(1).Selected = True
         Find(Of CheckBox)(editor, "OpenBox").Checked = False
         Dim sXml As String = Path.Combine(folder, "dump.xml")
-        WhenShown(Function(f) f.GetType.Name = "DialogForm",
-                  Sub(f)
-                      Dim dlg As Object = Member(f, "owner")
-                      CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = sXml
-                      CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-                  End Sub)
-        Find(Of Button)(editor, "cmdDownload").PerformClick()
-        Do While Not File.Exists(sXml) AndAlso (Now - started).TotalSeconds < 20
-            Application.DoEvents()
-        Loop
+        Download(editor, sXml, started)
         editor.Dispose()
         Dim ds As DataSet = ReadXml(sXml)
         Assert.Equal(3, ds.Tables("Models").Rows.Count)

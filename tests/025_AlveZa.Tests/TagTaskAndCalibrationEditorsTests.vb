@@ -454,7 +454,7 @@ Public Class TagTaskAndCalibrationEditorsTests
         Dim routines As ListView = Part(Of ListView)(editor, "CalibRoutineLV")
         routines.Items(0).Selected = True
         WhenShown("DetailAnalogCalibrationRoutine", Sub(dlg) Part(Of Button)(dlg, "cmdSave").PerformClick())
-        GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(routines, {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+        Raise(routines, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
         Part(Of Button)(editor, "cmdSave").PerformClick()
 
         Assert.Equal("TAG:CalExecute", Saved("AnalogCalibration.xml").Tables("Calibration").Rows(0)("ExecuteTag"))

@@ -104,34 +104,46 @@ Public Class ScreenTests
         display.Close()
     End Sub
 
-    <Fact>
-    Public Sub AnnotationForm_WritesANoteOnTheSelectedRow()
-        Dim dir As String = EngineData()
-        Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier") With {.AnnotationSourceTablefield = "SourceTable"}
+    ''' <summary>
+    ''' Opens the annotation form on the stand-in and runs a step on its thread every 20 ms, given the
+    ''' form and its source rows, until the step returns True; then closes the form.
+    ''' </summary>
+    Private Shared Sub OnAnnotationForm(anno As TableAnnotation, stepDone As Func(Of Form, ListView, Boolean))
         AnswerDialogs(Sub() BeltadorTableAnnotationForm.ShowTableAnnotationForm("127.0.0.1", "19336", anno),
                       Function(f)
                           If TypeOf f IsNot BeltadorTableAnnotationForm Then Return False
                           Dim rows As ListView = Part(Of ListView)(f, "SourceListView")
-                          Dim saved As Boolean = False
                           Dim steps As Action = Nothing
-                          ' Waits for the rows, notes the row S2 and saves, then waits for the saved note and the refreshed list.
                           steps = Sub()
                                       Threading.Thread.Sleep(20)
-                                      If Not saved AndAlso rows.Items.Count > 0 Then
-                                          rows.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "S2").Selected = True
-                                          Part(Of TextBox)(f, "NoteTB").Text = "checked twice"
-                                          Part(Of TextBox)(f, "UserTB").Text = "op7"
-                                          Part(Of Button)(f, "MetroButton1").PerformClick()
-                                          saved = True
-                                      ElseIf saved AndAlso File.Exists(dir & "PartNote.xml") AndAlso rows.Items.Count > 0 AndAlso rows.SelectedItems.Count = 0 Then
+                                      If stepDone(f, rows) Then
                                           f.Close()
-                                          Return
+                                      Else
+                                          f.BeginInvoke(steps)
                                       End If
-                                      f.BeginInvoke(steps)
                                   End Sub
                           f.BeginInvoke(steps)
                           Return True
                       End Function)
+    End Sub
+
+    <Fact>
+    Public Sub AnnotationForm_WritesANoteOnTheSelectedRow()
+        Dim dir As String = EngineData()
+        Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier") With {.AnnotationSourceTablefield = "SourceTable"}
+        Dim saved As Boolean = False
+        ' Waits for the rows, notes the row S2 and saves, then waits for the saved note and the refreshed list.
+        OnAnnotationForm(anno, Function(f, rows)
+                                   If Not saved AndAlso rows.Items.Count > 0 Then
+                                       rows.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "S2").Selected = True
+                                       Part(Of TextBox)(f, "NoteTB").Text = "checked twice"
+                                       Part(Of TextBox)(f, "UserTB").Text = "op7"
+                                       Part(Of Button)(f, "MetroButton1").PerformClick()
+                                       saved = True
+                                       Return False
+                                   End If
+                                   Return saved AndAlso File.Exists(dir & "PartNote.xml") AndAlso rows.Items.Count > 0 AndAlso rows.SelectedItems.Count = 0
+                               End Function)
         Dim notes As New DataSet
         notes.ReadXml(dir & "PartNote.xml")
         Dim note As DataRow = notes.Tables("PartNote").Rows.Cast(Of DataRow).Single()
@@ -151,30 +163,20 @@ Public Class ScreenTests
         Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier")
         Dim shown As String() = Nothing
         Try
-            AnswerDialogs(Sub() BeltadorTableAnnotationForm.ShowTableAnnotationForm("127.0.0.1", "19336", anno),
-                          Function(f)
-                              If TypeOf f IsNot BeltadorTableAnnotationForm Then Return False
-                              Dim rows As ListView = Part(Of ListView)(f, "SourceListView")
-                              Dim searched As Boolean = False
-                              Dim steps As Action = Nothing
-                              ' Waits for the first page, searches "T" on page 2 and waits for its rows.
-                              steps = Sub()
-                                          Threading.Thread.Sleep(20)
-                                          If rows.Items.Count > 0 AndAlso Not searched Then
-                                              rows.Items.Clear()
-                                              Part(Of TextBox)(f, "SearchTextBox").Text = "T"
-                                              Part(Of Button)(f, "PageUpButton").PerformClick()
-                                              searched = True
-                                          ElseIf rows.Items.Count > 0 Then
-                                              shown = rows.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
-                                              f.Close()
-                                              Return
-                                          End If
-                                          f.BeginInvoke(steps)
-                                      End Sub
-                              f.BeginInvoke(steps)
-                              Return True
-                          End Function)
+            Dim searched As Boolean = False
+            ' Waits for the first page, searches "T" on page 2 and waits for its rows.
+            OnAnnotationForm(anno, Function(f, rows)
+                                       If rows.Items.Count = 0 Then Return False
+                                       If Not searched Then
+                                           rows.Items.Clear()
+                                           Part(Of TextBox)(f, "SearchTextBox").Text = "T"
+                                           Part(Of Button)(f, "PageUpButton").PerformClick()
+                                           searched = True
+                                           Return False
+                                       End If
+                                       shown = rows.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+                                       Return True
+                                   End Function)
         Finally
             File.WriteAllText(dir & "Part.xml", parts)
         End Try
