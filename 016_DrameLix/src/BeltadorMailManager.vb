@@ -271,6 +271,7 @@ Public Class BeltadorMailManager
             n = Me.DefaultMailServer
         End If
         Dim DMS As DataservMail = Me.lBeltadorMailServers.Where(Function(DMS1 As DataservMail) DMS1.Name = n).FirstOrDefault()
+        If DMS Is Nothing Then Exit Sub
         Me.lBeltadorMailServers.Remove(DMS)
         DMS.Close()
         ' If the removed server was the default, the first remaining server becomes default. If

@@ -56,4 +56,16 @@ Public Class MailTests
             Assert.Contains("Press stopped", smtp.Messages.Single())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RemovingANameThatMatchesNoServer_LeavesTheServersAsTheyAre()
+        BeltadorMailManager.Reset()
+        Dim manager As BeltadorMailManager = BeltadorMailManager.getInstance()
+        manager.AddMailServer(New DataservMail("Plant", True))
+        manager.RemoveMailServer("Office")
+        Assert.Single(manager.MailServers)
+        manager.RemoveMailServer("Default")
+        manager.RemoveMailServer("Default")
+        Assert.Empty(manager.MailServers)
+    End Sub
 End Class
