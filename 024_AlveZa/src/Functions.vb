@@ -822,8 +822,11 @@ Public Class Functions
 
     Public Shared Sub CleanupTempDir()
         Dim sPath As String = IO.Path.GetTempPath()
-        For Each sFile In IO.Directory.GetFiles(sPath, "tmp*.tmp")
-            File.Delete(sFile)
+        For Each sFile In IO.Directory.GetFiles(sPath, "tmp????????-????-????-????-????????????.tmp")
+            Try
+                File.Delete(sFile)
+            Catch ex As IOException
+            End Try
         Next
     End Sub
 

@@ -22,6 +22,17 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub CleanupTempDir_DeletesOnlyTheSerializeTempFiles()
+        Dim other As String = Path.GetTempFileName()
+        Dim own As String = Path.Combine(Path.GetTempPath(), "tmp" & Guid.NewGuid.ToString & ".tmp")
+        File.WriteAllText(own, "x")
+        Functions.CleanupTempDir()
+        Assert.True(File.Exists(other))
+        Assert.False(File.Exists(own))
+        File.Delete(other)
+    End Sub
+
+    <Fact>
     Public Sub SerialBinder_FindsTypesWrittenUnderAnotherAssemblyName()
         Dim col As New LookupColorCollection From {New LookupColor("Error", Color.White, Color.Red)}
         Dim bytes() As Byte = Functions.SerializeToMemoryStream(col).ToArray()
