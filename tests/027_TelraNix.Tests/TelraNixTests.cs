@@ -96,6 +96,13 @@ public class TelraNixTests
     }
 
     [Fact]
+    public void StepperPacket_AppendedData_IsCountedInTheLengthWithObjectAndCommand()
+    {
+        var packet = new StepperPacket(0x01, 0x06, 0x03, 0x40, 0x07, 0x09, new byte[] { 0x01 }).AppendData(new byte[] { 0x02, 0x03 });
+        Assert.Equal(new StepperPacket(0x01, 0x06, 0x05, 0x40, 0x07, 0x09, new byte[] { 0x01, 0x02, 0x03 }).GetBytes(), packet.GetBytes());
+    }
+
+    [Fact]
     public void Sniffer_SettingsAreReadWhileTheFileIsOpenForReadingElsewhere()
     {
         using (File.OpenRead(TestData("Sniffer.xml")))

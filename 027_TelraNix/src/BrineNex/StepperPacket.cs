@@ -123,13 +123,13 @@ namespace TelraNix.BrineNex
         public StepperPacket SetLastDataElement(byte element) => SetDataElement(Data.Length - 1,element);
 
         /// <summary>
-        /// PayloadLength is set to the new data count alone. The byte cast wraps once the count
-        /// passes 255.
+        /// PayloadLength is set to the new data count plus the object and command bytes. The byte
+        /// cast wraps once that count passes 255.
         /// </summary>
         public StepperPacket AppendData(byte[] element)
         {
             Data = Data.Concat(element).ToArray();
-            PayloadLength = (byte)Data.Length;
+            PayloadLength = (byte)(Data.Length + 2);
             return this;
         }
     }
