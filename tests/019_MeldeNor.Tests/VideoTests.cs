@@ -13,14 +13,36 @@ public class VideoTests
     // A viewer of the engine, shown, with its recording started and the recording toast up.
     private static RecordingViewer RecordingOn(EngineRun engine)
     {
-        var triggers = new DataSet("Triggers");
-        triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
-        var viewer = new RecordingViewer(engine.Address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = engine.Address };
+        var viewer = ViewerOf(engine.Address);
         viewer.Show();
 
         Support.Field<Button>(viewer, "button1").PerformClick();
         Support.PumpUntil(() => Application.OpenForms.OfType<ToastNotification>().Any(t => t.Message == "Recording Screen"));
         return viewer;
+    }
+
+    // A viewer of the engine at address, not yet shown, with an empty trigger list.
+    private static RecordingViewer ViewerOf(string address)
+    {
+        var triggers = new DataSet("Triggers");
+        triggers.Tables.Add("Trigger").Columns.AddRange(new[] { new DataColumn("Tag"), new DataColumn("Val") });
+        return new RecordingViewer(address + "/%%SPECIAL::CONFIGURATIONDATAPATH%%", triggers) { Address = address };
+    }
+
+    [Fact]
+    public void RemoteRecording_OnAnEngineThatCannotBeReached_ShowsWhyAndDoesNotStart()
+    {
+        var viewer = ViewerOf("HTTP://127.0.0.1:1");
+        viewer.Show();
+        BeltadorMessaging.MessageDisplay shown = null;
+        using (Support.WhenShown<BeltadorMessaging.MessageDisplay>(f => { shown = f; f.Close(); }))
+        {
+            Support.Field<Button>(viewer, "button1").PerformClick();
+            Support.PumpUntil(() => shown != null, 5000);
+        }
+        Assert.Equal("Could not start Recording.", shown?.Text);
+        Assert.NotEqual(System.Drawing.Color.Red, Support.Field<Label>(viewer, "label1").ForeColor);
+        viewer.Dispose();
     }
 
     [Fact]

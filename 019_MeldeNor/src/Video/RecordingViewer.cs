@@ -110,6 +110,7 @@ namespace MeldeNor.Video
             if (this.Address.StartsWith("HTTP"))
             {
                 bool startedRecording = false;
+                string failure = null;
                 Task t = new Task(
                     () =>
                     {
@@ -120,11 +121,7 @@ namespace MeldeNor.Video
 
                         if (dsGetStarted == null || ((int)dsGetStarted.Tables["Response"].Rows[0]["ResponseStatus"] == 0))
                         {
-                            new MessageDisplay("Could not start Recording.", 
-                                (string)dsGetStarted.Tables["Response"].Rows[0]["ObjectData"],
-                                Theme.Themes.Error,
-                                ButtonType.Okay);
-
+                            failure = (string)dsGetStarted.Tables["Response"].Rows[0]["ObjectData"];
                             return;
                         }
 
@@ -132,10 +129,22 @@ namespace MeldeNor.Video
                     });
 
                 t.Start();
-                await t;
+                try
+                {
+                    await t;
+                }
+                catch (Exception ex)
+                {
+                    failure = ex.Message;
+                }
 
                 if (!startedRecording)
                 {
+                    new MessageDisplay("Could not start Recording.", 
+                        failure,
+                        Theme.Themes.Error,
+                        ButtonType.Okay);
+
                     return;
                 }
             }
