@@ -440,7 +440,7 @@ Partial Public Class ControlHandler
                 Exit Sub
 
             ElseIf e.Button = MouseButtons.Left AndAlso Not My.Computer.Keyboard.ShiftKeyDown Then  'Moving the Entire List of objects.
-                If bMovable Then
+                If bMovable AndAlso pShadow IsNot Nothing Then
                     Dim CaptureLeft As Integer
                     Dim CaptureTop As Integer
 
@@ -497,6 +497,7 @@ Partial Public Class ControlHandler
                     End If
 
                     ShadowHolder.Visible = True
+                    pShadow = Nothing
                     ' As a click does (ProcessMouseClick), the drop gives the keys back to this screen.
                     If Not frmMasterForm.ContainsFocus Then frmMasterForm.Focus()
                 End If

@@ -115,6 +115,20 @@ Public Class MouseAndMenuEditingTests
     End Sub
 
     <Fact>
+    Public Sub ABandWhoseShiftIsLetGoFirst_AfterADrag_MovesNothing()
+        If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
+        Dim made = ScreenEditingTests.MadeLabels(New Rectangle(300, 200, 100, 40))(0)
+        Dim at = made.GetDisplayPanel.PointToScreen(New Point(20, 20))
+        WaitFor(Function() Member(Of Form)(MainScreen(), "loadpanel") Is Nothing, 15)
+        Pointer($"mousemove {at.X} {at.Y} sleep 1 mousedown 1 mousemove {at.X + 2} {at.Y + 2} mousemove {at.X + 100} {at.Y + 60} mouseup 1")
+        WaitFor(Function() made.Location = New Point(400, 260), 5)
+        ' A band pressed on the dropped label, Shift let go before the button.
+        Pointer($"sleep 1 keydown shift mousedown 1 mousemove {at.X + 110} {at.Y + 70} mousemove {at.X + 140} {at.Y + 90} keyup shift mouseup 1 sleep 1")
+        ScreenEditingTests.Handler.EditMode = False
+        Assert.Equal(New Point(400, 260), made.Location)
+    End Sub
+
+    <Fact>
     Public Sub ColourAndShapeMenus_LandOnTheControls_AndSurviveSaveAndReload()
         If Not ScreenEditingTests.Handler.EditMode Then Click("EditModeToolStripMenuItem")
         Dim key As String = Guid.NewGuid().ToString("N").Substring(0, 8)
