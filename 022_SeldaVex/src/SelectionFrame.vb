@@ -161,7 +161,7 @@ Public Class SelectionFrame : Inherits System.Windows.Forms.Panel
         End If
         If bmpBorder Is Nothing Then doRedraw = True
 
-        If bmpBorder IsNot Nothing Then
+        If bmpBorder IsNot Nothing AndAlso Parent IsNot Nothing Then
             If bmpBorder.Width <> Parent.Width Then doRedraw = True
             If bmpBorder.Height <> Parent.Height Then doRedraw = True
         End If

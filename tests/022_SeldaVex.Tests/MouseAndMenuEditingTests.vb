@@ -191,6 +191,17 @@ Public Class MouseAndMenuEditingTests
     End Sub
 
     <Fact>
+    Public Sub SelectionFrame_TakenOutOfItsObject_StillRedraws()
+        Using made As New SeldaVex.DisplayObject
+            Dim frame = Member(Of SeldaVex.SelectionFrame)(made, "pSelectionFrame")
+            made.Controls.Remove(frame)
+            frame.ReDraw(SeldaVex.SelectionFrame.SelectionBorderStyle.Dark)
+            Assert.Equal(New Size(100, 100), frame.Size)
+            frame.Dispose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TrackBarsOwnColours_SurviveSaveAndReload()
         MainScreen()
         Dim table = SeldaVex.BeltadorTrackBar.CreationFields()
