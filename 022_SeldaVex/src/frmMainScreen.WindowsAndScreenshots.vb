@@ -159,7 +159,7 @@ Partial Public Class frmMainScreen
         Dim screenshot As New Bitmap(Bounds.Width, Bounds.Height)
         Dim g As Graphics = Graphics.FromImage(screenshot)
 
-        g.CopyFromScreen(0, 0, 0, 0, screenshot.Size)
+        g.CopyFromScreen(Left, Top, 0, 0, screenshot.Size)
 
         SaveFileDialog1.DefaultExt = ".bmp"
         ' The manual save starts from the process current directory. The automatic save below uses

@@ -34,21 +34,11 @@ Public Class StatusConsoleScreenshotAndAnalyticsTests
         analytics.Collect = True
         analytics.Start("YOUR_ANALYTICS_APP_ID")
         Dim saved As String = Path.Combine(Environment.CurrentDirectory, "Screenshots")
-        ' The save dialog keeps its suggested name and folder; then the notice is answered.
-        Using tm As New Timer With {.Interval = 50}
-            AddHandler tm.Tick, Sub()
-                                    Dim d = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")
-                                    If d IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick()
-                                End Sub
-            tm.Start()
-            Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
-                Try
-                    Click("ScreenshotToolStripMenuItem")
-                Finally
-                    analytics.Collect = False
-                End Try
-            End Using
-        End Using
+        Try
+            SaveScreenshot()
+        Finally
+            analytics.Collect = False
+        End Try
         ' Named after the current screen, as the engine listed it or as the HMI upper-cased it.
         Dim shots = Function() Directory.GetFiles(saved).Where(Function(f) Path.GetFileName(f).ToUpper().Contains(".XML_")).ToArray()
         Assert.True(WaitFor(Function() Directory.Exists(saved) AndAlso shots().Length = 1, 10))
@@ -57,6 +47,47 @@ Public Class StatusConsoleScreenshotAndAnalyticsTests
             Assert.Equal(screen.Bounds.Size, image.Size)
         End Using
         Assert.Contains(CountlySDK.CountlyCommon.CountlyBase.Recorded, Function(r) r.EndsWith("event Form: Screenshot count=1"))
+    End Sub
+
+    ''' <summary>The screenshot menu, its save dialog kept at its suggested name and folder; then the notice is answered.</summary>
+    Private Shared Sub SaveScreenshot()
+        Using tm As New Timer With {.Interval = 50}
+            AddHandler tm.Tick, Sub()
+                                    Dim d = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "DialogForm")
+                                    If d IsNot Nothing Then CType(d.AcceptButton, Button).PerformClick()
+                                End Sub
+            tm.Start()
+            Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m) m.DialogResult = DialogResult.OK)
+                Click("ScreenshotToolStripMenuItem")
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Screenshot_IsTakenWhereTheWindowIs()
+        Dim screen = MainScreen()
+        Dim saved As String = Path.Combine(Environment.CurrentDirectory, "Screenshots")
+        Dim before = If(Directory.Exists(saved), Directory.GetFiles(saved), {})
+        ' A window away from the screen's top-left corner, as on a second display.
+        screen.WindowState = FormWindowState.Normal
+        screen.Bounds = New Rectangle(200, 150, 640, 480)
+        Dim shot As String = Nothing
+        Try
+            WaitFor(Function() False, 1)
+            SaveScreenshot()
+            Assert.True(WaitFor(Function()
+                                    shot = If(Directory.Exists(saved), Directory.GetFiles(saved).Except(before).FirstOrDefault(), Nothing)
+                                    Return shot IsNot Nothing
+                                End Function, 10))
+            ' The shot's top corners show the window's own menu bar.
+            Dim bar As Integer = screen.Controls.OfType(Of MenuStrip)().First().BackColor.ToArgb()
+            Using image = New Bitmap(shot)
+                Assert.Equal({bar, bar}, {image.GetPixel(5, 5).ToArgb() Or &HFF000000, image.GetPixel(634, 5).ToArgb() Or &HFF000000})
+            End Using
+        Finally
+            If shot IsNot Nothing Then File.Delete(shot)
+            screen.WindowState = FormWindowState.Maximized
+        End Try
     End Sub
 
     <Fact>
