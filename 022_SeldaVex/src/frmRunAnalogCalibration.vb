@@ -424,10 +424,14 @@ Public Class frmRunAnalogCalibration
 
         Dim ds As New DataSet
         ds.ReadXmlSchema(New StringReader("<?xml version=""1.0"" encoding=""utf-8""?><xs:schema attributeFormDefault=""unqualified"" elementFormDefault=""qualified"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"">  <xs:element name=""BeltaDor_Response"">    <xs:complexType>      <xs:sequence>        <xs:element name=""Response"">          <xs:complexType>            <xs:sequence>              <xs:element name=""OriginalRequest"" type=""xs:string"" />              <xs:element name=""RequestGUID"" type=""xs:string"" />              <xs:element name=""ResponseStatus"" type=""xs:int"" />              <xs:element name=""ObjectClass"" type=""xs:string"" nillable=""true"" />              <xs:element name=""ObjectVersion"" type=""xs:decimal"" nillable=""true"" />              <xs:element name=""ObjectData"" type=""xs:string"" />              <xs:element name=""ObjectCompressed"" type=""xs:boolean"" />            </xs:sequence>          </xs:complexType>        </xs:element>      </xs:sequence>    </xs:complexType>  </xs:element></xs:schema>"))
-        ds.ReadXml(url)
-        If Not ds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
-            Dim md As New MessageDisplay("Failed to Write Data", "Failed to Write Data: " & ds.Tables(0).Rows(0)("ObjectData"), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
-        End If
+        Try
+            ds.ReadXml(url)
+            If Not ds.Tables(0).Rows(0)("ResponseStatus") = 1 Then
+                Dim md As New MessageDisplay("Failed to Write Data", "Failed to Write Data: " & ds.Tables(0).Rows(0)("ObjectData"), BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+            End If
+        Catch ex As Exception
+            Dim md As New MessageDisplay("Failed to Write Data", "Failed to Write Data: " & ex.Message, BeltadorMessaging.Theme.Themes.Error, BeltadorMessaging.ButtonType.Okay, Nothing)
+        End Try
     End Sub
 
     Private Function EncodeQueryValue(value As String) As String

@@ -85,6 +85,37 @@ Public Class ProcessScreenTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AnalogCalibration_ReportsARecordTheEngineCannotTake_AndStaysUsable()
+        Dim item As ToolStripItem = Nothing
+        Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
+        MainScreen()
+        Assert.True(WaitFor(Function()
+                                item = menu.DropDownItems.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = "Pressure Transducer")
+                                Return item IsNot Nothing
+                            End Function, 10))
+        item.PerformClick()
+        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
+        Dim message As String = Nothing
+        Try
+            ' The engine is gone: the writes and then the record of the calibration find no one.
+            Dim closed As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            closed.Start()
+            form.GetType().GetField("EnginePort", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, CType(closed.LocalEndpoint, Net.IPEndPoint).Port)
+            closed.Stop()
+            Using WhenShown(Of BeltadorMessaging.MessageDisplay)(Sub(m)
+                                                                     message = String.Join(" ", TextsIn(m))
+                                                                     m.DialogResult = DialogResult.OK
+                                                                 End Sub)
+                Calibrate(form)
+                Assert.True(WaitFor(Function() message IsNot Nothing AndAlso Member(Of Button)(form, "_btnCalibrate").Enabled, 15))
+            End Using
+            Assert.Contains("Failed to Write Data", message)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
     Private Shared Function Customizations(ParamArray switches As String()) As String
         Return "<Beltador_Customization>" & String.Concat(switches.Select(Function(s) $"<Customization><Name>{s.Split("|"c)(0)}</Name><Enabled>true</Enabled><Location>0</Location><Type>0</Type><Description /><CustomData>{s.Split("|"c).Last()}</CustomData><License>_</License></Customization>")) & "</Beltador_Customization>"
     End Function
