@@ -29,7 +29,7 @@ Partial Public Class AdministrationCircuit
 			' The match is on whole colon-separated segments. With old "Line1", "Line1:Temp"
 			' matches but "Line10:Temp" does not.
 			If (DirectCast(dr("Source"), String).Split(CChar(":")).Any(Function(arg) arg = old)) Then
-				dr("Source") = DirectCast(dr("Source"), String).Replace(old, [current])
+				dr("Source") = String.Join(":", DirectCast(dr("Source"), String).Split(CChar(":")).Select(Function(arg) If(arg = old, [current], arg)))
 				iCount += 1
 			End If
 		Next
