@@ -85,6 +85,8 @@ Public Class AdministrationPrintLink
             ' Mono throws here for a printer it does not have (Save Only, Printer Not Present); the
             ' name is taken all the same, as on Windows.
         End Try
+        ' A link being loaded keeps the guard set after this returns.
+        Dim bWasChanging As Boolean = Me.bFormChanging
         Me.bFormChanging = True
         ' Mono gives no paper sizes or resolutions for such a printer (InvalidPrinterException);
         ' both lists then stay empty.
@@ -124,7 +126,7 @@ Public Class AdministrationPrintLink
         Next
         Catch ex As InvalidPrinterException
         End Try
-        Me.bFormChanging = False
+        Me.bFormChanging = bWasChanging
 
     End Sub
 

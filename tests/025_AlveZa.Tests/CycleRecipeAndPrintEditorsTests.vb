@@ -197,6 +197,19 @@ Public Class CycleRecipeAndPrintEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Selecting a link shows its own Scale Vertical; setting its printer does not write the form's
+    ''' earlier values into it.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintLinkSelectedKeepsItsScaleVertical()
+        File.WriteAllText(Path.Combine(folder, "PrintLink.xml"), File.ReadAllText(Path.Combine(folder, "PrintLink.xml")).Replace("<YPOS>0</YPOS>", "<YPOS>0</YPOS><SCALEVERTICAL>true</SCALEVERTICAL>"))
+        Dim editor As Form = Open("AdministrationPrintLink")
+        Item(Of ListView)(editor, "lvPrintLink").Items(0).Selected = True
+
+        Assert.True(Item(Of CheckBox)(editor, "chkScaleVertical").Checked)
+    End Sub
+
+    ''' <summary>
     ''' DisplayDialog opens on the data path and row it is given; OK writes the link's layout and
     ''' printer into that row.
     ''' </summary>
