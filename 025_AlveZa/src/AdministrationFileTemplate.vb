@@ -934,7 +934,7 @@ Public Class AdministrationFileTemplate
 
                     ' Adds the mapping only when no mapping with this name exists yet. Repeated
                     ' clicks and several template fields using the same method then add it once.
-                    If ds.Tables("OUTPUTMAPPING").Select(String.Format("Name = '{0}'", sMappingName)).Count() <= 0 Then
+                    If ds.Tables("OUTPUTMAPPING").Select(String.Format("Name = '{0}'", sMappingName.Replace("'", "''"))).Count() <= 0 Then
                         'Add the mapping
                         Dim drNewOutputMapping As DataRow
                         drNewOutputMapping = ds.Tables("OUTPUTMAPPING").NewRow

@@ -183,6 +183,20 @@ Public Class CycleRecipeAndPrintEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Generate Cached Result Mappings adds one output mapping for a template source
+    ''' CACHEDRESULT('T', 'LITERAL::Length', 'Id'), named after its quoted method argument.
+    ''' </summary>
+    <Fact>
+    Public Sub CachedResultMappingIsGenerated()
+        File.WriteAllText(Path.Combine(folder, "FileTemplate.xml"), File.ReadAllText(Path.Combine(folder, "FileTemplate.xml")).Replace("</AvailableAsUnitReport>",
+            "</AvailableAsUnitReport><TemplateMapping><Source>CACHEDRESULT('T', 'LITERAL::Length', 'Id')</Source><DestinationIdentifier>Len</DestinationIdentifier><DestinationIndex>0</DestinationIndex><Destination>Len</Destination><SampleValue /></TemplateMapping>"))
+        Dim editor As Form = Open("AdministrationFileTemplate")
+        Item(Of Button)(editor, "GenerateCachedResultOutputMappingsBtn").PerformClick()
+
+        Assert.Equal({"Results", "CachedResult_ 'Length'"}, Saved("OutputMapping.xml").Tables("OUTPUTMAPPING").Rows.Cast(Of DataRow).Select(Function(r) r("Name").ToString))
+    End Sub
+
+    ''' <summary>
     ''' A link to the save-only printer opens (Mono has no paper sizes for it) and its copies are
     ''' saved.
     ''' </summary>
