@@ -13,11 +13,10 @@ Public Class AdministrationRestore
         Dim fileExtension = fileName & "." & sel
 
         Try
-            ' Move first, because File.Copy without overwrite throws if Config already holds the
-            ' file. If Copy then fails, the current file stays only in Backup under the new
-            ' timestamp.
-            File.Move($"Config/{fileName}.xml", $"Config/Backup/{fileName}.{Now.ToString("yyyy-MM-dd-HH-mm-ss")}.xml")
-            File.Copy($"Config/Backup/{fileExtension}.xml", $"Config/{fileName}.xml")
+            ' The current file is copied to Backup first and then overwritten, so if the snapshot
+            ' cannot be read the current file stays in place.
+            File.Copy($"Config/{fileName}.xml", $"Config/Backup/{fileName}.{Now.ToString("yyyy-MM-dd-HH-mm-ss")}.xml")
+            File.Copy($"Config/Backup/{fileExtension}.xml", $"Config/{fileName}.xml", True)
             MsgBox($"Set {fileExtension} as the current file. Previous file has been backed up.")
         Catch ex As Exception
             MsgBox(ex.Message)

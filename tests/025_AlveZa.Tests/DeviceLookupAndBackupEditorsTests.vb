@@ -92,6 +92,28 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Restore of a snapshot that is gone shows the error and leaves Config/Tag.xml in place.
+    ''' </summary>
+    <Fact>
+    Public Sub RestoreOfAMissingSnapshotKeepsTheCurrentFile()
+        Dim folder As String = NewFolder()
+        Dim sCwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Path.GetDirectoryName(folder)
+        Try
+            Dim editor As Form = Open("AdministrationRestore", folder)
+            Find(Of ListView)(editor, "FileView").Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Tag").Selected = True
+            Find(Of ListView)(editor, "DateView").Items(0).Selected = True
+            File.Delete(Path.Combine(folder, "Backup", "Tag.2024-01-01-10-00-00.xml"))
+            Answer("OK")
+            Find(Of Button)(editor, "Button1").PerformClick()
+            editor.Dispose()
+        Finally
+            Environment.CurrentDirectory = sCwd
+        End Try
+        Assert.True(File.Exists(Path.Combine(folder, "Tag.xml")))
+    End Sub
+
+    ''' <summary>
     ''' Downloads the data dump's selected tables, answering its save dialog with sFile, and waits
     ''' for the file until 20 s after started.
     ''' </summary>
