@@ -394,8 +394,9 @@ Public Class AdministrationSnifferTest
         relationsDs.ReadXmlSchema(nTextReader)
 
         ' TableRelation.xml is optional. When it is absent, relationsDs keeps only the schema with
-        ' no rows and relationDs_Original is not replaced.
-        If System.IO.File.Exists(Me.dataPath & "TableRelation.xml") Then
+        ' no rows and relationDs_Original is not replaced. It is read only with Table.xml, so a
+        ' rebuild from the dataset in memory keeps the relations already held.
+        If tableDS Is Nothing AndAlso System.IO.File.Exists(Me.dataPath & "TableRelation.xml") Then
             relationsDs.ReadXml(Me.dataPath & "TableRelation.xml")
 
             relationDs_Original = relationsDs.Copy

@@ -86,4 +86,31 @@ Public Class OtherEditorsTests
         Assert.NotNull(dsBackup.Tables("Table"))
         Directory.Delete(folder, True)
     End Sub
+
+    ''' <summary>
+    ''' Adding the sniffer table keeps each stored relation once: Save writes the stored relation and
+    ''' the new one, and backs up the relations as they were read.
+    ''' </summary>
+    <Fact>
+    Public Sub SnifferTableAddedKeepsEachStoredRelationOnce()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "TableRelation.xml"), "<DataServTableRelations><TableRelation><ParentTable>Models</ParentTable><ChildTable>Cycle</ChildTable>" &
+            "<Field><ParentField>Model_ID</ParentField><ChildField>Model</ChildField></Field></TableRelation></DataServTableRelations>")
+        File.WriteAllText(Path.Combine(folder, "Table.xml"), File.ReadAllText(Path.Combine(folder, "Table.xml")).Replace("<ShownInOutputView>false", "<ShownInOutputView>true"))
+        Dim editor As New AlveZa.AdministrationSnifferTest(folder & Path.DirectorySeparatorChar)
+        editor.Show()
+        DeviceLookupAndBackupEditorsTests.WhenShown(Function(f) f.Text = "Select Output Table", Sub(f)
+                                                                                                  f.Controls.OfType(Of ComboBox).Single.SelectedIndex = 0
+                                                                                                  f.Controls.OfType(Of Button).Single.PerformClick()
+                                                                                              End Sub)
+        CType(editor.Controls.Find("Button2", True)(0), Button).PerformClick()
+        CType(editor.Controls.Find("Button1", True)(0), Button).PerformClick()
+        editor.Dispose()
+
+        Dim ds As New DataSet, dsBackup As New DataSet
+        ds.ReadXml(Path.Combine(folder, "TableRelation.xml"))
+        dsBackup.ReadXml(Directory.GetFiles(Path.Combine(folder, "Backup"), "TableRelation.*").Single)
+        Assert.Equal({2, 1}, {ds.Tables("TableRelation").Rows.Count, dsBackup.Tables("TableRelation").Rows.Count})
+        Directory.Delete(folder, True)
+    End Sub
 End Class
