@@ -232,6 +232,9 @@ Public Class AdministrationTableAnnotations
 
     Private Sub NewBtn_Click(sender As Object, e As EventArgs) Handles NewBtn.Click
         Try
+            ' The current row is checked as on a row switch, so its unsaved edits are offered for
+            ' saving before the new row replaces it.
+            lvAnnotations_SelectedIndexChanged(lvAnnotations, EventArgs.Empty)
             workingRow = dsTableAnnotations.Tables("ANNOTATION").NewRow
             For Each column As DataColumn In dsTableAnnotations.Tables("ANNOTATION").Columns
                 ' A single space in every column keeps DBNull out of the text box assignments and

@@ -89,6 +89,22 @@ Public Class CycleRecipeAndPrintEditorsTests
         Assert.Equal({"Notes", "Model;FillVolume"}, {dr("Display"), dr("SourceDisplayColumns")})
     End Sub
 
+    ''' <summary>
+    ''' New with the current row edited offers its save first; Yes writes the edit.
+    ''' </summary>
+    <Fact>
+    Public Sub AnnotationEditedBeforeNewIsOfferedForSave()
+        Dim table As Form = Open("AdministrationTable")
+        Item(Of ToolStripMenuItem)(table, "AnnotationsToolStripMenuItem").PerformClick()
+        Dim frm As AlveZa.AdministrationTableAnnotations = OpenForm(Of AlveZa.AdministrationTableAnnotations)()
+        Item(Of TextBox)(frm, "AnnotationDisplayTB").Text = "Notes"
+        Using DeviceLookupAndBackupEditorsTests.Answer("Yes")
+            Item(Of Button)(frm, "NewBtn").PerformClick()
+        End Using
+
+        Assert.Equal("Notes", Saved(AlveZa.Files.TABLEANNOTATIONS).Tables("ANNOTATION").Rows(0)("Display"))
+    End Sub
+
     <Fact>
     Public Sub CycleStartIdentityIsSaved()
         Dim editor As Form = Open("AdministrationCycle")

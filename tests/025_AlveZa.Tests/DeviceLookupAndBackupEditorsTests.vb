@@ -41,9 +41,9 @@ Public Class DeviceLookupAndBackupEditorsTests
 
     ''' <summary>
     ''' Acts on the next modal window (a message box, a file dialog or a picker) once it shows, while
-    ''' the code that opened it waits.
+    ''' the code that opened it waits. Disposing the timer returned stops the wait.
     ''' </summary>
-    Friend Shared Sub WhenShown(ByVal isIt As Func(Of Form, Boolean), ByVal act As Action(Of Form))
+    Friend Shared Function WhenShown(ByVal isIt As Func(Of Form, Boolean), ByVal act As Action(Of Form)) As Timer
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso isIt(f))
@@ -52,13 +52,14 @@ Public Class DeviceLookupAndBackupEditorsTests
                                  act(frm)
                              End Sub
         tmr.Start()
-    End Sub
+        Return tmr
+    End Function
 
     ''' <summary>Presses the button sButton (Yes, OK...) of the next message box that has one.</summary>
-    Friend Shared Sub Answer(ByVal sButton As String)
-        WhenShown(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Controls.OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = sButton),
+    Friend Shared Function Answer(ByVal sButton As String) As Timer
+        Return WhenShown(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Controls.OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = sButton),
                   Sub(f) f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick())
-    End Sub
+    End Function
 
     Friend Shared Function ReadXml(ByVal sFile As String) As DataSet
         Dim ds As New DataSet
