@@ -364,6 +364,7 @@ Public Class AdministrationWatchdog
         cboParmScanItem.Enabled = True
         cboParmScanItem.DisplayMember = "Display"
         cboParmScanItem.ValueMember = "Value"
+        cboParmScanItem.SelectedIndex = -1
         For i As Integer = 0 To cboParmScanItem.Items.Count - 1
             If CType(cboParmScanItem.Items(i), ObjectComboItem).Value = dr("ScanItem") Then
                 cboParmScanItem.SelectedIndex = i

@@ -205,6 +205,28 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
+    ''' Rule Configuration: a parameter with no scan item, selected after one with a scan item and
+    ''' renamed, keeps no scan item.
+    ''' </summary>
+    <Fact>
+    Public Sub WatchdogParameterWithoutScanItemKeepsNone()
+        Dim folder As String = NewFolder()
+        Dim editor As Form = Open("AdministrationWatchdog", folder)
+        Find(Of TabControl)(editor, "tabWatchdog").SelectedIndex = 1
+        Find(Of ListView)(editor, "lvRules").Items(0).Selected = True
+        Find(Of ListView)(editor, "lvLocations").Items(0).Selected = True
+        CType(Member(editor, "_mnuAddParameter"), MenuItem).PerformClick()
+        CType(Member(editor, "_mnuAddParameter"), MenuItem).PerformClick()
+        Dim parameters As ListView = Find(Of ListView)(editor, "lvParameters")
+        parameters.Items(0).Selected = True
+        Find(Of ComboBox)(editor, "cboParmScanItem").SelectedIndex = 0
+        parameters.Items(1).Selected = True
+        Find(Of TextBox)(editor, "txtParameterName").Text = "Second"
+        Assert.Equal("", CType(parameters.Items(1).Tag, DataRow)("ScanItem"))
+        editor.Dispose()
+    End Sub
+
+    ''' <summary>
     ''' Rule Configuration: a location renamed under its rule is written to Watchdog.xml by Save.
     ''' </summary>
     <Fact>
