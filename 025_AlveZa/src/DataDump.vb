@@ -165,7 +165,7 @@ Public Class DataDump
         ds.WriteXml(myFile, XmlWriteMode.WriteSchema)
         Dim DSF As BeltaDorFile = New BeltaDorFile(myFile)
         DSF.Name = "DataDump_" & myStation.HostName & "_" & Now.ToString("dd-MM-yyyy_hh-mm-ss") & ".xml"
-        SaveFile(DSF, False)
+        SaveFile(DSF, bExcel)
         Try
             IO.File.Delete(myFile)
         Catch ex As Exception

@@ -153,11 +153,10 @@ Public Class DeviceLookupAndBackupEditorsTests
     End Sub
 
     ''' <summary>
-    ''' The data dump's XML export of two tables holds each table's own rows.
+    ''' The data dump on an engine with a second table, Sizes, both tables selected in the format at
+    ''' iFormat of its return list.
     ''' </summary>
-    <Fact>
-    Public Sub DataDumpXmlOfTwoTablesHoldsEachTable()
-        Dim folder As String = NewFolder()
+    Private Shared Function OpenDumpOfTwoTables(ByVal folder As String, ByVal iFormat As Integer) As Form
         File.WriteAllText(Path.Combine(folder, "Sizes.xml"), "<Sizes><Size><Name>Small</Name></Size></Sizes>")
         File.WriteAllText(Path.Combine(folder, "Table.xml"), File.ReadAllText(Path.Combine(folder, "Table.xml")).Replace("</TABLES>",
             "<Table><Name>Sizes</Name><DatabaseName>Size</DatabaseName><Display>Sizes</Display><StorageType>2</StorageType><CommandType>1</CommandType><IdentityColumn /><AppendMethod>0</AppendMethod>" &
@@ -170,16 +169,46 @@ Public Class DeviceLookupAndBackupEditorsTests
         Do While tables.Items.Count < 2 AndAlso (Now - started).TotalSeconds < 10
             Application.DoEvents()
         Loop
-        Find(Of ComboBox)(editor, "cboReturn").SelectedIndex = 1
+        Find(Of ComboBox)(editor, "cboReturn").SelectedIndex = iFormat
         tables.Items(0).Selected = True
         tables.Items(1).Selected = True
         Find(Of CheckBox)(editor, "OpenBox").Checked = False
+        Return editor
+    End Function
+
+    ''' <summary>
+    ''' The data dump's XML export of two tables holds each table's own rows.
+    ''' </summary>
+    <Fact>
+    Public Sub DataDumpXmlOfTwoTablesHoldsEachTable()
+        Dim folder As String = NewFolder()
+        Dim editor As Form = OpenDumpOfTwoTables(folder, 1)
         Dim sXml As String = Path.Combine(folder, "dump.xml")
-        Download(editor, sXml, started)
+        Download(editor, sXml, Now)
         editor.Dispose()
         Dim ds As DataSet = ReadXml(sXml)
         Assert.Equal(3, ds.Tables("Models").Rows.Count)
         Assert.Equal("Small", ds.Tables("Size").Rows(0)("Name"))
+    End Sub
+
+    ''' <summary>
+    ''' The data dump's Excel export of two tables asks for no file, as for one table: the tables go to
+    ''' its own file before the workbook is made.
+    ''' </summary>
+    <Fact>
+    Public Sub DataDumpExcelOfTwoTablesAsksForNoFile()
+        Dim folder As String = NewFolder()
+        Dim editor As Form = OpenDumpOfTwoTables(folder, 2)
+        Dim asked As Boolean = False
+        Using WhenShown(Function(f) f.GetType.Name = "DialogForm", Sub(f)
+                                                                       asked = True
+                                                                       f.Close()
+                                                                   End Sub)
+            Find(Of Button)(editor, "cmdDownload").PerformClick()
+        End Using
+        editor.Dispose()
+        Assert.False(asked)
+        Assert.Equal("Small", ReadXml(CStr(Member(editor, "lastFile"))).Tables("Size").Rows(0)("Name"))
     End Sub
 
     ''' <summary>
