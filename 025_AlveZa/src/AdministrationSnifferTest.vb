@@ -60,6 +60,7 @@ Public Class AdministrationSnifferTest
         selectionForm.ShowDialog()
 
         Dim cSelect As Object = cyclecombo.SelectedItem
+        If cSelect Is Nothing Then Exit Sub
 
         Dim trRow As DataRow = relationsDs.Tables("TableRelation").NewRow
         trRow("ParentTable") = cSelect

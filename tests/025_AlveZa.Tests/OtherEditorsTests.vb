@@ -113,4 +113,20 @@ Public Class OtherEditorsTests
         Assert.Equal({2, 1}, {ds.Tables("TableRelation").Rows.Count, dsBackup.Tables("TableRelation").Rows.Count})
         Directory.Delete(folder, True)
     End Sub
+
+    ''' <summary>
+    ''' Done pressed with no output table picked adds no relation and no sniffer table.
+    ''' </summary>
+    <Fact>
+    Public Sub SnifferTableNotPickedAddsNothing()
+        Dim folder As String = NewFolder()
+        Dim editor As New AlveZa.AdministrationSnifferTest(folder & Path.DirectorySeparatorChar)
+        editor.Show()
+        DeviceLookupAndBackupEditorsTests.WhenShown(Function(f) f.Text = "Select Output Table", Sub(f) f.Controls.OfType(Of Button).Single.PerformClick())
+        CType(editor.Controls.Find("Button2", True)(0), Button).PerformClick()
+        CType(editor.Controls.Find("Button1", True)(0), Button).PerformClick()
+        editor.Dispose()
+        Assert.DoesNotContain("SnifferResult", File.ReadAllText(Path.Combine(folder, "Table.xml")))
+        Directory.Delete(folder, True)
+    End Sub
 End Class
