@@ -27,6 +27,7 @@ Public Class BeltadorTableAnnotationForm
     Private fParentForm As Form = Nothing
     Private Shared currentForm As BeltadorTableAnnotationForm = Nothing
     Private sSearchLookup As String = String.Empty
+    Private iPullCount As Integer = 0
 
 #End Region
 
@@ -138,6 +139,9 @@ Public Class BeltadorTableAnnotationForm
     End Sub
 
     Private Sub PullCurrentRecords()
+        ' Each pull is numbered, and only the latest one clears and fills the list, so pulls that
+        ' overlap (a quick second page or search) cannot mix their rows.
+        Dim iPull As Integer = Threading.Interlocked.Increment(iPullCount)
 
         Dim task As New Task(
             Sub()
@@ -176,6 +180,7 @@ Public Class BeltadorTableAnnotationForm
 
                     SourceListView.SuspendLayout()
                     SourceListView.Invoke(Sub()
+                                              If iPull <> iPullCount Then Return
                                               SourceListView.Items.Clear()
                                               RecordLabel.Text = "No Record Selected"
                                               NoteTB.Text = ""
@@ -206,6 +211,7 @@ Public Class BeltadorTableAnnotationForm
                         listViewItems.Add(nextItem)
                     Next
                     SourceListView.Invoke(Sub()
+                                              If iPull <> iPullCount Then Return
                                               SourceListView.Items.AddRange(listViewItems.ToArray)
                                           End Sub)
                     SourceListView.ResumeLayout()

@@ -184,6 +184,29 @@ Public Class ScreenTests
         Assert.Equal({"T04", "T03"}, shown)
     End Sub
 
+    <Fact>
+    Public Sub AnnotationForm_ShowsOneLoadOfOverlappingSearches()
+        EngineData()
+        Dim anno As New TableAnnotation("PartNotes", "Model", "Part", "Serial", "Serial", New List(Of String) From {"Serial"}, "PartNote", "Note", "SourceIdentifier")
+        Dim waited As Integer = -1
+        Dim shown As String() = Nothing
+        ' Waits for the rows, searches twice while the form's thread is held so that both loads overlap, then waits.
+        OnAnnotationForm(anno, Function(f, rows)
+                                   If waited < 0 Then
+                                       If rows.Items.Count = 0 Then Return False
+                                       For i As Integer = 1 To 2
+                                           Part(Of Button)(f, "SearchButton").PerformClick()
+                                           Threading.Thread.Sleep(300)
+                                       Next
+                                   End If
+                                   waited += 1
+                                   If waited < 15 Then Return False
+                                   shown = rows.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+                                   Return True
+                               End Function)
+        Assert.Equal({"S2", "S1"}, shown)
+    End Sub
+
     <Theory>
     <InlineData(0)>
     <InlineData(1)>
