@@ -73,8 +73,10 @@ Public Class ScreenTests
         viewer.Close()
     End Sub
 
-    <Fact>
-    Public Sub TableDisplay_LoadsAPageOfTheRowsTheSearchFormSelects()
+    <Theory>
+    <InlineData(True)>
+    <InlineData(False)>
+    Public Sub TableDisplay_LoadsAPageOfTheRowsTheSearchFormSelects(useCriteria As Boolean)
         EngineData()
         Dim ds As DataSet = TableSet()
         Dim dr As DataRow = ds.Tables("Table").Select("Name='Part'")(0)
@@ -96,10 +98,11 @@ Public Class ScreenTests
                                         End Sub)
                           Return True
                       End Function)
-        Part(Of ToolStripMenuItem)(display, "mnuCriteria").PerformClick()
+        ' Unless Use Criteria is checked, the criteria are kept but all rows load.
+        If useCriteria Then Part(Of ToolStripMenuItem)(display, "mnuCriteria").PerformClick()
         Part(Of ToolStripMenuItem)(display, "mnuPageData").PerformClick()
         Part(Of Button)(display, "cmdLoad").PerformClick()
-        Assert.Equal({"2"}, Part(Of ListView)(display, "lvData").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Assert.Equal(If(useCriteria, {"2"}, {"2", "1"}), Part(Of ListView)(display, "lvData").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
         Assert.Equal("Page 1 of 1", Part(Of Label)(display, "lblDisplayPos").Text)
         display.Close()
     End Sub
