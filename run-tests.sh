@@ -30,7 +30,7 @@ for name in $(grep -o 'tests[\\/][^"]*\.Tests\.[cv][sb]proj' Embedded.sln | sed 
     # the HMI's refresh timers, synchronous engine reads and Invoke calls race under mono.
     for try in 1 2 3; do
       rm -f "$xml"
-      timeout 300 mono "$runner" "$dll" $filter -noshadow -nologo -parallel none -xml "$xml"; rc=$?
+      timeout -k 10 300 mono "$runner" "$dll" $filter -noshadow -nologo -parallel none -xml "$xml"; rc=$?
       [ $rc -eq 0 ] && [ -f "$xml" ] && break
       echo "RETRY: $name $unit run $try ended with exit $rc"
     done
