@@ -252,8 +252,9 @@ Public Class CycleRecipeAndPrintEditorsTests
         WithDialog(Sub()
                        Item(Of ListView)(editor, "lvPrintLink").Items(0).Selected = True
                        Item(Of Button)(editor, "cmdOK").PerformClick()
-                       DeviceLookupAndBackupEditorsTests.Answer("No")
-                       editor.Close()
+                       Using DeviceLookupAndBackupEditorsTests.Answer("No")
+                           editor.Close()
+                       End Using
                    End Sub,
                    Sub() editor.DisplayDialog(sPath, dr))
         editor.Dispose()
