@@ -140,12 +140,14 @@ Public Class DataServTableDisplay
             bUsingCriteria = False
 
         End If
+        ' The criteria go to the engine only when Use Criteria is checked, as the direct loads use them.
+        Dim sCriteria As String = Uri.EscapeDataString(Functions.SerializeToBase64(If(bUsingCriteria, myCriteria, New CriterionCollection)))
 
         If bPagingNow Then
 
             Dim dsCount As New DataSet
             iPerPage = Integer.Parse(udResultsPerPage.Value.ToString)
-            Dim totalPath As String = "http://" & sHost & ":19336/GetRowCount?Table=" & myTable.Name & "&Criteria=" & Uri.EscapeDataString(Functions.SerializeToBase64(If(bUsingCriteria, myCriteria, New CriterionCollection))) & vbCrLf & vbCrLf
+            Dim totalPath As String = "http://" & sHost & ":19336/GetRowCount?Table=" & myTable.Name & "&Criteria=" & sCriteria & vbCrLf & vbCrLf
             dsCount.ReadBeltadorEngineXML(totalPath)
             Dim iTotalRows As Integer = Integer.Parse(dsCount.Tables(0).Rows(0).Item("ObjectData"))
 
@@ -159,7 +161,7 @@ Public Class DataServTableDisplay
         Dim sPath As String = "http://" & sHost & ":19336/GetData?Table=" & myTable.Name & _
                       "&SortField=" & sSortField & _
                       "&SortDirection=" & sSortDirection & _
-                      "&Criteria=" & Uri.EscapeDataString(Functions.SerializeToBase64(If(bUsingCriteria, myCriteria, New CriterionCollection))) & _
+                      "&Criteria=" & sCriteria & _
                       "&RowsPerPage=" & If(bPagingNow, udResultsPerPage.Value.ToString, "-1") & "&PageNumber=" & iPage.ToString & vbCrLf & vbCrLf
 
         dsResponse.ReadBeltadorEngineXML(sPath)
