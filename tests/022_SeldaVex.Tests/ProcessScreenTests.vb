@@ -35,8 +35,8 @@ Public Class ProcessScreenTests
         Member(Of Button)(form, "_btnCalibrate").PerformClick()
     End Sub
 
-    <Fact>
-    Public Sub AnalogCalibration_ShowsTheLiveValues_AndWritesTheNewRange()
+    ''' <summary>The sample's calibration, Pressure Transducer, opened from the Analog Calibrations menu once it is listed.</summary>
+    Private Shared Function OpenCalibration() As SeldaVex.frmRunAnalogCalibration
         Dim item As ToolStripItem = Nothing
         Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
         MainScreen()
@@ -44,10 +44,15 @@ Public Class ProcessScreenTests
                                 item = menu.DropDownItems.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = "Pressure Transducer")
                                 Return item IsNot Nothing
                             End Function, 10))
-        Assert.True(menu.Available)
         item.PerformClick()
-        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
+        Return Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
+    End Function
+
+    <Fact>
+    Public Sub AnalogCalibration_ShowsTheLiveValues_AndWritesTheNewRange()
+        Dim form = OpenCalibration()
         Try
+            Assert.True(MenuItem("AnalogCalibrationsToolStripMenuItem").Available)
             Assert.True(WaitFor(Function() Member(Of Label)(form, "_RawValueLabel").Text = "512" AndAlso Member(Of Label)(form, "_ScaledValueLabel").Text = "50", 10))
             Calibrate(form)
             Assert.True(EngineGot("KEYPAIR&TAGGROUP::Analog::TAG::Number=3&TAGGROUP::Analog::TAG::RawMin=100&TAGGROUP::Analog::TAG::RawMax... -> 1 Wrote 5 Tag(s)."))
@@ -87,15 +92,7 @@ Public Class ProcessScreenTests
 
     <Fact>
     Public Sub AnalogCalibration_ReportsARecordTheEngineCannotTake_AndStaysUsable()
-        Dim item As ToolStripItem = Nothing
-        Dim menu = MenuItem("AnalogCalibrationsToolStripMenuItem")
-        MainScreen()
-        Assert.True(WaitFor(Function()
-                                item = menu.DropDownItems.Cast(Of ToolStripItem).FirstOrDefault(Function(i) i.Text = "Pressure Transducer")
-                                Return item IsNot Nothing
-                            End Function, 10))
-        item.PerformClick()
-        Dim form = Shown(Of SeldaVex.frmRunAnalogCalibration)(10)
+        Dim form = OpenCalibration()
         Dim message As String = Nothing
         Try
             ' The engine is gone: the writes and then the record of the calibration find no one.
