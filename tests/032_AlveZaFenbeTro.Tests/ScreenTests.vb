@@ -248,6 +248,29 @@ Public Class ScreenTests
         Return Part(Of Panel)(siv, "pnlMe").Controls("Cell_" & row & "_" & col)
     End Function
 
+    ''' <summary>Raises a header's mouse event with the pointer placed at X on it.</summary>
+    Private Shared Sub HeaderMouse(header As Control, handler As String, button As MouseButtons, x As Integer)
+        Cursor.Position = header.PointToScreen(New Point(x, 10))
+        GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(header, {New MouseEventArgs(button, 0, x, 10, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub ItemView_StopsSizingAColumnReleasedOutsideItsGrip()
+        Using host As New Form With {.Size = New Size(600, 400)}
+            Dim siv As Serv_I_View = ItemView(host)
+            Dim header As Control = Part(Of Panel)(siv, "pnlMe").Controls("ColumnHeader_0")
+            ' Pressed on the right grip of the 200 wide header, dragged in one move to X 100, out of the grip.
+            HeaderMouse(header, "OnMouseMove", MouseButtons.None, 195)
+            HeaderMouse(header, "OnMouseDown", MouseButtons.Left, 195)
+            HeaderMouse(header, "OnMouseMove", MouseButtons.Left, 100)
+            HeaderMouse(header, "OnMouseUp", MouseButtons.Left, 100)
+            Assert.Equal(105, header.Width)
+            ' After the release a move with no button pressed leaves the width alone.
+            HeaderMouse(header, "OnMouseMove", MouseButtons.None, 60)
+            Assert.Equal(105, header.Width)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ItemView_KeepsTheEditsOfEveryRow()
         Using host As New Form With {.Size = New Size(600, 400)}

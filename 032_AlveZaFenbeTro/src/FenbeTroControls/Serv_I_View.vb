@@ -80,7 +80,9 @@ Public Class Serv_I_View
                 AddHandler ctrl.MouseUp, AddressOf StopSizingColumn
 
             End If
-        Else
+        ElseIf CType(e, MouseEventArgs).Button = MouseButtons.None Then
+            ' During a drag the pointer may leave the grip zone; the release handler stays so
+            ' the release still ends the resize.
 
             Me.Cursor = Cursors.Default
 
