@@ -162,6 +162,10 @@ Imports Oracle.ManagedDataAccess.Client
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
                 End If
+                ' iPage is 1-based: with 25 rows per page, page 2 skips 25 rows and reads rows 26 to 50.
+                cCommand.CommandText &= " OFFSET :pOffset ROWS FETCH NEXT :pRows ROWS ONLY"
+                cCommand.Parameters.Add(New OracleParameter(":pOffset", iRowsPerPage * (iPage - 1)))
+                cCommand.Parameters.Add(New OracleParameter(":pRows", iRowsPerPage))
                 If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
@@ -192,6 +196,9 @@ Imports Oracle.ManagedDataAccess.Client
                 If sOrderField <> "" Then
                     cCommand.CommandText &= " ORDER BY " & sOrderField & If(lSortDirection = ComponentModel.ListSortDirection.Ascending, " ASC", " DESC")
                 End If
+                cCommand.CommandText &= " OFFSET :pOffset ROWS FETCH NEXT :pRows ROWS ONLY"
+                cCommand.Parameters.Add(New OracleParameter(":pOffset", iRowsPerPage * (iPage - 1)))
+                cCommand.Parameters.Add(New OracleParameter(":pRows", iRowsPerPage))
                 If IO.Directory.Exists("c:\rensanor\dse 3.0") Then IO.File.WriteAllText("c:\rensanor\dse 3.0\OraQuery.txt", cCommand.CommandText)
                 dtData = New DataTable(dtTable.DatabaseName)
                 Dim cAdapter As New OracleDataAdapter(cCommand)
