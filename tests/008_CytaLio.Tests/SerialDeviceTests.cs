@@ -98,6 +98,13 @@ namespace CytaLio.Tests
         }
 
         [Fact]
+        public void HypotRunTestsThrowsOnceItsRetriesFail()
+        {
+            var hypot = new Hypot(Row(DeviceType.HYPOT));
+            Assert.ThrowsAny<Exception>(() => hypot.RunTests());
+        }
+
+        [Fact]
         public void HypotResultsFillTheirKeysAndCodesLookUp()
         {
             Assert.Equal("1000,0.000,1.0,0.00", ParameterGroup.Continuity.ToString());

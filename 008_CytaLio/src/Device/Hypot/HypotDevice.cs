@@ -87,8 +87,6 @@ namespace CytaLio.Device.Hypot
         {
             try
             {
-                if (_testAttempt > 10) { return; }
-
                 if (isVersion1)
                 {
                     if (writeTests)
@@ -112,6 +110,7 @@ namespace CytaLio.Device.Hypot
             catch
             {
                 _testAttempt++;
+                if (_testAttempt > 10) { _testAttempt = 0; throw; }
                 RunTests(isVersion1);
             }
 
