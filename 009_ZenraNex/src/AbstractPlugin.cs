@@ -235,6 +235,12 @@ namespace ZenraNex
                 seq.EntryPoint = "PluginPrompt";
                 Context.BeltadorManualOperations.Add(seq);
             }
+            else
+            {
+                // The write operation copies "Value" or LITERAL::1 by whether fieldName is given, so
+                // an earlier call's is replaced by this call's.
+                Context.BeltadorManualOperations["PluginSequence"].Operations["PluginPromptWrite"] = operationPromptWriteUserInputToTag;
+            }
 
             // The trigger is written as 1 to match the LITERAL::1 condition, then the prompt is
             // issued directly.

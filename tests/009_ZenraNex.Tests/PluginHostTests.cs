@@ -152,6 +152,20 @@ public class PluginHostTests : IDisposable
     }
 
     [Fact]
+    public void PromptForUserInput_AfterAPlainPrompt_WritesTheOperatorsValue()
+    {
+        var probe = Started<Probe>();
+        // The operator answers Blue; the spawned write copies its source, the field Value or the literal 1.
+        context.Methods.IssueOperationRequest = (op, client) =>
+        {
+            var write = context.BeltadorManualOperations["PluginSequence"].Operations["PluginPromptWrite"].OperationFields[0];
+            context.BeltadorTaglist.Tag(write.Destination).Value = write.Source == "Value" ? "Blue" : "1";
+        };
+        Assert.Equal("1", probe.PromptForUserInput("Ready?"));
+        Assert.Equal("Blue", probe.PromptForUserInput("Colour?", "Colour"));
+    }
+
+    [Fact]
     public void PromptForManyInputs_ReturnsTheAnswers_OnlyThePromptFollowsTheTriggerTag()
     {
         var probe = Started<Probe>();
