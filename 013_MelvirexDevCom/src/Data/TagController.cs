@@ -145,7 +145,8 @@ namespace Melvirex.DevCom.Data
               if (serviceReply.Status == StatusCode.Success)
               {
                 Tag tag = pendingTags.Dequeue();
-                StatusCode status = this.ReadTagFromData(tag, serviceReply);
+                // A write reply carries no data; only a read reply holds the tag's value.
+                StatusCode status = serviceReply.Service == MessageService.CipReadDataReply ? this.ReadTagFromData(tag, serviceReply) : StatusCode.Success;
                 if (status != StatusCode.Success)
                   statusCode = status;
               }
