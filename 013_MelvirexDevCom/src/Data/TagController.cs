@@ -184,10 +184,11 @@ namespace Melvirex.DevCom.Data
       return fromResponse.Status;
     }
 
+    // A read reply's data starts with the two-byte type code, then the value.
     private StatusCode ReadTagFromData(Tag tag, MessageRouter router) => this.ReadTagsFromData(new Queue<Tag>(new Tag[1]
     {
       tag
-    }), router.Data.ToArray());
+    }), router.Data.Skip(2).ToArray());
 
     private StatusCode ReadTagsFromData(Queue<Tag> tags, byte[] data)
     {
