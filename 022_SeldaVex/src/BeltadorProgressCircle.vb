@@ -158,8 +158,8 @@ Public Class BeltadorProgressCircle
                 Catch ex As Exception
 
                 End Try
-                ' CInt rounds to the nearest integer, with halves going to the even number. If val
-                ' or max cannot convert, the exception is swallowed below and the previous image
+                ' CInt rounds to the nearest integer, with halves going to the even number. If val,
+                ' min or max cannot convert, the exception is swallowed below and the previous image
                 ' stays on the panel.
                 Using inBrush As New SolidBrush(InColor), textBrush As New SolidBrush(TextColor)
                     b = MeldeNor.HMI.ProgressCircle.GetRender(r,
@@ -170,7 +170,8 @@ Public Class BeltadorProgressCircle
                                                                     CInt(max),
                                                                     DisplayMode,
                                                                     ArcColor,
-                                                                    panel2Bg)
+                                                                    panel2Bg,
+                                                                    CInt(min))
                 End Using
 
                 ' The image and timestamp are only replaced when GetRender returns a bitmap.

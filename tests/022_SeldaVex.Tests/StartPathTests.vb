@@ -193,6 +193,33 @@ Public Class StartPathTests
     End Sub
 
     <Fact>
+    Public Sub ProgressCircle_FillsFromItsMinimum()
+        MainScreen()
+        ' Minimum 50, maximum 150 and value 100: the arc, drawn clockwise from the top, covers the right half only.
+        Dim table = SeldaVex.BeltadorProgressCircle.CreationFields()
+        Dim name As String = "circle_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("ArcColor") = Color.Red.ToArgb
+        table.Rows(0)("tagfor_TagMinValue") = "LITERAL::50"
+        table.Rows(0)("tagfor_TagMaxValue") = "LITERAL::150"
+        table.Rows(0)("tagfor_TagCurrentValue") = "LITERAL::100"
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
+        Dim circle = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorProgressCircle)
+        Assert.True(WaitFor(Function()
+                                circle.ForceUpdateDisplay()
+                                Return circle.GetDisplayPanel.BackgroundImage IsNot Nothing AndAlso CInt(Member(Of Object)(circle, "min")) = 50 AndAlso CInt(Member(Of Object)(circle, "val")) = 100
+                            End Function, 5), "The circle was not drawn with its tags' values.")
+        Threading.Thread.Sleep(600)
+        circle.ForceUpdateDisplay()
+        Dim image = CType(circle.GetDisplayPanel.BackgroundImage, Bitmap)
+        Dim arcIn = Function(fromX As Integer, toX As Integer) Enumerable.Range(fromX, toX - fromX + 1).Any(Function(x) Enumerable.Range(0, image.Height).Any(Function(y) image.GetPixel(x, y).ToArgb = Color.Red.ToArgb))
+        Assert.True(arcIn(image.Width \ 2 + 10, image.Width - 1))
+        Assert.False(arcIn(0, image.Width \ 2 - 10))
+    End Sub
+
+    <Fact>
     Public Sub ModeTag_SwitchesTheScreens_AndServiceModeMenuWritesTheServiceTag()
         Dim screen = MainScreen()
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")

@@ -44,14 +44,14 @@ namespace MeldeNor.HMI
         }
 
         public static Bitmap GetRender(Rectangle bounds, SolidBrush inner, SolidBrush outer, string text, int current,
-            int max, int percentType, Color arcColor, Color parentBack)
+            int max, int percentType, Color arcColor, Color parentBack, int min = 0)
         {
             var width = bounds.Width;
             var height = bounds.Height;
 
             // Solve a rare bug where a Product is found complete due to being deleted by this ||partial|| method
-            // It simply ignores it being complete (if we set max to 1, the percent becomes 0 1 maybe but < 1 will never be complete)
-            if (max == 0) max = 1;
+            // It simply ignores it being complete (if we set max to 1 above min, the percent becomes 0 1 maybe but < 1 will never be complete)
+            if (max == min) max = min + 1;
 
             var bitmap = new Bitmap(bounds.Width, bounds.Height);
             var g = Graphics.FromImage(bitmap);
@@ -62,10 +62,10 @@ namespace MeldeNor.HMI
             DrawInner(g, bounds, inner);
             // Values above max give a fraction over 1. DrawArc shows the excess as a darker second
             // arc.
-            DrawArc(g, bounds, new SolidBrush(arcColor), current / (float)max);
+            DrawArc(g, bounds, new SolidBrush(arcColor), (current - min) / (float)(max - min));
             DrawText(g, bounds, text);
             // Drawn last so the value label lies over the arc.
-            DrawPercent(g, bounds, current, max, percentType, outer);
+            DrawPercent(g, bounds, current, max, percentType, outer, min);
 
 
             return bitmap;
@@ -118,7 +118,7 @@ namespace MeldeNor.HMI
         }
 
         public static void DrawPercent(Graphics g, Rectangle bounds, int current, int max, int percentType,
-            SolidBrush outer)
+            SolidBrush outer, int min = 0)
         {
             // Integer division makes the size step by 10 per whole 100 px of width. 250 px gives
             // 20, and anything under 200 px gives the minimum of 12.
@@ -133,7 +133,7 @@ namespace MeldeNor.HMI
                 // against max
                 case 1:
                     // Truncates, so 2 of 3 shows 66%.
-                    var percentIntMax = max == 0 ? 0 : (int)((current / (float)max) * 100f);
+                    var percentIntMax = max == min ? 0 : (int)(((current - min) / (float)(max - min)) * 100f);
                     g.DrawString($"{percentIntMax}%", textF,
                         outer,
                         bounds,
