@@ -220,6 +220,34 @@ Public Class StartPathTests
     End Sub
 
     <Fact>
+    Public Sub ProgressCircle_WritesThePercentageInPercentMode()
+        MainScreen()
+        Dim table = SeldaVex.BeltadorProgressCircle.CreationFields()
+        Dim name As String = "circle_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
+        table.Rows(0)("DisplayMode") = CInt(SeldaVex.ProgressCircleDisplayMode.Percent)
+        table.Rows(0)("TextColor") = Color.Lime.ToArgb
+        table.Rows(0)("tagfor_TagCurrentValue") = "LITERAL::50"
+        table.Rows(0)("tagfor_TagMaxValue") = "LITERAL::100"
+        Dim ds As New DataSet
+        ds.Tables.Add(table)
+        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
+        Dim circle = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorProgressCircle)
+        Assert.True(WaitFor(Function()
+                                circle.ForceUpdateDisplay()
+                                Return circle.GetDisplayPanel.BackgroundImage IsNot Nothing AndAlso CInt(Member(Of Object)(circle, "val")) = 50
+                            End Function, 5), "The circle was not drawn with its tags' values.")
+        Threading.Thread.Sleep(600)
+        circle.ForceUpdateDisplay()
+        ' "50%" is written in the text colour.
+        Dim image = CType(circle.GetDisplayPanel.BackgroundImage, Bitmap)
+        Assert.True(Enumerable.Range(0, image.Width).Any(Function(x) Enumerable.Range(0, image.Height).Any(Function(y)
+                                                                                                         Dim c = image.GetPixel(x, y)
+                                                                                                         Return c.G > 200 AndAlso c.R < 60 AndAlso c.B < 60
+                                                                                                     End Function)))
+    End Sub
+
+    <Fact>
     Public Sub ModeTag_SwitchesTheScreens_AndServiceModeMenuWritesTheServiceTag()
         Dim screen = MainScreen()
         Dim wrote = Engine($"Write?WriteStyle=KEYPAIR&TAGGROUP::Demo::TAG::Mode=3")
