@@ -128,8 +128,10 @@ namespace TelraNix.GalneLia
 				}
 
 			}
-			catch (Exception)
-			{ 
+			catch (Exception e)
+			{
+				Log.GetInstance().AddLogItem("SolleRix - Unknown Error", LogItem.BeltadorEvents.LOG_APP_ERROR, e.Message, e.StackTrace, LogLevel.LOG_APP_INFO);
+				return false;
 			}
 
             try
