@@ -266,6 +266,13 @@ Public Class GraphSeries
             If hlnTempLine.YValue > i Then i = hlnTempLine.YValue
         Next
         YMaxValue = i
+        ' The minimum is lowered to the lowest data value and reference line in the same way, but
+        ' never raised.
+        If DataSource.Tables(0).Rows.Count > 0 Then i = CDec(DataSource.Tables(0).Compute("Min(" & sYColumn & ")", "")) Else i = YMinValue
+        For Each hlnTempLine In HorizontalLines
+            If hlnTempLine.YValue < i Then i = hlnTempLine.YValue
+        Next
+        If i < YMinValue Then YMinValue = i
         ' A zero range would make the label step zero, so the top is padded to five above the
         ' minimum.
         If YRange = 0 Then YMaxValue = YMinValue + 5

@@ -90,6 +90,17 @@ Public Class ChartTests
     End Sub
 
     <Fact>
+    Public Sub CorrectYRangeLowersTheMinimumToDataAndLinesBelowIt()
+        Dim s As New GraphSeries With {.DataSource = Table({1, 2}, {-30, 40}), .YColumn = "YCol"}
+        s.CorrectYRange()
+        Assert.Equal(-30D, s.YMinValue)
+        s = New GraphSeries With {.DataSource = Table({1, 2}, {5, 40}), .YColumn = "YCol"}
+        s.HorizontalLines.Add(New HorizontalLine(-120, "LCL"))
+        s.CorrectYRange()
+        Assert.Equal(-120D, s.YMinValue)
+    End Sub
+
+    <Fact>
     Public Sub XBarRLimitsUseTheSubgroupSizeConstants()
         Dim chart As New XBarRBar
         For Each values As Decimal() In {New Decimal() {9, 10, 11, 10, 10, 10, 10}, New Decimal() {10, 11, 12, 11, 11, 11, 11}}
