@@ -236,6 +236,11 @@ Public Class ChildTableGraphSetup
     ''' throws, leaving the dialog open.
     ''' </summary>
     Private Sub cmdSave_Click(sender As Object, e As RoutedEventArgs) Handles cmdSave.Click
+        ' A column name that matches no field leaves its combo unselected, so each must be picked.
+        If cboXColumn.SelectedItem Is Nothing OrElse cboYColumn.SelectedItem Is Nothing OrElse cboSortColumn.SelectedItem Is Nothing Then
+            MsgBox("Please select the X, Y and Sort columns.", MsgBoxStyle.Exclamation, "Column Required")
+            Return
+        End If
         With dsGraphSetup.Tables("GraphOptions").Rows(0)
             .Item("GraphLabel") = txtGraph.Text
             .Item("Width") = txtWidth.Text
