@@ -47,7 +47,7 @@ Public Class PanelDesignerTests
     ''' Puts a control of type T on the main screen as a screen file would (its template's values, changed by values),
     ''' in edit mode or, with edit False, out of it.
     ''' </summary>
-    Private Shared Function Loaded(Of T As SeldaVex.DisplayObject)(Optional values As Action(Of DataRow) = Nothing, Optional edit As Boolean = True) As T
+    Friend Shared Function Loaded(Of T As SeldaVex.DisplayObject)(Optional values As Action(Of DataRow) = Nothing, Optional edit As Boolean = True) As T
         If edit Then
             Before()
         ElseIf Handler.EditMode Then

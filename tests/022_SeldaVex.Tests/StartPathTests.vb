@@ -192,28 +192,29 @@ Public Class StartPathTests
         Assert.NotEqual(bar.ForegroundColor.ToArgb, image.GetPixel(image.Width \ 2, image.Height \ 4).ToArgb)
     End Sub
 
-    <Fact>
-    Public Sub ProgressCircle_FillsFromItsMinimum()
+    ''' <summary>Puts a progress circle with the given fields on the main screen and returns its picture once drawn as the tags say.</summary>
+    Private Shared Function DrawnCircle(values As Action(Of DataRow), drawn As Func(Of SeldaVex.BeltadorProgressCircle, Boolean)) As Bitmap
         MainScreen()
-        ' Minimum 50, maximum 150 and value 100: the arc, drawn clockwise from the top, covers the right half only.
-        Dim table = SeldaVex.BeltadorProgressCircle.CreationFields()
-        Dim name As String = "circle_" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
-        table.Rows(0)("ArcColor") = Color.Red.ToArgb
-        table.Rows(0)("tagfor_TagMinValue") = "LITERAL::50"
-        table.Rows(0)("tagfor_TagMaxValue") = "LITERAL::150"
-        table.Rows(0)("tagfor_TagCurrentValue") = "LITERAL::100"
-        Dim ds As New DataSet
-        ds.Tables.Add(table)
-        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
-        Dim circle = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorProgressCircle)
+        Dim circle = PanelDesignerTests.Loaded(Of SeldaVex.BeltadorProgressCircle)(values, False)
         Assert.True(WaitFor(Function()
                                 circle.ForceUpdateDisplay()
-                                Return circle.GetDisplayPanel.BackgroundImage IsNot Nothing AndAlso CInt(Member(Of Object)(circle, "min")) = 50 AndAlso CInt(Member(Of Object)(circle, "val")) = 100
+                                Return circle.GetDisplayPanel.BackgroundImage IsNot Nothing AndAlso drawn(circle)
                             End Function, 5), "The circle was not drawn with its tags' values.")
         Threading.Thread.Sleep(600)
         circle.ForceUpdateDisplay()
-        Dim image = CType(circle.GetDisplayPanel.BackgroundImage, Bitmap)
+        Return CType(circle.GetDisplayPanel.BackgroundImage, Bitmap)
+    End Function
+
+    <Fact>
+    Public Sub ProgressCircle_FillsFromItsMinimum()
+        ' Minimum 50, maximum 150 and value 100: the arc, drawn clockwise from the top, covers the right half only.
+        Dim image = DrawnCircle(Sub(row)
+                                    row("ArcColor") = Color.Red.ToArgb
+                                    row("tagfor_TagMinValue") = "LITERAL::50"
+                                    row("tagfor_TagMaxValue") = "LITERAL::150"
+                                    row("tagfor_TagCurrentValue") = "LITERAL::100"
+                                End Sub,
+                                Function(circle) CInt(Member(Of Object)(circle, "min")) = 50 AndAlso CInt(Member(Of Object)(circle, "val")) = 100)
         Dim arcIn = Function(fromX As Integer, toX As Integer) Enumerable.Range(fromX, toX - fromX + 1).Any(Function(x) Enumerable.Range(0, image.Height).Any(Function(y) image.GetPixel(x, y).ToArgb = Color.Red.ToArgb))
         Assert.True(arcIn(image.Width \ 2 + 10, image.Width - 1))
         Assert.False(arcIn(0, image.Width \ 2 - 10))
@@ -221,26 +222,14 @@ Public Class StartPathTests
 
     <Fact>
     Public Sub ProgressCircle_WritesThePercentageInPercentMode()
-        MainScreen()
-        Dim table = SeldaVex.BeltadorProgressCircle.CreationFields()
-        Dim name As String = "circle_" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        table.Rows(0)("name") = name : table.Rows(0)("parent") = "doMainScreen"
-        table.Rows(0)("DisplayMode") = CInt(SeldaVex.ProgressCircleDisplayMode.Percent)
-        table.Rows(0)("TextColor") = Color.Lime.ToArgb
-        table.Rows(0)("tagfor_TagCurrentValue") = "LITERAL::50"
-        table.Rows(0)("tagfor_TagMaxValue") = "LITERAL::100"
-        Dim ds As New DataSet
-        ds.Tables.Add(table)
-        ScreenEditingTests.Handler.LoadScreenFromDataSet(ds, False, False, False)
-        Dim circle = CType(ScreenEditingTests.Handler.GetDisplayObject(name), SeldaVex.BeltadorProgressCircle)
-        Assert.True(WaitFor(Function()
-                                circle.ForceUpdateDisplay()
-                                Return circle.GetDisplayPanel.BackgroundImage IsNot Nothing AndAlso CInt(Member(Of Object)(circle, "val")) = 50
-                            End Function, 5), "The circle was not drawn with its tags' values.")
-        Threading.Thread.Sleep(600)
-        circle.ForceUpdateDisplay()
+        Dim image = DrawnCircle(Sub(row)
+                                    row("DisplayMode") = CInt(SeldaVex.ProgressCircleDisplayMode.Percent)
+                                    row("TextColor") = Color.Lime.ToArgb
+                                    row("tagfor_TagCurrentValue") = "LITERAL::50"
+                                    row("tagfor_TagMaxValue") = "LITERAL::100"
+                                End Sub,
+                                Function(circle) CInt(Member(Of Object)(circle, "val")) = 50)
         ' "50%" is written in the text colour.
-        Dim image = CType(circle.GetDisplayPanel.BackgroundImage, Bitmap)
         Assert.True(Enumerable.Range(0, image.Width).Any(Function(x) Enumerable.Range(0, image.Height).Any(Function(y)
                                                                                                          Dim c = image.GetPixel(x, y)
                                                                                                          Return c.G > 200 AndAlso c.R < 60 AndAlso c.B < 60
